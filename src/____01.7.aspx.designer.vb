@@ -1,0 +1,4 @@
+Partial Public Class 実績設定01
+    Inherits System.Web.UI.Page
+    
+End Class
