@@ -297,7 +297,7 @@ Public Class CSV_MENU
         Dim ret As Boolean = False
 
         Try
-            odb.ConnectKyo("klkyo", "DB_USER", "DB_PASSWORD", -1)
+            odb.ConnectKyo("klkyo", "kokuho", "kokuho", -1)
             strSQL = ""
             strSQL = strSQL & " select"
             strSQL = strSQL & " KLHEN"

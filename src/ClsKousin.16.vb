@@ -495,14 +495,6 @@ Partial Public Class ClsKousin算出
                     Sql.Append("," & 0)
                     Sql.Append("," & 0)
                     Sql.Append("," & 0)
-                    Sql.Append("," & 0)
-                    Sql.Append("," & 0)
-                    Sql.Append("," & 0)
-                    Sql.Append("," & 0)
-                    Sql.Append("," & 0)
-                    Sql.Append("," & 0)
-                    Sql.Append("," & 0)
-                    Sql.Append("," & 0)
                     Sql.Append(");")
 
 

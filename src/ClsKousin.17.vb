@@ -324,7 +324,7 @@ Partial Public Class ClsKousin算出
         sqlStr = sqlStr & ";"
         Try
 
-            db.Connect("kokuho", "kokuho", "YOUR_PASSWORD", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
             ' データアクセス
             accessor = db.ExecuteSql2(sqlStr, -1)
 
@@ -369,7 +369,7 @@ Partial Public Class ClsKousin算出
         sqlStr = sqlStr & ";"
         Try
 
-            db.Connect("kokuho", "kokuho", "YOUR_PASSWORD", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
             ' データアクセス
             accessor = db.ExecuteSql2(sqlStr, -1)
 

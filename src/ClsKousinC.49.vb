@@ -479,7 +479,7 @@ Partial Public Class ClsKousinC
 
         Try
 
-            clsMe.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+            clsMe.Connect("kokuho", "kokuho", "kokuho", -1)
 
             sqlda = clsMe.ExecuteSql2(strSQL, -1)
 

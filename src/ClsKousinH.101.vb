@@ -154,15 +154,4 @@ Partial Public Class ClsKousinH
         Return ret
 
     End Function
-
-    ''' <summary>
-    ''' Doubles single quotes for use inside a quoted SQL literal. Nothing becomes an empty
-    ''' string.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As String) As String
-        If value Is Nothing Then
-            Return ""
-        End If
-        Return value.Replace("'", "''")
-    End Function
 End Class

@@ -208,13 +208,4 @@ Partial Public Class ClsKousinH
         ' On normal exit this is always True; every failure leaves by the throw above instead.
         Return ret
     End Function
-
-    ''' <summary>
-    ''' Makes a value safe to place between single quotes in SQL. Nothing becomes an empty string
-    ''' through the concatenation, and each quote is doubled, so a'b becomes a''b.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        Dim text As String = CStr("" & value)
-        Return text.Replace("'", "''")
-    End Function
 End Class

@@ -3,12 +3,6 @@ Imports System.Data.Odbc
 
 Partial Public Class ClsKousinH
 
-    Private Function SqlText(ByVal value As Object) As String
-        ' Doubles single quotes so the value can sit inside a quoted SQL literal. A Nothing or
-        ' DBNull value becomes an empty string through the & "" concatenation.
-        Return CStr(value & "").Replace("'", "''")
-    End Function
-
     '*******************************************************************************
     '処理名:  保健申込、申込担当者等リスト作成（ＸＭＬに残らない項目のため、パフォーマンス対策ロジックとは別に作成）
     '*******************************************************************************

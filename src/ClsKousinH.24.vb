@@ -1,13 +1,5 @@
 Partial Public Class ClsKousinH
 
-    ''' <summary>
-    ''' Makes a value safe to embed inside single quotes in SQL by doubling each quote. A Nothing or
-    ''' DBNull value becomes an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        Dim text As String = "" & value
-        Return text.Replace("'", "''")
-    End Function
 #Region "更新医療"
     ''' <summary>
     ''' Copies the fiscal year's rows for one prefecture from HENY102F21 into HENY08WK. Each copy is

@@ -1,11 +1,5 @@
 Partial Public Class ClsKousinH
 
-    Private Shared Function SqlText(ByVal value As Object) As String
-        ' Single quotes are doubled so the value stays inside one quoted SQL literal.
-        ' Concatenating with "" turns Nothing into an empty string.
-        Return ("" & value).Replace("'", "''")
-    End Function
-
     ''' <summary>
     ''' Rebuilds HENY08WK from HENY101F31 with one work row per qualifying HCD and DIV. Each row
     ''' carries its report line number and netted amount.

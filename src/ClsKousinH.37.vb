@@ -5,14 +5,6 @@ Imports System.Data.Odbc
 Partial Public Class ClsKousinH
 
     ''' <summary>
-    ''' Doubles single quotes so the value can sit inside a quoted SQL literal. Nothing or DBNull
-    ''' becomes an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        Return ("" & value).Replace("'", "''")
-    End Function
-
-    ''' <summary>
     ''' 事業所情報更新
     ''' </summary>
     ''' <returns></returns>

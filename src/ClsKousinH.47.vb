@@ -264,12 +264,4 @@ Partial Public Class ClsKousinH
         Return ret
     End Function
 
-    ''' <summary>
-    ''' Doubles single quotes so the value can sit inside a '...' literal. A null or DBNull becomes
-    ''' an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 End Class

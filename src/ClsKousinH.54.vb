@@ -194,12 +194,4 @@ Partial Public Class ClsKousinH
         Return blnH0703更40B
     End Function
 
-    ''' <summary>
-    ''' Doubles single quotes so the value can sit inside a quoted SQL literal. A null or DBNull
-    ''' value becomes an empty string, not SQL null.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 End Class

@@ -4,13 +4,6 @@ Imports System.Runtime.InteropServices.Marshal
 
 Partial Public Class ClsKousinH
 
-    ''' <summary>
-    ''' Doubles single quotes so a value can sit inside a quoted SQL string literal.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
     '高医療-41 
     Function H0703更41(gikbn1 As Integer) As Boolean
 

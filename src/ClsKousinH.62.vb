@@ -241,15 +241,4 @@ Partial Public Class ClsKousinH
         Return wrtn 'RtnCd 
 
     End Function
-
-    ''' <summary>
-    ''' Returns an empty string for Nothing or DBNull. It doubles single quotes so the value can sit
-    ''' inside a quoted SQL literal.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then
-            Return String.Empty
-        End If
-        Return CStr(value).Replace("'", "''")
-    End Function
 End Class

@@ -198,10 +198,4 @@ Partial Public Class ClsKousinH
 
     End Function
 
-    Private Shared Function EscapeQuotes(ByVal value As Object) As String
-        ' Each single quote is doubled so the value stays inside its quoted SQL literal, so O'Neil
-        ' becomes O''Neil.
-        Return CStr(value & String.Empty).Replace("'", "''")
-    End Function
-
 End Class

@@ -262,15 +262,4 @@ Partial Public Class ClsKousinH
         Return rtn
 
     End Function
-
-    ''' <summary>
-    ''' Makes a value usable inside a quoted SQL literal. Nothing and DBNull become an empty string,
-    ''' and each single quote is doubled, so "a'b" becomes "a''b".
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then
-            Return ""
-        End If
-        Return CStr(value).Replace("'", "''")
-    End Function
 End Class

@@ -351,12 +351,4 @@ Partial Public Class ClsKousinH
 
     End Function
 
-    'SQL文字列リテラル用に値を変換する
-    Private Function SqlText(ByVal value As Object) As String
-        ' Nothing and DBNull become an empty string. Single quotes are doubled, so a'b becomes
-        ' a''b. The result is meant to sit inside quotes in the SQL text.
-        Dim text As String = "" & value
-        Return text.Replace("'", "''")
-    End Function
-
 End Class

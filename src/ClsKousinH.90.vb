@@ -144,14 +144,4 @@ Partial Public Class ClsKousinH
         End Try
 
     End Function
-
-    ''' <summary>
-    ''' Doubles single quotes for SQL literals. Nothing becomes an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As String) As String
-        If value Is Nothing Then
-            Return ""
-        End If
-        Return value.Replace("'", "''")
-    End Function
 End Class

@@ -122,7 +122,7 @@ Partial Public Class ClsKousinH
 
                     'w21付加金額
                     Dim w21付加金額 As Decimal = CDec(If(wk_入力フラグ = 0,
-                          _commonHelper.Round(If((wk_標準負担額 - w32特別療養費) <> 0, (_commonHelper.Round((((_commonHelper.Round((wk_標準負担額 - w32特別療養費) * 8 / 10, 0, 1) + wk_生活療養費) / (wk_標準負担額 - w32特別療養費)), 4, 1)) * w20現金給費用額), 0), 0, 1),
+                          _commonHelper.Round(If((wk_標準負担額 - w32特別療養費) <> 0, (_commonHelper.Round((((_commonHelper.Round((wk_標準負担額 - w32特別療養費) * 8 / 10, 0, 1) + wk_生活療養費) / (wk_標準負担額 - w32特別療養費))), 4, 1) * w20現金給費用額), 0), 0, 1),
                           myReader2.Item("tb1_H0019")))
 
                     '一部負担金額

@@ -99,12 +99,12 @@ Partial Public Class ClsKousinH
                     query = "UPDATE HENY101F21 SET "
                     ' Reference values are copied from HENY09F21 by the same NENDO, TCD, HCD and
                     ' DIV key.
-                    query += " H0001 =  " & "'" & QuoteText(Refer("HENY09F21", "H0001", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
-                    query += ",H0002 =  " & "'" & QuoteText(Refer("HENY09F21", "H0002", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
-                    query += ",H0003 =  " & "'" & QuoteText(Refer("HENY09F21", "H0003", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
-                        query += ",H0004 =  " & "'" & QuoteText(Refer("HENY09F21", "H0004", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
+                    query += " H0001 =  " & "'" & SqlText(Refer("HENY09F21", "H0001", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
+                    query += ",H0002 =  " & "'" & SqlText(Refer("HENY09F21", "H0002", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
+                    query += ",H0003 =  " & "'" & SqlText(Refer("HENY09F21", "H0003", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
+                        query += ",H0004 =  " & "'" & SqlText(Refer("HENY09F21", "H0004", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
 
-                        query += ",H0010 =  " & "'" & QuoteText(Refer("HENY09F21", "H0010", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
+                        query += ",H0010 =  " & "'" & SqlText(Refer("HENY09F21", "H0010", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), "")) & "'"
                     ' Net amount. For example, 1000 - 50 - 200 - 30 gives 720.
                     query += ",H0013 =  " & (r保料額 - r保料額補 - r審料額 - r審料額補)
                         ' rSyohin and rHoken are already rounded the same way, so these calls
@@ -132,12 +132,6 @@ Partial Public Class ClsKousinH
         End Try
 
         Return returnCode
-    End Function
-
-    '文字列リテラル用に単一引用符を二重化
-    Private Shared Function QuoteText(ByVal value As Object) As String
-        ' Nothing becomes an empty string, so the literal stays well formed.
-        Return Convert.ToString(value).Replace("'", "''")
     End Function
 
 End Class

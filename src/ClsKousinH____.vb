@@ -2,12 +2,6 @@ Imports System.Data.Odbc
 
 Partial Public Class ClsKousinH
 
-    Private Shared Function SqlText(ByVal value As Object) As String
-        ' Single quotes are doubled so the value can sit inside a quoted SQL literal. Numeric
-        ' values are concatenated without it.
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 
     ''' <summary>
     ''' 国保他法４１条（H0701更41）

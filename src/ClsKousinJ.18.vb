@@ -420,13 +420,4 @@ Partial Public Class ClsKousinJ
         Return blnRtn
     End Function
 
-    ''' <summary>
-    ''' Prepares a value for use inside a quoted SQL literal. Nothing and DBNull become an empty
-    ''' string, and each single quote is doubled so the literal does not end early.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then Return ""
-        Return CStr(value).Replace("'", "''")
-    End Function
-
 End Class

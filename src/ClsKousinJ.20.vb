@@ -456,15 +456,4 @@ Partial Public Class ClsKousinJ
     End Function
 #End Region
 
-    ''' <summary>
-    ''' Doubles every single quote so the text can sit inside a quoted SQL literal. For example, O'K
-    ''' becomes O''K.
-    ''' </summary>
-    Private Shared Function QuoteText(value As Object) As String
-        ' Concatenating with & turns Nothing and DBNull into "", so an empty database value is
-        ' written back as ''.
-        Dim text As String = String.Empty & value
-        Return text.Replace("'", "''")
-    End Function
-
 End Class

@@ -229,14 +229,5 @@ Partial Public Class ClsKousinJ
 
     End Function
 
-    ''' <summary>
-    ''' Doubles single quotes so a value can sit inside a '...' literal. Nothing and DBNull both
-    ''' become an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then Return ""
-        Return CStr(value).Replace("'", "''")
-    End Function
-
 
 End Class

@@ -1,13 +1,6 @@
 Partial Public Class ClsKousinJ
 
 
-    'SQL文字列リテラル用のエスケープ
-    Private Shared Function EscapeSqlText(ByVal value As Object) As String
-        ' Doubling single quotes keeps the value inside one quoted SQL literal. Concatenating with
-        ' "" first turns Nothing into an empty string before Replace runs.
-        Return CStr("" & value).Replace("'", "''")
-    End Function
-
     '特定健診法定報告
     Public Function J06011更22(ByVal gikbn1 As Integer) As Boolean
         Dim dbReader As Odbc.OdbcDataReader = Nothing

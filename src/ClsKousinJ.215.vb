@@ -2,15 +2,6 @@ Partial Public Class ClsKousinJ
 
 
     ''' <summary>
-    ''' Doubles single quotes so a value cannot end the SQL string literal it is placed in.
-    ''' Nothing becomes an empty string through the "" &amp; concatenation.
-    ''' </summary>
-    Private Function SqlText(value As Object) As String
-        Dim text As String = "" & value
-        Return text.Replace("'", "''")
-    End Function
-
-    ''' <summary>
     ''' Blanks the text figures and zeroes the numeric ones in all nine 01–09 slots of each
     ''' selected DIV 2 row. This must run before J06011Z更23, which fills only the slots that
     ''' have a matching work row; any other slot keeps whatever this method left. It never

@@ -5,11 +5,6 @@ Imports System.Data.Odbc
 
 Partial Public Class ClsKousinJ
 
-    Private Shared Function SqlText(value As Object) As String
-        If IsDBNull(value) OrElse value Is Nothing Then Return ""
-        Return CStr(value).Replace("'", "''")
-    End Function
-
     Public Function J06011Z更51(gikbn1 As Integer) As Boolean
         Dim dbRecha As OdbcDataReader = Nothing
         J06011Z更51 = False

@@ -307,13 +307,4 @@ Partial Public Class ClsKousinJ
 
     End Function
 
-    ''' <summary>
-    ''' Doubles single quotes so the value stays inside one quoted SQL literal. Concatenating with
-    ''' "" turns Nothing into an empty string.
-    ''' </summary>
-    Private Function EscapeSqlText(ByVal value As Object) As String
-        Dim text As String = "" & value
-        Return text.Replace("'", "''")
-    End Function
-
 End Class

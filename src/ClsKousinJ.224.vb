@@ -261,14 +261,5 @@ Partial Public Class ClsKousinJ
         Return success
     End Function
 
-    ''' <summary>
-    ''' Makes a value fit inside a quoted SQL literal. Nothing or DBNull becomes an empty string,
-    ''' and each single quote is doubled, so a'b becomes a''b.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then Return ""
-        Return CStr(value).Replace("'", "''")
-    End Function
-
 
 End Class

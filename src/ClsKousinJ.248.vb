@@ -238,15 +238,6 @@ Partial Public Class ClsKousinJ
 
     End Function
 
-    ''' <summary>
-    ''' "" &amp; value turns Nothing or DBNull into "". Quotes are doubled for a SQL literal, so
-    ''' O'Neil becomes O''Neil.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        Dim text As String = "" & value
-        Return text.Replace("'", "''")
-    End Function
-
 
 #End Region
 

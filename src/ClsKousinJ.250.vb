@@ -159,15 +159,4 @@ Partial Public Class ClsKousinJ
         Return 処理フラグ
     End Function
 
-    ''' <summary>
-    ''' Turns null or DBNull into an empty string and doubles single quotes for use inside a quoted
-    ''' literal, so ab'c becomes ab''c.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        If IsDBNull(value) OrElse value Is Nothing Then
-            Return ""
-        End If
-        Return CStr(value).Replace("'", "''")
-    End Function
-
 End Class

@@ -428,13 +428,4 @@ Partial Public Class ClsKousinJ
     End Function
 #End Region
 
-    ''' <summary>
-    ''' Nothing and DBNull both become an empty string. Single quotes are doubled so the value stays
-    ''' inside its SQL literal, for example a'b becomes a''b.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then Return String.Empty
-        Return CStr(value).Replace("'", "''")
-    End Function
-
 End Class

@@ -24,17 +24,6 @@ Partial Public Class ClsKousinJ
 #Region "一般関数(private Sub/Function)"
 
     ''' <summary>
-    ''' Builds the text that goes between single quotes in SQL. Nothing and DBNull become an empty
-    ''' literal, and each ' is doubled, so O'Neil becomes O''Neil.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then
-            Return ""
-        End If
-        Return CStr(value).Replace("'", "''")
-    End Function
-
-    ''' <summary>
     ''' Numbers the staging rows in JISY07WK 1, 2, 3 and so on within each TCD/HCD group, writing
     ''' the number into DIV. J06021更13 uses DIV to choose the target slot, so this must run first.
     ''' The function returns True or throws; it never returns False.

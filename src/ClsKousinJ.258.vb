@@ -1,14 +1,6 @@
 Partial Public Class ClsKousinJ
 
 
-    ''' <summary>
-    ''' Doubles single quotes so a value can sit inside a quoted SQL literal. A Nothing value
-    ''' becomes an empty string, so the column is written as ''.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        Return ("" & value).Replace("'", "''")
-    End Function
-
 
     ''' <summary>
     ''' Clears the per-category figures of each matching JISY07021 row, suffixes 01 to 09. With

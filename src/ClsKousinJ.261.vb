@@ -7,14 +7,6 @@ Imports Microsoft.VisualBasic
 Partial Public Class ClsKousinJ
 
 
-    ''' <summary>
-    ''' Doubles single quotes so any value can sit inside a quoted SQL literal. Null and DBNull
-    ''' become an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 
 #Region "J06021保険給付サマリー表"
 

@@ -1,13 +1,6 @@
 Partial Public Class ClsKousinJ
 
     ''' <summary>
-    ''' Doubles single quotes so that a value can sit inside a quoted SQL literal.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
-    ''' <summary>
     ''' 包括点検対象　点検票４１
     ''' </summary>
     Public Function J06021更41(gikbn1 As Integer) As Boolean

@@ -5,14 +5,6 @@ Imports System.Math
 
 Partial Public Class ClsKousinJ
 
-    ''' <summary>
-    ''' Doubles each single quote so the value can sit inside a quoted SQL literal without ending it
-    ''' early.
-    ''' </summary>
-    Private Function SqlText(ByVal value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 #Region "更新（既発生）"
     ''' <summary>
     ''' J06031更21:柔整データ作成（画面取込対象）

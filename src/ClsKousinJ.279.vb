@@ -282,11 +282,4 @@ Partial Public Class ClsKousinJ
             End If
         End Try
     End Function
-
-    'SQL文字列リテラル用に単一引用符を二重化する
-    Private Shared Function SqlText(value As Object) As String
-        ' Doubling single quotes keeps a value such as O'Neil inside one SQL string literal,
-        ' written as 'O''Neil'. A null value becomes an empty string.
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
 End Class

@@ -154,13 +154,4 @@ Partial Public Class ClsKousinJ
             If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
-
-    ''' <summary>
-    ''' Single quotes are doubled so the value stays one SQL text literal. Nothing becomes an empty
-    ''' literal.
-    ''' </summary>
-    Private Shared Function SqlTextLiteral(ByVal value As Object) As String
-        Dim text As String = If(value Is Nothing, "", CStr(value))
-        Return "'" & text.Replace("'", "''") & "'"
-    End Function
 End Class

@@ -166,12 +166,6 @@ Partial Public Class ClsKousinJ
         End Try
     End Function
 
-    ''' <summary>
-    ''' Doubles single quotes so the value can sit inside a quoted SQL literal.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
 #End Region
 
 End Class

@@ -4,14 +4,6 @@ Imports BRINOVAN.Funcs
 
 Partial Public Class ClsKousinJ
 
-    ''' <summary>
-    ''' Doubles single quotes so a value can sit inside a quoted SQL literal. Nothing and DBNull
-    ''' are returned unchanged, not converted to text.
-    ''' </summary>
-    Private Function SqlText(value As Object) As Object
-        If value Is Nothing OrElse IsDBNull(value) Then Return value
-        Return CStr(value).Replace("'", "''")
-    End Function
     '20090521
     '----------------------------------------------------------------------
     '   更新前 データ検索（振替データ）

@@ -350,12 +350,4 @@ Partial Public Class ClsKousinJ
         Return result
     End Function
 
-    ''' <summary>
-    ''' Renders a value as SQL string literal content by doubling single quotes. Nothing and DBNull
-    ''' both give an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 End Class

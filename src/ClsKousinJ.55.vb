@@ -181,13 +181,5 @@ Partial Public Class ClsKousinJ
 
     End Function
 
-    ''' <summary>
-    ''' Convert.ToString turns Nothing or DBNull into an empty string, and doubling single quotes
-    ''' keeps the text inside its SQL quotes.
-    ''' </summary>
-    Private Function SqlText(ByVal value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 
 End Class

@@ -4,14 +4,6 @@ Imports System.Data.Odbc
 Partial Public Class ClsKousinJ
 
 	''' <summary>
-	''' Doubles each single quote so the value can sit inside a '...' SQL literal. Nothing or DBNull
-	''' gives an empty string.
-	''' </summary>
-	Private Shared Function QuoteText(value As Object) As String
-		Return Convert.ToString(value).Replace("'", "''")
-	End Function
-
-	''' <summary>
 	''' Rebuilds JISY07WK for FiscalYear and PrefectureNumber. gikbn1 = 0 takes only InsurerNumber,
 	''' and gikbn1 = 1 takes every insurer whose SEL in 保険者マスタ is 1. Any other value matches no row.
 	''' When it returns, the result is always True, because every failure is rethrown instead.

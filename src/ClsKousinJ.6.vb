@@ -169,12 +169,4 @@ Partial Public Class ClsKousinJ
         End Try
     End Function
 
-    ''' <summary>
-    ''' SQL文字列リテラル用に単一引用符を二重化する
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        ' Single quotes are doubled so the value can sit inside a quoted SQL literal.
-        Return (value & "").ToString().Replace("'", "''")
-    End Function
-
 End Class

@@ -3,13 +3,6 @@ Imports System.Data.Odbc
 
 Partial Public Class ClsKousinJ
 
-    ''' <summary>
-    ''' Doubles each single quote so the value can sit inside a quoted SQL literal. A null or DBNull
-    ''' value becomes an empty string.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
 #Region "J06003更新13処理"
 
     '------------------------------------------------------------------------

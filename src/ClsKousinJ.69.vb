@@ -116,15 +116,6 @@ Partial Public Class ClsKousinJ
     End Function
 
     ''' <summary>
-    ''' Quotes text for use in a SQL literal by doubling single quotes. Nothing or DBNull becomes an
-    ''' empty string, not null.
-    ''' </summary>
-    Private Function SqlText(value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then Return ""
-        Return CStr(value).Replace("'", "''")
-    End Function
-
-    ''' <summary>
     ''' Clears the JISY07002 DIV 02 rows for the same year, prefecture and insurer selection as
     ''' J06003更31. It returns True when nothing matches and throws on failure.
     ''' </summary>

@@ -124,11 +124,11 @@ Partial Public Class ClsKousinJ
 					Dim sDIV As Integer = reader("tb2_DIV")
 					'valrirex02 後期左側
 					sqlu = "UPDATE JISY07002 SET "
-					sqlu &= " J3001" + sDIV.ToString("d2") & "=" & SqlText(reader("tb2_J0001"))
-					sqlu &= ",J3002" + sDIV.ToString("d2") & "=" & SqlText(reader("tb2_J0002"))
-					sqlu &= ",J3003" + sDIV.ToString("d2") & "=" & SqlText(reader("tb2_J0003"))
-					sqlu &= ",J3004" + sDIV.ToString("d2") & "=" & SqlText(reader("tb2_J0004"))
-					sqlu &= ",J3040" + sDIV.ToString("d2") & "=" & SqlText(reader("tb2_J0040"))
+					sqlu &= " J3001" + sDIV.ToString("d2") & "=" & SqlQuote(reader("tb2_J0001"))
+					sqlu &= ",J3002" + sDIV.ToString("d2") & "=" & SqlQuote(reader("tb2_J0002"))
+					sqlu &= ",J3003" + sDIV.ToString("d2") & "=" & SqlQuote(reader("tb2_J0003"))
+					sqlu &= ",J3004" + sDIV.ToString("d2") & "=" & SqlQuote(reader("tb2_J0004"))
+					sqlu &= ",J3040" + sDIV.ToString("d2") & "=" & SqlQuote(reader("tb2_J0040"))
 					sqlu &= ",J3041" + sDIV.ToString("d2") + "=" & reader("tb2_J0041")
 					sqlu &= ",J3044" + sDIV.ToString("d2") + "=" & reader("tb2_J0044")
 					' The yen amount is J0041 times J0044, rounded to 0 decimals by _common.Round.
@@ -222,22 +222,22 @@ Partial Public Class ClsKousinJ
 					sqli &= ")"
 
 					sqli &= " values("
-					sqli &= " " & SqlText(reader("tb1_NENDO"))
+					sqli &= " " & SqlQuote(reader("tb1_NENDO"))
 					' A missing TUKI is stored as SQL null rather than an empty string.
-					sqli &= "," + IIf(IsDBNull(reader("tb1_TUKI")), "null", SqlText(reader("tb1_TUKI")))
+					sqli &= "," + IIf(IsDBNull(reader("tb1_TUKI")), "null", SqlQuote(reader("tb1_TUKI")))
 					sqli &= "," & reader("tb1_TCD").ToString
 					sqli &= "," & reader("tb1_HCD").ToString
 					sqli &= "," & reader("tb1_DIV").ToString
-					sqli &= "," & SqlText(reader("tb1_CHKKEY"))
-					sqli &= "," & SqlText(reader("tb1_J0001"))
-					sqli &= "," & SqlText(reader("tb1_J0002"))
-					sqli &= "," & SqlText(reader("tb1_J0003"))
-					sqli &= "," & SqlText(reader("tb1_J0004"))
-					sqli &= "," & SqlText(reader("tb1_J0010"))
+					sqli &= "," & SqlQuote(reader("tb1_CHKKEY"))
+					sqli &= "," & SqlQuote(reader("tb1_J0001"))
+					sqli &= "," & SqlQuote(reader("tb1_J0002"))
+					sqli &= "," & SqlQuote(reader("tb1_J0003"))
+					sqli &= "," & SqlQuote(reader("tb1_J0004"))
+					sqli &= "," & SqlQuote(reader("tb1_J0010"))
 					' J0041 is J0011 minus J0014 for this row, plus the same difference for the
 					' DIV+18 row, e.g. (10−2)+(5−1)=12. + binds tighter than &, so the key is
 					' built from DIV plus 18 computed as a number.
-					sqli &= "," & (reader("tb1_J0011") - reader("tb1_J0014") + Refer2("JISY08F41C", "J0011-J0014", "NENDO = " & SqlText(reader("tb1_NENDO")) & " And " _
+					sqli &= "," & (reader("tb1_J0011") - reader("tb1_J0014") + Refer2("JISY08F41C", "J0011-J0014", "NENDO = " & SqlQuote(reader("tb1_NENDO")) & " And " _
 																					& "TCD" & " = " & reader("tb1_TCD") & " And " _
 																					& "HCD" & " = " & reader("tb1_HCD") & " And " _
 																					& "DIV" & " = " & reader("tb1_DIV") + 18, "")).ToString()
@@ -258,14 +258,6 @@ Partial Public Class ClsKousinJ
 			If reader IsNot Nothing Then reader.Dispose()
 		End Try
 		Return RtnSq
-	End Function
-
-	''' <summary>
-	''' DBNull and Nothing both become ''. Single quotes inside the value are doubled.
-	''' </summary>
-	Private Shared Function SqlText(ByVal value As Object) As String
-		Dim text As String = If(IsDBNull(value) OrElse value Is Nothing, "", CStr(value))
-		Return "'" & text.Replace("'", "''") & "'"
 	End Function
 
 End Class

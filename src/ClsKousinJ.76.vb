@@ -8,14 +8,6 @@ Imports System
 Partial Public Class ClsKousinJ
 
     ''' <summary>
-    ''' Quotes a value as an SQL string literal and doubles any embedded single quote, so a value
-    ''' like O'Neil is sent as 'O''Neil'.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        Return "'" & Convert.ToString(value).Replace("'", "''") & "'"
-    End Function
-
-    ''' <summary>
     ''' Rebuilds JISY07WK from the JISY08F21E rows in scope. Returns True on success; any failure is
     ''' thrown, never returned as False.
     ''' </summary>
@@ -95,27 +87,27 @@ Partial Public Class ClsKousinJ
                     sql &= ")"
                     sql &= " values("
 
-                    sql &= " " & SqlText(rr1("tb1_NENDO"))
+                    sql &= " " & SqlQuote(rr1("tb1_NENDO"))
                     ' A null TUKI is written as SQL null; every other column is always quoted.
-                    sql &= "," & IIf(IsDBNull(rr1("tb1_TUKI")) = True, "null", SqlText(rr1("tb1_TUKI")))
+                    sql &= "," & IIf(IsDBNull(rr1("tb1_TUKI")) = True, "null", SqlQuote(rr1("tb1_TUKI")))
 
                     ' TCD, HCD and DIV are written unquoted as numbers.
                     sql &= "," & rr1("tb1_TCD").ToString
                     sql &= "," & rr1("tb1_HCD").ToString
                     sql &= "," & rr1("tb1_DIV").ToString
-                    sql &= "," & SqlText(rr1("tb1_CHKKEY"))
-                    sql &= "," & SqlText(rr1("tb1_J0001"))
-                    sql &= "," & SqlText(rr1("tb1_J0002"))
-                    sql &= "," & SqlText(rr1("tb1_J0003"))
-                    sql &= "," & SqlText(rr1("tb1_J0004"))
+                    sql &= "," & SqlQuote(rr1("tb1_CHKKEY"))
+                    sql &= "," & SqlQuote(rr1("tb1_J0001"))
+                    sql &= "," & SqlQuote(rr1("tb1_J0002"))
+                    sql &= "," & SqlQuote(rr1("tb1_J0003"))
+                    sql &= "," & SqlQuote(rr1("tb1_J0004"))
 
-                    sql &= "," & SqlText(rr1("tb1_J0010"))
+                    sql &= "," & SqlQuote(rr1("tb1_J0010"))
 
                     ' J0041 is the net J0011 - J0014 of this row plus that of its DIV + 18
                     ' partner. For example, 500 - 120 on this row plus 300 - 80 on the partner
                     ' gives 600. In the criteria, + binds tighter than &, so the partner DIV is a
                     ' numeric sum, for example 3 gives 21.
-                    sql &= "," & (rr1("tb1_J0011") - rr1("tb1_J0014") + Refer2("JISY08F21E", "J0011-J0014", "NENDO = " & SqlText(rr1("tb1_NENDO")) & " And " & "TCD" & " = " & rr1("tb1_TCD") & " And " & "HCD" & " = " & rr1("tb1_HCD") & " And " & "DIV" & " = " & rr1("tb1_DIV") + 18, "")).ToString
+                    sql &= "," & (rr1("tb1_J0011") - rr1("tb1_J0014") + Refer2("JISY08F21E", "J0011-J0014", "NENDO = " & SqlQuote(rr1("tb1_NENDO")) & " And " & "TCD" & " = " & rr1("tb1_TCD") & " And " & "HCD" & " = " & rr1("tb1_HCD") & " And " & "DIV" & " = " & rr1("tb1_DIV") + 18, "")).ToString
                     ' J0042 and J0045 always start at 0. J0044 copies J0017 unchanged.
                     sql &= ",0"
                     sql &= "," & rr1("tb1_J0017").ToString

@@ -386,12 +386,6 @@ Partial Public Class ClsKousinJ
         Return fn_return
     End Function
 
-    Private Shared Function SqlQuote(value As Object) As String
-        ' Wraps the value in single quotes and doubles any embedded quote. Nothing and DBNull both
-        ' become '' (an empty string), not SQL null.
-        Return "'" & Convert.ToString(value).Replace("'", "''") & "'"
-    End Function
-
 #End Region
 
 End Class

@@ -86,26 +86,26 @@ Partial Public Class ClsKousinJ
 
                     cmdText2 += ")"
                     cmdText2 += " values("
-                    cmdText2 += " " + QuoteText(rs1("tb1_NENDO"))
+                    cmdText2 += " " + SqlQuote(rs1("tb1_NENDO"))
                     ' Convert.ToString turns DBNull into an empty string, so without this check a
                     ' missing TUKI would be stored as '' instead of null.
-                    cmdText2 += "," + IIf(IsDBNull(rs1("tb1_TUKI")), "null", QuoteText(rs1("tb1_TUKI")))
+                    cmdText2 += "," + IIf(IsDBNull(rs1("tb1_TUKI")), "null", SqlQuote(rs1("tb1_TUKI")))
                     ' TCD, HCD and DIV are numeric and go in unquoted.
                     cmdText2 += "," + rs1("tb1_TCD").ToString
                     cmdText2 += "," + rs1("tb1_HCD").ToString
                     cmdText2 += "," + rs1("tb1_DIV").ToString
-                    cmdText2 += "," + QuoteText(rs1("tb1_CHKKEY"))
+                    cmdText2 += "," + SqlQuote(rs1("tb1_CHKKEY"))
 
-                    cmdText2 += "," + QuoteText(rs1("tb1_J0001"))
-                    cmdText2 += "," + QuoteText(rs1("tb1_J0002"))
-                    cmdText2 += "," + QuoteText(rs1("tb1_J0003"))
-                    cmdText2 += "," + QuoteText(rs1("tb1_J0004"))
-                    cmdText2 += "," + QuoteText(rs1("tb1_J0010"))
+                    cmdText2 += "," + SqlQuote(rs1("tb1_J0001"))
+                    cmdText2 += "," + SqlQuote(rs1("tb1_J0002"))
+                    cmdText2 += "," + SqlQuote(rs1("tb1_J0003"))
+                    cmdText2 += "," + SqlQuote(rs1("tb1_J0004"))
+                    cmdText2 += "," + SqlQuote(rs1("tb1_J0010"))
 
                     ' The combined balance is J0011 - J0014 of this row plus the same difference
                     ' on its DIV+18 partner. For example, DIV 3 with 100 - 30 and DIV 21 with 50 -
                     ' 10 gives 70 + 40 = 110.
-                    cmdText2 += "," & ((rs1("tb1_J0011") - rs1("tb1_J0014")) + Refer2("JISY08F31A", "J0011-J0014", "NENDO = " & QuoteText(rs1("tb1_NENDO")) & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD") & " And " & "DIV" & " = " & (rs1("tb1_DIV") + 18), "")).ToString
+                    cmdText2 += "," & ((rs1("tb1_J0011") - rs1("tb1_J0014")) + Refer2("JISY08F31A", "J0011-J0014", "NENDO = " & SqlQuote(rs1("tb1_NENDO")) & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD") & " And " & "DIV" & " = " & (rs1("tb1_DIV") + 18), "")).ToString
                     cmdText2 += ",0"
                     cmdText2 += "," & rs1("tb1_J0017").ToString
                     cmdText2 += ",0"
@@ -129,14 +129,6 @@ Partial Public Class ClsKousinJ
         End Try
 
         Return ret
-    End Function
-
-    ''' <summary>
-    ''' Wraps a value as a SQL string literal and doubles embedded quotes, so a'b becomes 'a''b'.
-    ''' Nothing and DBNull both become ''.
-    ''' </summary>
-    Private Shared Function QuoteText(ByVal value As Object) As String
-        Return "'" & Convert.ToString(value).Replace("'", "''") & "'"
     End Function
 
     ''' <summary>

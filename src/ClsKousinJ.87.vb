@@ -257,12 +257,4 @@ Partial Public Class ClsKousinJ
             If rs IsNot Nothing Then rs.Dispose()
         End Try
     End Function
-
-    ''' <summary>
-    ''' Doubles single quotes so a value can sit inside a quoted SQL literal. Null and DBNull become
-    ''' an empty string.
-    ''' </summary>
-    Private Function SqlText(ByVal value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
 End Class

@@ -299,12 +299,4 @@ Partial Public Class ClsKousinJ
 
     End Function
 
-    ''' <summary>
-    ''' Doubles single quotes so the value can sit inside a SQL string literal. A database null
-    ''' becomes an empty string.
-    ''' </summary>
-    Private Shared Function EscapeLiteral(value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
 End Class

@@ -6,17 +6,6 @@ Imports System.Data.Odbc
 Partial Public Class ClsKousinJ
 
     ''' <summary>
-    ''' Doubles single quotes so a text value stays inside its SQL literal. Non-string values are
-    ''' returned unchanged.
-    ''' </summary>
-    Private Shared Function QuoteText(ByVal value As Object) As Object
-        If TypeOf value Is String Then
-            Return DirectCast(value, String).Replace("'", "''")
-        End If
-        Return value
-    End Function
-
-    ''' <summary>
     ''' Copies the qualifying report rows for the fiscal year and prefecture into JISY07WK and
     ''' derives the J0040 amount for each. It returns True or throws; False is never returned.
     ''' </summary>
@@ -91,24 +80,24 @@ Partial Public Class ClsKousinJ
                     strSQL = strSQL & " ,J0045"
                     strSQL = strSQL & ")"
                     strSQL = strSQL & " values("
-                    strSQL += " '" + QuoteText(r("tb1_NENDO")) + "'"
+                    strSQL += " '" + EscapeQuotes(r("tb1_NENDO")) + "'"
                     ' TUKI is the only column written as SQL null when it is null. The other text
                     ' columns are always quoted.
-                    strSQL += "," + IIf(IsDBNull(r("tb1_TUKI")), "null", "'" & QuoteText(r("tb1_TUKI")) & "'")
+                    strSQL += "," + IIf(IsDBNull(r("tb1_TUKI")), "null", "'" & EscapeQuotes(r("tb1_TUKI")) & "'")
                     strSQL = strSQL & "," & r("tb1_TCD").ToString
                     strSQL = strSQL & "," & r("tb1_HCD").ToString
                     strSQL = strSQL & "," & r("tb1_DIV").ToString
-                    strSQL += ",'" + QuoteText(r("tb1_CHKKEY")) + "'"
-                    strSQL += ",'" + QuoteText(r("tb1_J0001")) + "'"
-                    strSQL += ",'" + QuoteText(r("tb1_J0002")) + "'"
-                    strSQL += ",'" + QuoteText(r("tb1_J0003")) + "'"
-                    strSQL += ",'" + QuoteText(r("tb1_J0004")) + "'"
-                    strSQL += ",'" + QuoteText(r("tb1_J0010")) + "'"
+                    strSQL += ",'" + EscapeQuotes(r("tb1_CHKKEY")) + "'"
+                    strSQL += ",'" + EscapeQuotes(r("tb1_J0001")) + "'"
+                    strSQL += ",'" + EscapeQuotes(r("tb1_J0002")) + "'"
+                    strSQL += ",'" + EscapeQuotes(r("tb1_J0003")) + "'"
+                    strSQL += ",'" + EscapeQuotes(r("tb1_J0004")) + "'"
+                    strSQL += ",'" + EscapeQuotes(r("tb1_J0010")) + "'"
                     ' J0040 is this row's J0011 minus J0014 plus the same difference from the
                     ' companion row whose DIV is 18 higher. Because + binds tighter than &, DIV 5
                     ' gives the condition DIV = 23. For example, 500 - 120 here plus 300 - 50
                     ' there gives 630.
-                    strSQL = strSQL & "," & (r("tb1_J0011") - r("tb1_J0014") + Refer2("JISY08F31B", "J0011-J0014", "NENDO = '" & QuoteText(r("tb1_NENDO")) & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV") + 18, "")).ToString
+                    strSQL = strSQL & "," & (r("tb1_J0011") - r("tb1_J0014") + Refer2("JISY08F31B", "J0011-J0014", "NENDO = '" & EscapeQuotes(r("tb1_NENDO")) & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV") + 18, "")).ToString
                     ' J0041 and J0044 are always written as 0, and J0042 takes J0017 as is.
                     strSQL = strSQL & ",0"
                     strSQL = strSQL & "," & r("tb1_J0017").ToString

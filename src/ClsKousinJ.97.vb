@@ -258,15 +258,4 @@ Partial Public Class ClsKousinJ
     End Function
 #End Region
 
-    ''' <summary>
-    ''' Doubles single quotes so a value stays inside its quoted SQL literal. Nothing or DBNull
-    ''' becomes an empty string.
-    ''' </summary>
-    Private Shared Function EscapeSqlText(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then
-            Return ""
-        End If
-        Return CStr(value).Replace("'", "''")
-    End Function
-
 End Class

@@ -433,10 +433,6 @@ Partial Public Class ClsKousin算出
                     StrInsert += "," & 0
                     StrInsert += "," & 0
                     StrInsert += "," & 0
-                    StrInsert += "," & 0
-                    StrInsert += "," & 0
-                    StrInsert += "," & 0
-                    StrInsert += "," & 0
                     StrInsert += ");"
 
                     ' Each row is sent as its own statement while the reader is still open. If one

@@ -316,7 +316,7 @@ Partial Public Class ClsKousin集計
         End If
         SQL &= ";"
         Try
-            db.Connect("kokuho", "kokuho", "YOUR_PASSWORD", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
             myMakeReader = db.ExecuteSql2(SQL, -1)
             If myMakeReader.HasRows Then
                 myMakeReader.Read()
@@ -346,7 +346,7 @@ Partial Public Class ClsKousin集計
         End If
         SQL &= ";"
         Try
-            db.Connect("kokuho", "kokuho", "YOUR_PASSWORD", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
             myMakeReader = db.ExecuteSql2(SQL, -1)
             If myMakeReader.HasRows Then
                 myMakeReader.Read()

@@ -567,4 +567,29 @@ Partial Public Class ExistenceMenuPage
     '''変更するには、フィールドの宣言をデザイナー ファイルからコード ビハインド ファイルに移動します。
     '''</remarks>
     Protected WithEvents SEL_003 As Global.System.Web.UI.WebControls.CheckBox
+
+    '''<summary>
+    '''Ｃ表01 コントロール。
+    '''</summary>
+    Protected WithEvents Ｃ表01 As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Ｃ表02 コントロール。
+    '''</summary>
+    Protected WithEvents Ｃ表02 As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Ｃ表03 コントロール。
+    '''</summary>
+    Protected WithEvents Ｃ表03 As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Ｃ表04 コントロール。
+    '''</summary>
+    Protected WithEvents Ｃ表04 As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Ｃ表05 コントロール。
+    '''</summary>
+    Protected WithEvents Ｃ表05 As Global.System.Web.UI.WebControls.Button
 End Class

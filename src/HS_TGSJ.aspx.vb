@@ -379,7 +379,7 @@ Public Class 食事差額画
         strSQL = Sql_Select_Set()
         Try
             '接続
-            dbcIf.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+            dbcIf.Connect("kokuho", "kokuho", "kokuho", -1)
             '取得データセット処理
             rs = dbcIf.ExecuteSql2(strSQL, -1)
             '取得件数が０件の場合、
@@ -1329,7 +1329,7 @@ Public Class 食事差額画
             ' stamps the page held before Data_Update changed slots 0 and 1.
             Array.Copy(gupdchk, gupdtmp, 9)
             Try
-                db.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+                db.Connect("kokuho", "kokuho", "kokuho", -1)
                 ' The update and the reload run in one transaction on one connection, so a failure
                 ' in either rolls both back.
                 db.BeginTransaction()
@@ -1411,7 +1411,7 @@ Public Class 食事差額画
             ' deleted. Otherwise the row is kept even though the entry was cancelled.
             Dim dTmp As Decimal = cm.Refer2("地単有無表", strTable, "TUKI ='" & gﾈﾝｹﾞﾂ & "'" & " And TCD = " & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " And HCD = " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " And DIV = 1", "")
             If dTmp = 0 Then
-                dbKoumu.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+                dbKoumu.Connect("kokuho", "kokuho", "kokuho", -1)
                 dbKoumu.ExecuteSql5(strSql, -1)
                 dbKoumu.Disconnect()
                 dbKoumu.Dispose()

@@ -6,8 +6,6 @@ Imports System.Data.SqlClient
 
 Partial Public Class PelneniaTransferCsvExporter
 
-    Public FieldLayouts As Object(,)
-
     ''' <summary>
     ''' レコード存在判定
     ''' </summary>

@@ -607,17 +607,4 @@ Partial Public Class PelneniaTransferCsvExporter
         Return (FLAG)
     End Function
 
-    ''' <summary>
-    ''' Throws FormatException unless the text parses as a Decimal with NumberStyles.Float under
-    ''' the invariant culture. Values such as "12", "-3.5", " 7" and "1E3" pass, while "", "abc"
-    ''' and "1,000" fail. NumberStyles.Float does not allow thousands separators, which is why
-    ''' commas are stripped before this check is reached.
-    ''' </summary>
-    Private Sub RequireNumericField(ByVal value As String)
-        Dim parsed As Decimal
-        If Not Decimal.TryParse(value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, parsed) Then
-            Throw New FormatException("Invalid numeric field: " & value)
-        End If
-    End Sub
-
 End Class

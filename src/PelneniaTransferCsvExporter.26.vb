@@ -323,13 +323,4 @@ Partial Public Class PelneniaTransferCsvExporter
 
     End Function
 
-    Private Shared Function ToSqlNumber(ByVal value As String) As String
-        Dim number As Decimal
-        If Not Decimal.TryParse(value, System.Globalization.NumberStyles.Float,
-                                System.Globalization.CultureInfo.InvariantCulture, number) Then
-            Throw New FormatException("数値ではありません: " & value)
-        End If
-        Return value
-    End Function
-
 End Class

@@ -43,7 +43,7 @@ Partial Public Class PelneniaTransferCsvExporter
     ''' Numeric text is passed through unquoted, exactly as written. Anything else, including
     ''' Nothing and "", becomes the literal NULL: "12.5" gives 12.5 and "" gives NULL.
     ''' </summary>
-    Private Shared Function ToSqlNumber(ByVal value As String) As String
+    Private Shared Function ToSqlNumberOrNull(ByVal value As String) As String
         If value IsNot Nothing AndAlso IsNumeric(value) Then Return value
         Return "NULL"
     End Function
@@ -285,11 +285,11 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring += "   SET "
                     ' Group 1 writes file fields 0-2 (columns 13-15) into T11-T13. Only the first
                     ' SET item has no leading comma, and WW_HEN is always empty.
-                    SQLstring += WW_HEN & "T11 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T11 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T12 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T12 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T13 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T13 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
@@ -298,9 +298,9 @@ Partial Public Class PelneniaTransferCsvExporter
                     ' standard SQL "= NULL" matches no row, so that grid row changes nothing.
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     ' The result is not checked and nothing is inserted, so a grid row with no
                     ' matching TFPDDATA record leaves the table as it was.
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
@@ -339,19 +339,19 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring += "UPDATE TFPDDATA"
                     SQLstring += "   SET "
                     ' Same as group 1, but into T21-T23.
-                    SQLstring += WW_HEN & "T21 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T21 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T22 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T22 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T23 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T23 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next
@@ -389,19 +389,19 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring += "UPDATE TFPDDATA"
                     SQLstring += "   SET "
                     ' Same as group 1, but into T31-T33.
-                    SQLstring += WW_HEN & "T31 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T31 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T32 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T32 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T33 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T33 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next
@@ -438,19 +438,19 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring += "UPDATE TFPDDATA"
                     SQLstring += "   SET "
                     ' Same as group 1, but into T41-T43.
-                    SQLstring += WW_HEN & "T41 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T41 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T42 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T42 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T43 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T43 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next
@@ -489,23 +489,23 @@ Partial Public Class PelneniaTransferCsvExporter
                     ' Group 5 writes no T51-T53. The SET order follows grid columns, not suffix
                     ' numbers: column 16 to T54, 17 to T57, 18 to T55, 21 to T56 and 22 to T58.
                     ' Columns 19 and 20 (file fields 6 and 7) are written by no group.
-                    SQLstring += WW_HEN & "T54 = " & ToSqlNumber(Me.SortWork(16, WW_INT))
+                    SQLstring += WW_HEN & "T54 = " & ToSqlNumberOrNull(Me.SortWork(16, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T57 = " & ToSqlNumber(Me.SortWork(17, WW_INT))
+                    SQLstring += WW_CAMMA & "T57 = " & ToSqlNumberOrNull(Me.SortWork(17, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T55 = " & ToSqlNumber(Me.SortWork(18, WW_INT))
+                    SQLstring += WW_CAMMA & "T55 = " & ToSqlNumberOrNull(Me.SortWork(18, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T56 = " & ToSqlNumber(Me.SortWork(21, WW_INT))
+                    SQLstring += WW_CAMMA & "T56 = " & ToSqlNumberOrNull(Me.SortWork(21, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T58 = " & ToSqlNumber(Me.SortWork(22, WW_INT))
+                    SQLstring += WW_CAMMA & "T58 = " & ToSqlNumberOrNull(Me.SortWork(22, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next
@@ -543,29 +543,29 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring += "   SET "
                     ' Groups 6 to 9 write columns 13-15 to suffixes 1-3, then the same five-column
                     ' pattern as group 5, for example column 17 to T67 and column 18 to T65.
-                    SQLstring += WW_HEN & "T61 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T61 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T62 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T62 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T63 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T63 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T64 = " & ToSqlNumber(Me.SortWork(16, WW_INT))
+                    SQLstring += WW_CAMMA & "T64 = " & ToSqlNumberOrNull(Me.SortWork(16, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T67 = " & ToSqlNumber(Me.SortWork(17, WW_INT))
+                    SQLstring += WW_CAMMA & "T67 = " & ToSqlNumberOrNull(Me.SortWork(17, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T65 = " & ToSqlNumber(Me.SortWork(18, WW_INT))
+                    SQLstring += WW_CAMMA & "T65 = " & ToSqlNumberOrNull(Me.SortWork(18, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T66 = " & ToSqlNumber(Me.SortWork(21, WW_INT))
+                    SQLstring += WW_CAMMA & "T66 = " & ToSqlNumberOrNull(Me.SortWork(21, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T68 = " & ToSqlNumber(Me.SortWork(22, WW_INT))
+                    SQLstring += WW_CAMMA & "T68 = " & ToSqlNumberOrNull(Me.SortWork(22, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next
@@ -602,29 +602,29 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring = ""
                     SQLstring += "UPDATE TFPDDATA"
                     SQLstring += "   SET "
-                    SQLstring += WW_HEN & "T71 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T71 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T72 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T72 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T73 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T73 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T74 = " & ToSqlNumber(Me.SortWork(16, WW_INT))
+                    SQLstring += WW_CAMMA & "T74 = " & ToSqlNumberOrNull(Me.SortWork(16, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T77 = " & ToSqlNumber(Me.SortWork(17, WW_INT))
+                    SQLstring += WW_CAMMA & "T77 = " & ToSqlNumberOrNull(Me.SortWork(17, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T75 = " & ToSqlNumber(Me.SortWork(18, WW_INT))
+                    SQLstring += WW_CAMMA & "T75 = " & ToSqlNumberOrNull(Me.SortWork(18, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T76 = " & ToSqlNumber(Me.SortWork(21, WW_INT))
+                    SQLstring += WW_CAMMA & "T76 = " & ToSqlNumberOrNull(Me.SortWork(21, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T78 = " & ToSqlNumber(Me.SortWork(22, WW_INT))
+                    SQLstring += WW_CAMMA & "T78 = " & ToSqlNumberOrNull(Me.SortWork(22, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next
@@ -660,29 +660,29 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring = ""
                     SQLstring += "UPDATE TFPDDATA"
                     SQLstring += "   SET "
-                    SQLstring += WW_HEN & "T81 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T81 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T82 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T82 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T83 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T83 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T84 = " & ToSqlNumber(Me.SortWork(16, WW_INT))
+                    SQLstring += WW_CAMMA & "T84 = " & ToSqlNumberOrNull(Me.SortWork(16, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T87 = " & ToSqlNumber(Me.SortWork(17, WW_INT))
+                    SQLstring += WW_CAMMA & "T87 = " & ToSqlNumberOrNull(Me.SortWork(17, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T85 = " & ToSqlNumber(Me.SortWork(18, WW_INT))
+                    SQLstring += WW_CAMMA & "T85 = " & ToSqlNumberOrNull(Me.SortWork(18, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T86 = " & ToSqlNumber(Me.SortWork(21, WW_INT))
+                    SQLstring += WW_CAMMA & "T86 = " & ToSqlNumberOrNull(Me.SortWork(21, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T88 = " & ToSqlNumber(Me.SortWork(22, WW_INT))
+                    SQLstring += WW_CAMMA & "T88 = " & ToSqlNumberOrNull(Me.SortWork(22, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next
@@ -719,29 +719,29 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQLstring = ""
                     SQLstring += "UPDATE TFPDDATA"
                     SQLstring += "   SET "
-                    SQLstring += WW_HEN & "T91 = " & ToSqlNumber(Me.SortWork(13, WW_INT))
+                    SQLstring += WW_HEN & "T91 = " & ToSqlNumberOrNull(Me.SortWork(13, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T92 = " & ToSqlNumber(Me.SortWork(14, WW_INT))
+                    SQLstring += WW_CAMMA & "T92 = " & ToSqlNumberOrNull(Me.SortWork(14, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T93 = " & ToSqlNumber(Me.SortWork(15, WW_INT))
+                    SQLstring += WW_CAMMA & "T93 = " & ToSqlNumberOrNull(Me.SortWork(15, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T94 = " & ToSqlNumber(Me.SortWork(16, WW_INT))
+                    SQLstring += WW_CAMMA & "T94 = " & ToSqlNumberOrNull(Me.SortWork(16, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T97 = " & ToSqlNumber(Me.SortWork(17, WW_INT))
+                    SQLstring += WW_CAMMA & "T97 = " & ToSqlNumberOrNull(Me.SortWork(17, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T95 = " & ToSqlNumber(Me.SortWork(18, WW_INT))
+                    SQLstring += WW_CAMMA & "T95 = " & ToSqlNumberOrNull(Me.SortWork(18, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T96 = " & ToSqlNumber(Me.SortWork(21, WW_INT))
+                    SQLstring += WW_CAMMA & "T96 = " & ToSqlNumberOrNull(Me.SortWork(21, WW_INT))
                     WW_CAMMA = ","
-                    SQLstring += WW_CAMMA & "T98 = " & ToSqlNumber(Me.SortWork(22, WW_INT))
+                    SQLstring += WW_CAMMA & "T98 = " & ToSqlNumberOrNull(Me.SortWork(22, WW_INT))
                     WW_CAMMA = ","
 
                     SQLstring += " WHERE "
                     SQLstring += " NENDO = '" & EscapeSqlText(Me.SortWork(29, WW_INT)) & "'"
                     SQLstring += " AND TUKI = '" & EscapeSqlText(Me.SortWork(30, WW_INT)) & "'"
-                    SQLstring += " AND TCD = " & ToSqlNumber(Me.SortWork(2, WW_INT))
-                    SQLstring += " AND HCD = " & ToSqlNumber(Me.SortWork(3, WW_INT))
-                    SQLstring += " AND DIV = " & ToSqlNumber(Me.SortWork(9, WW_INT))
+                    SQLstring += " AND TCD = " & ToSqlNumberOrNull(Me.SortWork(2, WW_INT))
+                    SQLstring += " AND HCD = " & ToSqlNumberOrNull(Me.SortWork(3, WW_INT))
+                    SQLstring += " AND DIV = " & ToSqlNumberOrNull(Me.SortWork(9, WW_INT))
                     Database.ExecuteSql5(SQLstring, -1) 'DBの更新、削除、挿入SQLを実行する
                 End If
             Next

@@ -63,7 +63,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' An eight-character yyyyMMdd value is given slashes so DateTime.Parse accepts it.
             ' Other lengths are parsed as they are.
             If Len(pDate) = 8 Then
-                pDate = modString.Mid(pDate, 1, 4) & "/" & modString.Mid(pDate, 5, 2) & "/" & modString.Mid(pDate, 7, 2)
+                pDate = Mid(pDate, 1, 4) & "/" & Mid(pDate, 5, 2) & "/" & Mid(pDate, 7, 2)
             End If
             Dim dt As DateTime = DateTime.Parse(pDate)
             If pYM = "Y" Then
@@ -179,12 +179,12 @@ Partial Public Class PelneniaTransferCsvExporter
                 ret = ret.Replace("DD", dateText.Substring(6, 2))
                 If format.IndexOf("ZM") >= 0 Then
                     Dim month As String = " " & Val(dateText.Substring(4, 2)).ToString()
-                    month = modString.Right(month, 2)
+                    month = Right(month, 2)
                     ret = ret.Replace("ZM", month)
                 End If
                 If format.IndexOf("ZD") >= 0 Then
                     Dim day As String = " " & Val(dateText.Substring(6, 2)).ToString()
-                    day = modString.Right(day, 2)
+                    day = Right(day, 2)
                     ret = ret.Replace("ZD", day)
                 End If
             End If
@@ -500,12 +500,12 @@ Partial Public Class PelneniaTransferCsvExporter
         Dim length As Integer = inSTR.Length
         For i = inSTR.Length To 1 Step -1
             length = i
-            Dim ch As String = modString.Mid(inSTR, i, 1)
+            Dim ch As String = Mid(inSTR, i, 1)
             If ch <> "," Then
                 Exit For
             End If
         Next
-        Return modString.Mid(inSTR, 1, length)
+        Return Mid(inSTR, 1, length)
     End Function
 
     Public Function Exist(ByVal pKbn As Integer, ByVal pData As String, ByVal pTable As String, ByVal pItem As String, Optional ByVal pCond As String = "") As Boolean

@@ -1176,7 +1176,7 @@ Public Class SubsidyData
 
         Try
 
-            db.Connect("kokuho", "kokuho", "<password>", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
 
             myRecordset = db.ExecuteSql2(SQL, -1)
 
@@ -1222,7 +1222,7 @@ Public Class SubsidyData
 
         Try
 
-            db.Connect("kokuho", "kokuho", "<password>", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
 
             myRecordset = db.ExecuteSql2(SQL, -1)
 

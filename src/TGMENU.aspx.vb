@@ -409,9 +409,9 @@ Partial Public Class ExistenceMenuPage
             Case "01" To "05"
                 ' This relies on the string form of gﾈﾝｹﾞﾂ starting with the four-digit year. The
                 ' subtraction converts that text to a number before the separators are appended.
-                Parameters.gﾈﾝﾄﾞ = (modString.Left(Parameters.gﾈﾝｹﾞﾂ, 4) - 1) & "/" & "01" & "/" & "01"
+                Parameters.gﾈﾝﾄﾞ = (Left(Parameters.gﾈﾝｹﾞﾂ, 4) - 1) & "/" & "01" & "/" & "01"
             Case "06" To "12"
-                Parameters.gﾈﾝﾄﾞ = modString.Left(Parameters.gﾈﾝｹﾞﾂ, 4) & "/" & "01" & "/" & "01"
+                Parameters.gﾈﾝﾄﾞ = Left(Parameters.gﾈﾝｹﾞﾂ, 4) & "/" & "01" & "/" & "01"
         End Select
 
         Parameters.gdiv = wDIV

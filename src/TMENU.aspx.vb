@@ -148,11 +148,11 @@ Public Class TMENU
     End Sub
 
     Protected Sub 月次_Click(sender As Object, e As System.EventArgs) Handles 月次.Click
-        Response.Redirect("ExistenceMenuPage.aspx")
+        Response.Redirect("TGMENU.aspx")
     End Sub
 
     Protected Sub 年次_Click(sender As Object, e As System.EventArgs) Handles 年次.Click
-        Response.Redirect("MenuPage.aspx")
+        Response.Redirect("TNMENU.aspx")
     End Sub
 
     Protected Sub 算出_Click(sender As Object, e As System.EventArgs) Handles 算出.Click

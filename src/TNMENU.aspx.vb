@@ -391,7 +391,7 @@ Public Class MenuPage
 
         Try
 
-            dbo.Connect("kokuho", "kokuho", "<DB_PASSWORD>", -1)
+            dbo.Connect("kokuho", "kokuho", "kokuho", -1)
 
             wDr = dbo.ExecuteSql2(strSQL, -1)
 
@@ -596,7 +596,7 @@ Public Class MenuPage
 
         Try
 
-            dbo.Connect("kokuho", "kokuho", "<DB_PASSWORD>", -1)
+            dbo.Connect("kokuho", "kokuho", "kokuho", -1)
             dbc_f = True
             wDr = dbo.ExecuteSql2(strSQL, -1)
 

@@ -11,7 +11,7 @@ Imports System.Drawing.Printing
 Partial Public Class TanClass
     Inherits System.Web.UI.Page
 
-    Private _database As OdbcDatabase
+    Private _database As New OdbcDatabase
 
     ' *************************************************************
     '*　機能：地単有無表　退職振替フラグ更新
@@ -39,7 +39,7 @@ Partial Public Class TanClass
             strSQL += " where tb1.NENDO ='" & gNENDO & "' and tb1.TCD = " & gTCD & " and tb1.HCD = " & gHCD & " and tb1.DIV = 2"
             strSQL += ";"
 
-            _database.Connect("kokuho", "kokuho", "<DB_PASSWORD>", -1)
+            _database.Connect("kokuho", "kokuho", "kokuho", -1)
 
             odReader = _database.ExecuteSql2(strSQL, -1)
 

@@ -1041,7 +1041,7 @@ Public Class 更新MENU
 
         Try
 
-            con.ConnectKyo("klkyo", "<db-user>", "<db-password>", -1)
+            con.ConnectKyo("klkyo", "kokuho", "kokuho", -1)
 
             sql = ""
             sql += " select"

@@ -384,7 +384,7 @@ Public Class 算出MENU
 
         Try
             'データベース接続
-            Call MyOdbc.ConnectKyo("klkyo", "kokuho", "YOUR_DB_PASSWORD", -1)
+            Call MyOdbc.ConnectKyo("klkyo", "kokuho", "kokuho", -1)
             'データ抽出
             Mysql = ""
             Mysql = Mysql & " select"

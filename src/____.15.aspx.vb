@@ -422,7 +422,7 @@ Partial Public Class 療養費画
             ' and logs.
             Try
                 'データベース接続
-                DB.Connect("kokuho", "kokuho", "DB_PASSWORD", -1)
+                DB.Connect("kokuho", "kokuho", "kokuho", -1)
 
                 ' トランザクション開始
                 DB.BeginTransaction()

@@ -12,7 +12,7 @@ Partial Public Class 高介合算画
 
     '-- 変数や情報を取得
     ''' <summary>
-    ''' Together with _prefectureCode, yearMonth and _division this forms the key of the 高介合算 row
+    ''' Together with prefectureNumber, yearMonth and _division this forms the key of the 高介合算 row
     ''' (HCD, TCD, TUKI, DIV) used by both the update and the cancel delete.
     ''' </summary>
     Private insurerNumber As Integer
@@ -226,7 +226,7 @@ Partial Public Class 高介合算画
         strReturn = strReturn & "  where" & _
                                 " TUKI =  '" & yearMonth & "' " & _
                                 " and  " & _
-                                "TCD =  " & _prefectureCode.ToString() & " " & _
+                                "TCD =  " & prefectureNumber.ToString() & " " & _
                                 " and  " & _
                                 "HCD =  " & insurerNumber.ToString() & " " & _
                                 " and  " & _
@@ -342,17 +342,17 @@ Partial Public Class 高介合算画
             ' Saved path: no row is deleted.
             Dim ClassTGSJ As New TanClass
 
-            Call ClassTGSJ.TGSJ画(yearMonth, _prefectureCode, insurerNumber)
+            Call ClassTGSJ.TGSJ画(yearMonth, prefectureNumber, insurerNumber)
             Call _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerName.Text, "地単月次", s_msge, "")       'Update 20150810
         Else
             Dim ODBC As New OdbcDatabase
             ' Keyed on the same four columns as the update but without the UPDCHK check, so it
             ' removes the row whatever its marker.
-            Dim strTukiSql As String = "Delete From 高介合算 Where TUKI ='" & yearMonth & "' And TCD = " & _prefectureCode & " And HCD = " & insurerNumber & " And DIV = " & _division & ";"
+            Dim strTukiSql As String = "Delete From 高介合算 Where TUKI ='" & yearMonth & "' And TCD = " & prefectureNumber & " And HCD = " & insurerNumber & " And DIV = " & _division & ";"
 
             ' The delete runs only when Refer2 returns 0 for flag column hyoji on the DIV = 1 row
             ' of 地単有無表 for the same month, prefecture and insurer.
-            If _common.Refer2("地単有無表", hyoji, "TUKI ='" & yearMonth & "' And TCD = " & _prefectureCode & " And HCD = " & insurerNumber & " And DIV = 1", "") = 0 Then '全体データがない
+            If _common.Refer2("地単有無表", hyoji, "TUKI ='" & yearMonth & "' And TCD = " & prefectureNumber & " And HCD = " & insurerNumber & " And DIV = 1", "") = 0 Then '全体データがない
                 ODBC.Connect("kokuho", "kokuho", "kokuho", -1)
                 ODBC.ExecuteSql5(strTukiSql, -1)
                 ODBC.Disconnect()

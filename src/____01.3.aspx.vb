@@ -607,7 +607,7 @@ Partial Public Class 変更設定01
         strSQL = Sql_Select_Set()
 
         Try
-            DBA.Connect("kokuho", "kokuho", "<db-password>", -1)
+            DBA.Connect("kokuho", "kokuho", "kokuho", -1)
             dbREADER = DBA.ExecuteSql2(strSQL, -1)
             If dbREADER.HasRows Then
                 While dbREADER.Read()

@@ -571,7 +571,7 @@ Partial Public Class 実績設定01
 
         Try
 
-            odbcDB.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+            odbcDB.Connect("kokuho", "kokuho", "kokuho", -1)
 
             dbReader = odbcDB.ExecuteSql2(strSQL, -1)
 

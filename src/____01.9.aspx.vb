@@ -335,7 +335,7 @@ Partial Public Class 実績設定01
         Try
             '更新処理
             '接続オープン
-            db.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
 
             'トランザクション開始
             db.BeginTransaction()

@@ -172,7 +172,7 @@ Partial Public Class 退職振替画
             ' Snapshot of the check values, so a failed save can restore them.
             Array.Copy(_updateCheckFlags, wupdchk, 9)
             Try
-                OdbcDb.Connect("kokuho", "kokuho", "your-password", -1)
+                OdbcDb.Connect("kokuho", "kokuho", "kokuho", -1)
                 OdbcDb.BeginTransaction()
 
                 Data_Update(OdbcDb)
@@ -326,7 +326,7 @@ Partial Public Class 退職振替画
             ' The record is deleted only when the lookup of the UpdName flag in 地単有無表 for DIV = 2
             ' returns 0.
             If _common.Refer2("地単有無表", UpdName, "NENDO =" & "'" & fiscalYear & "'" & " And TCD = " & prefectureNumber & " And HCD = " & hokenshaNumber & " And DIV = 2", "") = 0 Then
-                OdbcDb.Connect("kokuho", "kokuho", "your-password", -1)
+                OdbcDb.Connect("kokuho", "kokuho", "kokuho", -1)
                 OdbcDb.ExecuteSql5(Sql, -1)
                 OdbcDb.Disconnect()
                 OdbcDb.Dispose()
@@ -339,7 +339,7 @@ Partial Public Class 退職振替画
         ' Without a stored return menu, the user goes to ExistenceMenuPage.aspx.
         If gmenu = "" Then
 
-            Response.Redirect("ExistenceMenuPage.aspx")
+            Response.Redirect("TGMENU.aspx")
 
         Else
 

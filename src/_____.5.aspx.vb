@@ -240,7 +240,7 @@ Partial Public Class 保険給付画
         Array.Copy(_updateCheck, wkupdchk, 9)
 
         Try
-            db1.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+            db1.Connect("kokuho", "kokuho", "kokuho", -1)
             ' Both writes and the reload below share this transaction.
             db1.BeginTransaction()
 
@@ -337,7 +337,7 @@ Partial Public Class 保険給付画
             If _common.Refer2("地単有無表", flg, "TUKI ='" & yearMonth & "' And TCD = " & prefectureNumber & " And HCD = " & insurerNumber & " And DIV = 1", "") = 0 Then
                 ' The connection is opened only when rows are to be deleted, and closed and
                 ' disposed right after.
-                db1.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+                db1.Connect("kokuho", "kokuho", "kokuho", -1)
                 ' Runs outside any transaction.
                 db1.ExecuteSql5(sql, -1)
                 db1.Disconnect()
@@ -351,7 +351,7 @@ Partial Public Class 保険給付画
         If gmenu = "" Then
             ' With no menu path, the page returns to ExistenceMenuPage.aspx. Response.Redirect
             ' ends the current response, so nothing after it runs.
-            Response.Redirect("ExistenceMenuPage.aspx")
+            Response.Redirect("TGMENU.aspx")
         Else
             ' A stored menu path takes priority over the default page.
             Response.Redirect(gmenu)

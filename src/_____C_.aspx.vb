@@ -132,7 +132,7 @@ Partial Public Class ﾁｪｯｸ表C画
         strSQL = Sql_Select_Set()
 
         Try
-            db.Connect("kokuho", "<db-user>", "<db-password>", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
             Rd = db.ExecuteSql2(strSQL, -1)
             If (Rd.HasRows) Then
                 Rd.Read()

@@ -101,7 +101,7 @@ Public Class 食事差額月印
         Try
 
             'Odbc接続
-            objDbIf.Connect("kokuho", "kokuho", "YOUR_DB_PASSWORD", -1)
+            objDbIf.Connect("kokuho", "kokuho", "kokuho", -1)
             'Select実行
             ds = objDbIf.ExecuteSql3(sqlSelect, -1)
 

@@ -309,7 +309,7 @@ Partial Public Class ClsKousinH
         cmdSelect = cmdSelect & ";"
 
         Try
-            db.Connect("kokuho", "kokuho", "YOUR_PASSWORD", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
             myReader = db.ExecuteSql2(cmdSelect, -1)
 
             If myReader.HasRows Then

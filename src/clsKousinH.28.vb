@@ -1,13 +1,5 @@
 Partial Public Class ClsKousinH
     ''' <summary>
-    ''' Doubles single quotes so the value can sit inside a '...' SQL literal. Nothing or DBNull
-    ''' becomes an empty literal ''.
-    ''' </summary>
-    Private Shared Function SqlText(value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then Return ""
-        Return CStr(value).Replace("'", "''")
-    End Function
-    ''' <summary>
     ''' Clears HENY08WK, then copies the year's qualifying HENY101F21 rows into it, one work row per
     ''' source row. It returns True or throws, because any failure is rethrown.
     ''' </summary>

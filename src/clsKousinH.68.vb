@@ -260,14 +260,14 @@ Partial Public Class ClsKousinH
                     Dim INSSQL As String
                     INSSQL = "UPDATE HENY08003 SET "
                     ' Key and header columns are written back with the values just read, so
-                    ' only the member slot changes content. Text goes through QuoteText.
+                    ' only the member slot changes content. Text goes through SqlText.
                     ' Numbers are concatenated bare, so each must be a non-null number for the
                     ' statement to parse.
-                    INSSQL += " NENDO =  '" & QuoteText(dr!tb1_NENDO) & "'"
+                    INSSQL += " NENDO =  '" & SqlText(dr!tb1_NENDO) & "'"
                     INSSQL += ",TCD =  " & dr!tb1_TCD
                     INSSQL += ",HCD =  " & dr!tb1_HCD
                     INSSQL += ",DIV =  " & dr!tb1_DIV
-                    INSSQL += ",CHKKEY =  '" & QuoteText(dr!tb1_CHKKEY) & "'"
+                    INSSQL += ",CHKKEY =  '" & SqlText(dr!tb1_CHKKEY) & "'"
                     INSSQL += ",H2021 =  " & dr!tb1_H2021
                     INSSQL += ",H2022 =  " & dr!tb1_H2022
                     INSSQL += ",H2023 =  " & dr!tb1_H2023
@@ -280,11 +280,11 @@ Partial Public Class ClsKousinH
                     ' digits, so DIV 3 writes H200103 and DIV 15 writes H200115. The query
                     ' caps DIV at 15 so the generated column names exist.
                     i1 = dr!tb2_DIV
-                    INSSQL += ",H2001" & i1.ToString("d2") & "='" & QuoteText(dr!tb2_H0001) & "'"
-                    INSSQL += ",H2002" & i1.ToString("d2") & "='" & QuoteText(dr!tb2_H0002) & "'"
-                    INSSQL += ",H2003" & i1.ToString("d2") & "='" & QuoteText(dr!tb2_H0003) & "'"
-                    INSSQL += ",H2004" & i1.ToString("d2") & "='" & QuoteText(dr!tb2_H0004) & "'"
-                    INSSQL += ",H2040" & i1.ToString("d2") & "='" & QuoteText(dr!tb2_H0040) & "'"
+                    INSSQL += ",H2001" & i1.ToString("d2") & "='" & SqlText(dr!tb2_H0001) & "'"
+                    INSSQL += ",H2002" & i1.ToString("d2") & "='" & SqlText(dr!tb2_H0002) & "'"
+                    INSSQL += ",H2003" & i1.ToString("d2") & "='" & SqlText(dr!tb2_H0003) & "'"
+                    INSSQL += ",H2004" & i1.ToString("d2") & "='" & SqlText(dr!tb2_H0004) & "'"
+                    INSSQL += ",H2040" & i1.ToString("d2") & "='" & SqlText(dr!tb2_H0040) & "'"
                     ' The source and target suffixes differ here. H0042 goes to H2041 and
                     ' H0047 goes to H2046, so keep this pairing if columns are added. Both
                     ' values are written unquoted, so they must be numbers.
@@ -324,14 +324,6 @@ Partial Public Class ClsKousinH
             End If
         End Try
         Return rtn
-    End Function
-
-    ''' <summary>
-    ''' Builds the inside of a SQL text literal. Concatenating with "" turns Nothing into empty
-    ''' text. Doubling each single quote keeps the literal closed, so a'b becomes a''b.
-    ''' </summary>
-    Private Shared Function QuoteText(ByVal value As Object) As String
-        Return ("" & value).Replace("'", "''")
     End Function
 
 End Class

@@ -415,15 +415,4 @@ Partial Public Class ClsKousinJ
             End If
         End Try
     End Function
-
-    ''' <summary>
-    ''' Prepares a value for a single-quoted SQL literal. DBNull or Nothing become "", and each ' is
-    ''' doubled, so ab'c becomes ab''c.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As Object) As String
-        If IsDBNull(value) OrElse value Is Nothing Then
-            Return ""
-        End If
-        Return CStr(value).Replace("'", "''")
-    End Function
 End Class

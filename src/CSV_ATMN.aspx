@@ -1,0 +1,79 @@
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="CSV_ATMN.aspx.vb" Inherits="BRINOVAN.CSV_ATMN" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><meta charset="utf-8" /><title>CSV_ATMN</title></head>
+<body>
+<form id="form1" runat="server">
+<asp:ScriptManager ID="ScriptManager1" runat="server" />
+<div id="bodyid" runat="server"></div>
+<asp:Label ID="Label1" runat="server" /><br />
+<asp:Label ID="Label5" runat="server" /><br />
+<asp:Label ID="年度" runat="server" /><br />
+<asp:Label ID="Label6" runat="server" /><br />
+<asp:Label ID="TCD" runat="server" /><br />
+<asp:TextBox ID="TNAME" runat="server" /><br />
+<asp:UpdatePanel ID="UpdatePanel2" runat="server"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
+<asp:Label ID="Label20" runat="server" /><br />
+<asp:FileUpload ID="FileUp市" runat="server" /><br />
+<asp:FileUpload ID="FileUp県" runat="server" /><br />
+<asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
+<asp:Label ID="Label9" runat="server" /><br />
+<asp:Label ID="HCD" runat="server" /><br />
+<asp:TextBox ID="HNAME" runat="server" /><br />
+<asp:Label ID="Label12" runat="server" /><br />
+<asp:Label ID="処理1" runat="server" /><br />
+<asp:Label ID="Label22" runat="server" /><br />
+<asp:TextBox ID="開始年度" runat="server" /><br />
+<asp:Label ID="Label24" runat="server" /><br />
+<asp:RadioButton ID="入出1" runat="server" Text="入出1" AutoPostBack="True" /><br />
+<asp:RadioButton ID="入出2" runat="server" Text="入出2" AutoPostBack="True" /><br />
+<asp:Button ID="事業年報保険者" runat="server" Text="事業年報保険者" /><br />
+<asp:Button ID="終了" runat="server" Text="終了" /><br />
+<asp:UpdatePanel ID="UpdatePanel3" runat="server"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
+<asp:Button ID="DummyButton" runat="server" Text="DummyButton" /><br />
+<ajaxToolkit:ModalPopupExtender ID="確認YesNo" runat="server" />
+<ajaxToolkit:ModalPopupExtender ID="実行中" runat="server" />
+<ajaxToolkit:ModalPopupExtender ID="終了確認" runat="server" />
+<asp:Panel ID="pnl確認YesNo" runat="server"></asp:Panel>
+<asp:Panel ID="Panel9" runat="server"></asp:Panel>
+<asp:Panel ID="Panel5" runat="server"></asp:Panel>
+<asp:Label ID="Label21" runat="server" /><br />
+<asp:Panel ID="Panel7" runat="server"></asp:Panel>
+<asp:Label ID="確認MES1" runat="server" /><br />
+<asp:Label ID="確認MES2" runat="server" /><br />
+<asp:Button ID="確認YES" runat="server" Text="確認YES" /><br />
+<asp:Button ID="確認NO" runat="server" Text="確認NO" /><br />
+<asp:Panel ID="実行中Dialog" runat="server"></asp:Panel>
+<asp:Panel ID="panel99" runat="server"></asp:Panel>
+<asp:Image ID="Image2" runat="server" /><br />
+<asp:Panel ID="pnl終了確認" runat="server"></asp:Panel>
+<asp:Panel ID="Panel2" runat="server"></asp:Panel>
+<asp:Panel ID="Panel3" runat="server"></asp:Panel>
+<asp:Label ID="Label27" runat="server" /><br />
+<asp:Panel ID="Panel4" runat="server"></asp:Panel>
+<asp:Label ID="確認MES21" runat="server" /><br />
+<asp:Label ID="確認MES22" runat="server" /><br />
+<asp:Button ID="Button1" runat="server" Text="Button1" /><br />
+<asp:Button ID="Button2" runat="server" Text="Button2" /><br />
+<asp:Button ID="Button3" runat="server" Text="Button3" /><br />
+<asp:Button ID="Button4" runat="server" Text="Button4" /><br />
+<asp:HiddenField ID="userid" runat="server" />
+<asp:HiddenField ID="menu" runat="server" />
+<asp:HiddenField ID="ｽｳﾁ16" runat="server" />
+<asp:HiddenField ID="ｽｳﾁ18" runat="server" />
+<asp:HiddenField ID="運用" runat="server" />
+<asp:HiddenField ID="ﾈｯﾄ選択" runat="server" />
+<asp:HiddenField ID="NETWORK" runat="server" />
+<asp:HiddenField ID="NETREPORT" runat="server" />
+<asp:HiddenField ID="処理" runat="server" />
+<asp:HiddenField ID="YES処理" runat="server" />
+<asp:HiddenField ID="確認番号" runat="server" />
+<asp:HiddenField ID="DWNAME" runat="server" />
+<asp:HiddenField ID="DWPATH" runat="server" />
+<asp:HiddenField ID="TCD_SV" runat="server" />
+<asp:HiddenField ID="HCD_SV" runat="server" />
+<asp:HiddenField ID="MSG_STR" runat="server" />
+<asp:HiddenField ID="MSG_KBN" runat="server" />
+</form>
+</body>
+</html>

@@ -1,0 +1,12 @@
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0_53_AK.aspx.vb" Inherits="BRINOVAN.GC0印53_AK" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><meta charset="utf-8" /><title>GC0印53_AK</title></head>
+<body>
+<form id="form1" runat="server">
+<asp:ScriptManager ID="ScriptManager1" runat="server" />
+<rsweb:ReportViewer ID="ReportViewer1" runat="server" />
+<asp:ObjectDataSource ID="ObjectDataSource1" runat="server" />
+</form>
+</body>
+</html>
