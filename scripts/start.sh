@@ -21,23 +21,21 @@ mkdir -p "$RUN"
 # database
 if [ "${BRINOVAN_KEEP_DB:-0}" = 1 ]; then "$ROOT/scripts/db.sh" start; else "$ROOT/scripts/db.sh"; fi
 
-# ODBC: the project's DSNs (the port written in when it is not the default)
-if [ "$PGPORT" = 5432 ]; then
-    export ODBCINI="$ROOT/config/odbc.ini"
-else
-    sed "s/^Port *=.*/Port        = $PGPORT/" "$ROOT/config/odbc.ini" > "$RUN/odbc.ini"
-    export ODBCINI="$RUN/odbc.ini"
-fi
+# ODBC: the project's DSNs, with this run's database port
+sed "s/^Port *=.*/Port        = $PGPORT/" "$ROOT/config/odbc.ini" > "$RUN/odbc.ini"
+export ODBCINI="$RUN/odbc.ini"
 
 # folders of Web.config's appSettings, their absolute paths in src/AppSettings.local.config
-mkdir -p "$RUN/work" "$RUN/log" "$RUN/pdf"
+# (the program's folders stay in <repo>/run whatever BRINOVAN_RUN is: one src/ serves every run)
+DATA="$ROOT/run"
+mkdir -p "$DATA/work" "$DATA/log" "$DATA/pdf"
 cat > "$ROOT/src/AppSettings.local.config" <<XML
 <?xml version="1.0" encoding="utf-8"?>
 <!-- written by scripts/start.sh: absolute paths of the run folders (see Web.config) -->
 <appSettings>
-  <add key="WorkPath" value="$RUN/work" />
-  <add key="LogPath" value="$RUN/log" />
-  <add key="PdfPath" value="$RUN/pdf" />
+  <add key="WorkPath" value="$DATA/work" />
+  <add key="LogPath" value="$DATA/log" />
+  <add key="PdfPath" value="$DATA/pdf" />
   <add key="PdfUrl" value="/BRINOVAN/pdf" />
 </appSettings>
 XML
@@ -75,7 +73,7 @@ http {
         listen 127.0.0.1:$HTTP_PORT;
         root $ROOT/src;
         # PDFs the prints write into PdfPath, served at PdfUrl
-        location /BRINOVAN/pdf/ { alias $RUN/pdf/; }
+        location /BRINOVAN/pdf/ { alias $DATA/pdf/; }
         location / {
             fastcgi_pass 127.0.0.1:$FCGI_PORT;
             include /etc/nginx/fastcgi_params;

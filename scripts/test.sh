@@ -10,10 +10,11 @@ dotnet build -nologo -v q tests/BRINOVAN.Tests/BRINOVAN.Tests.vbproj || exit 1
 "$ROOT/scripts/start.sh" || exit 1
 [ "${BRINOVAN_KEEP_RUNNING:-0}" = 1 ] || trap '"$ROOT/scripts/stop.sh" >/dev/null 2>&1' EXIT
 
-export ODBCINI="$ROOT/config/odbc.ini"
+export ODBCINI="${BRINOVAN_RUN:-$ROOT/run}/odbc.ini"
+export BRINOVAN_URL="http://127.0.0.1:${BRINOVAN_HTTP_PORT:-8080}"
 export MONO_IOMAP=all
 RUNNER="$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)"
-OUT="$ROOT/run/test-output.txt"
+OUT="${BRINOVAN_RUN:-$ROOT/run}/test-output.txt"
 mono "$RUNNER" "$ROOT/tests/BRINOVAN.Tests/bin/Debug/net48/BRINOVAN.Tests.dll" -parallel none "$@" 2>&1 | tee "$OUT"
 summary="$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$OUT" | tail -1)"
 total="$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$summary")"
