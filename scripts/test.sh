@@ -6,6 +6,7 @@ set -uo pipefail
 ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
 cd "$ROOT"
 dotnet build -nologo -v q src/BRINOVAN.vbproj || exit 1
+dotnet build -nologo -v q stubs/LHA32/LHA32.vbproj || exit 1
 dotnet build -nologo -v q tests/BRINOVAN.Tests/BRINOVAN.Tests.vbproj || exit 1
 "$ROOT/scripts/start.sh" || exit 1
 [ "${BRINOVAN_KEEP_RUNNING:-0}" = 1 ] || trap '"$ROOT/scripts/stop.sh" >/dev/null 2>&1' EXIT

@@ -25,24 +25,26 @@
 <asp:Label ID="Label22" runat="server" /><br />
 <asp:TextBox ID="開始年度" runat="server" /><br />
 <asp:Label ID="Label24" runat="server" /><br />
-<asp:RadioButton ID="入出1" runat="server" Text="入出1" AutoPostBack="True" /><br />
-<asp:RadioButton ID="入出2" runat="server" Text="入出2" AutoPostBack="True" /><br />
+<asp:RadioButton ID="入出1" runat="server" Text="入出1" GroupName="入出" AutoPostBack="True" /><br />
+<asp:RadioButton ID="入出2" runat="server" Text="入出2" GroupName="入出" AutoPostBack="True" /><br />
 <asp:Button ID="事業年報保険者" runat="server" Text="事業年報保険者" /><br />
 <asp:Button ID="終了" runat="server" Text="終了" /><br />
 <asp:UpdatePanel ID="UpdatePanel3" runat="server"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
 <asp:Button ID="DummyButton" runat="server" Text="DummyButton" /><br />
-<ajaxToolkit:ModalPopupExtender ID="確認YesNo" runat="server" />
-<ajaxToolkit:ModalPopupExtender ID="実行中" runat="server" />
-<ajaxToolkit:ModalPopupExtender ID="終了確認" runat="server" />
-<asp:Panel ID="pnl確認YesNo" runat="server"></asp:Panel>
+<ajaxToolkit:ModalPopupExtender ID="確認YesNo" runat="server" TargetControlID="DummyButton" PopupControlID="pnl確認YesNo" />
+<ajaxToolkit:ModalPopupExtender ID="実行中" runat="server" TargetControlID="DummyButton" PopupControlID="実行中Dialog" />
+<ajaxToolkit:ModalPopupExtender ID="終了確認" runat="server" TargetControlID="DummyButton" PopupControlID="pnl終了確認" />
 <asp:Panel ID="Panel9" runat="server"></asp:Panel>
 <asp:Panel ID="Panel5" runat="server"></asp:Panel>
 <asp:Label ID="Label21" runat="server" /><br />
 <asp:Panel ID="Panel7" runat="server"></asp:Panel>
+<asp:Panel ID="pnl確認YesNo" runat="server">
 <asp:Label ID="確認MES1" runat="server" /><br />
 <asp:Label ID="確認MES2" runat="server" /><br />
-<asp:Button ID="確認YES" runat="server" Text="確認YES" /><br />
-<asp:Button ID="確認NO" runat="server" Text="確認NO" /><br />
+<asp:Button ID="確認YES" runat="server" Text="確認YES" OnClientClick="document.getElementById('Button2').click(); return false;" /><br />
+<asp:Button ID="確認NO" runat="server" Text="確認NO" OnClientClick="document.getElementById('Button4').click(); return false;" /><br />
+<asp:Button ID="Button2" runat="server" Text="Button2" /><br />
+</asp:Panel>
 <asp:Panel ID="実行中Dialog" runat="server"></asp:Panel>
 <asp:Panel ID="panel99" runat="server"></asp:Panel>
 <asp:Image ID="Image2" runat="server" /><br />
@@ -54,7 +56,6 @@
 <asp:Label ID="確認MES21" runat="server" /><br />
 <asp:Label ID="確認MES22" runat="server" /><br />
 <asp:Button ID="Button1" runat="server" Text="Button1" /><br />
-<asp:Button ID="Button2" runat="server" Text="Button2" /><br />
 <asp:Button ID="Button3" runat="server" Text="Button3" /><br />
 <asp:Button ID="Button4" runat="server" Text="Button4" /><br />
 <asp:HiddenField ID="userid" runat="server" />
@@ -75,5 +76,15 @@
 <asp:HiddenField ID="MSG_STR" runat="server" />
 <asp:HiddenField ID="MSG_KBN" runat="server" />
 </form>
+<script type="text/javascript">
+// The code leaves its message in MSG_STR and the next step in 処理, which Button3 runs (a download
+// leaves this page as it is: the step is cleared once sent).
+window.onload = function () {
+    var msg = document.getElementById('MSG_STR');
+    if (msg && msg.value !== '') { alert(msg.value); msg.value = ''; }
+    var step = document.getElementById('処理');
+    if (step && step.value !== '') { document.getElementById('Button3').click(); step.value = ''; }
+};
+</script>
 </body>
 </html>

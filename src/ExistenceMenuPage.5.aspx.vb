@@ -103,7 +103,7 @@ Partial Public Class ExistenceMenuPage
     ''' <summary>
     ''' Ｃ表 一般. 処理1 runs 保険給付前, then 作1, then 作2, in that order, before the edit screen.
     ''' </summary>
-    Protected Sub ReportCInsuranceGeneralClick(ByVal sender As Object, ByVal e As EventArgs) Handles Ｃ表01.Click
+    Protected Sub ReportCInsuranceGeneralClick(ByVal sender As Object, ByVal e As EventArgs) Handles CTableButton01.Click
 
         Prs_処理Ctrl()
         Prs_ParamSet(1)
@@ -391,7 +391,7 @@ Partial Public Class ExistenceMenuPage
     ''' Ｃ表 前期 runs the same three steps as Ｃ表 一般. Only the division, update code 52 and print number
     ''' 16 differ.
     ''' </summary>
-    Protected Sub ReportCInsurancePriorClick(ByVal sender As Object, ByVal e As EventArgs) Handles Ｃ表05.Click
+    Protected Sub ReportCInsurancePriorClick(ByVal sender As Object, ByVal e As EventArgs) Handles CTableButton05.Click
         Prs_処理Ctrl()
         Prs_ParamSet(5)
 

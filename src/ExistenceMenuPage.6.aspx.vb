@@ -5,7 +5,7 @@ Partial Public Class ExistenceMenuPage
     ''' Insurance benefits table for the group logged as （70一）, which Prs_ParamSet(2) selects. The
     ''' Ｃ表 handlers are the only ones with a 処理2 branch.
     ''' </summary>
-    Protected Sub InsuranceTableBatch2Click(sender As Object, e As EventArgs) Handles Ｃ表02.Click
+    Protected Sub InsuranceTableBatch2Click(sender As Object, e As EventArgs) Handles CTableButton02.Click
 
         Prs_処理Ctrl() '処理Ctrl即時設定処理
         Prs_ParamSet(2) '共通パラメータセット処理（事業所と年月を取得）
@@ -313,7 +313,7 @@ Partial Public Class ExistenceMenuPage
     ''' <summary>
     ''' Insurance benefits table for group （70現）, selected by Prs_ParamSet(3).
     ''' </summary>
-    Protected Sub InsuranceTableBatch3Click(sender As Object, e As EventArgs) Handles Ｃ表03.Click
+    Protected Sub InsuranceTableBatch3Click(sender As Object, e As EventArgs) Handles CTableButton03.Click
 
         Prs_処理Ctrl() '処理Ctrl即時設定処理
         Prs_ParamSet(3) '共通パラメータセット処理（事業所と年月を取得）
@@ -601,7 +601,7 @@ Partial Public Class ExistenceMenuPage
     ''' <summary>
     ''' Insurance benefits table for group （未就）, selected by Prs_ParamSet(4).
     ''' </summary>
-    Protected Sub InsuranceTableBatch4Click(sender As Object, e As EventArgs) Handles Ｃ表04.Click
+    Protected Sub InsuranceTableBatch4Click(sender As Object, e As EventArgs) Handles CTableButton04.Click
         'セット
         Prs_処理Ctrl() '処理Ctrl即時設定処理
         Prs_ParamSet(4) '共通パラメータセット処理（事業所と年月を取得）

@@ -27,18 +27,21 @@
 <asp:Button ID="終了" runat="server" Text="終了" /><br />
 <asp:UpdatePanel ID="UpdatePanel3" runat="server"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
 <asp:Button ID="DummyButton" runat="server" Text="DummyButton" /><br />
-<ajaxToolkit:ModalPopupExtender ID="確認YesNo" runat="server" />
-<ajaxToolkit:ModalPopupExtender ID="実行中" runat="server" />
-<ajaxToolkit:ModalPopupExtender ID="終了確認" runat="server" />
-<asp:Panel ID="pnl確認YesNo" runat="server"></asp:Panel>
+<ajaxToolkit:ModalPopupExtender ID="確認YesNo" runat="server" TargetControlID="DummyButton" PopupControlID="pnl確認YesNo" />
+<ajaxToolkit:ModalPopupExtender ID="実行中" runat="server" TargetControlID="DummyButton" PopupControlID="実行中Dialog" />
+<ajaxToolkit:ModalPopupExtender ID="終了確認" runat="server" TargetControlID="DummyButton" PopupControlID="pnl終了確認" />
 <asp:Panel ID="Panel9" runat="server"></asp:Panel>
 <asp:Panel ID="Panel5" runat="server"></asp:Panel>
 <asp:Label ID="Label3" runat="server" /><br />
 <asp:Panel ID="Panel7" runat="server"></asp:Panel>
+<asp:Panel ID="pnl確認YesNo" runat="server">
 <asp:Label ID="確認MES1" runat="server" /><br />
 <asp:Label ID="確認MES2" runat="server" /><br />
 <asp:Button ID="確認YES" runat="server" Text="確認YES" /><br />
 <asp:Button ID="確認NO" runat="server" Text="確認NO" /><br />
+<asp:Button ID="Button2" runat="server" Text="Button2" /><br />
+<asp:Button ID="Button4" runat="server" Text="Button4" /><br />
+</asp:Panel>
 <asp:Panel ID="実行中Dialog" runat="server"></asp:Panel>
 <asp:Panel ID="panel99" runat="server"></asp:Panel>
 <asp:Image ID="Image2" runat="server" /><br />
@@ -50,9 +53,7 @@
 <asp:Label ID="確認MES21" runat="server" /><br />
 <asp:Label ID="確認MES22" runat="server" /><br />
 <asp:Button ID="Button1" runat="server" Text="Button1" /><br />
-<asp:Button ID="Button2" runat="server" Text="Button2" /><br />
 <asp:Button ID="Button3" runat="server" Text="Button3" /><br />
-<asp:Button ID="Button4" runat="server" Text="Button4" /><br />
 <asp:HiddenField ID="userid" runat="server" />
 <asp:HiddenField ID="menu" runat="server" />
 <asp:HiddenField ID="ｽｳﾁ16" runat="server" />

@@ -16,8 +16,8 @@
 <asp:TextBox ID="PrefectureNameBox" runat="server" /><br />
 <asp:TextBox ID="InsurerCodeBox" runat="server" /><br />
 <asp:TextBox ID="InsurerNameBox" runat="server" /><br />
-<asp:RadioButton ID="処理1" runat="server" Text="処理1" AutoPostBack="True" /><br />
-<asp:RadioButton ID="処理2" runat="server" Text="処理2" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理1" runat="server" Text="処理1" GroupName="処理" Checked="True" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理2" runat="server" Text="処理2" GroupName="処理" AutoPostBack="True" /><br />
 <asp:Button ID="一般" runat="server" Text="一般" /><br />
 <asp:Button ID="前期" runat="server" Text="前期" /><br />
 <asp:Button ID="一70" runat="server" Text="一70" /><br />

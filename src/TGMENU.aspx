@@ -13,36 +13,36 @@
 <asp:CheckBox ID="SEL_010" runat="server" Text="SEL_010" AutoPostBack="True" /><br />
 <asp:CheckBox ID="SEL_011" runat="server" Text="SEL_011" AutoPostBack="True" /><br />
 <asp:CheckBox ID="SEL_012" runat="server" Text="SEL_012" AutoPostBack="True" /><br />
-<asp:CheckBox ID="SEL_013" runat="server" Text="SEL_013" /><br />
-<asp:CheckBox ID="SEL_014" runat="server" Text="SEL_014" /><br />
-<asp:CheckBox ID="SEL_015" runat="server" Text="SEL_015" /><br />
-<asp:CheckBox ID="SEL_016" runat="server" Text="SEL_016" /><br />
-<asp:CheckBox ID="SEL_017" runat="server" Text="SEL_017" /><br />
-<asp:CheckBox ID="SEL_018" runat="server" Text="SEL_018" /><br />
-<asp:CheckBox ID="SEL_019" runat="server" Text="SEL_019" /><br />
-<asp:CheckBox ID="SEL_020" runat="server" Text="SEL_020" /><br />
-<asp:CheckBox ID="SEL_021" runat="server" Text="SEL_021" /><br />
-<asp:CheckBox ID="SEL_022" runat="server" Text="SEL_022" /><br />
-<asp:CheckBox ID="SEL_023" runat="server" Text="SEL_023" /><br />
-<asp:CheckBox ID="SEL_024" runat="server" Text="SEL_024" /><br />
-<asp:CheckBox ID="SEL_025" runat="server" Text="SEL_025" /><br />
-<asp:CheckBox ID="SEL_026" runat="server" Text="SEL_026" /><br />
-<asp:CheckBox ID="SEL_027" runat="server" Text="SEL_027" /><br />
-<asp:CheckBox ID="SEL_028" runat="server" Text="SEL_028" /><br />
-<asp:CheckBox ID="SEL_029" runat="server" Text="SEL_029" /><br />
-<asp:CheckBox ID="SEL_030" runat="server" Text="SEL_030" /><br />
-<asp:CheckBox ID="SEL_031" runat="server" Text="SEL_031" /><br />
-<asp:CheckBox ID="SEL_032" runat="server" Text="SEL_032" /><br />
-<asp:CheckBox ID="SEL_033" runat="server" Text="SEL_033" /><br />
-<asp:CheckBox ID="SEL_034" runat="server" Text="SEL_034" /><br />
-<asp:CheckBox ID="SEL_035" runat="server" Text="SEL_035" /><br />
-<asp:CheckBox ID="SEL_036" runat="server" Text="SEL_036" /><br />
-<asp:CheckBox ID="SEL_037" runat="server" Text="SEL_037" /><br />
-<asp:CheckBox ID="SEL_038" runat="server" Text="SEL_038" /><br />
-<asp:CheckBox ID="SEL_039" runat="server" Text="SEL_039" /><br />
-<asp:CheckBox ID="SEL_040" runat="server" Text="SEL_040" /><br />
-<asp:CheckBox ID="SEL_041" runat="server" Text="SEL_041" /><br />
-<asp:CheckBox ID="SEL_042" runat="server" Text="SEL_042" /><br />
+<asp:CheckBox ID="SEL_013" runat="server" Text="SEL_013" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_014" runat="server" Text="SEL_014" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_015" runat="server" Text="SEL_015" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_016" runat="server" Text="SEL_016" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_017" runat="server" Text="SEL_017" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_018" runat="server" Text="SEL_018" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_019" runat="server" Text="SEL_019" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_020" runat="server" Text="SEL_020" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_021" runat="server" Text="SEL_021" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_022" runat="server" Text="SEL_022" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_023" runat="server" Text="SEL_023" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_024" runat="server" Text="SEL_024" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_025" runat="server" Text="SEL_025" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_026" runat="server" Text="SEL_026" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_027" runat="server" Text="SEL_027" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_028" runat="server" Text="SEL_028" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_029" runat="server" Text="SEL_029" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_030" runat="server" Text="SEL_030" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_031" runat="server" Text="SEL_031" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_032" runat="server" Text="SEL_032" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_033" runat="server" Text="SEL_033" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_034" runat="server" Text="SEL_034" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_035" runat="server" Text="SEL_035" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_036" runat="server" Text="SEL_036" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_037" runat="server" Text="SEL_037" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_038" runat="server" Text="SEL_038" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_039" runat="server" Text="SEL_039" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_040" runat="server" Text="SEL_040" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_041" runat="server" Text="SEL_041" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_042" runat="server" Text="SEL_042" AutoPostBack="True" /><br />
 <asp:Button ID="ヘルプ" runat="server" Text="ヘルプ" /><br />
 <asp:Button ID="転記前プレC1" runat="server" Text="転記前プレC1" /><br />
 <asp:Button ID="転記前プレC3" runat="server" Text="転記前プレC3" /><br />
@@ -138,9 +138,9 @@
 <asp:TextBox ID="InsurerNameBox" runat="server" /><br />
 <asp:Label ID="CheckDateTimeLabel" runat="server" /><br />
 <asp:Label ID="印刷日時" runat="server" /><br />
-<asp:RadioButton ID="処理1" runat="server" Text="処理1" AutoPostBack="True" /><br />
-<asp:RadioButton ID="処理2" runat="server" Text="処理2" AutoPostBack="True" /><br />
-<asp:RadioButton ID="処理3" runat="server" Text="処理3" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理1" runat="server" Text="処理1" GroupName="処理" Checked="True" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理2" runat="server" Text="処理2" GroupName="処理" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理3" runat="server" Text="処理3" GroupName="処理" AutoPostBack="True" /><br />
 <asp:TextBox ID="状況1" runat="server" /><br />
 <asp:TextBox ID="状況2" runat="server" /><br />
 <asp:TextBox ID="状況3" runat="server" /><br />

@@ -24,9 +24,9 @@
 <asp:TextBox ID="InsurerNameBox" runat="server" /><br />
 <asp:Label ID="CheckDateLabel" runat="server" /><br />
 <asp:Label ID="印刷日時" runat="server" /><br />
-<asp:RadioButton ID="処理1" runat="server" Text="処理1" AutoPostBack="True" /><br />
-<asp:RadioButton ID="処理2" runat="server" Text="処理2" AutoPostBack="True" /><br />
-<asp:RadioButton ID="処理3" runat="server" Text="処理3" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理1" runat="server" Text="処理1" GroupName="処理" Checked="True" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理2" runat="server" Text="処理2" GroupName="処理" AutoPostBack="True" /><br />
+<asp:RadioButton ID="処理3" runat="server" Text="処理3" GroupName="処理" AutoPostBack="True" /><br />
 <asp:TextBox ID="状況1" runat="server" /><br />
 <asp:TextBox ID="状況2" runat="server" /><br />
 <asp:TextBox ID="状況3" runat="server" /><br />
@@ -68,24 +68,24 @@
 <asp:Label ID="有無15" runat="server" /><br />
 <asp:Label ID="有無16" runat="server" /><br />
 <asp:Label ID="有無17" runat="server" /><br />
-<asp:CheckBox ID="SelectCheckBox1" runat="server" Text="SelectCheckBox1" AutoPostBack="True" /><br />
-<asp:CheckBox ID="SEL_002" runat="server" Text="SEL_002" /><br />
-<asp:CheckBox ID="SEL_003" runat="server" Text="SEL_003" /><br />
-<asp:CheckBox ID="SEL_004" runat="server" Text="SEL_004" /><br />
-<asp:CheckBox ID="SEL_005" runat="server" Text="SEL_005" /><br />
-<asp:CheckBox ID="SEL_006" runat="server" Text="SEL_006" /><br />
-<asp:CheckBox ID="SEL_007" runat="server" Text="SEL_007" /><br />
-<asp:CheckBox ID="SEL_008" runat="server" Text="SEL_008" /><br />
-<asp:CheckBox ID="SEL_009" runat="server" Text="SEL_009" /><br />
-<asp:CheckBox ID="SEL_010" runat="server" Text="SEL_010" /><br />
-<asp:CheckBox ID="SEL_011" runat="server" Text="SEL_011" /><br />
-<asp:CheckBox ID="SEL_012" runat="server" Text="SEL_012" /><br />
-<asp:CheckBox ID="SEL_013" runat="server" Text="SEL_013" /><br />
-<asp:CheckBox ID="SEL_014" runat="server" Text="SEL_014" /><br />
-<asp:CheckBox ID="SEL_015" runat="server" Text="SEL_015" /><br />
-<asp:CheckBox ID="SEL_016" runat="server" Text="SEL_016" /><br />
-<asp:CheckBox ID="SEL_017" runat="server" Text="SEL_017" /><br />
-<asp:CheckBox ID="SEL_018" runat="server" Text="SEL_018" /><br />
+<asp:CheckBox ID="SEL_001" runat="server" Text="SEL_001" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_002" runat="server" Text="SEL_002" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_003" runat="server" Text="SEL_003" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_004" runat="server" Text="SEL_004" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_005" runat="server" Text="SEL_005" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_006" runat="server" Text="SEL_006" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_007" runat="server" Text="SEL_007" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_008" runat="server" Text="SEL_008" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_009" runat="server" Text="SEL_009" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_010" runat="server" Text="SEL_010" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_011" runat="server" Text="SEL_011" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_012" runat="server" Text="SEL_012" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_013" runat="server" Text="SEL_013" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_014" runat="server" Text="SEL_014" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_015" runat="server" Text="SEL_015" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_016" runat="server" Text="SEL_016" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_017" runat="server" Text="SEL_017" AutoPostBack="True" /><br />
+<asp:CheckBox ID="SEL_018" runat="server" Text="SEL_018" AutoPostBack="True" /><br />
 <asp:Button ID="ヘルプ" runat="server" Text="ヘルプ" /><br />
 <asp:Button ID="一括処理" runat="server" Text="一括処理" /><br />
 <asp:Button ID="終了" runat="server" Text="終了" /><br />

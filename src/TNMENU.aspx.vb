@@ -70,7 +70,7 @@ Public Class MenuPage
     Protected WithEvents 有無15 As Global.System.Web.UI.WebControls.Label
     Protected WithEvents 有無16 As Global.System.Web.UI.WebControls.Label
     Protected WithEvents 有無17 As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents SelectCheckBox1 As Global.System.Web.UI.WebControls.CheckBox
+    Protected WithEvents SEL_001 As Global.System.Web.UI.WebControls.CheckBox
     Protected WithEvents SEL_002 As Global.System.Web.UI.WebControls.CheckBox
     Protected WithEvents SEL_003 As Global.System.Web.UI.WebControls.CheckBox
     Protected WithEvents SEL_004 As Global.System.Web.UI.WebControls.CheckBox
@@ -867,7 +867,7 @@ Public Class MenuPage
             ' flags follow the flg03nn column number.
             If g有無f3(1) = 1 Then
                 退職00.Enabled = True : 退職00.ForeColor = Color.Blue
-                SelectCheckBox1.Enabled = True
+                SEL_001.Enabled = True
             End If
             If g有無f3(2) = 1 Then
                 退職01.Enabled = True : 退職01.ForeColor = Color.Black
@@ -1769,7 +1769,7 @@ Public Class MenuPage
         ClientScript.RegisterClientScriptBlock(Me.GetType, "Mess1", "<script type='text/javascript'>alert('" & pMsg1 & "\n" & pMsg2 & "'); </script>")
     End Sub
 
-    Private Sub SEL_CheckedChanged(sender As Object, e As EventArgs) Handles SelectCheckBox1.CheckedChanged,
+    Private Sub SEL_CheckedChanged(sender As Object, e As EventArgs) Handles SEL_001.CheckedChanged,
                                                                      SEL_002.CheckedChanged, SEL_003.CheckedChanged,
                                                                      SEL_004.CheckedChanged, SEL_005.CheckedChanged,
                                                                      SEL_006.CheckedChanged, SEL_007.CheckedChanged,

@@ -114,13 +114,13 @@ Partial Public Class 変更設定01
     Protected WithEvents 調整率409 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''RecordNumber コントロール。
+    '''NO09 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルからコード ビハインド ファイルに移動します。
     '''</remarks>
-    Protected WithEvents RecordNumber As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents NO09 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''調整率設定11 コントロール。

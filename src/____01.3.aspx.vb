@@ -77,7 +77,7 @@ Partial Public Class 変更設定01
 
             給付割合101.ReadOnly = True
             給付割合101.Visible = False
-            ' NO01 to NO08 and RecordNumber are hidden. A control with Visible False is not
+            ' NO01 to NO09 are hidden. A control with Visible False is not
             ' rendered, yet its Text still lives in view state and stays readable on the server.
             NO01.ReadOnly = True
             NO01.Visible = False
@@ -281,8 +281,8 @@ Partial Public Class 変更設定01
             調整率209.ReadOnly = True
             調整率309.ReadOnly = True
             調整率409.ReadOnly = True
-            RecordNumber.ReadOnly = True
-            RecordNumber.Visible = False
+            NO09.ReadOnly = True
+            NO09.Visible = False
 
             'フォーカス設定
 
@@ -482,7 +482,7 @@ Partial Public Class 変更設定01
             調整率309.Attributes.Add("onfocus", "this.select();")
             小CD409.Attributes.Add("onfocus", "this.select();")
             調整率409.Attributes.Add("onfocus", "this.select();")
-            RecordNumber.Attributes.Add("onfocus", "this.select();")
+            NO09.Attributes.Add("onfocus", "this.select();")
 
             PrefectureCodeLabel.Text = prefectureNumber.ToString("00")
             ' The padded code text is also the filter value passed to Refer, so "07" is matched

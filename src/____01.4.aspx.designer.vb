@@ -802,13 +802,13 @@ Partial Public Class 実績設定01
     Protected WithEvents No03 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Code04 コントロール。
+    '''CD04 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Code04 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents CD04 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''事業名04 コントロール。
@@ -820,22 +820,22 @@ Partial Public Class 実績設定01
     Protected WithEvents 事業名04 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Eligibility1or2Category04 コントロール。
+    '''該当１号２号区分04 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Eligibility1or2Category04 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号区分04 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Eligibility1or2Name04 コントロール。
+    '''該当１号２号名04 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Eligibility1or2Name04 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号名04 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''コード設定04 コントロール。
@@ -1009,13 +1009,13 @@ Partial Public Class 実績設定01
     Protected WithEvents No04 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Code05 コントロール。
+    '''CD05 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Code05 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents CD05 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''事業名05 コントロール。
@@ -1027,22 +1027,22 @@ Partial Public Class 実績設定01
     Protected WithEvents 事業名05 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Eligibility1or2Category05 コントロール。
+    '''該当１号２号区分05 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Eligibility1or2Category05 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号区分05 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Eligibility1or2Name05 コントロール。
+    '''該当１号２号名05 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Eligibility1or2Name05 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号名05 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''コード設定05 コントロール。
@@ -1243,13 +1243,13 @@ Partial Public Class 実績設定01
     Protected WithEvents 給付割合306 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Code06 コントロール。
+    '''CD06 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Code06 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents CD06 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''事業名06 コントロール。
@@ -1261,22 +1261,22 @@ Partial Public Class 実績設定01
     Protected WithEvents 事業名06 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Eligibility1or2Category06 コントロール。
+    '''該当１号２号区分06 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Eligibility1or2Category06 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号区分06 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Eligibility1or2Name06 コントロール。
+    '''該当１号２号名06 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Eligibility1or2Name06 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号名06 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''コード設定06 コントロール。
@@ -1459,13 +1459,13 @@ Partial Public Class 実績設定01
     Protected WithEvents 給付割合107 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Cd07 コントロール。
+    '''CD07 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Cd07 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents CD07 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''事業名07 コントロール。
@@ -1477,22 +1477,22 @@ Partial Public Class 実績設定01
     Protected WithEvents 事業名07 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Item12Category07 コントロール。
+    '''該当１号２号区分07 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Item12Category07 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号区分07 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Item12Name07 コントロール。
+    '''該当１号２号名07 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Item12Name07 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号名07 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''コード設定07 コントロール。
@@ -1666,13 +1666,13 @@ Partial Public Class 実績設定01
     Protected WithEvents 給付割合108 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Cd08 コントロール。
+    '''CD08 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Cd08 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents CD08 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''事業名08 コントロール。
@@ -1684,22 +1684,22 @@ Partial Public Class 実績設定01
     Protected WithEvents 事業名08 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Item12Category08 コントロール。
+    '''該当１号２号区分08 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Item12Category08 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号区分08 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Item12Name08 コントロール。
+    '''該当１号２号名08 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Item12Name08 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号名08 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''コード設定08 コントロール。
@@ -1873,13 +1873,13 @@ Partial Public Class 実績設定01
     Protected WithEvents 給付割合109 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Cd09 コントロール。
+    '''CD09 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Cd09 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents CD09 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''事業名09 コントロール。
@@ -1891,22 +1891,22 @@ Partial Public Class 実績設定01
     Protected WithEvents 事業名09 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Item12Category09 コントロール。
+    '''該当１号２号区分09 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Item12Category09 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号区分09 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Item12Name09 コントロール。
+    '''該当１号２号名09 コントロール。
     '''</summary>
     '''<remarks>
     '''自動生成されたフィールド。
     '''変更するには、フィールドの宣言をデザイナー ファイルから code-behind ファイルに移動します。
     '''</remarks>
-    Protected WithEvents Item12Name09 As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents 該当１号２号名09 As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''コード設定09 コントロール。

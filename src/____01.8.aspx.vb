@@ -113,12 +113,10 @@ Partial Public Class 実績設定01
             No03.ReadOnly = True
             No03.Visible = False
 
-            ' Rows 4 to 6 name these boxes Code and Eligibility1or2, and rows 7 to 9 use Cd and
-            ' Item12. An ID built from one pattern therefore does not fit all nine rows.
-            Code04.ReadOnly = True
+            CD04.ReadOnly = True
             事業名04.ReadOnly = True
-            Eligibility1or2Category04.ReadOnly = True
-            Eligibility1or2Name04.ReadOnly = True
+            該当１号２号区分04.ReadOnly = True
+            該当１号２号名04.ReadOnly = True
             大区分名04.ReadOnly = True
             中区分名04.ReadOnly = True
             調整率104.ReadOnly = True
@@ -136,10 +134,10 @@ Partial Public Class 実績設定01
             No04.ReadOnly = True
             No04.Visible = False
 
-            Code05.ReadOnly = True
+            CD05.ReadOnly = True
             事業名05.ReadOnly = True
-            Eligibility1or2Category05.ReadOnly = True
-            Eligibility1or2Name05.ReadOnly = True
+            該当１号２号区分05.ReadOnly = True
+            該当１号２号名05.ReadOnly = True
             大区分名05.ReadOnly = True
             中区分名05.ReadOnly = True
             調整率105.ReadOnly = True
@@ -162,10 +160,10 @@ Partial Public Class 実績設定01
             給付割合306.ReadOnly = True
             給付割合306.Visible = False
 
-            Code06.ReadOnly = True
+            CD06.ReadOnly = True
             事業名06.ReadOnly = True
-            Eligibility1or2Category06.ReadOnly = True
-            Eligibility1or2Name06.ReadOnly = True
+            該当１号２号区分06.ReadOnly = True
+            該当１号２号名06.ReadOnly = True
             大区分名06.ReadOnly = True
             中区分名06.ReadOnly = True
             調整率106.ReadOnly = True
@@ -188,10 +186,10 @@ Partial Public Class 実績設定01
             給付割合407.Visible = False
             給付割合107.ReadOnly = True
             給付割合107.Visible = False
-            Cd07.ReadOnly = True
+            CD07.ReadOnly = True
             事業名07.ReadOnly = True
-            Item12Category07.ReadOnly = True
-            Item12Name07.ReadOnly = True
+            該当１号２号区分07.ReadOnly = True
+            該当１号２号名07.ReadOnly = True
             大区分名07.ReadOnly = True
             中区分名07.ReadOnly = True
             調整率107.ReadOnly = True
@@ -210,10 +208,10 @@ Partial Public Class 実績設定01
             給付割合108.ReadOnly = True
             給付割合108.Visible = False
 
-            Cd08.ReadOnly = True
+            CD08.ReadOnly = True
             事業名08.ReadOnly = True
-            Item12Category08.ReadOnly = True
-            Item12Name08.ReadOnly = True
+            該当１号２号区分08.ReadOnly = True
+            該当１号２号名08.ReadOnly = True
             大区分名08.ReadOnly = True
             中区分名08.ReadOnly = True
             調整率108.ReadOnly = True
@@ -232,10 +230,10 @@ Partial Public Class 実績設定01
             給付割合109.ReadOnly = True
             給付割合109.Visible = False
 
-            Cd09.ReadOnly = True
+            CD09.ReadOnly = True
             事業名09.ReadOnly = True
-            Item12Category09.ReadOnly = True
-            Item12Name09.ReadOnly = True
+            該当１号２号区分09.ReadOnly = True
+            該当１号２号名09.ReadOnly = True
             大区分名09.ReadOnly = True
             中区分名09.ReadOnly = True
             調整率109.ReadOnly = True
@@ -312,10 +310,10 @@ Partial Public Class 実績設定01
             給付割合103.Attributes.Add("onfocus", "this.select();")
             No03.Attributes.Add("onfocus", "this.select();")
 
-            Code04.Attributes.Add("onfocus", "this.select();")
+            CD04.Attributes.Add("onfocus", "this.select();")
             事業名04.Attributes.Add("onfocus", "this.select();")
-            Eligibility1or2Category04.Attributes.Add("onfocus", "this.select();")
-            Eligibility1or2Name04.Attributes.Add("onfocus", "this.select();")
+            該当１号２号区分04.Attributes.Add("onfocus", "this.select();")
+            該当１号２号名04.Attributes.Add("onfocus", "this.select();")
             大CD04.Attributes.Add("onfocus", "this.select();")
             大区分名04.Attributes.Add("onfocus", "this.select();")
             中CD04.Attributes.Add("onfocus", "this.select();")
@@ -334,10 +332,10 @@ Partial Public Class 実績設定01
             給付割合104.Attributes.Add("onfocus", "this.select();")
             No04.Attributes.Add("onfocus", "this.select();")
 
-            Code05.Attributes.Add("onfocus", "this.select();")
+            CD05.Attributes.Add("onfocus", "this.select();")
             事業名05.Attributes.Add("onfocus", "this.select();")
-            Eligibility1or2Category05.Attributes.Add("onfocus", "this.select();")
-            Eligibility1or2Name05.Attributes.Add("onfocus", "this.select();")
+            該当１号２号区分05.Attributes.Add("onfocus", "this.select();")
+            該当１号２号名05.Attributes.Add("onfocus", "this.select();")
             大CD05.Attributes.Add("onfocus", "this.select();")
             大区分名05.Attributes.Add("onfocus", "this.select();")
             中CD05.Attributes.Add("onfocus", "this.select();")
@@ -359,10 +357,10 @@ Partial Public Class 実績設定01
             給付割合206.Attributes.Add("onfocus", "this.select();")
             給付割合306.Attributes.Add("onfocus", "this.select();")
 
-            Code06.Attributes.Add("onfocus", "this.select();")
+            CD06.Attributes.Add("onfocus", "this.select();")
             事業名06.Attributes.Add("onfocus", "this.select();")
-            Eligibility1or2Category06.Attributes.Add("onfocus", "this.select();")
-            Eligibility1or2Name06.Attributes.Add("onfocus", "this.select();")
+            該当１号２号区分06.Attributes.Add("onfocus", "this.select();")
+            該当１号２号名06.Attributes.Add("onfocus", "this.select();")
             大CD06.Attributes.Add("onfocus", "this.select();")
             大区分名06.Attributes.Add("onfocus", "this.select();")
             中CD06.Attributes.Add("onfocus", "this.select();")
@@ -383,10 +381,10 @@ Partial Public Class 実績設定01
             給付割合307.Attributes.Add("onfocus", "this.select();")
             給付割合407.Attributes.Add("onfocus", "this.select();")
             給付割合107.Attributes.Add("onfocus", "this.select();")
-            Cd07.Attributes.Add("onfocus", "this.select();")
+            CD07.Attributes.Add("onfocus", "this.select();")
             事業名07.Attributes.Add("onfocus", "this.select();")
-            Item12Category07.Attributes.Add("onfocus", "this.select();")
-            Item12Name07.Attributes.Add("onfocus", "this.select();")
+            該当１号２号区分07.Attributes.Add("onfocus", "this.select();")
+            該当１号２号名07.Attributes.Add("onfocus", "this.select();")
             大CD07.Attributes.Add("onfocus", "this.select();")
             大区分名07.Attributes.Add("onfocus", "this.select();")
             中CD07.Attributes.Add("onfocus", "this.select();")
@@ -405,10 +403,10 @@ Partial Public Class 実績設定01
             給付割合308.Attributes.Add("onfocus", "this.select();")
             給付割合408.Attributes.Add("onfocus", "this.select();")
             給付割合108.Attributes.Add("onfocus", "this.select();")
-            Cd08.Attributes.Add("onfocus", "this.select();")
+            CD08.Attributes.Add("onfocus", "this.select();")
             事業名08.Attributes.Add("onfocus", "this.select();")
-            Item12Category08.Attributes.Add("onfocus", "this.select();")
-            Item12Name08.Attributes.Add("onfocus", "this.select();")
+            該当１号２号区分08.Attributes.Add("onfocus", "this.select();")
+            該当１号２号名08.Attributes.Add("onfocus", "this.select();")
             大CD08.Attributes.Add("onfocus", "this.select();")
             大区分名08.Attributes.Add("onfocus", "this.select();")
             中CD08.Attributes.Add("onfocus", "this.select();")
@@ -427,10 +425,10 @@ Partial Public Class 実績設定01
             給付割合309.Attributes.Add("onfocus", "this.select();")
             給付割合409.Attributes.Add("onfocus", "this.select();")
             給付割合109.Attributes.Add("onfocus", "this.select();")
-            Cd09.Attributes.Add("onfocus", "this.select();")
+            CD09.Attributes.Add("onfocus", "this.select();")
             事業名09.Attributes.Add("onfocus", "this.select();")
-            Item12Category09.Attributes.Add("onfocus", "this.select();")
-            Item12Name09.Attributes.Add("onfocus", "this.select();")
+            該当１号２号区分09.Attributes.Add("onfocus", "this.select();")
+            該当１号２号名09.Attributes.Add("onfocus", "this.select();")
             大CD09.Attributes.Add("onfocus", "this.select();")
             大区分名09.Attributes.Add("onfocus", "this.select();")
             中CD09.Attributes.Add("onfocus", "this.select();")

@@ -28,6 +28,7 @@ Partial Public Class 高介合算画
         ' they are shown or built into the key. These copies are refreshed from the session on
         ' every request, postbacks included.
         prefectureNumber = _paramStruct.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ
+        loginPrefectureCode = prefectureNumber
         ' insurerNumber is padded to three digits both in the key and in InsurerCode. For example,
         ' 5 becomes "005".
         insurerNumber = _paramStruct.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ

@@ -87,7 +87,7 @@
 <asp:TextBox ID="調整率309" runat="server" /><br />
 <asp:TextBox ID="小CD409" runat="server" /><br />
 <asp:TextBox ID="調整率409" runat="server" /><br />
-<asp:TextBox ID="RecordNumber" runat="server" /><br />
+<asp:TextBox ID="NO09" runat="server" /><br />
 <asp:Button ID="調整率設定11" runat="server" Text="調整率設定11" /><br />
 <asp:Button ID="調整率設定12" runat="server" Text="調整率設定12" /><br />
 <asp:Button ID="調整率設定13" runat="server" Text="調整率設定13" /><br />

@@ -91,11 +91,11 @@
 <asp:TextBox ID="給付割合303" runat="server" /><br />
 <asp:TextBox ID="給付割合403" runat="server" /><br />
 <asp:TextBox ID="給付割合103" runat="server" /><br />
-<asp:TextBox ID="No03" runat="server" /><br />
-<asp:TextBox ID="Code04" runat="server" /><br />
+<asp:TextBox ID="NO03" runat="server" /><br />
+<asp:TextBox ID="CD04" runat="server" /><br />
 <asp:TextBox ID="事業名04" runat="server" /><br />
-<asp:TextBox ID="Eligibility1or2Category04" runat="server" /><br />
-<asp:TextBox ID="Eligibility1or2Name04" runat="server" /><br />
+<asp:TextBox ID="該当１号２号区分04" runat="server" /><br />
+<asp:TextBox ID="該当１号２号名04" runat="server" /><br />
 <asp:Button ID="コード設定04" runat="server" Text="コード設定04" /><br />
 <asp:TextBox ID="大CD04" runat="server" /><br />
 <asp:TextBox ID="大区分名04" runat="server" /><br />
@@ -114,11 +114,11 @@
 <asp:TextBox ID="給付割合304" runat="server" /><br />
 <asp:TextBox ID="給付割合404" runat="server" /><br />
 <asp:TextBox ID="給付割合104" runat="server" /><br />
-<asp:TextBox ID="No04" runat="server" /><br />
-<asp:TextBox ID="Code05" runat="server" /><br />
+<asp:TextBox ID="NO04" runat="server" /><br />
+<asp:TextBox ID="CD05" runat="server" /><br />
 <asp:TextBox ID="事業名05" runat="server" /><br />
-<asp:TextBox ID="Eligibility1or2Category05" runat="server" /><br />
-<asp:TextBox ID="Eligibility1or2Name05" runat="server" /><br />
+<asp:TextBox ID="該当１号２号区分05" runat="server" /><br />
+<asp:TextBox ID="該当１号２号名05" runat="server" /><br />
 <asp:Button ID="コード設定05" runat="server" Text="コード設定05" /><br />
 <asp:TextBox ID="大CD05" runat="server" /><br />
 <asp:TextBox ID="大区分名05" runat="server" /><br />
@@ -138,13 +138,13 @@
 <asp:TextBox ID="給付割合405" runat="server" /><br />
 <asp:TextBox ID="給付割合406" runat="server" /><br />
 <asp:TextBox ID="給付割合105" runat="server" /><br />
-<asp:TextBox ID="No05" runat="server" /><br />
+<asp:TextBox ID="NO05" runat="server" /><br />
 <asp:TextBox ID="給付割合206" runat="server" /><br />
 <asp:TextBox ID="給付割合306" runat="server" /><br />
-<asp:TextBox ID="Code06" runat="server" /><br />
+<asp:TextBox ID="CD06" runat="server" /><br />
 <asp:TextBox ID="事業名06" runat="server" /><br />
-<asp:TextBox ID="Eligibility1or2Category06" runat="server" /><br />
-<asp:TextBox ID="Eligibility1or2Name06" runat="server" /><br />
+<asp:TextBox ID="該当１号２号区分06" runat="server" /><br />
+<asp:TextBox ID="該当１号２号名06" runat="server" /><br />
 <asp:Button ID="コード設定06" runat="server" Text="コード設定06" /><br />
 <asp:TextBox ID="大CD06" runat="server" /><br />
 <asp:TextBox ID="大区分名06" runat="server" /><br />
@@ -160,15 +160,15 @@
 <asp:TextBox ID="小CD406" runat="server" /><br />
 <asp:TextBox ID="調整率406" runat="server" /><br />
 <asp:TextBox ID="給付割合106" runat="server" /><br />
-<asp:TextBox ID="No06" runat="server" /><br />
+<asp:TextBox ID="NO06" runat="server" /><br />
 <asp:TextBox ID="給付割合207" runat="server" /><br />
 <asp:TextBox ID="給付割合307" runat="server" /><br />
 <asp:TextBox ID="給付割合407" runat="server" /><br />
 <asp:TextBox ID="給付割合107" runat="server" /><br />
-<asp:TextBox ID="Cd07" runat="server" /><br />
+<asp:TextBox ID="CD07" runat="server" /><br />
 <asp:TextBox ID="事業名07" runat="server" /><br />
-<asp:TextBox ID="Item12Category07" runat="server" /><br />
-<asp:TextBox ID="Item12Name07" runat="server" /><br />
+<asp:TextBox ID="該当１号２号区分07" runat="server" /><br />
+<asp:TextBox ID="該当１号２号名07" runat="server" /><br />
 <asp:Button ID="コード設定07" runat="server" Text="コード設定07" /><br />
 <asp:TextBox ID="大CD07" runat="server" /><br />
 <asp:TextBox ID="大区分名07" runat="server" /><br />
@@ -183,15 +183,15 @@
 <asp:TextBox ID="調整率307" runat="server" /><br />
 <asp:TextBox ID="小CD407" runat="server" /><br />
 <asp:TextBox ID="調整率407" runat="server" /><br />
-<asp:TextBox ID="No07" runat="server" /><br />
+<asp:TextBox ID="NO07" runat="server" /><br />
 <asp:TextBox ID="給付割合208" runat="server" /><br />
 <asp:TextBox ID="給付割合308" runat="server" /><br />
 <asp:TextBox ID="給付割合408" runat="server" /><br />
 <asp:TextBox ID="給付割合108" runat="server" /><br />
-<asp:TextBox ID="Cd08" runat="server" /><br />
+<asp:TextBox ID="CD08" runat="server" /><br />
 <asp:TextBox ID="事業名08" runat="server" /><br />
-<asp:TextBox ID="Item12Category08" runat="server" /><br />
-<asp:TextBox ID="Item12Name08" runat="server" /><br />
+<asp:TextBox ID="該当１号２号区分08" runat="server" /><br />
+<asp:TextBox ID="該当１号２号名08" runat="server" /><br />
 <asp:Button ID="コード設定08" runat="server" Text="コード設定08" /><br />
 <asp:TextBox ID="大CD08" runat="server" /><br />
 <asp:TextBox ID="大区分名08" runat="server" /><br />
@@ -206,15 +206,15 @@
 <asp:TextBox ID="調整率308" runat="server" /><br />
 <asp:TextBox ID="小CD408" runat="server" /><br />
 <asp:TextBox ID="調整率408" runat="server" /><br />
-<asp:TextBox ID="No08" runat="server" /><br />
+<asp:TextBox ID="NO08" runat="server" /><br />
 <asp:TextBox ID="給付割合209" runat="server" /><br />
 <asp:TextBox ID="給付割合309" runat="server" /><br />
 <asp:TextBox ID="給付割合409" runat="server" /><br />
 <asp:TextBox ID="給付割合109" runat="server" /><br />
-<asp:TextBox ID="Cd09" runat="server" /><br />
+<asp:TextBox ID="CD09" runat="server" /><br />
 <asp:TextBox ID="事業名09" runat="server" /><br />
-<asp:TextBox ID="Item12Category09" runat="server" /><br />
-<asp:TextBox ID="Item12Name09" runat="server" /><br />
+<asp:TextBox ID="該当１号２号区分09" runat="server" /><br />
+<asp:TextBox ID="該当１号２号名09" runat="server" /><br />
 <asp:Button ID="コード設定09" runat="server" Text="コード設定09" /><br />
 <asp:TextBox ID="大CD09" runat="server" /><br />
 <asp:TextBox ID="大区分名09" runat="server" /><br />

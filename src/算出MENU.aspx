@@ -18,9 +18,9 @@
 <asp:TextBox ID="TNM" runat="server" /><br />
 <asp:TextBox ID="HCD" runat="server" /><br />
 <asp:TextBox ID="HNM" runat="server" /><br />
-<asp:RadioButton ID="種別0" runat="server" Text="種別0" AutoPostBack="True" /><br />
-<asp:RadioButton ID="種別1" runat="server" Text="種別1" AutoPostBack="True" /><br />
-<asp:RadioButton ID="種別2" runat="server" Text="種別2" AutoPostBack="True" /><br />
+<asp:RadioButton ID="種別0" runat="server" Text="変更申請用（Ａ）" GroupName="種別" Checked="True" AutoPostBack="True" /><br />
+<asp:RadioButton ID="種別1" runat="server" Text="実績報告用（Ｃ）" GroupName="種別" AutoPostBack="True" /><br />
+<asp:RadioButton ID="種別2" runat="server" Text="変更決定用（Ｂ）" GroupName="種別" AutoPostBack="True" /><br />
 <asp:Button ID="算出表" runat="server" Text="算出表" /><br />
 <asp:Button ID="チェック" runat="server" Text="チェック" /><br />
 <asp:Button ID="ヘルプ" runat="server" Text="ヘルプ" /><br />

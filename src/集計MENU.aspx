@@ -7,18 +7,18 @@
 <asp:Label ID="Label1" runat="server" /><br />
 <asp:Button ID="ヘルプ" runat="server" Text="ヘルプ" /><br />
 <asp:Label ID="Label4" runat="server" /><br />
-<asp:RadioButton ID="集計表選択0" runat="server" Text="集計表選択0" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計表選択1" runat="server" Text="集計表選択1" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計表選択2" runat="server" Text="集計表選択2" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計表選択3" runat="server" Text="集計表選択3" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計表選択4" runat="server" Text="集計表選択4" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計表選択5" runat="server" Text="集計表選択5" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計表選択6" runat="server" Text="集計表選択6" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計表選択0" runat="server" GroupName="集計表選択" Text="集計表選択0" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計表選択1" runat="server" GroupName="集計表選択" Text="集計表選択1" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計表選択2" runat="server" GroupName="集計表選択" Text="集計表選択2" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計表選択3" runat="server" GroupName="集計表選択" Text="集計表選択3" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計表選択4" runat="server" GroupName="集計表選択" Text="集計表選択4" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計表選択5" runat="server" GroupName="集計表選択" Text="集計表選択5" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計表選択6" runat="server" GroupName="集計表選択" Text="集計表選択6" AutoPostBack="True" /><br />
 <asp:Label ID="Label6" runat="server" /><br />
-<asp:RadioButton ID="集計範囲0" runat="server" Text="集計範囲0" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計範囲1" runat="server" Text="集計範囲1" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計範囲2" runat="server" Text="集計範囲2" AutoPostBack="True" /><br />
-<asp:RadioButton ID="集計範囲3" runat="server" Text="集計範囲3" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計範囲0" runat="server" GroupName="集計範囲" Text="集計範囲0" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計範囲1" runat="server" GroupName="集計範囲" Text="集計範囲1" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計範囲2" runat="server" GroupName="集計範囲" Text="集計範囲2" AutoPostBack="True" /><br />
+<asp:RadioButton ID="集計範囲3" runat="server" GroupName="集計範囲" Text="集計範囲3" AutoPostBack="True" /><br />
 <asp:TextBox ID="開始月" runat="server" /><br />
 <asp:Button ID="上B1" runat="server" Text="上B1" /><br />
 <asp:Button ID="下B1" runat="server" Text="下B1" /><br />

@@ -35,6 +35,7 @@ Public Class WebSession
             If type = "submit" OrElse type = "button" OrElse type = "file" Then Continue For
             If (type = "checkbox" OrElse type = "radio") AndAlso Not Regex.IsMatch(tag, "checked", RegexOptions.IgnoreCase) Then Continue For
             fields(name) = WebUtility.HtmlDecode(Attr(tag, "value"))
+            If (type = "checkbox" OrElse type = "radio") AndAlso fields(name) = "" Then fields(name) = "on"
         Next
         For Each m As Match In Regex.Matches(Html, "<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim sel As Match = Regex.Match(m.Groups(2).Value, "<option[^>]*selected[^>]*value=""([^""]*)""|<option[^>]*value=""([^""]*)""[^>]*selected", RegexOptions.IgnoreCase)
@@ -97,7 +98,10 @@ Public Class WebSession
                 End Using
                 Url = target
                 If Status >= 300 AndAlso Status < 400 Then
-                    target = New Uri(New Uri(target), res.Headers("Location")).AbsoluteUri
+                    ' Location は UTF-8 のまま届き（算出MENU.aspx など）、ヘッダーは Latin-1 として読まれるので、ブラウザと同じく UTF-8 に読み直す。
+                    Dim location As String = res.Headers("Location")
+                    If location.All(Function(ch) AscW(ch) < 256) Then location = Encoding.UTF8.GetString(Encoding.GetEncoding(28591).GetBytes(location))
+                    target = New Uri(New Uri(target), location).AbsoluteUri
                     form = Nothing
                     Continue For
                 End If

@@ -1,0 +1,3606 @@
+-- update: tables of 更新MENU (__MENU.2.aspx.vb) and its chains (変更申請の附表へ更新, 実績報告の附表へ更新,
+-- 変更決定へ更新) that no earlier db file creates, columns the chains use on tables of earlier files, and
+-- the source rows of one fiscal year (the current one, as db/seed.sql computes it) for insurer 05-001.
+
+-- KLNENDO (DSN klkyo): the years 更新MENU / 算出MENU / CSV_MENU take as targets (KLHEN 変更申請,
+-- KLJIS 実績報告, CHHEN 変更決定; each a year, read as January 1st of it). A target later than the
+-- session's fiscal year gives way to it, so the row holds the current fiscal year.
+CREATE TABLE IF NOT EXISTS KLNENDO (
+    KLHEN integer NOT NULL DEFAULT 0,
+    KLJIS integer NOT NULL DEFAULT 0,
+    CHHEN integer NOT NULL DEFAULT 0
+);
+INSERT INTO KLNENDO (KLHEN, KLJIS, CHHEN)
+SELECT y, y, y FROM (SELECT extract(year FROM current_date - interval '5 months')::integer AS y) AS t
+WHERE NOT EXISTS (SELECT 1 FROM KLNENDO);
+
+-- 実績有無表: FLG04 = 1 once 実績年報Ｃ表(１) is aggregated for the year (更新MENU's Msg_Set reads it).
+CREATE TABLE IF NOT EXISTS 実績有無表 (
+    NENDO date,
+    TCD   integer NOT NULL DEFAULT 0,
+    HCD   integer NOT NULL DEFAULT 0
+);
+ALTER TABLE 実績有無表 ADD COLUMN IF NOT EXISTS FLG04 integer NOT NULL DEFAULT 0;
+
+-- 月年有無表: FLG07 = 1 once the month's 事業月報Ｂ表 is made (DIV 1 = monthly).
+CREATE TABLE IF NOT EXISTS 月年有無表 (
+    TUKI date,
+    TCD  integer NOT NULL DEFAULT 0,
+    HCD  integer NOT NULL DEFAULT 0,
+    DIV  integer NOT NULL DEFAULT 0
+);
+ALTER TABLE 月年有無表 ADD COLUMN IF NOT EXISTS FLG07 integer NOT NULL DEFAULT 0;
+
+-- 附表事業名: the annex's item names and 調整率 by fiscal year; 区分 1 = 変更申請, 2 = 実績報告;
+-- CD = the item code as the annexes carry it (大CD & 中CD & 小CD).
+CREATE TABLE IF NOT EXISTS 附表事業名 (
+    NENDO  date,
+    区分   integer       NOT NULL DEFAULT 0,
+    CD     varchar(20)   NOT NULL DEFAULT '',
+    中名称 varchar(60)   NOT NULL DEFAULT '',
+    調整率 numeric(15,4) NOT NULL DEFAULT 0
+);
+
+-- 基礎率: the year's reference rates by 区分コード (01 for insurers 001-299, 05 for 300-887 …).
+CREATE TABLE IF NOT EXISTS 基礎率 (
+    年度       date,
+    区分コード integer       NOT NULL DEFAULT 0,
+    率         numeric(15,4) NOT NULL DEFAULT 0
+);
+
+-- 状況F: the yearly report status of each insurer (DIV 'H' 変更申請, 'J' 実績報告 …); HS画 / JS画 reset
+-- the flags of an existing row after an update.
+CREATE TABLE IF NOT EXISTS 状況F (
+    NENDO    date,
+    TUKI     date,
+    TCD      integer     NOT NULL DEFAULT 0,
+    HCD      integer     NOT NULL DEFAULT 0,
+    DIV      varchar(1)  NOT NULL DEFAULT '',
+    前処理F  integer     NOT NULL DEFAULT 0,
+    画面F    integer     NOT NULL DEFAULT 0,
+    更新F    integer     NOT NULL DEFAULT 0,
+    ﾁｪｯｸF    integer     NOT NULL DEFAULT 0,
+    ﾁｪｯｸ未F  integer     NOT NULL DEFAULT 0,
+    印刷F    integer     NOT NULL DEFAULT 0,
+    集計F    integer     NOT NULL DEFAULT 0,
+    ﾌﾛｯﾋﾟｨF  integer     NOT NULL DEFAULT 0,
+    完了F    integer     NOT NULL DEFAULT 0,
+    ﾁｪｯｸ日付 date,
+    ﾁｪｯｸ時間 varchar(10),
+    印刷日付 date,
+    印刷時間 varchar(10),
+    報告日付 date,
+    報告時間 varchar(10)
+);
+
+-- 変更申請の附表へ更新: HENY091/0912/0913/0914 (附表 総括), HENY08001/08003 (様式 groups 1, 2), HENY08003A, HENY08WK
+-- (H07更 work rows), HENY071. Columns as the chain names them (codes varchar, figures numeric).
+CREATE TABLE IF NOT EXISTS HENY071 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H0011 numeric NOT NULL DEFAULT 0,
+    H0012 numeric NOT NULL DEFAULT 0,
+    H0013 numeric NOT NULL DEFAULT 0,
+    H0021 numeric NOT NULL DEFAULT 0,
+    H0031 numeric NOT NULL DEFAULT 0,
+    H0032 numeric NOT NULL DEFAULT 0,
+    H0033 numeric NOT NULL DEFAULT 0,
+    H0041 numeric NOT NULL DEFAULT 0,
+    H0043 numeric NOT NULL DEFAULT 0,
+    H0051 numeric NOT NULL DEFAULT 0,
+    H0052 numeric NOT NULL DEFAULT 0,
+    H0053 numeric NOT NULL DEFAULT 0,
+    H0061 numeric NOT NULL DEFAULT 0,
+    H0071 numeric NOT NULL DEFAULT 0,
+    H0073 numeric NOT NULL DEFAULT 0,
+    H0074 numeric NOT NULL DEFAULT 0,
+    H0081_A numeric NOT NULL DEFAULT 0,
+    H0092 numeric NOT NULL DEFAULT 0,
+    H0102 numeric NOT NULL DEFAULT 0,
+    H0112 numeric NOT NULL DEFAULT 0,
+    H0122 numeric NOT NULL DEFAULT 0,
+    H0134 numeric NOT NULL DEFAULT 0,
+    H0144 numeric NOT NULL DEFAULT 0,
+    H0154 numeric NOT NULL DEFAULT 0,
+    H0164 numeric NOT NULL DEFAULT 0,
+    H0174 numeric NOT NULL DEFAULT 0,
+    H0184 numeric NOT NULL DEFAULT 0,
+    H0192 numeric NOT NULL DEFAULT 0,
+    H0202 numeric NOT NULL DEFAULT 0,
+    H0212 numeric NOT NULL DEFAULT 0,
+    H0222 numeric NOT NULL DEFAULT 0,
+    H0234 numeric NOT NULL DEFAULT 0,
+    H0244 numeric NOT NULL DEFAULT 0,
+    H0254 numeric NOT NULL DEFAULT 0,
+    H0264 numeric NOT NULL DEFAULT 0,
+    H0274 numeric NOT NULL DEFAULT 0,
+    H0284 numeric NOT NULL DEFAULT 0,
+    H0291 numeric NOT NULL DEFAULT 0,
+    H0292 numeric NOT NULL DEFAULT 0,
+    H0293 numeric NOT NULL DEFAULT 0,
+    H0301 numeric NOT NULL DEFAULT 0,
+    H0311 numeric NOT NULL DEFAULT 0,
+    H0313 numeric NOT NULL DEFAULT 0,
+    H0314 numeric NOT NULL DEFAULT 0,
+    H0321 numeric NOT NULL DEFAULT 0,
+    H0331 numeric NOT NULL DEFAULT 0,
+    H0332 numeric NOT NULL DEFAULT 0,
+    H0333 numeric NOT NULL DEFAULT 0,
+    H0334 numeric NOT NULL DEFAULT 0,
+    H0341 numeric NOT NULL DEFAULT 0,
+    H0342 numeric NOT NULL DEFAULT 0,
+    H0343 numeric NOT NULL DEFAULT 0,
+    H0344 numeric NOT NULL DEFAULT 0,
+    H0351 numeric NOT NULL DEFAULT 0,
+    H0352 numeric NOT NULL DEFAULT 0,
+    H0353 numeric NOT NULL DEFAULT 0,
+    H0354 numeric NOT NULL DEFAULT 0,
+    H0372 numeric NOT NULL DEFAULT 0,
+    H0382 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS HENY08001 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H0013 numeric NOT NULL DEFAULT 0,
+    H0012 numeric NOT NULL DEFAULT 0,
+    H0016 numeric NOT NULL DEFAULT 0,
+    H1021 numeric NOT NULL DEFAULT 0,
+    H1022 numeric NOT NULL DEFAULT 0,
+    H1023 numeric NOT NULL DEFAULT 0,
+    H1031 numeric NOT NULL DEFAULT 0,
+    H1032 numeric NOT NULL DEFAULT 0,
+    H1033 numeric NOT NULL DEFAULT 0,
+    H100101 varchar(60) NOT NULL DEFAULT '',
+    H100102 varchar(60) NOT NULL DEFAULT '',
+    H100103 varchar(60) NOT NULL DEFAULT '',
+    H100104 varchar(60) NOT NULL DEFAULT '',
+    H100105 varchar(60) NOT NULL DEFAULT '',
+    H100106 varchar(60) NOT NULL DEFAULT '',
+    H100107 varchar(60) NOT NULL DEFAULT '',
+    H100108 varchar(60) NOT NULL DEFAULT '',
+    H100109 varchar(60) NOT NULL DEFAULT '',
+    H100110 varchar(60) NOT NULL DEFAULT '',
+    H100111 varchar(60) NOT NULL DEFAULT '',
+    H100112 varchar(60) NOT NULL DEFAULT '',
+    H100113 varchar(60) NOT NULL DEFAULT '',
+    H100114 varchar(60) NOT NULL DEFAULT '',
+    H100115 varchar(60) NOT NULL DEFAULT '',
+    H100201 varchar(60) NOT NULL DEFAULT '',
+    H100202 varchar(60) NOT NULL DEFAULT '',
+    H100203 varchar(60) NOT NULL DEFAULT '',
+    H100204 varchar(60) NOT NULL DEFAULT '',
+    H100205 varchar(60) NOT NULL DEFAULT '',
+    H100206 varchar(60) NOT NULL DEFAULT '',
+    H100207 varchar(60) NOT NULL DEFAULT '',
+    H100208 varchar(60) NOT NULL DEFAULT '',
+    H100209 varchar(60) NOT NULL DEFAULT '',
+    H100210 varchar(60) NOT NULL DEFAULT '',
+    H100211 varchar(60) NOT NULL DEFAULT '',
+    H100212 varchar(60) NOT NULL DEFAULT '',
+    H100213 varchar(60) NOT NULL DEFAULT '',
+    H100214 varchar(60) NOT NULL DEFAULT '',
+    H100215 varchar(60) NOT NULL DEFAULT '',
+    H100301 varchar(60) NOT NULL DEFAULT '',
+    H100302 varchar(60) NOT NULL DEFAULT '',
+    H100303 varchar(60) NOT NULL DEFAULT '',
+    H100304 varchar(60) NOT NULL DEFAULT '',
+    H100305 varchar(60) NOT NULL DEFAULT '',
+    H100306 varchar(60) NOT NULL DEFAULT '',
+    H100307 varchar(60) NOT NULL DEFAULT '',
+    H100308 varchar(60) NOT NULL DEFAULT '',
+    H100309 varchar(60) NOT NULL DEFAULT '',
+    H100310 varchar(60) NOT NULL DEFAULT '',
+    H100311 varchar(60) NOT NULL DEFAULT '',
+    H100312 varchar(60) NOT NULL DEFAULT '',
+    H100313 varchar(60) NOT NULL DEFAULT '',
+    H100314 varchar(60) NOT NULL DEFAULT '',
+    H100315 varchar(60) NOT NULL DEFAULT '',
+    H100401 varchar(60) NOT NULL DEFAULT '',
+    H100402 varchar(60) NOT NULL DEFAULT '',
+    H100403 varchar(60) NOT NULL DEFAULT '',
+    H100404 varchar(60) NOT NULL DEFAULT '',
+    H100405 varchar(60) NOT NULL DEFAULT '',
+    H100406 varchar(60) NOT NULL DEFAULT '',
+    H100407 varchar(60) NOT NULL DEFAULT '',
+    H100408 varchar(60) NOT NULL DEFAULT '',
+    H100409 varchar(60) NOT NULL DEFAULT '',
+    H100410 varchar(60) NOT NULL DEFAULT '',
+    H100411 varchar(60) NOT NULL DEFAULT '',
+    H100412 varchar(60) NOT NULL DEFAULT '',
+    H100413 varchar(60) NOT NULL DEFAULT '',
+    H100414 varchar(60) NOT NULL DEFAULT '',
+    H100415 varchar(60) NOT NULL DEFAULT '',
+    H104001 varchar(60) NOT NULL DEFAULT '',
+    H104002 varchar(60) NOT NULL DEFAULT '',
+    H104003 varchar(60) NOT NULL DEFAULT '',
+    H104004 varchar(60) NOT NULL DEFAULT '',
+    H104005 varchar(60) NOT NULL DEFAULT '',
+    H104006 varchar(60) NOT NULL DEFAULT '',
+    H104007 varchar(60) NOT NULL DEFAULT '',
+    H104008 varchar(60) NOT NULL DEFAULT '',
+    H104009 varchar(60) NOT NULL DEFAULT '',
+    H104010 varchar(60) NOT NULL DEFAULT '',
+    H104011 varchar(60) NOT NULL DEFAULT '',
+    H104012 varchar(60) NOT NULL DEFAULT '',
+    H104013 varchar(60) NOT NULL DEFAULT '',
+    H104014 varchar(60) NOT NULL DEFAULT '',
+    H104015 varchar(60) NOT NULL DEFAULT '',
+    H104101 numeric NOT NULL DEFAULT 0,
+    H104102 numeric NOT NULL DEFAULT 0,
+    H104103 numeric NOT NULL DEFAULT 0,
+    H104104 numeric NOT NULL DEFAULT 0,
+    H104105 numeric NOT NULL DEFAULT 0,
+    H104106 numeric NOT NULL DEFAULT 0,
+    H104107 numeric NOT NULL DEFAULT 0,
+    H104108 numeric NOT NULL DEFAULT 0,
+    H104109 numeric NOT NULL DEFAULT 0,
+    H104110 numeric NOT NULL DEFAULT 0,
+    H104111 numeric NOT NULL DEFAULT 0,
+    H104112 numeric NOT NULL DEFAULT 0,
+    H104113 numeric NOT NULL DEFAULT 0,
+    H104114 numeric NOT NULL DEFAULT 0,
+    H104115 numeric NOT NULL DEFAULT 0,
+    H104201 numeric NOT NULL DEFAULT 0,
+    H104202 numeric NOT NULL DEFAULT 0,
+    H104203 numeric NOT NULL DEFAULT 0,
+    H104204 numeric NOT NULL DEFAULT 0,
+    H104205 numeric NOT NULL DEFAULT 0,
+    H104206 numeric NOT NULL DEFAULT 0,
+    H104207 numeric NOT NULL DEFAULT 0,
+    H104208 numeric NOT NULL DEFAULT 0,
+    H104209 numeric NOT NULL DEFAULT 0,
+    H104210 numeric NOT NULL DEFAULT 0,
+    H104211 numeric NOT NULL DEFAULT 0,
+    H104212 numeric NOT NULL DEFAULT 0,
+    H104213 numeric NOT NULL DEFAULT 0,
+    H104214 numeric NOT NULL DEFAULT 0,
+    H104215 numeric NOT NULL DEFAULT 0,
+    H104301 numeric NOT NULL DEFAULT 0,
+    H104302 numeric NOT NULL DEFAULT 0,
+    H104303 numeric NOT NULL DEFAULT 0,
+    H104304 numeric NOT NULL DEFAULT 0,
+    H104305 numeric NOT NULL DEFAULT 0,
+    H104306 numeric NOT NULL DEFAULT 0,
+    H104307 numeric NOT NULL DEFAULT 0,
+    H104308 numeric NOT NULL DEFAULT 0,
+    H104309 numeric NOT NULL DEFAULT 0,
+    H104310 numeric NOT NULL DEFAULT 0,
+    H104311 numeric NOT NULL DEFAULT 0,
+    H104312 numeric NOT NULL DEFAULT 0,
+    H104313 numeric NOT NULL DEFAULT 0,
+    H104314 numeric NOT NULL DEFAULT 0,
+    H104315 numeric NOT NULL DEFAULT 0,
+    H104401 numeric NOT NULL DEFAULT 0,
+    H104402 numeric NOT NULL DEFAULT 0,
+    H104403 numeric NOT NULL DEFAULT 0,
+    H104404 numeric NOT NULL DEFAULT 0,
+    H104405 numeric NOT NULL DEFAULT 0,
+    H104406 numeric NOT NULL DEFAULT 0,
+    H104407 numeric NOT NULL DEFAULT 0,
+    H104408 numeric NOT NULL DEFAULT 0,
+    H104409 numeric NOT NULL DEFAULT 0,
+    H104410 numeric NOT NULL DEFAULT 0,
+    H104411 numeric NOT NULL DEFAULT 0,
+    H104412 numeric NOT NULL DEFAULT 0,
+    H104413 numeric NOT NULL DEFAULT 0,
+    H104414 numeric NOT NULL DEFAULT 0,
+    H104415 numeric NOT NULL DEFAULT 0,
+    H104601 numeric NOT NULL DEFAULT 0,
+    H104602 numeric NOT NULL DEFAULT 0,
+    H104603 numeric NOT NULL DEFAULT 0,
+    H104604 numeric NOT NULL DEFAULT 0,
+    H104605 numeric NOT NULL DEFAULT 0,
+    H104606 numeric NOT NULL DEFAULT 0,
+    H104607 numeric NOT NULL DEFAULT 0,
+    H104608 numeric NOT NULL DEFAULT 0,
+    H104609 numeric NOT NULL DEFAULT 0,
+    H104610 numeric NOT NULL DEFAULT 0,
+    H104611 numeric NOT NULL DEFAULT 0,
+    H104612 numeric NOT NULL DEFAULT 0,
+    H104613 numeric NOT NULL DEFAULT 0,
+    H104614 numeric NOT NULL DEFAULT 0,
+    H104615 numeric NOT NULL DEFAULT 0,
+    H104701 numeric NOT NULL DEFAULT 0,
+    H104702 numeric NOT NULL DEFAULT 0,
+    H104703 numeric NOT NULL DEFAULT 0,
+    H104704 numeric NOT NULL DEFAULT 0,
+    H104705 numeric NOT NULL DEFAULT 0,
+    H104706 numeric NOT NULL DEFAULT 0,
+    H104707 numeric NOT NULL DEFAULT 0,
+    H104708 numeric NOT NULL DEFAULT 0,
+    H104709 numeric NOT NULL DEFAULT 0,
+    H104710 numeric NOT NULL DEFAULT 0,
+    H104711 numeric NOT NULL DEFAULT 0,
+    H104712 numeric NOT NULL DEFAULT 0,
+    H104713 numeric NOT NULL DEFAULT 0,
+    H104714 numeric NOT NULL DEFAULT 0,
+    H104715 numeric NOT NULL DEFAULT 0,
+    H104801 numeric NOT NULL DEFAULT 0,
+    H104802 numeric NOT NULL DEFAULT 0,
+    H104803 numeric NOT NULL DEFAULT 0,
+    H104804 numeric NOT NULL DEFAULT 0,
+    H104805 numeric NOT NULL DEFAULT 0,
+    H104806 numeric NOT NULL DEFAULT 0,
+    H104807 numeric NOT NULL DEFAULT 0,
+    H104808 numeric NOT NULL DEFAULT 0,
+    H104809 numeric NOT NULL DEFAULT 0,
+    H104810 numeric NOT NULL DEFAULT 0,
+    H104811 numeric NOT NULL DEFAULT 0,
+    H104812 numeric NOT NULL DEFAULT 0,
+    H104813 numeric NOT NULL DEFAULT 0,
+    H104814 numeric NOT NULL DEFAULT 0,
+    H104815 numeric NOT NULL DEFAULT 0,
+    H104901 numeric NOT NULL DEFAULT 0,
+    H104902 numeric NOT NULL DEFAULT 0,
+    H104903 numeric NOT NULL DEFAULT 0,
+    H104904 numeric NOT NULL DEFAULT 0,
+    H104905 numeric NOT NULL DEFAULT 0,
+    H104906 numeric NOT NULL DEFAULT 0,
+    H104907 numeric NOT NULL DEFAULT 0,
+    H104908 numeric NOT NULL DEFAULT 0,
+    H104909 numeric NOT NULL DEFAULT 0,
+    H104910 numeric NOT NULL DEFAULT 0,
+    H104911 numeric NOT NULL DEFAULT 0,
+    H104912 numeric NOT NULL DEFAULT 0,
+    H104913 numeric NOT NULL DEFAULT 0,
+    H104914 numeric NOT NULL DEFAULT 0,
+    H104915 numeric NOT NULL DEFAULT 0,
+    H1201 numeric NOT NULL DEFAULT 0,
+    H1203 numeric NOT NULL DEFAULT 0,
+    H1204 numeric NOT NULL DEFAULT 0,
+    H1207 numeric NOT NULL DEFAULT 0,
+    H1208 numeric NOT NULL DEFAULT 0,
+    H1209 numeric NOT NULL DEFAULT 0,
+    H1211 numeric NOT NULL DEFAULT 0,
+    H1213 numeric NOT NULL DEFAULT 0,
+    H1214 numeric NOT NULL DEFAULT 0,
+    H1217 numeric NOT NULL DEFAULT 0,
+    H1218 numeric NOT NULL DEFAULT 0,
+    H1219 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS HENY08003 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H204101 numeric NOT NULL DEFAULT 0,
+    H204102 numeric NOT NULL DEFAULT 0,
+    H204103 numeric NOT NULL DEFAULT 0,
+    H204104 numeric NOT NULL DEFAULT 0,
+    H204105 numeric NOT NULL DEFAULT 0,
+    H204106 numeric NOT NULL DEFAULT 0,
+    H204107 numeric NOT NULL DEFAULT 0,
+    H204108 numeric NOT NULL DEFAULT 0,
+    H204109 numeric NOT NULL DEFAULT 0,
+    H204401 numeric NOT NULL DEFAULT 0,
+    H204402 numeric NOT NULL DEFAULT 0,
+    H204403 numeric NOT NULL DEFAULT 0,
+    H204404 numeric NOT NULL DEFAULT 0,
+    H204405 numeric NOT NULL DEFAULT 0,
+    H204406 numeric NOT NULL DEFAULT 0,
+    H204407 numeric NOT NULL DEFAULT 0,
+    H204408 numeric NOT NULL DEFAULT 0,
+    H204409 numeric NOT NULL DEFAULT 0,
+    H204410 numeric NOT NULL DEFAULT 0,
+    H204411 numeric NOT NULL DEFAULT 0,
+    H204412 numeric NOT NULL DEFAULT 0,
+    H204413 numeric NOT NULL DEFAULT 0,
+    H204414 numeric NOT NULL DEFAULT 0,
+    H204415 numeric NOT NULL DEFAULT 0,
+    H200201 varchar(60) NOT NULL DEFAULT '',
+    H200301 varchar(60) NOT NULL DEFAULT '',
+    H200401 varchar(60) NOT NULL DEFAULT '',
+    H200202 varchar(60) NOT NULL DEFAULT '',
+    H200302 varchar(60) NOT NULL DEFAULT '',
+    H200402 varchar(60) NOT NULL DEFAULT '',
+    H200203 varchar(60) NOT NULL DEFAULT '',
+    H200303 varchar(60) NOT NULL DEFAULT '',
+    H200403 varchar(60) NOT NULL DEFAULT '',
+    H200204 varchar(60) NOT NULL DEFAULT '',
+    H200304 varchar(60) NOT NULL DEFAULT '',
+    H200404 varchar(60) NOT NULL DEFAULT '',
+    H200205 varchar(60) NOT NULL DEFAULT '',
+    H200305 varchar(60) NOT NULL DEFAULT '',
+    H200405 varchar(60) NOT NULL DEFAULT '',
+    H200206 varchar(60) NOT NULL DEFAULT '',
+    H200306 varchar(60) NOT NULL DEFAULT '',
+    H200406 varchar(60) NOT NULL DEFAULT '',
+    H200207 varchar(60) NOT NULL DEFAULT '',
+    H200307 varchar(60) NOT NULL DEFAULT '',
+    H200407 varchar(60) NOT NULL DEFAULT '',
+    H200208 varchar(60) NOT NULL DEFAULT '',
+    H200308 varchar(60) NOT NULL DEFAULT '',
+    H200408 varchar(60) NOT NULL DEFAULT '',
+    H200209 varchar(60) NOT NULL DEFAULT '',
+    H200309 varchar(60) NOT NULL DEFAULT '',
+    H200409 varchar(60) NOT NULL DEFAULT '',
+    H2204 numeric NOT NULL DEFAULT 0,
+    H2021 numeric NOT NULL DEFAULT 0,
+    H2031 numeric NOT NULL DEFAULT 0,
+    H2201 numeric NOT NULL DEFAULT 0,
+    H2213 numeric NOT NULL DEFAULT 0,
+    H2022 numeric NOT NULL DEFAULT 0,
+    H2023 numeric NOT NULL DEFAULT 0,
+    H2032 numeric NOT NULL DEFAULT 0,
+    H2033 numeric NOT NULL DEFAULT 0,
+    H204110 numeric NOT NULL DEFAULT 0,
+    H204111 numeric NOT NULL DEFAULT 0,
+    H204112 numeric NOT NULL DEFAULT 0,
+    H204113 numeric NOT NULL DEFAULT 0,
+    H204114 numeric NOT NULL DEFAULT 0,
+    H204115 numeric NOT NULL DEFAULT 0,
+    H204201 numeric NOT NULL DEFAULT 0,
+    H204202 numeric NOT NULL DEFAULT 0,
+    H204203 numeric NOT NULL DEFAULT 0,
+    H204204 numeric NOT NULL DEFAULT 0,
+    H204205 numeric NOT NULL DEFAULT 0,
+    H204206 numeric NOT NULL DEFAULT 0,
+    H204207 numeric NOT NULL DEFAULT 0,
+    H204208 numeric NOT NULL DEFAULT 0,
+    H204209 numeric NOT NULL DEFAULT 0,
+    H204210 numeric NOT NULL DEFAULT 0,
+    H204211 numeric NOT NULL DEFAULT 0,
+    H204212 numeric NOT NULL DEFAULT 0,
+    H204213 numeric NOT NULL DEFAULT 0,
+    H204214 numeric NOT NULL DEFAULT 0,
+    H204215 numeric NOT NULL DEFAULT 0,
+    H204301 numeric NOT NULL DEFAULT 0,
+    H204302 numeric NOT NULL DEFAULT 0,
+    H204303 numeric NOT NULL DEFAULT 0,
+    H204304 numeric NOT NULL DEFAULT 0,
+    H204305 numeric NOT NULL DEFAULT 0,
+    H204306 numeric NOT NULL DEFAULT 0,
+    H204307 numeric NOT NULL DEFAULT 0,
+    H204308 numeric NOT NULL DEFAULT 0,
+    H204309 numeric NOT NULL DEFAULT 0,
+    H204310 numeric NOT NULL DEFAULT 0,
+    H204311 numeric NOT NULL DEFAULT 0,
+    H204312 numeric NOT NULL DEFAULT 0,
+    H204313 numeric NOT NULL DEFAULT 0,
+    H204314 numeric NOT NULL DEFAULT 0,
+    H204315 numeric NOT NULL DEFAULT 0,
+    H204601 numeric NOT NULL DEFAULT 0,
+    H204602 numeric NOT NULL DEFAULT 0,
+    H204603 numeric NOT NULL DEFAULT 0,
+    H204604 numeric NOT NULL DEFAULT 0,
+    H204605 numeric NOT NULL DEFAULT 0,
+    H204606 numeric NOT NULL DEFAULT 0,
+    H204607 numeric NOT NULL DEFAULT 0,
+    H204608 numeric NOT NULL DEFAULT 0,
+    H204609 numeric NOT NULL DEFAULT 0,
+    H204610 numeric NOT NULL DEFAULT 0,
+    H204611 numeric NOT NULL DEFAULT 0,
+    H204612 numeric NOT NULL DEFAULT 0,
+    H204613 numeric NOT NULL DEFAULT 0,
+    H204614 numeric NOT NULL DEFAULT 0,
+    H204615 numeric NOT NULL DEFAULT 0,
+    H204701 numeric NOT NULL DEFAULT 0,
+    H204702 numeric NOT NULL DEFAULT 0,
+    H204703 numeric NOT NULL DEFAULT 0,
+    H204704 numeric NOT NULL DEFAULT 0,
+    H204705 numeric NOT NULL DEFAULT 0,
+    H204706 numeric NOT NULL DEFAULT 0,
+    H204707 numeric NOT NULL DEFAULT 0,
+    H204708 numeric NOT NULL DEFAULT 0,
+    H204709 numeric NOT NULL DEFAULT 0,
+    H204710 numeric NOT NULL DEFAULT 0,
+    H204711 numeric NOT NULL DEFAULT 0,
+    H204712 numeric NOT NULL DEFAULT 0,
+    H204713 numeric NOT NULL DEFAULT 0,
+    H204714 numeric NOT NULL DEFAULT 0,
+    H204715 numeric NOT NULL DEFAULT 0,
+    H204801 numeric NOT NULL DEFAULT 0,
+    H204802 numeric NOT NULL DEFAULT 0,
+    H204803 numeric NOT NULL DEFAULT 0,
+    H204804 numeric NOT NULL DEFAULT 0,
+    H204805 numeric NOT NULL DEFAULT 0,
+    H204806 numeric NOT NULL DEFAULT 0,
+    H204807 numeric NOT NULL DEFAULT 0,
+    H204808 numeric NOT NULL DEFAULT 0,
+    H204809 numeric NOT NULL DEFAULT 0,
+    H204810 numeric NOT NULL DEFAULT 0,
+    H204811 numeric NOT NULL DEFAULT 0,
+    H204812 numeric NOT NULL DEFAULT 0,
+    H204813 numeric NOT NULL DEFAULT 0,
+    H204814 numeric NOT NULL DEFAULT 0,
+    H204815 numeric NOT NULL DEFAULT 0,
+    H204901 numeric NOT NULL DEFAULT 0,
+    H204902 numeric NOT NULL DEFAULT 0,
+    H204903 numeric NOT NULL DEFAULT 0,
+    H204904 numeric NOT NULL DEFAULT 0,
+    H204905 numeric NOT NULL DEFAULT 0,
+    H204906 numeric NOT NULL DEFAULT 0,
+    H204907 numeric NOT NULL DEFAULT 0,
+    H204908 numeric NOT NULL DEFAULT 0,
+    H204909 numeric NOT NULL DEFAULT 0,
+    H204910 numeric NOT NULL DEFAULT 0,
+    H204911 numeric NOT NULL DEFAULT 0,
+    H204912 numeric NOT NULL DEFAULT 0,
+    H204913 numeric NOT NULL DEFAULT 0,
+    H204914 numeric NOT NULL DEFAULT 0,
+    H204915 numeric NOT NULL DEFAULT 0,
+    H2203 numeric NOT NULL DEFAULT 0,
+    H2207 numeric NOT NULL DEFAULT 0,
+    H2208 numeric NOT NULL DEFAULT 0,
+    H2209 numeric NOT NULL DEFAULT 0,
+    H2211 numeric NOT NULL DEFAULT 0,
+    H2214 numeric NOT NULL DEFAULT 0,
+    H2217 numeric NOT NULL DEFAULT 0,
+    H2218 numeric NOT NULL DEFAULT 0,
+    H2219 numeric NOT NULL DEFAULT 0,
+    H1221 numeric NOT NULL DEFAULT 0,
+    H2221 numeric NOT NULL DEFAULT 0,
+    H3221 numeric NOT NULL DEFAULT 0,
+    H4221 numeric NOT NULL DEFAULT 0,
+    H200101 varchar(60) NOT NULL DEFAULT '',
+    H200102 varchar(60) NOT NULL DEFAULT '',
+    H200103 varchar(60) NOT NULL DEFAULT '',
+    H200104 varchar(60) NOT NULL DEFAULT '',
+    H200105 varchar(60) NOT NULL DEFAULT '',
+    H200106 varchar(60) NOT NULL DEFAULT '',
+    H200107 varchar(60) NOT NULL DEFAULT '',
+    H200108 varchar(60) NOT NULL DEFAULT '',
+    H200109 varchar(60) NOT NULL DEFAULT '',
+    H200110 varchar(60) NOT NULL DEFAULT '',
+    H200111 varchar(60) NOT NULL DEFAULT '',
+    H200112 varchar(60) NOT NULL DEFAULT '',
+    H200113 varchar(60) NOT NULL DEFAULT '',
+    H200114 varchar(60) NOT NULL DEFAULT '',
+    H200115 varchar(60) NOT NULL DEFAULT '',
+    H200210 varchar(60) NOT NULL DEFAULT '',
+    H200211 varchar(60) NOT NULL DEFAULT '',
+    H200212 varchar(60) NOT NULL DEFAULT '',
+    H200213 varchar(60) NOT NULL DEFAULT '',
+    H200214 varchar(60) NOT NULL DEFAULT '',
+    H200215 varchar(60) NOT NULL DEFAULT '',
+    H200310 varchar(60) NOT NULL DEFAULT '',
+    H200311 varchar(60) NOT NULL DEFAULT '',
+    H200312 varchar(60) NOT NULL DEFAULT '',
+    H200313 varchar(60) NOT NULL DEFAULT '',
+    H200314 varchar(60) NOT NULL DEFAULT '',
+    H200315 varchar(60) NOT NULL DEFAULT '',
+    H200410 varchar(60) NOT NULL DEFAULT '',
+    H200411 varchar(60) NOT NULL DEFAULT '',
+    H200412 varchar(60) NOT NULL DEFAULT '',
+    H200413 varchar(60) NOT NULL DEFAULT '',
+    H200414 varchar(60) NOT NULL DEFAULT '',
+    H200415 varchar(60) NOT NULL DEFAULT '',
+    H204001 varchar(60) NOT NULL DEFAULT '',
+    H204002 varchar(60) NOT NULL DEFAULT '',
+    H204003 varchar(60) NOT NULL DEFAULT '',
+    H204004 varchar(60) NOT NULL DEFAULT '',
+    H204005 varchar(60) NOT NULL DEFAULT '',
+    H204006 varchar(60) NOT NULL DEFAULT '',
+    H204007 varchar(60) NOT NULL DEFAULT '',
+    H204008 varchar(60) NOT NULL DEFAULT '',
+    H204009 varchar(60) NOT NULL DEFAULT '',
+    H204010 varchar(60) NOT NULL DEFAULT '',
+    H204011 varchar(60) NOT NULL DEFAULT '',
+    H204012 varchar(60) NOT NULL DEFAULT '',
+    H204013 varchar(60) NOT NULL DEFAULT '',
+    H204014 varchar(60) NOT NULL DEFAULT '',
+    H204015 varchar(60) NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS HENY08003A (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H200101 varchar(60) NOT NULL DEFAULT '',
+    H200102 varchar(60) NOT NULL DEFAULT '',
+    H200103 varchar(60) NOT NULL DEFAULT '',
+    H200104 varchar(60) NOT NULL DEFAULT '',
+    H200105 varchar(60) NOT NULL DEFAULT '',
+    H200106 varchar(60) NOT NULL DEFAULT '',
+    H200107 varchar(60) NOT NULL DEFAULT '',
+    H200108 varchar(60) NOT NULL DEFAULT '',
+    H200109 varchar(60) NOT NULL DEFAULT '',
+    H200110 varchar(60) NOT NULL DEFAULT '',
+    H200111 varchar(60) NOT NULL DEFAULT '',
+    H200112 varchar(60) NOT NULL DEFAULT '',
+    H200113 varchar(60) NOT NULL DEFAULT '',
+    H200114 varchar(60) NOT NULL DEFAULT '',
+    H200115 varchar(60) NOT NULL DEFAULT '',
+    H200201 varchar(60) NOT NULL DEFAULT '',
+    H200202 varchar(60) NOT NULL DEFAULT '',
+    H200203 varchar(60) NOT NULL DEFAULT '',
+    H200204 varchar(60) NOT NULL DEFAULT '',
+    H200205 varchar(60) NOT NULL DEFAULT '',
+    H200206 varchar(60) NOT NULL DEFAULT '',
+    H200207 varchar(60) NOT NULL DEFAULT '',
+    H200208 varchar(60) NOT NULL DEFAULT '',
+    H200209 varchar(60) NOT NULL DEFAULT '',
+    H200210 varchar(60) NOT NULL DEFAULT '',
+    H200211 varchar(60) NOT NULL DEFAULT '',
+    H200212 varchar(60) NOT NULL DEFAULT '',
+    H200213 varchar(60) NOT NULL DEFAULT '',
+    H200214 varchar(60) NOT NULL DEFAULT '',
+    H200215 varchar(60) NOT NULL DEFAULT '',
+    H200301 varchar(60) NOT NULL DEFAULT '',
+    H200302 varchar(60) NOT NULL DEFAULT '',
+    H200303 varchar(60) NOT NULL DEFAULT '',
+    H200304 varchar(60) NOT NULL DEFAULT '',
+    H200305 varchar(60) NOT NULL DEFAULT '',
+    H200306 varchar(60) NOT NULL DEFAULT '',
+    H200307 varchar(60) NOT NULL DEFAULT '',
+    H200308 varchar(60) NOT NULL DEFAULT '',
+    H200309 varchar(60) NOT NULL DEFAULT '',
+    H200310 varchar(60) NOT NULL DEFAULT '',
+    H200311 varchar(60) NOT NULL DEFAULT '',
+    H200312 varchar(60) NOT NULL DEFAULT '',
+    H200313 varchar(60) NOT NULL DEFAULT '',
+    H200314 varchar(60) NOT NULL DEFAULT '',
+    H200315 varchar(60) NOT NULL DEFAULT '',
+    H200401 varchar(60) NOT NULL DEFAULT '',
+    H200402 varchar(60) NOT NULL DEFAULT '',
+    H200403 varchar(60) NOT NULL DEFAULT '',
+    H200404 varchar(60) NOT NULL DEFAULT '',
+    H200405 varchar(60) NOT NULL DEFAULT '',
+    H200406 varchar(60) NOT NULL DEFAULT '',
+    H200407 varchar(60) NOT NULL DEFAULT '',
+    H200408 varchar(60) NOT NULL DEFAULT '',
+    H200409 varchar(60) NOT NULL DEFAULT '',
+    H200410 varchar(60) NOT NULL DEFAULT '',
+    H200411 varchar(60) NOT NULL DEFAULT '',
+    H200412 varchar(60) NOT NULL DEFAULT '',
+    H200413 varchar(60) NOT NULL DEFAULT '',
+    H200414 varchar(60) NOT NULL DEFAULT '',
+    H200415 varchar(60) NOT NULL DEFAULT '',
+    H204001 varchar(60) NOT NULL DEFAULT '',
+    H204002 varchar(60) NOT NULL DEFAULT '',
+    H204003 varchar(60) NOT NULL DEFAULT '',
+    H204004 varchar(60) NOT NULL DEFAULT '',
+    H204005 varchar(60) NOT NULL DEFAULT '',
+    H204006 varchar(60) NOT NULL DEFAULT '',
+    H204007 varchar(60) NOT NULL DEFAULT '',
+    H204008 varchar(60) NOT NULL DEFAULT '',
+    H204009 varchar(60) NOT NULL DEFAULT '',
+    H204010 varchar(60) NOT NULL DEFAULT '',
+    H204011 varchar(60) NOT NULL DEFAULT '',
+    H204012 varchar(60) NOT NULL DEFAULT '',
+    H204013 varchar(60) NOT NULL DEFAULT '',
+    H204014 varchar(60) NOT NULL DEFAULT '',
+    H204015 varchar(60) NOT NULL DEFAULT '',
+    H204101 numeric NOT NULL DEFAULT 0,
+    H204102 numeric NOT NULL DEFAULT 0,
+    H204103 numeric NOT NULL DEFAULT 0,
+    H204104 numeric NOT NULL DEFAULT 0,
+    H204105 numeric NOT NULL DEFAULT 0,
+    H204106 numeric NOT NULL DEFAULT 0,
+    H204107 numeric NOT NULL DEFAULT 0,
+    H204108 numeric NOT NULL DEFAULT 0,
+    H204109 numeric NOT NULL DEFAULT 0,
+    H204110 numeric NOT NULL DEFAULT 0,
+    H204111 numeric NOT NULL DEFAULT 0,
+    H204112 numeric NOT NULL DEFAULT 0,
+    H204113 numeric NOT NULL DEFAULT 0,
+    H204114 numeric NOT NULL DEFAULT 0,
+    H204115 numeric NOT NULL DEFAULT 0,
+    H204201 numeric NOT NULL DEFAULT 0,
+    H204202 numeric NOT NULL DEFAULT 0,
+    H204203 numeric NOT NULL DEFAULT 0,
+    H204204 numeric NOT NULL DEFAULT 0,
+    H204205 numeric NOT NULL DEFAULT 0,
+    H204206 numeric NOT NULL DEFAULT 0,
+    H204207 numeric NOT NULL DEFAULT 0,
+    H204208 numeric NOT NULL DEFAULT 0,
+    H204209 numeric NOT NULL DEFAULT 0,
+    H204210 numeric NOT NULL DEFAULT 0,
+    H204211 numeric NOT NULL DEFAULT 0,
+    H204212 numeric NOT NULL DEFAULT 0,
+    H204213 numeric NOT NULL DEFAULT 0,
+    H204214 numeric NOT NULL DEFAULT 0,
+    H204215 numeric NOT NULL DEFAULT 0,
+    H204301 numeric NOT NULL DEFAULT 0,
+    H204302 numeric NOT NULL DEFAULT 0,
+    H204303 numeric NOT NULL DEFAULT 0,
+    H204304 numeric NOT NULL DEFAULT 0,
+    H204305 numeric NOT NULL DEFAULT 0,
+    H204306 numeric NOT NULL DEFAULT 0,
+    H204307 numeric NOT NULL DEFAULT 0,
+    H204308 numeric NOT NULL DEFAULT 0,
+    H204309 numeric NOT NULL DEFAULT 0,
+    H204310 numeric NOT NULL DEFAULT 0,
+    H204311 numeric NOT NULL DEFAULT 0,
+    H204312 numeric NOT NULL DEFAULT 0,
+    H204313 numeric NOT NULL DEFAULT 0,
+    H204314 numeric NOT NULL DEFAULT 0,
+    H204315 numeric NOT NULL DEFAULT 0,
+    H204401 numeric NOT NULL DEFAULT 0,
+    H204402 numeric NOT NULL DEFAULT 0,
+    H204403 numeric NOT NULL DEFAULT 0,
+    H204404 numeric NOT NULL DEFAULT 0,
+    H204405 numeric NOT NULL DEFAULT 0,
+    H204406 numeric NOT NULL DEFAULT 0,
+    H204407 numeric NOT NULL DEFAULT 0,
+    H204408 numeric NOT NULL DEFAULT 0,
+    H204409 numeric NOT NULL DEFAULT 0,
+    H204410 numeric NOT NULL DEFAULT 0,
+    H204411 numeric NOT NULL DEFAULT 0,
+    H204412 numeric NOT NULL DEFAULT 0,
+    H204413 numeric NOT NULL DEFAULT 0,
+    H204414 numeric NOT NULL DEFAULT 0,
+    H204415 numeric NOT NULL DEFAULT 0,
+    H204601 numeric NOT NULL DEFAULT 0,
+    H204602 numeric NOT NULL DEFAULT 0,
+    H204603 numeric NOT NULL DEFAULT 0,
+    H204604 numeric NOT NULL DEFAULT 0,
+    H204605 numeric NOT NULL DEFAULT 0,
+    H204606 numeric NOT NULL DEFAULT 0,
+    H204607 numeric NOT NULL DEFAULT 0,
+    H204608 numeric NOT NULL DEFAULT 0,
+    H204609 numeric NOT NULL DEFAULT 0,
+    H204610 numeric NOT NULL DEFAULT 0,
+    H204611 numeric NOT NULL DEFAULT 0,
+    H204612 numeric NOT NULL DEFAULT 0,
+    H204613 numeric NOT NULL DEFAULT 0,
+    H204614 numeric NOT NULL DEFAULT 0,
+    H204615 numeric NOT NULL DEFAULT 0,
+    H204701 numeric NOT NULL DEFAULT 0,
+    H204702 numeric NOT NULL DEFAULT 0,
+    H204703 numeric NOT NULL DEFAULT 0,
+    H204704 numeric NOT NULL DEFAULT 0,
+    H204705 numeric NOT NULL DEFAULT 0,
+    H204706 numeric NOT NULL DEFAULT 0,
+    H204707 numeric NOT NULL DEFAULT 0,
+    H204708 numeric NOT NULL DEFAULT 0,
+    H204709 numeric NOT NULL DEFAULT 0,
+    H204710 numeric NOT NULL DEFAULT 0,
+    H204711 numeric NOT NULL DEFAULT 0,
+    H204712 numeric NOT NULL DEFAULT 0,
+    H204713 numeric NOT NULL DEFAULT 0,
+    H204714 numeric NOT NULL DEFAULT 0,
+    H204715 numeric NOT NULL DEFAULT 0,
+    H204801 numeric NOT NULL DEFAULT 0,
+    H204802 numeric NOT NULL DEFAULT 0,
+    H204803 numeric NOT NULL DEFAULT 0,
+    H204804 numeric NOT NULL DEFAULT 0,
+    H204805 numeric NOT NULL DEFAULT 0,
+    H204806 numeric NOT NULL DEFAULT 0,
+    H204807 numeric NOT NULL DEFAULT 0,
+    H204808 numeric NOT NULL DEFAULT 0,
+    H204809 numeric NOT NULL DEFAULT 0,
+    H204810 numeric NOT NULL DEFAULT 0,
+    H204811 numeric NOT NULL DEFAULT 0,
+    H204812 numeric NOT NULL DEFAULT 0,
+    H204813 numeric NOT NULL DEFAULT 0,
+    H204814 numeric NOT NULL DEFAULT 0,
+    H204815 numeric NOT NULL DEFAULT 0,
+    H204901 numeric NOT NULL DEFAULT 0,
+    H204902 numeric NOT NULL DEFAULT 0,
+    H204903 numeric NOT NULL DEFAULT 0,
+    H204904 numeric NOT NULL DEFAULT 0,
+    H204905 numeric NOT NULL DEFAULT 0,
+    H204906 numeric NOT NULL DEFAULT 0,
+    H204907 numeric NOT NULL DEFAULT 0,
+    H204908 numeric NOT NULL DEFAULT 0,
+    H204909 numeric NOT NULL DEFAULT 0,
+    H204910 numeric NOT NULL DEFAULT 0,
+    H204911 numeric NOT NULL DEFAULT 0,
+    H204912 numeric NOT NULL DEFAULT 0,
+    H204913 numeric NOT NULL DEFAULT 0,
+    H204914 numeric NOT NULL DEFAULT 0,
+    H204915 numeric NOT NULL DEFAULT 0,
+    H2201 numeric NOT NULL DEFAULT 0,
+    H2203 numeric NOT NULL DEFAULT 0,
+    H2204 numeric NOT NULL DEFAULT 0,
+    H2207 numeric NOT NULL DEFAULT 0,
+    H2208 numeric NOT NULL DEFAULT 0,
+    H2209 numeric NOT NULL DEFAULT 0,
+    H0013 varchar(60) NOT NULL DEFAULT '',
+    H0020 varchar(60) NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS HENY08WK (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    GYO integer NOT NULL DEFAULT 0,
+    H0001 varchar(60) NOT NULL DEFAULT '',
+    H0002 varchar(60) NOT NULL DEFAULT '',
+    H0003 varchar(60) NOT NULL DEFAULT '',
+    H0004 varchar(60) NOT NULL DEFAULT '',
+    H0040 varchar(60) NOT NULL DEFAULT '',
+    H0042 numeric NOT NULL DEFAULT 0,
+    H0043 numeric NOT NULL DEFAULT 0,
+    H0044 numeric NOT NULL DEFAULT 0,
+    H0045 numeric NOT NULL DEFAULT 0,
+    H0047 numeric NOT NULL DEFAULT 0,
+    H0048 numeric NOT NULL DEFAULT 0,
+    GYO01 numeric NOT NULL DEFAULT 0,
+    GYO02 numeric NOT NULL DEFAULT 0,
+    GYO03 numeric NOT NULL DEFAULT 0,
+    GYO04 numeric NOT NULL DEFAULT 0,
+    GYO05 numeric NOT NULL DEFAULT 0,
+    GYO06 numeric NOT NULL DEFAULT 0,
+    GYO07 numeric NOT NULL DEFAULT 0,
+    GYO08 numeric NOT NULL DEFAULT 0,
+    GYO09 numeric NOT NULL DEFAULT 0,
+    GYO10 numeric NOT NULL DEFAULT 0,
+    GYO11 numeric NOT NULL DEFAULT 0,
+    GYO12 numeric NOT NULL DEFAULT 0,
+    GYO13 numeric NOT NULL DEFAULT 0,
+    GYO14 numeric NOT NULL DEFAULT 0,
+    GYO15 numeric NOT NULL DEFAULT 0,
+    HCD01 numeric NOT NULL DEFAULT 0,
+    HCD02 numeric NOT NULL DEFAULT 0,
+    HCD03 numeric NOT NULL DEFAULT 0,
+    HCD04 numeric NOT NULL DEFAULT 0,
+    HCD05 numeric NOT NULL DEFAULT 0,
+    HCD06 numeric NOT NULL DEFAULT 0,
+    HCD07 numeric NOT NULL DEFAULT 0,
+    HCD08 numeric NOT NULL DEFAULT 0,
+    HCD09 numeric NOT NULL DEFAULT 0,
+    HCD10 numeric NOT NULL DEFAULT 0,
+    HCD11 numeric NOT NULL DEFAULT 0,
+    HCD12 numeric NOT NULL DEFAULT 0,
+    HCD13 numeric NOT NULL DEFAULT 0,
+    HCD14 numeric NOT NULL DEFAULT 0,
+    HCD15 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS HENY091 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H0193 numeric NOT NULL DEFAULT 0,
+    H0011 numeric NOT NULL DEFAULT 0,
+    H0014 numeric NOT NULL DEFAULT 0,
+    H0071 numeric NOT NULL DEFAULT 0,
+    H0074 numeric NOT NULL DEFAULT 0,
+    H0171 numeric NOT NULL DEFAULT 0,
+    H0174 numeric NOT NULL DEFAULT 0,
+    H0031 numeric NOT NULL DEFAULT 0,
+    H0034 numeric NOT NULL DEFAULT 0,
+    H0051 numeric NOT NULL DEFAULT 0,
+    H0054 numeric NOT NULL DEFAULT 0,
+    H0091 numeric NOT NULL DEFAULT 0,
+    H0094 numeric NOT NULL DEFAULT 0,
+    H0111 numeric NOT NULL DEFAULT 0,
+    H0114 numeric NOT NULL DEFAULT 0,
+    H0161 numeric NOT NULL DEFAULT 0,
+    H0164 numeric NOT NULL DEFAULT 0,
+    H0063 numeric NOT NULL DEFAULT 0,
+    H0123 numeric NOT NULL DEFAULT 0,
+    H0001 varchar(60) NOT NULL DEFAULT '',
+    H0012 numeric NOT NULL DEFAULT 0,
+    H0013 numeric NOT NULL DEFAULT 0,
+    H0015 numeric NOT NULL DEFAULT 0,
+    H0016 numeric NOT NULL DEFAULT 0,
+    H0017 numeric NOT NULL DEFAULT 0,
+    H0018 numeric NOT NULL DEFAULT 0,
+    H0019 numeric NOT NULL DEFAULT 0,
+    H0021 numeric NOT NULL DEFAULT 0,
+    H0022 numeric NOT NULL DEFAULT 0,
+    H0023 numeric NOT NULL DEFAULT 0,
+    H0024 numeric NOT NULL DEFAULT 0,
+    H0025 numeric NOT NULL DEFAULT 0,
+    H0026 numeric NOT NULL DEFAULT 0,
+    H0027 numeric NOT NULL DEFAULT 0,
+    H0028 numeric NOT NULL DEFAULT 0,
+    H0029 numeric NOT NULL DEFAULT 0,
+    H0032 numeric NOT NULL DEFAULT 0,
+    H0033 numeric NOT NULL DEFAULT 0,
+    H0035 numeric NOT NULL DEFAULT 0,
+    H0036 numeric NOT NULL DEFAULT 0,
+    H0037 numeric NOT NULL DEFAULT 0,
+    H0038 numeric NOT NULL DEFAULT 0,
+    H0039 numeric NOT NULL DEFAULT 0,
+    H0041 numeric NOT NULL DEFAULT 0,
+    H0042 numeric NOT NULL DEFAULT 0,
+    H0043 numeric NOT NULL DEFAULT 0,
+    H0044 numeric NOT NULL DEFAULT 0,
+    H0045 numeric NOT NULL DEFAULT 0,
+    H0046 numeric NOT NULL DEFAULT 0,
+    H0047 numeric NOT NULL DEFAULT 0,
+    H0048 numeric NOT NULL DEFAULT 0,
+    H0049 numeric NOT NULL DEFAULT 0,
+    H0052 numeric NOT NULL DEFAULT 0,
+    H0053 numeric NOT NULL DEFAULT 0,
+    H0055 numeric NOT NULL DEFAULT 0,
+    H0056 numeric NOT NULL DEFAULT 0,
+    H0057 numeric NOT NULL DEFAULT 0,
+    H0058 numeric NOT NULL DEFAULT 0,
+    H0059 numeric NOT NULL DEFAULT 0,
+    H0061 numeric NOT NULL DEFAULT 0,
+    H0062 numeric NOT NULL DEFAULT 0,
+    H0072 numeric NOT NULL DEFAULT 0,
+    H0073 numeric NOT NULL DEFAULT 0,
+    H0075 numeric NOT NULL DEFAULT 0,
+    H0077 numeric NOT NULL DEFAULT 0,
+    H0078 numeric NOT NULL DEFAULT 0,
+    H0081 numeric NOT NULL DEFAULT 0,
+    H0082 numeric NOT NULL DEFAULT 0,
+    H0083 numeric NOT NULL DEFAULT 0,
+    H0084 numeric NOT NULL DEFAULT 0,
+    H0085 numeric NOT NULL DEFAULT 0,
+    H0087 numeric NOT NULL DEFAULT 0,
+    H0088 numeric NOT NULL DEFAULT 0,
+    H0092 numeric NOT NULL DEFAULT 0,
+    H0093 numeric NOT NULL DEFAULT 0,
+    H0095 numeric NOT NULL DEFAULT 0,
+    H0097 numeric NOT NULL DEFAULT 0,
+    H0098 numeric NOT NULL DEFAULT 0,
+    H0101 numeric NOT NULL DEFAULT 0,
+    H0102 numeric NOT NULL DEFAULT 0,
+    H0103 numeric NOT NULL DEFAULT 0,
+    H0104 numeric NOT NULL DEFAULT 0,
+    H0105 numeric NOT NULL DEFAULT 0,
+    H0107 numeric NOT NULL DEFAULT 0,
+    H0108 numeric NOT NULL DEFAULT 0,
+    H0112 numeric NOT NULL DEFAULT 0,
+    H0113 numeric NOT NULL DEFAULT 0,
+    H0115 numeric NOT NULL DEFAULT 0,
+    H0117 numeric NOT NULL DEFAULT 0,
+    H0118 numeric NOT NULL DEFAULT 0,
+    H0121 numeric NOT NULL DEFAULT 0,
+    H0122 numeric NOT NULL DEFAULT 0,
+    H0131 numeric NOT NULL DEFAULT 0,
+    H0132 numeric NOT NULL DEFAULT 0,
+    H0133 numeric NOT NULL DEFAULT 0,
+    H0134 numeric NOT NULL DEFAULT 0,
+    H0135 numeric NOT NULL DEFAULT 0,
+    H0136 numeric NOT NULL DEFAULT 0,
+    H0137 numeric NOT NULL DEFAULT 0,
+    H0138 numeric NOT NULL DEFAULT 0,
+    H0139 numeric NOT NULL DEFAULT 0,
+    H0141 numeric NOT NULL DEFAULT 0,
+    H0142 numeric NOT NULL DEFAULT 0,
+    H0143 numeric NOT NULL DEFAULT 0,
+    H0144 numeric NOT NULL DEFAULT 0,
+    H0145 numeric NOT NULL DEFAULT 0,
+    H0146 numeric NOT NULL DEFAULT 0,
+    H0147 numeric NOT NULL DEFAULT 0,
+    H0148 numeric NOT NULL DEFAULT 0,
+    H0149 numeric NOT NULL DEFAULT 0,
+    H0151 numeric NOT NULL DEFAULT 0,
+    H0152 numeric NOT NULL DEFAULT 0,
+    H0162 numeric NOT NULL DEFAULT 0,
+    H0163 numeric NOT NULL DEFAULT 0,
+    H0165 numeric NOT NULL DEFAULT 0,
+    H0166 numeric NOT NULL DEFAULT 0,
+    H0167 numeric NOT NULL DEFAULT 0,
+    H0168 numeric NOT NULL DEFAULT 0,
+    H0172 numeric NOT NULL DEFAULT 0,
+    H0173 numeric NOT NULL DEFAULT 0,
+    H0175 numeric NOT NULL DEFAULT 0,
+    H0176 numeric NOT NULL DEFAULT 0,
+    H0177 numeric NOT NULL DEFAULT 0,
+    H0178 numeric NOT NULL DEFAULT 0,
+    H0181 numeric NOT NULL DEFAULT 0,
+    H0182 numeric NOT NULL DEFAULT 0,
+    H0191 numeric NOT NULL DEFAULT 0,
+    H0192 numeric NOT NULL DEFAULT 0,
+    入力フラグ01 numeric NOT NULL DEFAULT 0,
+    入力フラグ02 numeric NOT NULL DEFAULT 0,
+    入力フラグ03 numeric NOT NULL DEFAULT 0,
+    入力フラグ04 numeric NOT NULL DEFAULT 0,
+    入力フラグ05 numeric NOT NULL DEFAULT 0,
+    入力フラグ06 numeric NOT NULL DEFAULT 0,
+    入力フラグ07 numeric NOT NULL DEFAULT 0,
+    入力フラグ08 numeric NOT NULL DEFAULT 0,
+    入力フラグ09 numeric NOT NULL DEFAULT 0,
+    入力フラグ10 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS HENY0912 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H0193 numeric NOT NULL DEFAULT 0,
+    H0011 numeric NOT NULL DEFAULT 0,
+    H0014 numeric NOT NULL DEFAULT 0,
+    H0071 numeric NOT NULL DEFAULT 0,
+    H0074 numeric NOT NULL DEFAULT 0,
+    H0171 numeric NOT NULL DEFAULT 0,
+    H0174 numeric NOT NULL DEFAULT 0,
+    H0031 numeric NOT NULL DEFAULT 0,
+    H0034 numeric NOT NULL DEFAULT 0,
+    H0051 numeric NOT NULL DEFAULT 0,
+    H0054 numeric NOT NULL DEFAULT 0,
+    H0091 numeric NOT NULL DEFAULT 0,
+    H0094 numeric NOT NULL DEFAULT 0,
+    H0111 numeric NOT NULL DEFAULT 0,
+    H0114 numeric NOT NULL DEFAULT 0,
+    H0161 numeric NOT NULL DEFAULT 0,
+    H0164 numeric NOT NULL DEFAULT 0,
+    H0063 numeric NOT NULL DEFAULT 0,
+    H0123 numeric NOT NULL DEFAULT 0,
+    H0001 varchar(60) NOT NULL DEFAULT '',
+    H0012 numeric NOT NULL DEFAULT 0,
+    H0013 numeric NOT NULL DEFAULT 0,
+    H0015 numeric NOT NULL DEFAULT 0,
+    H0016 numeric NOT NULL DEFAULT 0,
+    H0017 numeric NOT NULL DEFAULT 0,
+    H0018 numeric NOT NULL DEFAULT 0,
+    H0021 numeric NOT NULL DEFAULT 0,
+    H0022 numeric NOT NULL DEFAULT 0,
+    H0023 numeric NOT NULL DEFAULT 0,
+    H0024 numeric NOT NULL DEFAULT 0,
+    H0025 numeric NOT NULL DEFAULT 0,
+    H0026 numeric NOT NULL DEFAULT 0,
+    H0027 numeric NOT NULL DEFAULT 0,
+    H0028 numeric NOT NULL DEFAULT 0,
+    H0032 numeric NOT NULL DEFAULT 0,
+    H0033 numeric NOT NULL DEFAULT 0,
+    H0035 numeric NOT NULL DEFAULT 0,
+    H0036 numeric NOT NULL DEFAULT 0,
+    H0037 numeric NOT NULL DEFAULT 0,
+    H0038 numeric NOT NULL DEFAULT 0,
+    H0041 numeric NOT NULL DEFAULT 0,
+    H0042 numeric NOT NULL DEFAULT 0,
+    H0043 numeric NOT NULL DEFAULT 0,
+    H0044 numeric NOT NULL DEFAULT 0,
+    H0045 numeric NOT NULL DEFAULT 0,
+    H0046 numeric NOT NULL DEFAULT 0,
+    H0047 numeric NOT NULL DEFAULT 0,
+    H0048 numeric NOT NULL DEFAULT 0,
+    H0052 numeric NOT NULL DEFAULT 0,
+    H0053 numeric NOT NULL DEFAULT 0,
+    H0055 numeric NOT NULL DEFAULT 0,
+    H0056 numeric NOT NULL DEFAULT 0,
+    H0057 numeric NOT NULL DEFAULT 0,
+    H0058 numeric NOT NULL DEFAULT 0,
+    H0061 numeric NOT NULL DEFAULT 0,
+    H0062 numeric NOT NULL DEFAULT 0,
+    H0072 numeric NOT NULL DEFAULT 0,
+    H0073 numeric NOT NULL DEFAULT 0,
+    H0075 numeric NOT NULL DEFAULT 0,
+    H0077 numeric NOT NULL DEFAULT 0,
+    H0078 numeric NOT NULL DEFAULT 0,
+    H0081 numeric NOT NULL DEFAULT 0,
+    H0082 numeric NOT NULL DEFAULT 0,
+    H0083 numeric NOT NULL DEFAULT 0,
+    H0084 numeric NOT NULL DEFAULT 0,
+    H0085 numeric NOT NULL DEFAULT 0,
+    H0087 numeric NOT NULL DEFAULT 0,
+    H0088 numeric NOT NULL DEFAULT 0,
+    H0092 numeric NOT NULL DEFAULT 0,
+    H0093 numeric NOT NULL DEFAULT 0,
+    H0095 numeric NOT NULL DEFAULT 0,
+    H0097 numeric NOT NULL DEFAULT 0,
+    H0098 numeric NOT NULL DEFAULT 0,
+    H0101 numeric NOT NULL DEFAULT 0,
+    H0102 numeric NOT NULL DEFAULT 0,
+    H0103 numeric NOT NULL DEFAULT 0,
+    H0104 numeric NOT NULL DEFAULT 0,
+    H0105 numeric NOT NULL DEFAULT 0,
+    H0107 numeric NOT NULL DEFAULT 0,
+    H0108 numeric NOT NULL DEFAULT 0,
+    H0112 numeric NOT NULL DEFAULT 0,
+    H0113 numeric NOT NULL DEFAULT 0,
+    H0115 numeric NOT NULL DEFAULT 0,
+    H0117 numeric NOT NULL DEFAULT 0,
+    H0118 numeric NOT NULL DEFAULT 0,
+    H0121 numeric NOT NULL DEFAULT 0,
+    H0122 numeric NOT NULL DEFAULT 0,
+    H0131 numeric NOT NULL DEFAULT 0,
+    H0132 numeric NOT NULL DEFAULT 0,
+    H0133 numeric NOT NULL DEFAULT 0,
+    H0134 numeric NOT NULL DEFAULT 0,
+    H0135 numeric NOT NULL DEFAULT 0,
+    H0136 numeric NOT NULL DEFAULT 0,
+    H0137 numeric NOT NULL DEFAULT 0,
+    H0138 numeric NOT NULL DEFAULT 0,
+    H0141 numeric NOT NULL DEFAULT 0,
+    H0142 numeric NOT NULL DEFAULT 0,
+    H0143 numeric NOT NULL DEFAULT 0,
+    H0144 numeric NOT NULL DEFAULT 0,
+    H0145 numeric NOT NULL DEFAULT 0,
+    H0146 numeric NOT NULL DEFAULT 0,
+    H0147 numeric NOT NULL DEFAULT 0,
+    H0148 numeric NOT NULL DEFAULT 0,
+    H0151 numeric NOT NULL DEFAULT 0,
+    H0152 numeric NOT NULL DEFAULT 0,
+    H0162 numeric NOT NULL DEFAULT 0,
+    H0163 numeric NOT NULL DEFAULT 0,
+    H0165 numeric NOT NULL DEFAULT 0,
+    H0166 numeric NOT NULL DEFAULT 0,
+    H0167 numeric NOT NULL DEFAULT 0,
+    H0168 numeric NOT NULL DEFAULT 0,
+    H0172 numeric NOT NULL DEFAULT 0,
+    H0173 numeric NOT NULL DEFAULT 0,
+    H0175 numeric NOT NULL DEFAULT 0,
+    H0176 numeric NOT NULL DEFAULT 0,
+    H0177 numeric NOT NULL DEFAULT 0,
+    H0178 numeric NOT NULL DEFAULT 0,
+    H0181 numeric NOT NULL DEFAULT 0,
+    H0182 numeric NOT NULL DEFAULT 0,
+    H0191 numeric NOT NULL DEFAULT 0,
+    H0192 numeric NOT NULL DEFAULT 0,
+    入力フラグ01 numeric NOT NULL DEFAULT 0,
+    入力フラグ02 numeric NOT NULL DEFAULT 0,
+    入力フラグ03 numeric NOT NULL DEFAULT 0,
+    入力フラグ04 numeric NOT NULL DEFAULT 0,
+    入力フラグ05 numeric NOT NULL DEFAULT 0,
+    入力フラグ06 numeric NOT NULL DEFAULT 0,
+    入力フラグ07 numeric NOT NULL DEFAULT 0,
+    入力フラグ08 numeric NOT NULL DEFAULT 0,
+    入力フラグ09 numeric NOT NULL DEFAULT 0,
+    入力フラグ10 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS HENY0913 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H0193 numeric NOT NULL DEFAULT 0,
+    H0011 numeric NOT NULL DEFAULT 0,
+    H0014 numeric NOT NULL DEFAULT 0,
+    H0071 numeric NOT NULL DEFAULT 0,
+    H0074 numeric NOT NULL DEFAULT 0,
+    H0171 numeric NOT NULL DEFAULT 0,
+    H0174 numeric NOT NULL DEFAULT 0,
+    H0031 numeric NOT NULL DEFAULT 0,
+    H0034 numeric NOT NULL DEFAULT 0,
+    H0051 numeric NOT NULL DEFAULT 0,
+    H0054 numeric NOT NULL DEFAULT 0,
+    H0091 numeric NOT NULL DEFAULT 0,
+    H0094 numeric NOT NULL DEFAULT 0,
+    H0111 numeric NOT NULL DEFAULT 0,
+    H0114 numeric NOT NULL DEFAULT 0,
+    H0161 numeric NOT NULL DEFAULT 0,
+    H0164 numeric NOT NULL DEFAULT 0,
+    H0063 numeric NOT NULL DEFAULT 0,
+    H0123 numeric NOT NULL DEFAULT 0,
+    H0001 varchar(60) NOT NULL DEFAULT '',
+    H0012 numeric NOT NULL DEFAULT 0,
+    H0013 numeric NOT NULL DEFAULT 0,
+    H0015 numeric NOT NULL DEFAULT 0,
+    H0016 numeric NOT NULL DEFAULT 0,
+    H0017 numeric NOT NULL DEFAULT 0,
+    H0018 numeric NOT NULL DEFAULT 0,
+    H0021 numeric NOT NULL DEFAULT 0,
+    H0022 numeric NOT NULL DEFAULT 0,
+    H0023 numeric NOT NULL DEFAULT 0,
+    H0024 numeric NOT NULL DEFAULT 0,
+    H0025 numeric NOT NULL DEFAULT 0,
+    H0026 numeric NOT NULL DEFAULT 0,
+    H0027 numeric NOT NULL DEFAULT 0,
+    H0028 numeric NOT NULL DEFAULT 0,
+    H0032 numeric NOT NULL DEFAULT 0,
+    H0033 numeric NOT NULL DEFAULT 0,
+    H0035 numeric NOT NULL DEFAULT 0,
+    H0036 numeric NOT NULL DEFAULT 0,
+    H0037 numeric NOT NULL DEFAULT 0,
+    H0038 numeric NOT NULL DEFAULT 0,
+    H0041 numeric NOT NULL DEFAULT 0,
+    H0042 numeric NOT NULL DEFAULT 0,
+    H0043 numeric NOT NULL DEFAULT 0,
+    H0044 numeric NOT NULL DEFAULT 0,
+    H0045 numeric NOT NULL DEFAULT 0,
+    H0046 numeric NOT NULL DEFAULT 0,
+    H0047 numeric NOT NULL DEFAULT 0,
+    H0048 numeric NOT NULL DEFAULT 0,
+    H0052 numeric NOT NULL DEFAULT 0,
+    H0053 numeric NOT NULL DEFAULT 0,
+    H0055 numeric NOT NULL DEFAULT 0,
+    H0056 numeric NOT NULL DEFAULT 0,
+    H0057 numeric NOT NULL DEFAULT 0,
+    H0058 numeric NOT NULL DEFAULT 0,
+    H0061 numeric NOT NULL DEFAULT 0,
+    H0062 numeric NOT NULL DEFAULT 0,
+    H0072 numeric NOT NULL DEFAULT 0,
+    H0073 numeric NOT NULL DEFAULT 0,
+    H0075 numeric NOT NULL DEFAULT 0,
+    H0077 numeric NOT NULL DEFAULT 0,
+    H0078 numeric NOT NULL DEFAULT 0,
+    H0081 numeric NOT NULL DEFAULT 0,
+    H0082 numeric NOT NULL DEFAULT 0,
+    H0083 numeric NOT NULL DEFAULT 0,
+    H0084 numeric NOT NULL DEFAULT 0,
+    H0085 numeric NOT NULL DEFAULT 0,
+    H0087 numeric NOT NULL DEFAULT 0,
+    H0088 numeric NOT NULL DEFAULT 0,
+    H0092 numeric NOT NULL DEFAULT 0,
+    H0093 numeric NOT NULL DEFAULT 0,
+    H0095 numeric NOT NULL DEFAULT 0,
+    H0097 numeric NOT NULL DEFAULT 0,
+    H0098 numeric NOT NULL DEFAULT 0,
+    H0101 numeric NOT NULL DEFAULT 0,
+    H0102 numeric NOT NULL DEFAULT 0,
+    H0103 numeric NOT NULL DEFAULT 0,
+    H0104 numeric NOT NULL DEFAULT 0,
+    H0105 numeric NOT NULL DEFAULT 0,
+    H0107 numeric NOT NULL DEFAULT 0,
+    H0108 numeric NOT NULL DEFAULT 0,
+    H0112 numeric NOT NULL DEFAULT 0,
+    H0113 numeric NOT NULL DEFAULT 0,
+    H0115 numeric NOT NULL DEFAULT 0,
+    H0117 numeric NOT NULL DEFAULT 0,
+    H0118 numeric NOT NULL DEFAULT 0,
+    H0121 numeric NOT NULL DEFAULT 0,
+    H0122 numeric NOT NULL DEFAULT 0,
+    H0131 numeric NOT NULL DEFAULT 0,
+    H0132 numeric NOT NULL DEFAULT 0,
+    H0133 numeric NOT NULL DEFAULT 0,
+    H0134 numeric NOT NULL DEFAULT 0,
+    H0135 numeric NOT NULL DEFAULT 0,
+    H0136 numeric NOT NULL DEFAULT 0,
+    H0137 numeric NOT NULL DEFAULT 0,
+    H0138 numeric NOT NULL DEFAULT 0,
+    H0141 numeric NOT NULL DEFAULT 0,
+    H0142 numeric NOT NULL DEFAULT 0,
+    H0143 numeric NOT NULL DEFAULT 0,
+    H0144 numeric NOT NULL DEFAULT 0,
+    H0145 numeric NOT NULL DEFAULT 0,
+    H0146 numeric NOT NULL DEFAULT 0,
+    H0147 numeric NOT NULL DEFAULT 0,
+    H0148 numeric NOT NULL DEFAULT 0,
+    H0151 numeric NOT NULL DEFAULT 0,
+    H0152 numeric NOT NULL DEFAULT 0,
+    H0162 numeric NOT NULL DEFAULT 0,
+    H0163 numeric NOT NULL DEFAULT 0,
+    H0165 numeric NOT NULL DEFAULT 0,
+    H0166 numeric NOT NULL DEFAULT 0,
+    H0167 numeric NOT NULL DEFAULT 0,
+    H0168 numeric NOT NULL DEFAULT 0,
+    H0172 numeric NOT NULL DEFAULT 0,
+    H0173 numeric NOT NULL DEFAULT 0,
+    H0175 numeric NOT NULL DEFAULT 0,
+    H0176 numeric NOT NULL DEFAULT 0,
+    H0177 numeric NOT NULL DEFAULT 0,
+    H0178 numeric NOT NULL DEFAULT 0,
+    H0181 numeric NOT NULL DEFAULT 0,
+    H0182 numeric NOT NULL DEFAULT 0,
+    H0191 numeric NOT NULL DEFAULT 0,
+    H0192 numeric NOT NULL DEFAULT 0,
+    入力フラグ01 numeric NOT NULL DEFAULT 0,
+    入力フラグ02 numeric NOT NULL DEFAULT 0,
+    入力フラグ03 numeric NOT NULL DEFAULT 0,
+    入力フラグ04 numeric NOT NULL DEFAULT 0,
+    入力フラグ05 numeric NOT NULL DEFAULT 0,
+    入力フラグ06 numeric NOT NULL DEFAULT 0,
+    入力フラグ07 numeric NOT NULL DEFAULT 0,
+    入力フラグ08 numeric NOT NULL DEFAULT 0,
+    入力フラグ09 numeric NOT NULL DEFAULT 0,
+    入力フラグ10 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS HENY0914 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    H0193 numeric NOT NULL DEFAULT 0,
+    H0011 numeric NOT NULL DEFAULT 0,
+    H0014 numeric NOT NULL DEFAULT 0,
+    H0071 numeric NOT NULL DEFAULT 0,
+    H0074 numeric NOT NULL DEFAULT 0,
+    H0171 numeric NOT NULL DEFAULT 0,
+    H0174 numeric NOT NULL DEFAULT 0,
+    H0031 numeric NOT NULL DEFAULT 0,
+    H0034 numeric NOT NULL DEFAULT 0,
+    H0051 numeric NOT NULL DEFAULT 0,
+    H0054 numeric NOT NULL DEFAULT 0,
+    H0091 numeric NOT NULL DEFAULT 0,
+    H0094 numeric NOT NULL DEFAULT 0,
+    H0111 numeric NOT NULL DEFAULT 0,
+    H0114 numeric NOT NULL DEFAULT 0,
+    H0161 numeric NOT NULL DEFAULT 0,
+    H0164 numeric NOT NULL DEFAULT 0,
+    H0063 numeric NOT NULL DEFAULT 0,
+    H0123 numeric NOT NULL DEFAULT 0,
+    H0001 varchar(60) NOT NULL DEFAULT '',
+    H0012 numeric NOT NULL DEFAULT 0,
+    H0013 numeric NOT NULL DEFAULT 0,
+    H0015 numeric NOT NULL DEFAULT 0,
+    H0016 numeric NOT NULL DEFAULT 0,
+    H0017 numeric NOT NULL DEFAULT 0,
+    H0018 numeric NOT NULL DEFAULT 0,
+    H0021 numeric NOT NULL DEFAULT 0,
+    H0022 numeric NOT NULL DEFAULT 0,
+    H0023 numeric NOT NULL DEFAULT 0,
+    H0024 numeric NOT NULL DEFAULT 0,
+    H0025 numeric NOT NULL DEFAULT 0,
+    H0026 numeric NOT NULL DEFAULT 0,
+    H0027 numeric NOT NULL DEFAULT 0,
+    H0028 numeric NOT NULL DEFAULT 0,
+    H0032 numeric NOT NULL DEFAULT 0,
+    H0033 numeric NOT NULL DEFAULT 0,
+    H0035 numeric NOT NULL DEFAULT 0,
+    H0036 numeric NOT NULL DEFAULT 0,
+    H0037 numeric NOT NULL DEFAULT 0,
+    H0038 numeric NOT NULL DEFAULT 0,
+    H0041 numeric NOT NULL DEFAULT 0,
+    H0042 numeric NOT NULL DEFAULT 0,
+    H0043 numeric NOT NULL DEFAULT 0,
+    H0044 numeric NOT NULL DEFAULT 0,
+    H0045 numeric NOT NULL DEFAULT 0,
+    H0046 numeric NOT NULL DEFAULT 0,
+    H0047 numeric NOT NULL DEFAULT 0,
+    H0048 numeric NOT NULL DEFAULT 0,
+    H0052 numeric NOT NULL DEFAULT 0,
+    H0053 numeric NOT NULL DEFAULT 0,
+    H0055 numeric NOT NULL DEFAULT 0,
+    H0056 numeric NOT NULL DEFAULT 0,
+    H0057 numeric NOT NULL DEFAULT 0,
+    H0058 numeric NOT NULL DEFAULT 0,
+    H0061 numeric NOT NULL DEFAULT 0,
+    H0062 numeric NOT NULL DEFAULT 0,
+    H0072 numeric NOT NULL DEFAULT 0,
+    H0073 numeric NOT NULL DEFAULT 0,
+    H0075 numeric NOT NULL DEFAULT 0,
+    H0077 numeric NOT NULL DEFAULT 0,
+    H0078 numeric NOT NULL DEFAULT 0,
+    H0081 numeric NOT NULL DEFAULT 0,
+    H0082 numeric NOT NULL DEFAULT 0,
+    H0083 numeric NOT NULL DEFAULT 0,
+    H0084 numeric NOT NULL DEFAULT 0,
+    H0085 numeric NOT NULL DEFAULT 0,
+    H0087 numeric NOT NULL DEFAULT 0,
+    H0088 numeric NOT NULL DEFAULT 0,
+    H0092 numeric NOT NULL DEFAULT 0,
+    H0093 numeric NOT NULL DEFAULT 0,
+    H0095 numeric NOT NULL DEFAULT 0,
+    H0097 numeric NOT NULL DEFAULT 0,
+    H0098 numeric NOT NULL DEFAULT 0,
+    H0101 numeric NOT NULL DEFAULT 0,
+    H0102 numeric NOT NULL DEFAULT 0,
+    H0103 numeric NOT NULL DEFAULT 0,
+    H0104 numeric NOT NULL DEFAULT 0,
+    H0105 numeric NOT NULL DEFAULT 0,
+    H0107 numeric NOT NULL DEFAULT 0,
+    H0108 numeric NOT NULL DEFAULT 0,
+    H0112 numeric NOT NULL DEFAULT 0,
+    H0113 numeric NOT NULL DEFAULT 0,
+    H0115 numeric NOT NULL DEFAULT 0,
+    H0117 numeric NOT NULL DEFAULT 0,
+    H0118 numeric NOT NULL DEFAULT 0,
+    H0121 numeric NOT NULL DEFAULT 0,
+    H0122 numeric NOT NULL DEFAULT 0,
+    H0131 numeric NOT NULL DEFAULT 0,
+    H0132 numeric NOT NULL DEFAULT 0,
+    H0133 numeric NOT NULL DEFAULT 0,
+    H0134 numeric NOT NULL DEFAULT 0,
+    H0135 numeric NOT NULL DEFAULT 0,
+    H0136 numeric NOT NULL DEFAULT 0,
+    H0137 numeric NOT NULL DEFAULT 0,
+    H0138 numeric NOT NULL DEFAULT 0,
+    H0141 numeric NOT NULL DEFAULT 0,
+    H0142 numeric NOT NULL DEFAULT 0,
+    H0143 numeric NOT NULL DEFAULT 0,
+    H0144 numeric NOT NULL DEFAULT 0,
+    H0145 numeric NOT NULL DEFAULT 0,
+    H0146 numeric NOT NULL DEFAULT 0,
+    H0147 numeric NOT NULL DEFAULT 0,
+    H0148 numeric NOT NULL DEFAULT 0,
+    H0151 numeric NOT NULL DEFAULT 0,
+    H0152 numeric NOT NULL DEFAULT 0,
+    H0162 numeric NOT NULL DEFAULT 0,
+    H0163 numeric NOT NULL DEFAULT 0,
+    H0165 numeric NOT NULL DEFAULT 0,
+    H0166 numeric NOT NULL DEFAULT 0,
+    H0167 numeric NOT NULL DEFAULT 0,
+    H0168 numeric NOT NULL DEFAULT 0,
+    H0172 numeric NOT NULL DEFAULT 0,
+    H0173 numeric NOT NULL DEFAULT 0,
+    H0175 numeric NOT NULL DEFAULT 0,
+    H0176 numeric NOT NULL DEFAULT 0,
+    H0177 numeric NOT NULL DEFAULT 0,
+    H0178 numeric NOT NULL DEFAULT 0,
+    H0181 numeric NOT NULL DEFAULT 0,
+    H0182 numeric NOT NULL DEFAULT 0,
+    H0191 numeric NOT NULL DEFAULT 0,
+    H0192 numeric NOT NULL DEFAULT 0,
+    入力フラグ01 numeric NOT NULL DEFAULT 0,
+    入力フラグ02 numeric NOT NULL DEFAULT 0,
+    入力フラグ03 numeric NOT NULL DEFAULT 0,
+    入力フラグ04 numeric NOT NULL DEFAULT 0,
+    入力フラグ05 numeric NOT NULL DEFAULT 0,
+    入力フラグ06 numeric NOT NULL DEFAULT 0,
+    入力フラグ07 numeric NOT NULL DEFAULT 0,
+    入力フラグ08 numeric NOT NULL DEFAULT 0,
+    入力フラグ09 numeric NOT NULL DEFAULT 0,
+    入力フラグ10 numeric NOT NULL DEFAULT 0
+);
+
+-- HENY092F22: H0802更 adds its H15xx..H45xx to HENY09F22's; same layout, no rows of its own.
+CREATE TABLE IF NOT EXISTS HENY092F22 (LIKE HENY09F22 INCLUDING DEFAULTS);
+
+-- 実績報告の附表へ更新: JISY081/0812/0813/0814 (附表 総括), JISY07WK (J06001更 work rows), JISY08F22F.
+CREATE TABLE IF NOT EXISTS JISY07WK (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    J0001 varchar(60) NOT NULL DEFAULT '',
+    J0002 varchar(60) NOT NULL DEFAULT '',
+    J0003 varchar(60) NOT NULL DEFAULT '',
+    J0004 varchar(60) NOT NULL DEFAULT '',
+    J0040 varchar(60) NOT NULL DEFAULT '',
+    J0041 numeric NOT NULL DEFAULT 0,
+    J0042 numeric NOT NULL DEFAULT 0,
+    J0044 numeric NOT NULL DEFAULT 0,
+    J0045 numeric NOT NULL DEFAULT 0,
+    J0341 numeric NOT NULL DEFAULT 0,
+    J0345 numeric NOT NULL DEFAULT 0,
+    J0641 numeric NOT NULL DEFAULT 0,
+    J0645 numeric NOT NULL DEFAULT 0,
+    J0041SORT numeric NOT NULL DEFAULT 0,
+    HCD01 numeric NOT NULL DEFAULT 0,
+    HCD02 numeric NOT NULL DEFAULT 0,
+    HCD03 numeric NOT NULL DEFAULT 0,
+    HCD04 numeric NOT NULL DEFAULT 0,
+    HCD05 numeric NOT NULL DEFAULT 0,
+    HCD06 numeric NOT NULL DEFAULT 0,
+    HCD07 numeric NOT NULL DEFAULT 0,
+    HCD08 numeric NOT NULL DEFAULT 0,
+    HCD09 numeric NOT NULL DEFAULT 0,
+    HCD10 numeric NOT NULL DEFAULT 0,
+    HCD11 numeric NOT NULL DEFAULT 0,
+    HCD12 numeric NOT NULL DEFAULT 0,
+    HCD13 numeric NOT NULL DEFAULT 0,
+    HCD14 numeric NOT NULL DEFAULT 0,
+    HCD15 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS JISY081 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    J0001 varchar(60) NOT NULL DEFAULT '',
+    J0011 numeric NOT NULL DEFAULT 0,
+    J0012 numeric NOT NULL DEFAULT 0,
+    J0013 numeric NOT NULL DEFAULT 0,
+    J0014 numeric NOT NULL DEFAULT 0,
+    J0015 numeric NOT NULL DEFAULT 0,
+    J0016 numeric NOT NULL DEFAULT 0,
+    J0017 numeric NOT NULL DEFAULT 0,
+    J0018 numeric NOT NULL DEFAULT 0,
+    J0019 numeric NOT NULL DEFAULT 0,
+    J0021 numeric NOT NULL DEFAULT 0,
+    J0022 numeric NOT NULL DEFAULT 0,
+    J0023 numeric NOT NULL DEFAULT 0,
+    J0024 numeric NOT NULL DEFAULT 0,
+    J0025 numeric NOT NULL DEFAULT 0,
+    J0026 numeric NOT NULL DEFAULT 0,
+    J0027 numeric NOT NULL DEFAULT 0,
+    J0028 numeric NOT NULL DEFAULT 0,
+    J0029 numeric NOT NULL DEFAULT 0,
+    J0031 numeric NOT NULL DEFAULT 0,
+    J0032 numeric NOT NULL DEFAULT 0,
+    J0033 numeric NOT NULL DEFAULT 0,
+    J0034 numeric NOT NULL DEFAULT 0,
+    J0035 numeric NOT NULL DEFAULT 0,
+    J0036 numeric NOT NULL DEFAULT 0,
+    J0037 numeric NOT NULL DEFAULT 0,
+    J0038 numeric NOT NULL DEFAULT 0,
+    J0039 numeric NOT NULL DEFAULT 0,
+    J0041 numeric NOT NULL DEFAULT 0,
+    J0042 numeric NOT NULL DEFAULT 0,
+    J0043 numeric NOT NULL DEFAULT 0,
+    J0044 numeric NOT NULL DEFAULT 0,
+    J0045 numeric NOT NULL DEFAULT 0,
+    J0046 numeric NOT NULL DEFAULT 0,
+    J0047 numeric NOT NULL DEFAULT 0,
+    J0048 numeric NOT NULL DEFAULT 0,
+    J0049 numeric NOT NULL DEFAULT 0,
+    J0051 numeric NOT NULL DEFAULT 0,
+    J0052 numeric NOT NULL DEFAULT 0,
+    J0053 numeric NOT NULL DEFAULT 0,
+    J0054 numeric NOT NULL DEFAULT 0,
+    J0055 numeric NOT NULL DEFAULT 0,
+    J0056 numeric NOT NULL DEFAULT 0,
+    J0057 numeric NOT NULL DEFAULT 0,
+    J0058 numeric NOT NULL DEFAULT 0,
+    J0059 numeric NOT NULL DEFAULT 0,
+    J0061 numeric NOT NULL DEFAULT 0,
+    J0062 numeric NOT NULL DEFAULT 0,
+    J0063 numeric NOT NULL DEFAULT 0,
+    J0071 numeric NOT NULL DEFAULT 0,
+    J0072 numeric NOT NULL DEFAULT 0,
+    J0073 numeric NOT NULL DEFAULT 0,
+    J0075 numeric NOT NULL DEFAULT 0,
+    J0076 numeric NOT NULL DEFAULT 0,
+    J0078 numeric NOT NULL DEFAULT 0,
+    J0079 numeric NOT NULL DEFAULT 0,
+    J0081 numeric NOT NULL DEFAULT 0,
+    J0082 numeric NOT NULL DEFAULT 0,
+    J0083 numeric NOT NULL DEFAULT 0,
+    J0085 numeric NOT NULL DEFAULT 0,
+    J0086 numeric NOT NULL DEFAULT 0,
+    J0088 numeric NOT NULL DEFAULT 0,
+    J0089 numeric NOT NULL DEFAULT 0,
+    J0091 numeric NOT NULL DEFAULT 0,
+    J0092 numeric NOT NULL DEFAULT 0,
+    J0093 numeric NOT NULL DEFAULT 0,
+    J0095 numeric NOT NULL DEFAULT 0,
+    J0096 numeric NOT NULL DEFAULT 0,
+    J0098 numeric NOT NULL DEFAULT 0,
+    J0099 numeric NOT NULL DEFAULT 0,
+    J0101 numeric NOT NULL DEFAULT 0,
+    J0102 numeric NOT NULL DEFAULT 0,
+    J0103 numeric NOT NULL DEFAULT 0,
+    J0105 numeric NOT NULL DEFAULT 0,
+    J0106 numeric NOT NULL DEFAULT 0,
+    J0108 numeric NOT NULL DEFAULT 0,
+    J0109 numeric NOT NULL DEFAULT 0,
+    J0111 numeric NOT NULL DEFAULT 0,
+    J0112 numeric NOT NULL DEFAULT 0,
+    J0113 numeric NOT NULL DEFAULT 0,
+    J0115 numeric NOT NULL DEFAULT 0,
+    J0116 numeric NOT NULL DEFAULT 0,
+    J0118 numeric NOT NULL DEFAULT 0,
+    J0119 numeric NOT NULL DEFAULT 0,
+    J0121 numeric NOT NULL DEFAULT 0,
+    J0122 numeric NOT NULL DEFAULT 0,
+    J0123 numeric NOT NULL DEFAULT 0,
+    J0131 numeric NOT NULL DEFAULT 0,
+    J0132 numeric NOT NULL DEFAULT 0,
+    J0133 numeric NOT NULL DEFAULT 0,
+    J0134 numeric NOT NULL DEFAULT 0,
+    J0135 numeric NOT NULL DEFAULT 0,
+    J0136 numeric NOT NULL DEFAULT 0,
+    J0137 numeric NOT NULL DEFAULT 0,
+    J0138 numeric NOT NULL DEFAULT 0,
+    J0139 numeric NOT NULL DEFAULT 0,
+    J0141 numeric NOT NULL DEFAULT 0,
+    J0142 numeric NOT NULL DEFAULT 0,
+    J0143 numeric NOT NULL DEFAULT 0,
+    J0144 numeric NOT NULL DEFAULT 0,
+    J0145 numeric NOT NULL DEFAULT 0,
+    J0146 numeric NOT NULL DEFAULT 0,
+    J0147 numeric NOT NULL DEFAULT 0,
+    J0148 numeric NOT NULL DEFAULT 0,
+    J0149 numeric NOT NULL DEFAULT 0,
+    J0151 numeric NOT NULL DEFAULT 0,
+    J0152 numeric NOT NULL DEFAULT 0,
+    J0161 numeric NOT NULL DEFAULT 0,
+    J0162 numeric NOT NULL DEFAULT 0,
+    J0163 numeric NOT NULL DEFAULT 0,
+    J0165 numeric NOT NULL DEFAULT 0,
+    J0166 numeric NOT NULL DEFAULT 0,
+    J0167 numeric NOT NULL DEFAULT 0,
+    J0168 numeric NOT NULL DEFAULT 0,
+    J0169 numeric NOT NULL DEFAULT 0,
+    J0171 numeric NOT NULL DEFAULT 0,
+    J0172 numeric NOT NULL DEFAULT 0,
+    J0173 numeric NOT NULL DEFAULT 0,
+    J0175 numeric NOT NULL DEFAULT 0,
+    J0176 numeric NOT NULL DEFAULT 0,
+    J0177 numeric NOT NULL DEFAULT 0,
+    J0178 numeric NOT NULL DEFAULT 0,
+    J0179 numeric NOT NULL DEFAULT 0,
+    J0181 numeric NOT NULL DEFAULT 0,
+    J0182 numeric NOT NULL DEFAULT 0,
+    J0191 numeric NOT NULL DEFAULT 0,
+    J0192 numeric NOT NULL DEFAULT 0,
+    J0193 numeric NOT NULL DEFAULT 0,
+    入力フラグ01 numeric NOT NULL DEFAULT 0,
+    入力フラグ02 numeric NOT NULL DEFAULT 0,
+    入力フラグ03 numeric NOT NULL DEFAULT 0,
+    入力フラグ04 numeric NOT NULL DEFAULT 0,
+    入力フラグ05 numeric NOT NULL DEFAULT 0,
+    入力フラグ06 numeric NOT NULL DEFAULT 0,
+    入力フラグ07 numeric NOT NULL DEFAULT 0,
+    入力フラグ08 numeric NOT NULL DEFAULT 0,
+    入力フラグ09 numeric NOT NULL DEFAULT 0,
+    入力フラグ10 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS JISY0812 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    J0001 varchar(60) NOT NULL DEFAULT '',
+    J0011 numeric NOT NULL DEFAULT 0,
+    J0012 numeric NOT NULL DEFAULT 0,
+    J0013 numeric NOT NULL DEFAULT 0,
+    J0015 numeric NOT NULL DEFAULT 0,
+    J0016 numeric NOT NULL DEFAULT 0,
+    J0017 numeric NOT NULL DEFAULT 0,
+    J0018 numeric NOT NULL DEFAULT 0,
+    J0019 numeric NOT NULL DEFAULT 0,
+    J0021 numeric NOT NULL DEFAULT 0,
+    J0022 numeric NOT NULL DEFAULT 0,
+    J0023 numeric NOT NULL DEFAULT 0,
+    J0025 numeric NOT NULL DEFAULT 0,
+    J0026 numeric NOT NULL DEFAULT 0,
+    J0027 numeric NOT NULL DEFAULT 0,
+    J0028 numeric NOT NULL DEFAULT 0,
+    J0029 numeric NOT NULL DEFAULT 0,
+    J0031 numeric NOT NULL DEFAULT 0,
+    J0032 numeric NOT NULL DEFAULT 0,
+    J0033 numeric NOT NULL DEFAULT 0,
+    J0035 numeric NOT NULL DEFAULT 0,
+    J0036 numeric NOT NULL DEFAULT 0,
+    J0037 numeric NOT NULL DEFAULT 0,
+    J0038 numeric NOT NULL DEFAULT 0,
+    J0039 numeric NOT NULL DEFAULT 0,
+    J0041 numeric NOT NULL DEFAULT 0,
+    J0042 numeric NOT NULL DEFAULT 0,
+    J0043 numeric NOT NULL DEFAULT 0,
+    J0045 numeric NOT NULL DEFAULT 0,
+    J0046 numeric NOT NULL DEFAULT 0,
+    J0047 numeric NOT NULL DEFAULT 0,
+    J0048 numeric NOT NULL DEFAULT 0,
+    J0049 numeric NOT NULL DEFAULT 0,
+    J0051 numeric NOT NULL DEFAULT 0,
+    J0052 numeric NOT NULL DEFAULT 0,
+    J0053 numeric NOT NULL DEFAULT 0,
+    J0055 numeric NOT NULL DEFAULT 0,
+    J0056 numeric NOT NULL DEFAULT 0,
+    J0057 numeric NOT NULL DEFAULT 0,
+    J0058 numeric NOT NULL DEFAULT 0,
+    J0059 numeric NOT NULL DEFAULT 0,
+    J0061 numeric NOT NULL DEFAULT 0,
+    J0062 numeric NOT NULL DEFAULT 0,
+    J0071 numeric NOT NULL DEFAULT 0,
+    J0072 numeric NOT NULL DEFAULT 0,
+    J0073 numeric NOT NULL DEFAULT 0,
+    J0075 numeric NOT NULL DEFAULT 0,
+    J0076 numeric NOT NULL DEFAULT 0,
+    J0078 numeric NOT NULL DEFAULT 0,
+    J0079 numeric NOT NULL DEFAULT 0,
+    J0081 numeric NOT NULL DEFAULT 0,
+    J0082 numeric NOT NULL DEFAULT 0,
+    J0083 numeric NOT NULL DEFAULT 0,
+    J0085 numeric NOT NULL DEFAULT 0,
+    J0086 numeric NOT NULL DEFAULT 0,
+    J0088 numeric NOT NULL DEFAULT 0,
+    J0089 numeric NOT NULL DEFAULT 0,
+    J0091 numeric NOT NULL DEFAULT 0,
+    J0092 numeric NOT NULL DEFAULT 0,
+    J0093 numeric NOT NULL DEFAULT 0,
+    J0095 numeric NOT NULL DEFAULT 0,
+    J0096 numeric NOT NULL DEFAULT 0,
+    J0098 numeric NOT NULL DEFAULT 0,
+    J0099 numeric NOT NULL DEFAULT 0,
+    J0101 numeric NOT NULL DEFAULT 0,
+    J0102 numeric NOT NULL DEFAULT 0,
+    J0103 numeric NOT NULL DEFAULT 0,
+    J0105 numeric NOT NULL DEFAULT 0,
+    J0106 numeric NOT NULL DEFAULT 0,
+    J0108 numeric NOT NULL DEFAULT 0,
+    J0109 numeric NOT NULL DEFAULT 0,
+    J0111 numeric NOT NULL DEFAULT 0,
+    J0112 numeric NOT NULL DEFAULT 0,
+    J0113 numeric NOT NULL DEFAULT 0,
+    J0115 numeric NOT NULL DEFAULT 0,
+    J0116 numeric NOT NULL DEFAULT 0,
+    J0118 numeric NOT NULL DEFAULT 0,
+    J0119 numeric NOT NULL DEFAULT 0,
+    J0121 numeric NOT NULL DEFAULT 0,
+    J0122 numeric NOT NULL DEFAULT 0,
+    J0131 numeric NOT NULL DEFAULT 0,
+    J0132 numeric NOT NULL DEFAULT 0,
+    J0133 numeric NOT NULL DEFAULT 0,
+    J0135 numeric NOT NULL DEFAULT 0,
+    J0136 numeric NOT NULL DEFAULT 0,
+    J0137 numeric NOT NULL DEFAULT 0,
+    J0138 numeric NOT NULL DEFAULT 0,
+    J0139 numeric NOT NULL DEFAULT 0,
+    J0141 numeric NOT NULL DEFAULT 0,
+    J0142 numeric NOT NULL DEFAULT 0,
+    J0143 numeric NOT NULL DEFAULT 0,
+    J0145 numeric NOT NULL DEFAULT 0,
+    J0146 numeric NOT NULL DEFAULT 0,
+    J0147 numeric NOT NULL DEFAULT 0,
+    J0148 numeric NOT NULL DEFAULT 0,
+    J0149 numeric NOT NULL DEFAULT 0,
+    J0151 numeric NOT NULL DEFAULT 0,
+    J0152 numeric NOT NULL DEFAULT 0,
+    J0161 numeric NOT NULL DEFAULT 0,
+    J0162 numeric NOT NULL DEFAULT 0,
+    J0163 numeric NOT NULL DEFAULT 0,
+    J0165 numeric NOT NULL DEFAULT 0,
+    J0166 numeric NOT NULL DEFAULT 0,
+    J0167 numeric NOT NULL DEFAULT 0,
+    J0168 numeric NOT NULL DEFAULT 0,
+    J0171 numeric NOT NULL DEFAULT 0,
+    J0172 numeric NOT NULL DEFAULT 0,
+    J0173 numeric NOT NULL DEFAULT 0,
+    J0175 numeric NOT NULL DEFAULT 0,
+    J0176 numeric NOT NULL DEFAULT 0,
+    J0177 numeric NOT NULL DEFAULT 0,
+    J0178 numeric NOT NULL DEFAULT 0,
+    J0179 numeric NOT NULL DEFAULT 0,
+    J0181 numeric NOT NULL DEFAULT 0,
+    J0182 numeric NOT NULL DEFAULT 0,
+    J0191 numeric NOT NULL DEFAULT 0,
+    J0192 numeric NOT NULL DEFAULT 0,
+    J0193 numeric NOT NULL DEFAULT 0,
+    J0063 numeric NOT NULL DEFAULT 0,
+    J0123 numeric NOT NULL DEFAULT 0,
+    J0169 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS JISY0813 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    J0001 varchar(60) NOT NULL DEFAULT '',
+    J0013 numeric NOT NULL DEFAULT 0,
+    J0018 numeric NOT NULL DEFAULT 0,
+    J0019 numeric NOT NULL DEFAULT 0,
+    J0021 numeric NOT NULL DEFAULT 0,
+    J0022 numeric NOT NULL DEFAULT 0,
+    J0023 numeric NOT NULL DEFAULT 0,
+    J0025 numeric NOT NULL DEFAULT 0,
+    J0026 numeric NOT NULL DEFAULT 0,
+    J0027 numeric NOT NULL DEFAULT 0,
+    J0028 numeric NOT NULL DEFAULT 0,
+    J0029 numeric NOT NULL DEFAULT 0,
+    J0033 numeric NOT NULL DEFAULT 0,
+    J0038 numeric NOT NULL DEFAULT 0,
+    J0039 numeric NOT NULL DEFAULT 0,
+    J0041 numeric NOT NULL DEFAULT 0,
+    J0042 numeric NOT NULL DEFAULT 0,
+    J0043 numeric NOT NULL DEFAULT 0,
+    J0045 numeric NOT NULL DEFAULT 0,
+    J0046 numeric NOT NULL DEFAULT 0,
+    J0047 numeric NOT NULL DEFAULT 0,
+    J0048 numeric NOT NULL DEFAULT 0,
+    J0049 numeric NOT NULL DEFAULT 0,
+    J0053 numeric NOT NULL DEFAULT 0,
+    J0058 numeric NOT NULL DEFAULT 0,
+    J0059 numeric NOT NULL DEFAULT 0,
+    J0061 numeric NOT NULL DEFAULT 0,
+    J0062 numeric NOT NULL DEFAULT 0,
+    J0063 numeric NOT NULL DEFAULT 0,
+    J0073 numeric NOT NULL DEFAULT 0,
+    J0078 numeric NOT NULL DEFAULT 0,
+    J0079 numeric NOT NULL DEFAULT 0,
+    J0081 numeric NOT NULL DEFAULT 0,
+    J0082 numeric NOT NULL DEFAULT 0,
+    J0083 numeric NOT NULL DEFAULT 0,
+    J0085 numeric NOT NULL DEFAULT 0,
+    J0086 numeric NOT NULL DEFAULT 0,
+    J0088 numeric NOT NULL DEFAULT 0,
+    J0089 numeric NOT NULL DEFAULT 0,
+    J0093 numeric NOT NULL DEFAULT 0,
+    J0098 numeric NOT NULL DEFAULT 0,
+    J0099 numeric NOT NULL DEFAULT 0,
+    J0101 numeric NOT NULL DEFAULT 0,
+    J0102 numeric NOT NULL DEFAULT 0,
+    J0103 numeric NOT NULL DEFAULT 0,
+    J0105 numeric NOT NULL DEFAULT 0,
+    J0106 numeric NOT NULL DEFAULT 0,
+    J0108 numeric NOT NULL DEFAULT 0,
+    J0109 numeric NOT NULL DEFAULT 0,
+    J0113 numeric NOT NULL DEFAULT 0,
+    J0118 numeric NOT NULL DEFAULT 0,
+    J0119 numeric NOT NULL DEFAULT 0,
+    J0121 numeric NOT NULL DEFAULT 0,
+    J0122 numeric NOT NULL DEFAULT 0,
+    J0123 numeric NOT NULL DEFAULT 0,
+    J0133 numeric NOT NULL DEFAULT 0,
+    J0138 numeric NOT NULL DEFAULT 0,
+    J0139 numeric NOT NULL DEFAULT 0,
+    J0143 numeric NOT NULL DEFAULT 0,
+    J0148 numeric NOT NULL DEFAULT 0,
+    J0149 numeric NOT NULL DEFAULT 0,
+    J0151 numeric NOT NULL DEFAULT 0,
+    J0152 numeric NOT NULL DEFAULT 0,
+    J0163 numeric NOT NULL DEFAULT 0,
+    J0168 numeric NOT NULL DEFAULT 0,
+    J0169 numeric NOT NULL DEFAULT 0,
+    J0173 numeric NOT NULL DEFAULT 0,
+    J0178 numeric NOT NULL DEFAULT 0,
+    J0179 numeric NOT NULL DEFAULT 0,
+    J0181 numeric NOT NULL DEFAULT 0,
+    J0182 numeric NOT NULL DEFAULT 0,
+    J0191 numeric NOT NULL DEFAULT 0,
+    J0192 numeric NOT NULL DEFAULT 0,
+    J0193 numeric NOT NULL DEFAULT 0,
+    J0011 numeric NOT NULL DEFAULT 0,
+    J0015 numeric NOT NULL DEFAULT 0,
+    J0071 numeric NOT NULL DEFAULT 0,
+    J0075 numeric NOT NULL DEFAULT 0,
+    J0171 numeric NOT NULL DEFAULT 0,
+    J0175 numeric NOT NULL DEFAULT 0,
+    J0031 numeric NOT NULL DEFAULT 0,
+    J0035 numeric NOT NULL DEFAULT 0,
+    J0051 numeric NOT NULL DEFAULT 0,
+    J0055 numeric NOT NULL DEFAULT 0,
+    J0091 numeric NOT NULL DEFAULT 0,
+    J0095 numeric NOT NULL DEFAULT 0,
+    J0111 numeric NOT NULL DEFAULT 0,
+    J0115 numeric NOT NULL DEFAULT 0,
+    J0161 numeric NOT NULL DEFAULT 0,
+    J0165 numeric NOT NULL DEFAULT 0,
+    J0012 numeric NOT NULL DEFAULT 0,
+    J0016 numeric NOT NULL DEFAULT 0,
+    J0017 numeric NOT NULL DEFAULT 0,
+    J0032 numeric NOT NULL DEFAULT 0,
+    J0036 numeric NOT NULL DEFAULT 0,
+    J0037 numeric NOT NULL DEFAULT 0,
+    J0052 numeric NOT NULL DEFAULT 0,
+    J0056 numeric NOT NULL DEFAULT 0,
+    J0057 numeric NOT NULL DEFAULT 0,
+    J0072 numeric NOT NULL DEFAULT 0,
+    J0076 numeric NOT NULL DEFAULT 0,
+    J0092 numeric NOT NULL DEFAULT 0,
+    J0096 numeric NOT NULL DEFAULT 0,
+    J0112 numeric NOT NULL DEFAULT 0,
+    J0116 numeric NOT NULL DEFAULT 0,
+    J0131 numeric NOT NULL DEFAULT 0,
+    J0132 numeric NOT NULL DEFAULT 0,
+    J0135 numeric NOT NULL DEFAULT 0,
+    J0136 numeric NOT NULL DEFAULT 0,
+    J0137 numeric NOT NULL DEFAULT 0,
+    J0141 numeric NOT NULL DEFAULT 0,
+    J0142 numeric NOT NULL DEFAULT 0,
+    J0145 numeric NOT NULL DEFAULT 0,
+    J0146 numeric NOT NULL DEFAULT 0,
+    J0147 numeric NOT NULL DEFAULT 0,
+    J0162 numeric NOT NULL DEFAULT 0,
+    J0166 numeric NOT NULL DEFAULT 0,
+    J0167 numeric NOT NULL DEFAULT 0,
+    J0172 numeric NOT NULL DEFAULT 0,
+    J0176 numeric NOT NULL DEFAULT 0,
+    J0177 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS JISY0814 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    J0001 varchar(60) NOT NULL DEFAULT '',
+    J0011 numeric NOT NULL DEFAULT 0,
+    J0012 numeric NOT NULL DEFAULT 0,
+    J0013 numeric NOT NULL DEFAULT 0,
+    J0015 numeric NOT NULL DEFAULT 0,
+    J0016 numeric NOT NULL DEFAULT 0,
+    J0017 numeric NOT NULL DEFAULT 0,
+    J0018 numeric NOT NULL DEFAULT 0,
+    J0019 numeric NOT NULL DEFAULT 0,
+    J0021 numeric NOT NULL DEFAULT 0,
+    J0022 numeric NOT NULL DEFAULT 0,
+    J0023 numeric NOT NULL DEFAULT 0,
+    J0025 numeric NOT NULL DEFAULT 0,
+    J0026 numeric NOT NULL DEFAULT 0,
+    J0027 numeric NOT NULL DEFAULT 0,
+    J0028 numeric NOT NULL DEFAULT 0,
+    J0029 numeric NOT NULL DEFAULT 0,
+    J0031 numeric NOT NULL DEFAULT 0,
+    J0032 numeric NOT NULL DEFAULT 0,
+    J0033 numeric NOT NULL DEFAULT 0,
+    J0035 numeric NOT NULL DEFAULT 0,
+    J0036 numeric NOT NULL DEFAULT 0,
+    J0037 numeric NOT NULL DEFAULT 0,
+    J0038 numeric NOT NULL DEFAULT 0,
+    J0039 numeric NOT NULL DEFAULT 0,
+    J0041 numeric NOT NULL DEFAULT 0,
+    J0042 numeric NOT NULL DEFAULT 0,
+    J0043 numeric NOT NULL DEFAULT 0,
+    J0045 numeric NOT NULL DEFAULT 0,
+    J0046 numeric NOT NULL DEFAULT 0,
+    J0047 numeric NOT NULL DEFAULT 0,
+    J0048 numeric NOT NULL DEFAULT 0,
+    J0049 numeric NOT NULL DEFAULT 0,
+    J0051 numeric NOT NULL DEFAULT 0,
+    J0052 numeric NOT NULL DEFAULT 0,
+    J0053 numeric NOT NULL DEFAULT 0,
+    J0055 numeric NOT NULL DEFAULT 0,
+    J0056 numeric NOT NULL DEFAULT 0,
+    J0057 numeric NOT NULL DEFAULT 0,
+    J0058 numeric NOT NULL DEFAULT 0,
+    J0059 numeric NOT NULL DEFAULT 0,
+    J0061 numeric NOT NULL DEFAULT 0,
+    J0062 numeric NOT NULL DEFAULT 0,
+    J0063 numeric NOT NULL DEFAULT 0,
+    J0071 numeric NOT NULL DEFAULT 0,
+    J0072 numeric NOT NULL DEFAULT 0,
+    J0073 numeric NOT NULL DEFAULT 0,
+    J0075 numeric NOT NULL DEFAULT 0,
+    J0076 numeric NOT NULL DEFAULT 0,
+    J0078 numeric NOT NULL DEFAULT 0,
+    J0079 numeric NOT NULL DEFAULT 0,
+    J0081 numeric NOT NULL DEFAULT 0,
+    J0082 numeric NOT NULL DEFAULT 0,
+    J0083 numeric NOT NULL DEFAULT 0,
+    J0085 numeric NOT NULL DEFAULT 0,
+    J0086 numeric NOT NULL DEFAULT 0,
+    J0088 numeric NOT NULL DEFAULT 0,
+    J0089 numeric NOT NULL DEFAULT 0,
+    J0091 numeric NOT NULL DEFAULT 0,
+    J0092 numeric NOT NULL DEFAULT 0,
+    J0093 numeric NOT NULL DEFAULT 0,
+    J0095 numeric NOT NULL DEFAULT 0,
+    J0096 numeric NOT NULL DEFAULT 0,
+    J0098 numeric NOT NULL DEFAULT 0,
+    J0099 numeric NOT NULL DEFAULT 0,
+    J0101 numeric NOT NULL DEFAULT 0,
+    J0102 numeric NOT NULL DEFAULT 0,
+    J0103 numeric NOT NULL DEFAULT 0,
+    J0105 numeric NOT NULL DEFAULT 0,
+    J0106 numeric NOT NULL DEFAULT 0,
+    J0108 numeric NOT NULL DEFAULT 0,
+    J0109 numeric NOT NULL DEFAULT 0,
+    J0111 numeric NOT NULL DEFAULT 0,
+    J0112 numeric NOT NULL DEFAULT 0,
+    J0113 numeric NOT NULL DEFAULT 0,
+    J0115 numeric NOT NULL DEFAULT 0,
+    J0116 numeric NOT NULL DEFAULT 0,
+    J0118 numeric NOT NULL DEFAULT 0,
+    J0119 numeric NOT NULL DEFAULT 0,
+    J0121 numeric NOT NULL DEFAULT 0,
+    J0122 numeric NOT NULL DEFAULT 0,
+    J0123 numeric NOT NULL DEFAULT 0,
+    J0131 numeric NOT NULL DEFAULT 0,
+    J0132 numeric NOT NULL DEFAULT 0,
+    J0133 numeric NOT NULL DEFAULT 0,
+    J0135 numeric NOT NULL DEFAULT 0,
+    J0136 numeric NOT NULL DEFAULT 0,
+    J0137 numeric NOT NULL DEFAULT 0,
+    J0138 numeric NOT NULL DEFAULT 0,
+    J0139 numeric NOT NULL DEFAULT 0,
+    J0141 numeric NOT NULL DEFAULT 0,
+    J0142 numeric NOT NULL DEFAULT 0,
+    J0143 numeric NOT NULL DEFAULT 0,
+    J0145 numeric NOT NULL DEFAULT 0,
+    J0146 numeric NOT NULL DEFAULT 0,
+    J0147 numeric NOT NULL DEFAULT 0,
+    J0148 numeric NOT NULL DEFAULT 0,
+    J0149 numeric NOT NULL DEFAULT 0,
+    J0151 numeric NOT NULL DEFAULT 0,
+    J0152 numeric NOT NULL DEFAULT 0,
+    J0161 numeric NOT NULL DEFAULT 0,
+    J0162 numeric NOT NULL DEFAULT 0,
+    J0163 numeric NOT NULL DEFAULT 0,
+    J0165 numeric NOT NULL DEFAULT 0,
+    J0166 numeric NOT NULL DEFAULT 0,
+    J0167 numeric NOT NULL DEFAULT 0,
+    J0168 numeric NOT NULL DEFAULT 0,
+    J0169 numeric NOT NULL DEFAULT 0,
+    J0171 numeric NOT NULL DEFAULT 0,
+    J0172 numeric NOT NULL DEFAULT 0,
+    J0173 numeric NOT NULL DEFAULT 0,
+    J0175 numeric NOT NULL DEFAULT 0,
+    J0176 numeric NOT NULL DEFAULT 0,
+    J0177 numeric NOT NULL DEFAULT 0,
+    J0178 numeric NOT NULL DEFAULT 0,
+    J0179 numeric NOT NULL DEFAULT 0,
+    J0181 numeric NOT NULL DEFAULT 0,
+    J0182 numeric NOT NULL DEFAULT 0,
+    J0191 numeric NOT NULL DEFAULT 0,
+    J0192 numeric NOT NULL DEFAULT 0,
+    J0193 numeric NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS JISY08F22F (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp,
+    J1502 numeric NOT NULL DEFAULT 0,
+    J1506 numeric NOT NULL DEFAULT 0,
+    J1508 numeric NOT NULL DEFAULT 0,
+    J1509 numeric NOT NULL DEFAULT 0,
+    J2502 numeric NOT NULL DEFAULT 0,
+    J2506 numeric NOT NULL DEFAULT 0,
+    J2508 numeric NOT NULL DEFAULT 0,
+    J2509 numeric NOT NULL DEFAULT 0,
+    J3502 numeric NOT NULL DEFAULT 0,
+    J3508 numeric NOT NULL DEFAULT 0,
+    J3509 numeric NOT NULL DEFAULT 0,
+    J4502 numeric NOT NULL DEFAULT 0,
+    J4508 numeric NOT NULL DEFAULT 0,
+    J4509 numeric NOT NULL DEFAULT 0,
+    J1501 numeric NOT NULL DEFAULT 0,
+    J1503 numeric NOT NULL DEFAULT 0,
+    J1504 numeric NOT NULL DEFAULT 0,
+    J1505 numeric NOT NULL DEFAULT 0,
+    J2501 numeric NOT NULL DEFAULT 0,
+    J2503 numeric NOT NULL DEFAULT 0,
+    J2504 numeric NOT NULL DEFAULT 0,
+    J2505 numeric NOT NULL DEFAULT 0,
+    J3501 numeric NOT NULL DEFAULT 0,
+    J3503 numeric NOT NULL DEFAULT 0,
+    J3504 numeric NOT NULL DEFAULT 0,
+    J3505 numeric NOT NULL DEFAULT 0,
+    J4501 numeric NOT NULL DEFAULT 0,
+    J4503 numeric NOT NULL DEFAULT 0,
+    J4504 numeric NOT NULL DEFAULT 0,
+    J4505 numeric NOT NULL DEFAULT 0
+);
+
+-- 実更B1転 / 実更C1転: JISNB and JISNC11 (実績年報 B, C(1)) from the monthly B and C tables (GETUB0/02,
+-- GETUC0/02/03/04) of the year's last month; columns added one by one, as other parts may create these tables.
+CREATE TABLE IF NOT EXISTS GETUB0 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B114 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B115 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B116 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B117 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B118 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B124 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B125 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B126 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B127 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B128 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B134 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B135 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B136 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B137 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B138 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B159 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B160 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B161 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B162 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB0 ADD COLUMN IF NOT EXISTS G0B163 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS GETUB02 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE GETUB02 ADD COLUMN IF NOT EXISTS G0B278 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB02 ADD COLUMN IF NOT EXISTS G0B279 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB02 ADD COLUMN IF NOT EXISTS G0B280 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB02 ADD COLUMN IF NOT EXISTS G0B281 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUB02 ADD COLUMN IF NOT EXISTS G0B282 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS GETUC0 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C093 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C001 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C002 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C003 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C004 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C140 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C005 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C006 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C181 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C182 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C183 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C184 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C185 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C186 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C094 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C095 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C096 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C097 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C098 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C007 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C008 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C009 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C010 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C141 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C014 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C015 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C017 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C018 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C019 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C020 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C142 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C024 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C144 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C145 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C146 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C147 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C148 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C149 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C150 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C099 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C100 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C101 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C102 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C103 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C104 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C025 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C026 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C027 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C028 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C143 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C029 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C030 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C075 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C076 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C077 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C078 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C079 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C080 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C081 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C082 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C083 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C087 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C088 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C089 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C107 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C108 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C109 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C110 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C111 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C112 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C348 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C349 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C350 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C031 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C032 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C151 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C034 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C035 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C154 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C036 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C351 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C352 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C353 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C037 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C038 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C152 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C039 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C040 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C041 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C155 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C042 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C354 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C355 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C356 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C043 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C044 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C153 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C045 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C046 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C047 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C156 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C048 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C357 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C358 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C049 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C050 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C051 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C052 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C053 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C359 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C360 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C054 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C055 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C056 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C057 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C058 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C361 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C362 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C059 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C060 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C061 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C062 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C063 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C363 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C364 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C365 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C157 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C158 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C159 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C160 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C161 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C162 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C163 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C366 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C367 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C368 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C164 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C165 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C166 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C167 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C168 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C169 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C170 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C369 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C370 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C371 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C171 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C172 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C173 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C174 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C175 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C176 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C177 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C064 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C105 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C066 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C068 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C069 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C106 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C071 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C073 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C074 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C084 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C085 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C086 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C090 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C091 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C092 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS MSG301 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS MSG302 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS MSG303 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C113 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C114 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C115 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C116 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C117 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C118 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C119 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C120 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C121 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C122 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C123 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C124 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C125 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C126 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C127 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C128 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C129 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C130 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C131 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C132 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C133 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C134 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C135 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C136 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C137 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C138 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC0 ADD COLUMN IF NOT EXISTS G0C139 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS GETUC02 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C180 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C187 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C188 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C189 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C190 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C191 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C192 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C193 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C194 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C195 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C196 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C197 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C198 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C199 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C200 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C201 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C202 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C203 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C204 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C205 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C206 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C212 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C213 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C214 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C215 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C218 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C219 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C220 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C221 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C222 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C223 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C224 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C225 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C226 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C227 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C228 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C229 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C230 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C231 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C232 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C233 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C234 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C235 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C236 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C237 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C238 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C239 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C438 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C439 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C440 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C441 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C442 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C443 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C444 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C445 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C446 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C450 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C451 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C452 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C453 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C454 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C455 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C456 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C457 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C458 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C372 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C373 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C374 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C375 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C376 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C581 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C377 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C582 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C378 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C583 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C379 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C380 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C381 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C382 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C383 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C384 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C385 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C386 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C387 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C388 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C389 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C390 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C391 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C392 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C584 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C393 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C585 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C394 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C586 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C395 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C447 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C448 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C449 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C459 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C460 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC02 ADD COLUMN IF NOT EXISTS G0C461 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS GETUC03 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C241 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C242 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C243 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C244 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C246 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C247 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C248 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C249 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C250 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C252 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C253 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C254 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C255 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C257 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C270 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C271 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C272 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C273 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C275 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C282 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C283 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C284 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C285 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C287 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C462 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C463 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C464 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C465 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C466 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C467 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C468 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C469 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C470 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C474 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C475 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C476 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C477 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C478 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C479 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C480 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C481 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C482 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C276 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C277 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C278 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C279 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C281 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C240 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C245 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C251 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C256 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C258 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C259 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C260 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C261 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C262 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C263 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C264 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C265 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C266 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C267 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C268 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C269 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C274 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C280 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C286 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C288 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C289 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C290 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C291 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C292 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C293 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C396 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C397 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C398 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C399 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C400 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C587 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C401 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C588 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C402 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C589 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C403 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C404 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C405 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C406 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C407 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C408 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C409 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C410 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C411 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C412 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C413 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C414 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C415 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C416 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C590 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C417 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C591 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C418 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C592 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C419 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C471 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C472 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C473 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C483 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C484 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC03 ADD COLUMN IF NOT EXISTS G0C485 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS GETUC04 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C295 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C296 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C297 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C298 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C300 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C301 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C302 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C303 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C304 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C306 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C324 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C325 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C326 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C327 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C329 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C336 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C337 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C338 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C339 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C341 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C486 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C487 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C488 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C489 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C490 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C491 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C492 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C493 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C494 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C498 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C499 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C500 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C501 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C502 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C503 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C504 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C505 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C506 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C330 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C331 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C332 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C333 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C335 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C294 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C299 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C305 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C312 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C313 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C315 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C318 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C319 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C320 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C321 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C322 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C323 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C328 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C334 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C340 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C342 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C343 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C344 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C345 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C346 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C347 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C420 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C421 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C422 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C423 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C593 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C424 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C594 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C425 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C426 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C427 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C428 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C429 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C430 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C431 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C432 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C433 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C434 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C435 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C595 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C436 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C596 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C437 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C495 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C496 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C497 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C507 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C508 numeric NOT NULL DEFAULT 0;
+ALTER TABLE GETUC04 ADD COLUMN IF NOT EXISTS G0C509 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS JISNB (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0041 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0014 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0024 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0043 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0044 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0015 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0025 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0045 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0042 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0031 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0032 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0034 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0035 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0051 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0052 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0053 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0054 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0055 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0061 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0062 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0063 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0064 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0065 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0071 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0072 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0073 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0074 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0075 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0081 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0082 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0083 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0084 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0085 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0091 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0092 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0093 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0094 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0095 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0101 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0102 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0103 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0104 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNB ADD COLUMN IF NOT EXISTS J0105 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS JISNC11 (
+    PKSEQ serial PRIMARY KEY,
+    NENDO date,
+    TUKI date,
+    TCD integer NOT NULL DEFAULT 0,
+    HCD integer NOT NULL DEFAULT 0,
+    DIV integer NOT NULL DEFAULT 0,
+    CHKKEY varchar(20),
+    SEL integer NOT NULL DEFAULT 0,
+    CDATE timestamp
+);
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5036 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5061 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5081 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5063 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5083 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5066 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5086 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1036 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1061 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1081 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1063 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1083 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1066 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1086 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1026 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1032 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1041 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1042 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1043 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1046 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1051 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1052 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1053 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1056 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1062 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1082 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1091 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1092 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1093 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J1096 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2026 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2032 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2036 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2061 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2062 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2063 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2066 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2081 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2082 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2083 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2086 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2091 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2092 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2093 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J2096 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3026 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3032 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3036 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3061 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3062 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3063 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3066 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3081 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3082 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3083 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3086 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3091 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3092 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3093 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J3096 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5026 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5032 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5062 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5082 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5091 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5092 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5093 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J5096 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4026 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4032 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4036 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4061 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4062 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4063 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4066 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4081 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4082 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4083 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4086 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4091 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4092 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4093 numeric NOT NULL DEFAULT 0;
+ALTER TABLE JISNC11 ADD COLUMN IF NOT EXISTS J4096 numeric NOT NULL DEFAULT 0;
+
+-- 変更決定へ更新: 様式Y11/Y12/Y21/Y22 (Y11 from db/22_koushin.sql), 様式X1, 様式Y3; columns added one by one.
+CREATE TABLE IF NOT EXISTS 様式Y11 (
+    都道府県番号 integer NOT NULL DEFAULT 0,
+    保険者番号 integer NOT NULL DEFAULT 0,
+    年度 date,
+    DIV integer NOT NULL DEFAULT 0,
+    PKSEQ serial PRIMARY KEY,
+    NENDO date
+);
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y101 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y102 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y218 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y212 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y300 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y301 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y302 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y303 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y304 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y305 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y306 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y318 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y312 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y400 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y401 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y402 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y403 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y404 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y405 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y406 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y407 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y408 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y409 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y418 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y410 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y411 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y412 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y414 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y416 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y417 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y500 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y501 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y502 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y503 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y504 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y505 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y506 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y507 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y508 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y509 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y518 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y510 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y511 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y512 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y514 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y516 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y517 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y600 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y601 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y602 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y603 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y604 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y605 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y606 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y607 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y608 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y609 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y618 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y610 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y611 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y612 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y614 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y616 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y617 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y700 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y701 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y702 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y703 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y704 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y705 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y706 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y707 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y708 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y709 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y718 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y710 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y711 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y712 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y714 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y716 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y717 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y800 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y801 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y802 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y803 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y804 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y805 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y806 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y807 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y808 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y809 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y818 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y810 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y811 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y812 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y814 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y816 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y817 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y900 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y901 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y902 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y903 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y904 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y905 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y906 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y907 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y908 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y909 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y918 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y910 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y911 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y912 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y914 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y916 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS Y917 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y11 ADD COLUMN IF NOT EXISTS SEQ integer NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS 様式Y12 (
+    都道府県番号 integer NOT NULL DEFAULT 0,
+    保険者番号 integer NOT NULL DEFAULT 0,
+    年度 date,
+    DIV integer NOT NULL DEFAULT 0,
+    PKSEQ serial PRIMARY KEY,
+    NENDO date
+);
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS 入力フラグ integer NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1601 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2107 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2108 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2109 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2110 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2111 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2112 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2116 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2117 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS 省令8条 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1000 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1100 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1200 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1300 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1400 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1500 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1607 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1610 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1018 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1118 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1218 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1318 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1418 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1518 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3218 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3318 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1014 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1114 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1214 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1414 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1514 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3214 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1001 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1002 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1003 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1004 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1005 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1006 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1007 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1008 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1009 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1010 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1017 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1101 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1102 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1103 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1104 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1105 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1106 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1107 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1108 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1109 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1110 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1111 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1112 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1116 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1117 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1201 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1202 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1203 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1204 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1205 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1206 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1212 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1301 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1302 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1303 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1304 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1305 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1306 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1312 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1401 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1402 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1403 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1404 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1405 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1406 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1407 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1408 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1409 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1410 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1411 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1412 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1416 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1417 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1501 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1502 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1503 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1504 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1505 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1506 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1507 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1508 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1509 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1510 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1511 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1512 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1516 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1517 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3200 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3201 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3202 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3203 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3204 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3205 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3206 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3212 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3300 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3301 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3302 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3303 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3304 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3305 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3306 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3312 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y3317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1608 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1609 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1618 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1611 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1612 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1616 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1617 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1716 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1717 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1816 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1817 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1916 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y1917 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2017 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS Y2118 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y12 ADD COLUMN IF NOT EXISTS SEQ integer NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS 様式Y21 (
+    都道府県番号 integer NOT NULL DEFAULT 0,
+    保険者番号 integer NOT NULL DEFAULT 0,
+    年度 date,
+    DIV integer NOT NULL DEFAULT 0,
+    PKSEQ serial PRIMARY KEY,
+    NENDO date
+);
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y300 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y400 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y500 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y600 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y700 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y800 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y900 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y407 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y408 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y409 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y410 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y411 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y414 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y416 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y417 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y507 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y508 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y509 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y510 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y511 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y514 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y516 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y517 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y607 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y608 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y609 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y610 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y611 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y614 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y616 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y617 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y707 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y708 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y709 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y710 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y711 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y714 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y716 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y717 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y807 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y808 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y809 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y810 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y811 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y814 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y816 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y817 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y907 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y908 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y909 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y910 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y911 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y914 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y916 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS Y917 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y21 ADD COLUMN IF NOT EXISTS SEQ integer NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS 様式Y22 (
+    都道府県番号 integer NOT NULL DEFAULT 0,
+    保険者番号 integer NOT NULL DEFAULT 0,
+    年度 date,
+    DIV integer NOT NULL DEFAULT 0,
+    PKSEQ serial PRIMARY KEY,
+    NENDO date
+);
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1607 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1610 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2116 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2416 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2107 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2108 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2109 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2110 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2111 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2117 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS 省令8条 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1000 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1100 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1200 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1300 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1400 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1500 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2417 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2418 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2412 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1007 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1008 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1009 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1010 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1014 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1017 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1107 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1108 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1109 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1110 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1111 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1114 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1116 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1117 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1214 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1407 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1408 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1409 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1410 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1411 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1414 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1416 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1417 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1507 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1508 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1509 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1510 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1511 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1514 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1516 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1517 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3200 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3214 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3300 varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y3317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1608 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1609 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1611 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1616 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1617 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1716 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1717 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1816 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1817 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1916 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y1917 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2017 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2207 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2208 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2209 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2210 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2211 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2212 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2216 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2217 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2307 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2308 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2309 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2310 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2311 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2312 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2316 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2317 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2407 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2408 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2409 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2410 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2411 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS SEQ integer NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2218 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y22 ADD COLUMN IF NOT EXISTS Y2318 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS 様式X1 (
+    PKSEQ serial PRIMARY KEY,
+    年度 date,
+    都道府県番号 integer NOT NULL DEFAULT 0,
+    保険者番号 integer NOT NULL DEFAULT 0,
+    NENDO date
+);
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X024 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X044 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X064X numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X013 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X014 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X023 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X033 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X034 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X043 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X063X numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X073 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X074 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X283 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X284 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X283X numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X284X numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X313 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS X314 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式X1 ADD COLUMN IF NOT EXISTS 省令8条 numeric NOT NULL DEFAULT 0;
+CREATE TABLE IF NOT EXISTS 様式Y3 (
+    PKSEQ serial PRIMARY KEY,
+    年度 date,
+    都道府県番号 integer NOT NULL DEFAULT 0,
+    保険者番号 integer NOT NULL DEFAULT 0,
+    NENDO date
+);
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y055 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y056 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y011 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y012 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y013B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y014B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y015 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y016 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y017 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y018 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y021 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y022 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y023B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y024B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y025 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y026 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y027 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y028 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0021B numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0022B numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0023B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0024B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0025B numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0026B numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0027B numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y0028B numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y031A numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y032A numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y033A varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y034A varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y035A numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y036A numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y037A numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y038A numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y041 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y042 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y043B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y044B varchar(60) NOT NULL DEFAULT '';
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y045 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y046 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y047 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y048 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y051 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y052 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y057 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS Y058 numeric NOT NULL DEFAULT 0;
+ALTER TABLE 様式Y3 ADD COLUMN IF NOT EXISTS 省令8条 varchar(60) NOT NULL DEFAULT '';
+
+-- 変更決定へ更新: the status of the 変更決定 work (DIV 'O'; 選択Ｆ = 1 once the 普調／特調 selection is made).
+CREATE TABLE IF NOT EXISTS 調状況Ｆ (
+    NENDO    date,
+    TUKI     date,
+    TCD      integer     NOT NULL DEFAULT 0,
+    HCD      integer     NOT NULL DEFAULT 0,
+    DIV      varchar(1)  NOT NULL DEFAULT '',
+    選択Ｆ   integer     NOT NULL DEFAULT 0,
+    前処理Ｆ integer     NOT NULL DEFAULT 0,
+    画面Ｆ   integer     NOT NULL DEFAULT 0,
+    更新Ｆ   integer     NOT NULL DEFAULT 0,
+    ﾁｪｯｸＦ   integer     NOT NULL DEFAULT 0,
+    ﾁｪｯｸ未Ｆ integer     NOT NULL DEFAULT 0,
+    印刷Ｆ   integer     NOT NULL DEFAULT 0,
+    集計Ｆ   integer     NOT NULL DEFAULT 0,
+    ﾌﾛｯﾋﾟｨＦ integer     NOT NULL DEFAULT 0,
+    完了Ｆ   integer     NOT NULL DEFAULT 0,
+    ﾁｪｯｸ日付 date,
+    ﾁｪｯｸ時間 varchar(10),
+    印刷日付 date,
+    印刷時間 varchar(10),
+    報告日付 date,
+    報告時間 varchar(10)
+);
+
+-- 変様式選択表: which 様式 the 変更決定 covers (YX1, YY101 … 1 = selected), 様式合計 = how many.
+CREATE TABLE IF NOT EXISTS 変様式選択表 (
+    NENDO    date,
+    TCD      integer NOT NULL DEFAULT 0,
+    HCD      integer NOT NULL DEFAULT 0,
+    YX1      integer NOT NULL DEFAULT 0,
+    YY101    integer NOT NULL DEFAULT 0,
+    YY104    integer NOT NULL DEFAULT 0,
+    YY105    integer NOT NULL DEFAULT 0,
+    YY106    integer NOT NULL DEFAULT 0,
+    YY201    integer NOT NULL DEFAULT 0,
+    YY204    integer NOT NULL DEFAULT 0,
+    YY205    integer NOT NULL DEFAULT 0,
+    YY206    integer NOT NULL DEFAULT 0,
+    様式合計 integer NOT NULL DEFAULT 0
+);
+
+-- 決定有無表: TOTAL = how many 様式 of the 変更決定 have been printed.
+CREATE TABLE IF NOT EXISTS 決定有無表 (
+    NENDO date,
+    TCD   integer NOT NULL DEFAULT 0,
+    HCD   integer NOT NULL DEFAULT 0,
+    TOTAL integer NOT NULL DEFAULT 0
+);
+
+-- 算定省令: the 省令8条 text the 様式 carry (変更).
+CREATE TABLE IF NOT EXISTS 算定省令 (
+    NENDO date,
+    TCD   integer      NOT NULL DEFAULT 0,
+    HCD   integer      NOT NULL DEFAULT 0,
+    変更  varchar(200) NOT NULL DEFAULT ''
+);
+
+-- 様式Y1TBL01/02/023/032: coefficient tables of 様式Y1 (TBL02 by the rounded 給付割合 TBL01).
+CREATE TABLE IF NOT EXISTS 様式Y1TBL01 (NENDO date, TBL01 numeric NOT NULL DEFAULT 0, TBL02 numeric NOT NULL DEFAULT 0);
+CREATE TABLE IF NOT EXISTS 様式Y1TBL02 (NENDO date, TBL01 numeric NOT NULL DEFAULT 0, TBL02 numeric NOT NULL DEFAULT 0);
+CREATE TABLE IF NOT EXISTS 様式Y1TBL023 (NENDO date, TBL01 numeric NOT NULL DEFAULT 0, TBL02 numeric NOT NULL DEFAULT 0);
+CREATE TABLE IF NOT EXISTS 様式Y1TBL032 (NENDO date, TBL01 numeric NOT NULL DEFAULT 0, TBL02 numeric NOT NULL DEFAULT 0);
+
+-- ===== Source rows: fiscal year as db/seed.sql computes it (January 1st), prefecture 5, insurer 001 =====
+-- 地単事業設定 NO 4-6 of insurer 001 (db/seed.sql, loaded last, has NO 1-3 without codes): their 変更申請 /
+-- 実績報告 codes (大CD, 中CD, 小CD two digits each) and 給付割合, so 変附表分解01 / 実附表分解01 carry
+-- 算出表A / C's figures of 事業 4-6 into the annex rows.
+INSERT INTO 地単事業設定 (TCD, HCD, NENDO, NO, CD, 事業名, 地単被保険者数01, 該当１号２号区分, 給付割合01,
+                          変更申請_大CD, 変更申請_中CD, 変更申請_小CD01, 実績報告_大CD, 実績報告_中CD, 実績報告_小CD01)
+SELECT 5, 1, date_trunc('year', current_date - interval '5 months')::date, n.NO, n.NO, n.名称, 1000 * n.NO, 1, 0.8,
+       '1' || n.NO, '01', '01', '2' || n.NO, '01', '01'
+FROM (VALUES (4, '母子家庭等医療'), (5, '父子家庭医療'), (6, '単独事業')) AS n (NO, 名称);
+
+-- the annex item names and 調整率 of those codes (区分 1 変更申請, 2 実績報告)
+INSERT INTO 附表事業名 (NENDO, 区分, CD, 中名称, 調整率)
+SELECT date_trunc('year', current_date - interval '5 months')::date, k.区分, k.大 || n.NO || '0101', n.名称, k.率
+FROM (VALUES (1, '1', 0.95), (2, '2', 0.9)) AS k (区分, 大, 率)
+CROSS JOIN (VALUES (4, '母子家庭等医療'), (5, '父子家庭医療'), (6, '単独事業')) AS n (NO, 名称);
+
+-- 基礎率 of the year: 区分コード 01 (insurers 001-299) and 05 (300-887)
+INSERT INTO 基礎率 (年度, 区分コード, 率)
+SELECT date_trunc('year', current_date - interval '5 months')::date, k.CD, k.率
+FROM (VALUES (1, 0.2), (5, 0.25)) AS k (CD, 率);
+
+-- 変更決定へ更新's preconditions for insurer 001: 退職被保険者振替整理簿 entered (地単状況F DIV 'N' 更新F 1),
+-- the 普調／特調 selection made (調状況Ｆ DIV 'O' 選択Ｆ 1) with 様式Y1 (YY101) and Y2 (YY201) chosen.
+INSERT INTO 地単状況F (NENDO, TCD, HCD, DIV, 更新F)
+SELECT date_trunc('year', current_date - interval '5 months')::date, 5, 1, 'N', 1;
+INSERT INTO 調状況Ｆ (NENDO, TCD, HCD, DIV, 選択Ｆ)
+SELECT date_trunc('year', current_date - interval '5 months')::date, 5, 1, 'O', 1;
+INSERT INTO 変様式選択表 (NENDO, TCD, HCD, YX1, YY101, YY201, 様式合計)
+SELECT date_trunc('year', current_date - interval '5 months')::date, 5, 1, 1, 1, 1, 3;
+
+-- 実績報告の附表へ更新's 実更B1転 / 実更C1転 for insurer 001: the 事業月報Ｂ表 of May of the next year
+-- (GETUB0 / GETUB02, flagged in 月年有無表), the aggregated 実績年報Ｃ表(１) row (JISNC11, flagged in
+-- 実績有無表) and the monthly C tables of June-May (GETUC0 … 04).
+INSERT INTO 月年有無表 (TUKI, TCD, HCD, DIV, FLG07)
+SELECT (date_trunc('year', current_date - interval '5 months') + interval '16 months')::date, 5, 1, 1, 1;
+INSERT INTO 実績有無表 (NENDO, TCD, HCD, FLG04)
+SELECT date_trunc('year', current_date - interval '5 months')::date, 5, 1, 1;
+INSERT INTO GETUB0 (NENDO, TUKI, TCD, HCD, DIV, G0B114, G0B115, G0B116, G0B117, G0B118, G0B124, G0B159)
+SELECT date_trunc('year', current_date - interval '5 months')::date,
+       (date_trunc('year', current_date - interval '5 months') + interval '16 months')::date, 5, 1, 0,
+       2500000, 2000000, 300000, 150000, 50000, 64000, 7000;
+INSERT INTO GETUB02 (NENDO, TUKI, TCD, HCD, DIV, G0B278, G0B279)
+SELECT date_trunc('year', current_date - interval '5 months')::date,
+       (date_trunc('year', current_date - interval '5 months') + interval '16 months')::date, 5, 1, 0, 12345, 6789;
+INSERT INTO JISNC11 (NENDO, TCD, HCD, DIV, J1032, J1033, J1021)
+SELECT date_trunc('year', current_date - interval '5 months')::date, 5, 1, 0, 1000, 2000, 500;
+INSERT INTO GETUC0 (NENDO, TUKI, TCD, HCD, DIV, G0C003, G0C183)
+SELECT date_trunc('year', current_date - interval '5 months')::date,
+       (date_trunc('year', current_date - interval '5 months') + m.M * interval '1 month')::date, 5, 1, 0, m.G3, m.G183
+FROM (VALUES (5, 700000, 100), (8, 800000, 20)) AS m (M, G3, G183);

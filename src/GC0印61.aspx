@@ -1,0 +1,11 @@
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0_61.aspx.vb" Inherits="BRINOVAN.GC0印61" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><meta charset="utf-8" /><title>GC0印61</title></head>
+<body>
+<form id="form1" runat="server">
+<asp:ScriptManager ID="ScriptManager1" runat="server" />
+<rsweb:ReportViewer ID="ReportViewer1" runat="server" />
+</form>
+</body>
+</html>

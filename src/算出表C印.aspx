@@ -1,0 +1,11 @@
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="___C_.aspx.vb" Inherits="BRINOVAN.算出表C印" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><meta charset="utf-8" /><title>算出表C印</title></head>
+<body>
+<form id="form1" runat="server">
+<asp:ScriptManager ID="ScriptManager1" runat="server" />
+<rsweb:ReportViewer ID="ReportViewer1" runat="server" />
+</form>
+</body>
+</html>
