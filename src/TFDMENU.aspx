@@ -78,5 +78,15 @@
 <asp:HiddenField ID="MSG_STR" runat="server" />
 <asp:HiddenField ID="MSG_KBN" runat="server" />
 </form>
+<script type="text/javascript">
+// The code leaves its message in MSG_STR and the next step in 処理, which Button3 runs (a download
+// leaves this page as it is: the step is cleared once sent).
+window.onload = function () {
+    var msg = document.getElementById('MSG_STR');
+    if (msg && msg.value !== '') { alert(msg.value); msg.value = ''; }
+    var step = document.getElementById('処理');
+    if (step && step.value !== '') { document.getElementById('Button3').click(); step.value = ''; }
+};
+</script>
 </body>
 </html>

@@ -295,9 +295,7 @@ Public Class TPRINT
 
             If i = 0 Then
                 strResult = "1,印刷データが有りません。"
-            End If
-
-            If pr1.Pdf_Add(pdfpath) = True Then
+            ElseIf pr1.Pdf_Add(pdfpath) = True Then
                 strResult = "0," & pr1.gPdfFileUrl
             End If
 
@@ -830,9 +828,7 @@ Public Class TPRINT
 
             If i = 0 Then
                 strResult = "1,印刷データが有りません。"
-            End If
-
-            If pr1.Pdf_Add(pdfpath) = True Then
+            ElseIf pr1.Pdf_Add(pdfpath) = True Then
                 strResult = "0," & pr1.gPdfFileUrl
             End If
 
