@@ -11,75 +11,18 @@ Public Class AnnualMenuTest
     ''' <summary>TMENU から 年次 を押して年次メニューを開く。</summary>
     Private Shared Function OpenMenu(ByVal hcd As Integer) As WebSession
         Dim web As New WebSession
-        web.SignIn(TMENUTest.KlParam(hcd))
-        web.GetPage("/BRINOVAN/TMENU.aspx")
-        web.PostBack("年次")
+        web.OpenFromTMENU(hcd, "年次", "TNMENU.aspx")
         Return web
-    End Function
-
-    ''' <summary>処理区分のラジオボタン（GroupName 処理）を選ぶ（AutoPostBack）。</summary>
-    Private Shared Function SelectMode(ByVal web As WebSession, ByVal mode As String) As String
-        Return web.PostBack("", New Dictionary(Of String, String) From {{"処理", mode}, {"__EVENTTARGET", mode}})
-    End Function
-
-    ''' <summary>日本語名のページ（退職振替画.aspx など）へ着いたこと。</summary>
-    Friend Shared Sub Arrive(ByVal web As WebSession, ByVal page As String)
-        Assert.Equal(200, web.Status)
-        Assert.EndsWith("/BRINOVAN/" & page, Uri.UnescapeDataString(web.Url))
-    End Sub
-
-    ''' <summary>起動スクリプトの window.open の宛先。</summary>
-    Private Shared Function Opened(ByVal html As String) As List(Of String)
-        Return Regex.Matches(html, "window\.open\('([^']*)'").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
-    End Function
-
-    Private Shared Function Alerts(ByVal html As String) As String
-        Return String.Join("|", Regex.Matches(html, "alert\('([^']*)'\)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
-    End Function
-
-    ''' <summary>同じセッション（クッキー）の別ウィンドウで TPRINT を開く：最初の GET の起動スクリプトが subdisp=true へ自分を送り直す。</summary>
-    Private Shared Function OpenTPrint(ByVal web As WebSession, ByVal target As String) As WebSession
-        Dim win As New WebSession
-        For Each kv In web.Cookies : win.Cookies(kv.Key) = kv.Value : Next
-        win.GetPage("/BRINOVAN/" & target)
-        Dim action As Match = Regex.Match(win.Html, "\.action = ""([^""]*)""")
-        Assert.True(action.Success, win.Html)
-        win.Html = Regex.Replace(win.Html, "(<form[^>]*action="")[^""]*", "${1}" & action.Groups(1).Value)
-        win.PostBack("")
-        Return win
-    End Function
-
-    Private Shared Function PdfText(ByVal pdf As Byte()) As String
-        Dim psi As New ProcessStartInfo("pdftotext", "- -") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
-            .StandardOutputEncoding = Encoding.UTF8}
-        Using p As Process = Process.Start(psi)
-            p.StandardInput.BaseStream.Write(pdf, 0, pdf.Length)
-            p.StandardInput.Close()
-            Dim text As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return text
-        End Using
     End Function
 
     Private Shared Function Pages(ByVal text As String) As Integer
         Return text.TrimEnd(ChrW(12), ControlChars.Lf).Split(ChrW(12)).Length
     End Function
 
-    Private Shared Function Query(ByVal sql As String) As DataTable
-        Dim db As New OdbcDatabase
-        db.Connect()
-        Try
-            Return db.ExecuteSql3(sql, -1).Tables(0)
-        Finally
-            db.Disconnect()
-        End Try
-    End Function
-
     ''' <summary>保険者 05-hcd、今年度（TMENU と同じ：1-5 月は前年）の退職振替の列 col を KBN・DIV ごとに。</summary>
     Private Shared Function Figures(ByVal hcd As Integer, ByVal col As String) As Dictionary(Of String, Decimal)
         Dim r As New Dictionary(Of String, Decimal)
-        For Each row As DataRow In Query("select KBN, DIV, " & col & " from 退職振替 where TCD = 5 and HCD = " & hcd &
+        For Each row As DataRow In WebSession.Query("select KBN, DIV, " & col & " from 退職振替 where TCD = 5 and HCD = " & hcd &
                                          " and NENDO = date_trunc('year', current_date - interval '5 months')::date").Rows
             r(row(0) & "-" & row(1)) = CDec(row(2))
         Next
@@ -95,7 +38,7 @@ Public Class AnnualMenuTest
         Dim web As WebSession = OpenMenu(1)
         Dim html As String = web.Html
         Assert.EndsWith("/BRINOVAN/TNMENU.aspx", web.Url)
-        Assert.Equal("", Alerts(html))
+        Assert.Equal("", WebSession.Alerts(html))
         Assert.Contains("value=""秋田市""", html)
         Dim fy As Integer = Today.AddMonths(-5).Year
         Assert.Contains("value=""" & New ClsCommon().GetWareki(fy & "0101") & "年度""", html)
@@ -111,7 +54,7 @@ Public Class AnnualMenuTest
     Public Sub 入力処理の区分ボタンは退職振替画にその区分の数字を示す()
         Dim web As WebSession = OpenMenu(1)
         web.PostBack("退職03")
-        Arrive(web, "退職振替画.aspx")
+        web.Arrive("退職振替画.aspx")
         Dim html As String = web.Html
         Assert.Contains("１．退　職　振　替　分", html)
         Assert.Contains("【７０歳以上現役並み所得者分】", html)
@@ -125,9 +68,9 @@ Public Class AnnualMenuTest
     Public Sub 退職振替画の登録は数字を保存し退職振替分から徴収金等を引いた行も直す()
         Dim web As WebSession = OpenMenu(1)
         web.PostBack("退職02")
-        Arrive(web, "退職振替画.aspx")
+        web.Arrive("退職振替画.aspx")
         Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Row1Input1", "５４,３２１"}})
-        Assert.Contains("データ登録\n入力したデータを登録しました。", Alerts(html))
+        Assert.Contains("データ登録\n入力したデータを登録しました。", WebSession.Alerts(html))
         Dim f As Dictionary(Of String, Decimal) = Figures(1, "T11")
         Assert.Equal(54321D, Fig(f, 1, 2))
         Assert.Equal(54321D - Fig(f, 2, 2), Fig(f, 3, 2))
@@ -139,10 +82,10 @@ Public Class AnnualMenuTest
         Dim before As Decimal = Fig(Figures(1, "T12"), 2, 3)
         Dim web As WebSession = OpenMenu(1)
         web.PostBack("徴収03")
-        Arrive(web, "退職振替画.aspx")
+        web.Arrive("退職振替画.aspx")
         Assert.Contains("２．徴　収　金　等", web.Html)
         Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Row1Input2", "abc"}})
-        Assert.Contains("データチェック\n入力内容を確認して下さい。", Alerts(html))
+        Assert.Contains("データチェック\n入力内容を確認して下さい。", WebSession.Alerts(html))
         Assert.DoesNotContain("入力したデータを登録しました", html)
         Assert.Equal(before, Fig(Figures(1, "T12"), 2, 3))
     End Sub
@@ -151,10 +94,10 @@ Public Class AnnualMenuTest
     Public Sub 合計00は全体分を各区分の和にし退職振替分から徴収金等を引いた全体分を作る()
         Dim web As WebSession = OpenMenu(1)
         web.PostBack("徴収00")
-        Arrive(web, "退職振替画.aspx")
+        web.Arrive("退職振替画.aspx")
         web.GetPage("/BRINOVAN/TNMENU.aspx")
         web.PostBack("合計00")
-        Arrive(web, "退職振替画.aspx")
+        web.Arrive("退職振替画.aspx")
         Assert.Contains("３．退職振替分－徴収金等", web.Html)
         Assert.Contains("【全 体 分】", web.Html)
         For Each col As String In {"T11", "T13", "T101"}
@@ -170,15 +113,15 @@ Public Class AnnualMenuTest
     <Fact>
     Public Sub 印刷処理の区分ボタンはTPRINTでその区分の整理簿をPDFにし印刷日時を残す()
         Dim web As WebSession = OpenMenu(1)
-        SelectMode(web, "処理3")
+        web.SelectRadio("処理", "処理3")
         Dim html As String = web.PostBack("退職03")
-        Assert.Equal("", Alerts(html))
-        Assert.Contains("TPRINT.aspx?P=TN", Opened(html))
+        Assert.Equal("", WebSession.Alerts(html))
+        Assert.Contains("TPRINT.aspx?P=TN", WebSession.Opened(html))
         Assert.NotEqual("", Regex.Match(html, "id=""印刷日時"">([^<]*)<").Groups(1).Value)
-        Assert.Equal(1, CInt(Query("select 印刷F from 地単状況F where TCD = 5 and HCD = 1 and DIV = 'N'").Rows(0)(0)))
-        Dim win As WebSession = OpenTPrint(web, "TPRINT.aspx?P=TN")
+        Assert.Equal(1, CInt(WebSession.Query("select 印刷F from 地単状況F where TCD = 5 and HCD = 1 and DIV = 'N'").Rows(0)(0)))
+        Dim win As WebSession = web.OpenTPrint("TPRINT.aspx?P=TN")
         Assert.StartsWith("application/pdf", win.ContentType.ToLower)
-        Dim text As String = PdfText(win.Body)
+        Dim text As String = win.PdfText()
         Assert.Contains("30000 300 24000", text)
         Assert.Contains("秋田市", text)
         Assert.Equal(1, Pages(text))
@@ -187,44 +130,40 @@ Public Class AnnualMenuTest
     <Fact>
     Public Sub 選択した帳票だけを選択処理で印刷し選ばなければ一括で全帳票を印刷する()
         Dim web As WebSession = OpenMenu(1)
-        SelectMode(web, "処理3")
-        Dim html As String = web.PostBack("", New Dictionary(Of String, String) From {{"SEL_002", "on"}, {"__EVENTTARGET", "SEL_002"}})
+        web.SelectRadio("処理", "処理3")
+        Dim html As String = web.SetCheckBox("SEL_002", True)
         Assert.Matches("name=""一括処理"" value=""選択処理""", html)
         html = web.PostBack("一括処理", New Dictionary(Of String, String) From {{"SEL_002", "on"}})
-        Assert.Contains("TPRINT.aspx?P=TN", Opened(html))
-        Dim text As String = PdfText(OpenTPrint(web, "TPRINT.aspx?P=TN").Body)
+        Assert.Contains("TPRINT.aspx?P=TN", WebSession.Opened(html))
+        Dim text As String = web.OpenTPrint("TPRINT.aspx?P=TN").PdfText()
         Assert.Equal(1, Pages(text))
         Assert.Contains("10000 100 8000", text)
 
-        html = web.PostBack("", New Dictionary(Of String, String) From {{"SEL_002", Nothing}, {"__EVENTTARGET", "SEL_002"}})
+        html = web.SetCheckBox("SEL_002", False)
         Assert.Matches("name=""一括処理"" value=""一括処理""", html)
         html = web.PostBack("一括処理")
-        Assert.Contains("TPRINT.aspx?P=TN", Opened(html))
+        Assert.Contains("TPRINT.aspx?P=TN", WebSession.Opened(html))
         ' 一括は 18 帳票すべてを選ぶ。行の無い区分の帳票は作られない
-        Dim rows As Integer = Query("select KBN from 退職振替 where TCD = 5 and HCD = 1 and KBN between 1 and 3 and DIV between 0 and 5" &
+        Dim rows As Integer = WebSession.Query("select KBN from 退職振替 where TCD = 5 and HCD = 1 and KBN between 1 and 3 and DIV between 0 and 5" &
                                     " and NENDO = date_trunc('year', current_date - interval '5 months')::date").Rows.Count
         Assert.True(rows >= 10)
-        Assert.Equal(rows, Pages(PdfText(OpenTPrint(web, "TPRINT.aspx?P=TN").Body)))
+        Assert.Equal(rows, Pages(web.OpenTPrint("TPRINT.aspx?P=TN").PdfText()))
     End Sub
 
     <Fact>
     Public Sub 更新処理の一括処理はTKOUSHINで年度の退職振替を作り直し完了にしてメニューへ戻る()
         Dim web As WebSession = OpenMenu(1)
         web.PostBack("退職04")
-        Arrive(web, "退職振替画.aspx")
-        Assert.Contains("入力したデータを登録しました。", Alerts(web.PostBack("登録ボタン")))
+        web.Arrive("退職振替画.aspx")
+        Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(web.PostBack("登録ボタン")))
         web.PostBack("戻るボタン")
         Assert.EndsWith("/BRINOVAN/TNMENU.aspx", web.Url)
-        SelectMode(web, "処理2")
+        web.SelectRadio("処理", "処理2")
         web.PostBack("一括処理")
         Assert.Contains("/BRINOVAN/TKOUSHIN.aspx?P=TN,99", Uri.UnescapeDataString(web.Url))
-        For i As Integer = 1 To 60
-            web.PostBack("", New Dictionary(Of String, String) From {{"__EVENTTARGET", "Timer1"}, {"__EVENTARGUMENT", ""}})
-            If Not web.Url.Contains("TKOUSHIN") Then Exit For
-            Threading.Thread.Sleep(500)
-        Next
+        web.RunUpdateTimer()
         Assert.EndsWith("/BRINOVAN/TNMENU.aspx", web.Url)
-        Assert.Equal(1, CInt(Query("select 完了F from 地単状況F where TCD = 5 and HCD = 1 and DIV = 'N'").Rows(0)(0)))
+        Assert.Equal(1, CInt(WebSession.Query("select 完了F from 地単状況F where TCD = 5 and HCD = 1 and DIV = 'N'").Rows(0)(0)))
         Dim f As Dictionary(Of String, Decimal) = Figures(1, "T11")
         Assert.Equal(Enumerable.Range(1, 4).Sum(Function(d) Fig(f, 2, d)), Fig(f, 2, 0))
         For d As Integer = 0 To 5
@@ -236,27 +175,27 @@ Public Class AnnualMenuTest
     <Fact>
     Public Sub 入力が済まないうちの更新処理は断る()
         Dim web As WebSession = OpenMenu(2)
-        SelectMode(web, "処理2")
+        web.SelectRadio("処理", "処理2")
         Dim html As String = web.PostBack("一括処理")
         Assert.EndsWith("/BRINOVAN/TNMENU.aspx", web.Url)
-        Assert.Contains("入力処理が終了していません！\n入力処理を行って下さい。", Alerts(html))
+        Assert.Contains("入力処理が終了していません！\n入力処理を行って下さい。", WebSession.Alerts(html))
     End Sub
 
     <Fact>
     Public Sub 退職振替印は選んだ区分の整理簿をPDFで返す()
         Dim web As WebSession = OpenMenu(1)
-        SelectMode(web, "処理3")
+        web.SelectRadio("処理", "処理3")
         web.PostBack("退職01")
         web.GetPage("/BRINOVAN/退職振替印.aspx")
         Assert.StartsWith("application/pdf", web.ContentType.ToLower)
-        Assert.Contains("10000 100 8000", PdfText(web.Body))
+        Assert.Contains("10000 100 8000", web.PdfText())
     End Sub
 
     <Fact>
     Public Sub ヘルプは年次の説明書を開く()
         Dim web As WebSession = OpenMenu(1)
         Dim html As String = web.PostBack("ヘルプ")
-        Assert.Contains("PDF/HELP_PELNENIA02.pdf", Opened(html))
+        Assert.Contains("PDF/HELP_PELNENIA02.pdf", WebSession.Opened(html))
         web.GetPage("/BRINOVAN/PDF/HELP_PELNENIA02.pdf")
         Assert.StartsWith("application/pdf", web.ContentType.ToLower)
     End Sub

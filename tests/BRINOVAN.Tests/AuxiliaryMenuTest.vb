@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text.RegularExpressions
 Imports BRINOVAN
 
 ''' <summary>
@@ -12,90 +11,23 @@ Public Class AuxiliaryMenuTest
     Private Shared ReadOnly 年度 As String = New Date(Today.AddMonths(-5).Year, 1, 1).ToString("yyyy/MM/dd")
     Private Shared ReadOnly 前年度 As String = New Date(Today.AddMonths(-5).Year - 1, 1, 1).ToString("yyyy/MM/dd")
 
+    ''' <summary>TMENU の マスタ から 補助MENU を開く。</summary>
     Private Shared Function 補助MENU(ByVal hcd As Integer) As WebSession
         Dim web As New WebSession
-        web.SignIn(TMENUTest.KlParam(hcd))
-        web.GetPage("/BRINOVAN/TMENU.aspx")
-        Post(web, "マスタ")
-        Assert.Contains("/BRINOVAN/補助MENU.aspx", Uri.UnescapeDataString(web.Url))
+        web.OpenFromTMENU(hcd, "マスタ", "補助MENU.aspx")
         Return web
-    End Function
-
-    ''' <summary>
-    ''' ポストバック。Response.Redirect の Location は UTF-8 のまま返り、HttpWebResponse はそれを Latin-1 として
-    ''' 読む（補助MENU.aspx が è£å©MENU.aspx になり 404）：ブラウザと同じく UTF-8 として読み直して開く。
-    ''' </summary>
-    Private Shared Function Post(ByVal web As WebSession, ByVal button As String, Optional ByVal values As Dictionary(Of String, String) = Nothing) As String
-        Dim html As String = web.PostBack(button, values)
-        If web.Status = 404 Then
-            Dim path As String = New Uri(web.Url).AbsolutePath
-            Dim raw As String = Uri.UnescapeDataString(path)
-            If raw.All(Function(c) AscW(c) <= &HFF) Then
-                Dim utf8 As String = Encoding.UTF8.GetString(raw.Select(Function(c) CByte(AscW(c))).ToArray())
-                If utf8 <> raw Then html = web.GetPage(utf8)
-            End If
-        End If
-        Return html
-    End Function
-
-    Private Shared Function Alerts(ByVal html As String) As String
-        Return String.Join("|", Regex.Matches(html, "alert\('([^']*)'").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
-    End Function
-
-    Private Shared Function Field(ByVal html As String, ByVal name As String) As String
-        Dim m As Match = Regex.Match(html, "<input[^>]*\sname=""" & Regex.Escape(name) & """[^>]*>")
-        If Not m.Success Then Return Nothing
-        Dim v As Match = Regex.Match(m.Value, "\svalue=""([^""]*)""")
-        Return If(v.Success, WebUtility.HtmlDecode(v.Groups(1).Value), "")
-    End Function
-
-    Private Shared Function Sql(ByVal text As String) As Object
-        Dim db As New OdbcDatabase
-        db.Connect("kokuho", "kokuho", "kokuho", -1)
-        Try
-            Dim ds As DataSet = db.ExecuteSql3(text, -1)
-            If ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then Return Nothing
-            Return ds.Tables(0).Rows(0)(0)
-        Finally
-            db.Disconnect()
-        End Try
-    End Function
-
-    Private Shared Sub Exec(ByVal text As String)
-        Dim db As New OdbcDatabase
-        db.Connect("kokuho", "kokuho", "kokuho", -1)
-        Try
-            db.ExecuteSql(text, -1)
-        Finally
-            db.Disconnect()
-        End Try
-    End Sub
-
-    ''' <summary>選択画面（別窓）を同じセッションで開き、行を選んで、呼出し元の画面を送り直す（window.opener.form1.submit()）。</summary>
-    Private Shared Function 選ぶ(ByVal opener As WebSession, ByVal row As Integer) As String
-        Assert.Contains("window.open('選択画面.aspx'", opener.Html)
-        Dim popup As New WebSession
-        For Each kv In opener.Cookies
-            popup.Cookies(kv.Key) = kv.Value
-        Next
-        Dim list As String = popup.GetPage("/BRINOVAN/選択画面.aspx")
-        Dim picked As String = Post(popup, "", New Dictionary(Of String, String) From {
-            {"__EVENTTARGET", "GridView1"}, {"__EVENTARGUMENT", "Select$" & row}})
-        Assert.Contains("window.opener.form1.submit();", picked)
-        Post(opener, "")
-        Return list
     End Function
 
     <Fact>
     Public Sub マスタから補助MENUが開きボタンが各画面とヘルプとTMENUへ移る()
         For Each pair In {({"変更申請コード", "変更設定01.aspx"}), ({"実績報告コード", "実績設定01.aspx"}), ({"データ入出力", "CSV_ATMN.aspx"}), ({"終了", "TMENU.aspx"})}
             Dim web As WebSession = 補助MENU(1)
-            Dim html As String = Post(web, pair(0))
+            Dim html As String = web.PostBack(pair(0))
             Assert.Contains("/BRINOVAN/" & pair(1), Uri.UnescapeDataString(web.Url))
             Assert.Contains("秋田市", html)
         Next
         Dim help As WebSession = 補助MENU(1)
-        Assert.Contains("window.open('PDF/HELP_PELNENIA05.pdf'", Post(help, "ヘルプ"))
+        Assert.Contains("window.open('PDF/HELP_PELNENIA05.pdf'", help.PostBack("ヘルプ"))
         help.GetPage("/BRINOVAN/PDF/HELP_PELNENIA05.pdf")
         Assert.Equal(200, help.Status)
         Assert.Contains("pdf", help.ContentType)
@@ -112,27 +44,27 @@ Public Class AuxiliaryMenuTest
 
     <Fact>
     Public Sub 地単事業名と被保険者数は行の無い保険者に今年度の行を作ってから開く()
-        Exec("delete from 地単事業名 where TCD = 5 and HCD = 3")
+        WebSession.Execute("delete from 地単事業名 where TCD = 5 and HCD = 3")
         Try
             Dim web As WebSession = 補助MENU(3)
-            Dim html As String = Post(web, "地単事業名")
+            Dim html As String = web.PostBack("地単事業名")
             Assert.Contains("/BRINOVAN/事業登録.aspx", Uri.UnescapeDataString(web.Url))
             ' 事業M の 9 行から
-            Assert.Equal(9, CInt(Sql("select count(*) from 地単事業名 where TCD = 5 and HCD = 3")))
-            Assert.Equal("高齢身体障害者医療", Field(html, "事業名01"))
-            Post(web, "戻るボタン")
+            Assert.Equal(9, CInt(WebSession.Scalar("select count(*) from 地単事業名 where TCD = 5 and HCD = 3")))
+            Assert.Equal("高齢身体障害者医療", WebSession.InputValue(html, "事業名01"))
+            web.PostBack("戻るボタン")
 
-            html = Post(web, "被保険者数")
+            html = web.PostBack("被保険者数")
             Assert.Contains("/BRINOVAN/基本設定.aspx", Uri.UnescapeDataString(web.Url))
             ' 地単事業名の 9 行から、数は 0 で
-            Assert.Equal(9, CInt(Sql("select count(*) from 地単事業設定 where TCD = 5 and HCD = 3 and NENDO = '" & 年度 & "'")))
-            Assert.Equal("乳幼児医療", Sql("select 事業名 from 地単事業設定 where TCD = 5 and HCD = 3 and NO = 3 and NENDO = '" & 年度 & "'"))
-            Assert.Equal("乳幼児医療", Field(html, "事業名03"))
+            Assert.Equal(9, CInt(WebSession.Scalar("select count(*) from 地単事業設定 where TCD = 5 and HCD = 3 and NENDO = '" & 年度 & "'")))
+            Assert.Equal("乳幼児医療", WebSession.Scalar("select 事業名 from 地単事業設定 where TCD = 5 and HCD = 3 and NO = 3 and NENDO = '" & 年度 & "'"))
+            Assert.Equal("乳幼児医療", WebSession.InputValue(html, "事業名03"))
         Finally
             ' 元の行（db/seed.sql と db/37_aux.sql：事業M と同じ名前）に戻す
-            Exec("delete from 地単事業設定 where TCD = 5 and HCD = 3")
-            Exec("delete from 地単事業名 where TCD = 5 and HCD = 3")
-            Exec("insert into 地単事業名 (TCD, HCD, NO, CD, 事業名) select 5, 3, NO, CD, 事業名 from 事業M")
+            WebSession.Execute("delete from 地単事業設定 where TCD = 5 and HCD = 3")
+            WebSession.Execute("delete from 地単事業名 where TCD = 5 and HCD = 3")
+            WebSession.Execute("insert into 地単事業名 (TCD, HCD, NO, CD, 事業名) select 5, 3, NO, CD, 事業名 from 事業M")
         End Try
     End Sub
 
@@ -140,23 +72,23 @@ Public Class AuxiliaryMenuTest
     Public Sub 事業登録は事業名を登録し数値でないコードは断る()
         Dim web As WebSession = 補助MENU(2)
         Try
-            Dim html As String = Post(web, "地単事業名")
+            Dim html As String = web.PostBack("地単事業名")
             Assert.Contains("/BRINOVAN/事業登録.aspx", Uri.UnescapeDataString(web.Url))
-            Assert.Equal("乳幼児医療", Field(html, "事業名03"))
+            Assert.Equal("乳幼児医療", WebSession.InputValue(html, "事業名03"))
 
-            html = Post(web, "登録ボタン", New Dictionary(Of String, String) From {{"BusinessCode03", "１２"}, {"事業名03", "子ども医療"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
-            Assert.Equal("子ども医療", Sql("select 事業名 from 地単事業名 where TCD = 5 and HCD = 2 and NO = 3"))
-            Assert.Equal(12, CInt(Sql("select CD from 地単事業名 where TCD = 5 and HCD = 2 and NO = 3")))
+            html = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"BusinessCode03", "１２"}, {"事業名03", "子ども医療"}})
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
+            Assert.Equal("子ども医療", WebSession.Scalar("select 事業名 from 地単事業名 where TCD = 5 and HCD = 2 and NO = 3"))
+            Assert.Equal(12, CInt(WebSession.Scalar("select CD from 地単事業名 where TCD = 5 and HCD = 2 and NO = 3")))
 
-            html = Post(web, "登録ボタン", New Dictionary(Of String, String) From {{"BusinessCode04", "ab"}, {"事業名04", "書かれない"}})
-            Assert.Contains("入力内容を確認して下さい。", Alerts(html))
-            Assert.Equal("母子家庭等医療", Sql("select 事業名 from 地単事業名 where TCD = 5 and HCD = 2 and NO = 4"))
+            html = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"BusinessCode04", "ab"}, {"事業名04", "書かれない"}})
+            Assert.Contains("入力内容を確認して下さい。", WebSession.Alerts(html))
+            Assert.Equal("母子家庭等医療", WebSession.Scalar("select 事業名 from 地単事業名 where TCD = 5 and HCD = 2 and NO = 4"))
 
-            Post(web, "戻るボタン")
+            web.PostBack("戻るボタン")
             Assert.Contains("/BRINOVAN/補助MENU.aspx", Uri.UnescapeDataString(web.Url))
         Finally
-            Exec("update 地単事業名 set CD = 3, 事業名 = '乳幼児医療' where TCD = 5 and HCD = 2 and NO = 3")
+            WebSession.Execute("update 地単事業名 set CD = 3, 事業名 = '乳幼児医療' where TCD = 5 and HCD = 2 and NO = 3")
         End Try
     End Sub
 
@@ -164,26 +96,26 @@ Public Class AuxiliaryMenuTest
     Public Sub 基本設定は被保険者数を登録して給付割合を算出し数値でない数は断る()
         Dim web As WebSession = 補助MENU(2)
         Try
-            Dim html As String = Post(web, "被保険者数")
+            Dim html As String = web.PostBack("被保険者数")
             Assert.Contains("/BRINOVAN/基本設定.aspx", Uri.UnescapeDataString(web.Url))
 
-            html = Post(web, "登録ボタン", New Dictionary(Of String, String) From {
+            html = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {
                 {"一般被保険者数", "50,000"}, {"地単被保険者数101", "1,500"}, {"現物償還区分01", "1"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
-            Assert.Equal(50000, CInt(Sql("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
-            Assert.Equal(1500, CInt(Sql("select 地単被保険者数01 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
+            Assert.Equal(50000, CInt(WebSession.Scalar("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
+            Assert.Equal(1500, CInt(WebSession.Scalar("select 地単被保険者数01 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
             ' 1,500 / 50,000 × 100
-            Assert.Equal(3D, CDec(Sql("select 地単給付割合 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
-            Assert.Equal("3.000", Field(html, "地単給付割合"))
+            Assert.Equal(3D, CDec(WebSession.Scalar("select 地単給付割合 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
+            Assert.Equal("3.000", WebSession.InputValue(html, "地単給付割合"))
 
-            html = Post(web, "登録ボタン", New Dictionary(Of String, String) From {{"一般被保険者数", "abc"}})
-            Assert.Contains("入力内容を確認して下さい。", Alerts(html))
-            Assert.Equal(50000, CInt(Sql("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
+            html = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"一般被保険者数", "abc"}})
+            Assert.Contains("入力内容を確認して下さい。", WebSession.Alerts(html))
+            Assert.Equal(50000, CInt(WebSession.Scalar("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'")))
 
-            Post(web, "戻るボタン")
+            web.PostBack("戻るボタン")
             Assert.Contains("/BRINOVAN/補助MENU.aspx", Uri.UnescapeDataString(web.Url))
         Finally
-            Exec("update 地単事業設定 set 一般被保険者数 = 0, 地単被保険者数01 = 0, 地単給付割合 = 0, 現物償還区分 = 0, 該当１号２号区分 = 0 where TCD = 5 and HCD = 2 and NENDO = '" & 年度 & "'")
+            WebSession.Execute("update 地単事業設定 set 一般被保険者数 = 0, 地単被保険者数01 = 0, 地単給付割合 = 0, 現物償還区分 = 0, 該当１号２号区分 = 0 where TCD = 5 and HCD = 2 and NENDO = '" & 年度 & "'")
         End Try
     End Sub
 
@@ -191,35 +123,35 @@ Public Class AuxiliaryMenuTest
     Public Sub 前年転記は前年度の設定を今年度へ写し前年度が無ければ断る()
         Dim web As WebSession = 補助MENU(2)
         Try
-            Post(web, "被保険者数")
-            Dim html As String = Post(web, "前年転記")
-            Assert.Equal("", Alerts(html))
-            Assert.Equal("48,000", Field(html, "一般被保険者数"))
-            Assert.Equal("930", Field(html, "地単被保険者数101"))
-            Assert.Equal(48000, CInt(Sql("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 9 and NENDO = '" & 年度 & "'")))
-            Assert.Equal(410, CInt(Sql("select 地単被保険者数01 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 2 and NENDO = '" & 年度 & "'")))
-            Assert.Equal("01", Sql("select 変更申請_大CD from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'"))
+            web.PostBack("被保険者数")
+            Dim html As String = web.PostBack("前年転記")
+            Assert.Equal("", WebSession.Alerts(html))
+            Assert.Equal("48,000", WebSession.InputValue(html, "一般被保険者数"))
+            Assert.Equal("930", WebSession.InputValue(html, "地単被保険者数101"))
+            Assert.Equal(48000, CInt(WebSession.Scalar("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 9 and NENDO = '" & 年度 & "'")))
+            Assert.Equal(410, CInt(WebSession.Scalar("select 地単被保険者数01 from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 2 and NENDO = '" & 年度 & "'")))
+            Assert.Equal("01", WebSession.Scalar("select 変更申請_大CD from 地単事業設定 where TCD = 5 and HCD = 2 and NO = 1 and NENDO = '" & 年度 & "'"))
         Finally
-            Exec("update 地単事業設定 set 一般被保険者数 = 0, 地単被保険者数01 = 0, 地単被保険者数02 = 0, 地単給付割合 = 0, 変更申請_大CD = '', 変更申請_中CD = '', 実績報告_大CD = '', 実績報告_中CD = '', 該当１号２号区分 = 0, 給付割合01 = 0 where TCD = 5 and HCD = 2 and NENDO = '" & 年度 & "'")
+            WebSession.Execute("update 地単事業設定 set 一般被保険者数 = 0, 地単被保険者数01 = 0, 地単被保険者数02 = 0, 地単給付割合 = 0, 変更申請_大CD = '', 変更申請_中CD = '', 実績報告_大CD = '', 実績報告_中CD = '', 該当１号２号区分 = 0, 給付割合01 = 0 where TCD = 5 and HCD = 2 and NENDO = '" & 年度 & "'")
         End Try
 
         Dim none As WebSession = 補助MENU(1)
-        Post(none, "被保険者数")
-        Assert.Contains("前年度の「被保険者数等設定」が作成されておりません。", Alerts(Post(none, "前年転記")))
+        none.PostBack("被保険者数")
+        Assert.Contains("前年度の「被保険者数等設定」が作成されておりません。", WebSession.Alerts(none.PostBack("前年転記")))
     End Sub
 
     Private Shared ReadOnly 行4 As String = " where TCD = 5 and HCD = 1 and NO = 4 and NENDO = '" & 年度 & "'"
 
     ''' <summary>保険者 001 の今年度の行 4 のコード（column_大CD, column_中CD）を置き、終わったら元へ戻す。</summary>
     Private Shared Sub 行4で(ByVal column As String, ByVal 大CD As String, ByVal 中CD As String, ByVal body As Action)
-        Dim 元大 As String = CStr(Sql("select " & column & "_大CD from 地単事業設定" & 行4))
-        Dim 元中 As String = CStr(Sql("select " & column & "_中CD from 地単事業設定" & 行4))
-        Dim 元小 As String = CStr(Sql("select " & column & "_小CD01 from 地単事業設定" & 行4))
+        Dim 元大 As String = CStr(WebSession.Scalar("select " & column & "_大CD from 地単事業設定" & 行4))
+        Dim 元中 As String = CStr(WebSession.Scalar("select " & column & "_中CD from 地単事業設定" & 行4))
+        Dim 元小 As String = CStr(WebSession.Scalar("select " & column & "_小CD01 from 地単事業設定" & 行4))
         Try
-            Exec("update 地単事業設定 set " & column & "_大CD = '" & 大CD & "', " & column & "_中CD = '" & 中CD & "'" & 行4)
+            WebSession.Execute("update 地単事業設定 set " & column & "_大CD = '" & 大CD & "', " & column & "_中CD = '" & 中CD & "'" & 行4)
             body()
         Finally
-            Exec("update 地単事業設定 set " & column & "_大CD = '" & 元大 & "', " & column & "_中CD = '" & 元中 & "', " & column & "_小CD01 = '" & 元小 & "'" & 行4)
+            WebSession.Execute("update 地単事業設定 set " & column & "_大CD = '" & 元大 & "', " & column & "_中CD = '" & 元中 & "', " & column & "_小CD01 = '" & 元小 & "'" & 行4)
         End Try
     End Sub
 
@@ -228,38 +160,38 @@ Public Class AuxiliaryMenuTest
         行4で(column, "01", "02",
             Sub()
                 Dim web As WebSession = 補助MENU(1)
-                Dim html As String = Post(web, button)
+                Dim html As String = web.PostBack(button)
                 Assert.Contains("/BRINOVAN/" & page, Uri.UnescapeDataString(web.Url))
-                Assert.Equal("01", Field(html, "大CD04"))
-                Assert.Equal("療養の給付等", Field(html, "大区分名04"))
-                Assert.Equal("老人医療", Field(html, "中区分名04"))
+                Assert.Equal("01", WebSession.InputValue(html, "大CD04"))
+                Assert.Equal("療養の給付等", WebSession.InputValue(html, "大区分名04"))
+                Assert.Equal("老人医療", WebSession.InputValue(html, "中区分名04"))
 
-                Post(web, "コード設定04")
-                Dim list As String = 選ぶ(web, 1)
+                web.PostBack("コード設定04")
+                Dim list As String = web.ChooseOnSelectionScreen(1)
                 Assert.Contains("療養の給付等", list)
                 Assert.Contains("高額療養費", list)
-                Assert.Equal("02", Field(web.Html, "大CD04"))
-                Assert.Equal("高額療養費", Field(web.Html, "大区分名04"))
+                Assert.Equal("02", WebSession.InputValue(web.Html, "大CD04"))
+                Assert.Equal("高額療養費", WebSession.InputValue(web.Html, "大区分名04"))
 
                 ' 大区分を選ぶと、その大区分の中区分の選択画面が続いて開く
-                list = 選ぶ(web, 0)
+                list = web.ChooseOnSelectionScreen(0)
                 Assert.Contains("高額療養", list)
-                Assert.Equal("01", Field(web.Html, "中CD04"))
-                Assert.Equal("高額療養", Field(web.Html, "中区分名04"))
+                Assert.Equal("01", WebSession.InputValue(web.Html, "中CD04"))
+                Assert.Equal("高額療養", WebSession.InputValue(web.Html, "中区分名04"))
 
-                html = Post(web, "登録ボタン")
-                Assert.Contains("入力したデータを登録しました。", Alerts(html))
-                Assert.Equal("02", Sql("select " & column & "_大CD from 地単事業設定" & 行4))
-                Assert.Equal("01", Sql("select " & column & "_中CD from 地単事業設定" & 行4))
+                html = web.PostBack("登録ボタン")
+                Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
+                Assert.Equal("02", WebSession.Scalar("select " & column & "_大CD from 地単事業設定" & 行4))
+                Assert.Equal("01", WebSession.Scalar("select " & column & "_中CD from 地単事業設定" & 行4))
 
-                Post(web, "戻るボタン")
+                web.PostBack("戻るボタン")
                 Assert.Contains("/BRINOVAN/補助MENU.aspx", Uri.UnescapeDataString(web.Url))
             End Sub)
 
         ' 今年度の設定行が無い保険者では、登録は更新する行が無いと断る
         Dim none As WebSession = 補助MENU(3)
-        Post(none, button)
-        Assert.Contains("他のユーザが処理しました。メニューに戻ってください。", Alerts(Post(none, "登録ボタン")))
+        none.PostBack(button)
+        Assert.Contains("他のユーザが処理しました。メニューに戻ってください。", WebSession.Alerts(none.PostBack("登録ボタン")))
     End Sub
 
     <Fact>
@@ -277,15 +209,15 @@ Public Class AuxiliaryMenuTest
         行4で("変更申請", "01", "01",
             Sub()
                 Dim web As WebSession = 補助MENU(1)
-                Post(web, "変更申請コード")
-                Post(web, "調整率設定41")
+                web.PostBack("変更申請コード")
+                web.PostBack("調整率設定41")
                 ' 大CD 01・中CD 01 の小CD 01-10（db/37_aux.sql）、調整率の順
-                Dim list As String = 選ぶ(web, 0)
+                Dim list As String = web.ChooseOnSelectionScreen(0)
                 Assert.Contains("0.9720", list)
                 Assert.Contains("0.9860", list)
                 Assert.DoesNotContain("0.9910", list)
-                Assert.Equal("02", Field(web.Html, "小CD104"))
-                Assert.Equal("0.9720", Field(web.Html, "調整率104").Trim())
+                Assert.Equal("02", WebSession.InputValue(web.Html, "小CD104"))
+                Assert.Equal("0.9720", WebSession.InputValue(web.Html, "調整率104").Trim())
             End Sub)
     End Sub
 
@@ -293,7 +225,7 @@ Public Class AuxiliaryMenuTest
 
     Private Shared Function CSV_ATMN(ByVal hcd As Integer) As WebSession
         Dim web As WebSession = 補助MENU(hcd)
-        Post(web, "データ入出力")
+        web.PostBack("データ入出力")
         Assert.Contains("地単データの出力処理を行います。", web.Html)
         Return web
     End Function
@@ -301,21 +233,21 @@ Public Class AuxiliaryMenuTest
     ''' <summary>確認（Button2）を、処理（hidden）が決まるまで押す。</summary>
     Private Shared Sub 確認する(ByVal web As WebSession, ByVal 処理 As String)
         For i As Integer = 1 To 4
-            If Field(web.Html, "処理") = 処理 Then Return
-            Post(web, "Button2")
+            If WebSession.InputValue(web.Html, "処理") = 処理 Then Return
+            web.PostBack("Button2")
         Next
-        Assert.Equal(処理, Field(web.Html, "処理"))
+        Assert.Equal(処理, WebSession.InputValue(web.Html, "処理"))
     End Sub
 
     ''' <summary>出力：事業年報保険者 → 確認 → 実行（Button3）→ ダウンロード（Button3）。LZH の中身を返す。</summary>
     Private Shared Function 出力する(ByVal web As WebSession) As Byte()
-        Post(web, "事業年報保険者")
+        web.PostBack("事業年報保険者")
         Assert.Contains("出力してもよろしいですか", web.Html)
         確認する(web, "出力市町村")
-        Post(web, "Button3")
-        Assert.Equal("", Field(web.Html, "MSG_STR"))
-        Assert.Equal("ダウンロード", Field(web.Html, "処理"))
-        Post(web, "Button3")
+        web.PostBack("Button3")
+        Assert.Equal("", WebSession.InputValue(web.Html, "MSG_STR"))
+        Assert.Equal("ダウンロード", WebSession.InputValue(web.Html, "処理"))
+        web.PostBack("Button3")
         Assert.Equal("application/octet-stream", web.ContentType)
         Return web.Body
     End Function
@@ -341,43 +273,9 @@ Public Class AuxiliaryMenuTest
 
     ''' <summary>入力：入出2 を選び、ファイルを付けて事業年報保険者を送る（ファイル付きのフォームは multipart/form-data）。</summary>
     Private Shared Sub 入力ファイルを送る(ByVal web As WebSession, ByVal fileName As String, ByVal data As Byte())
-        Post(web, "", New Dictionary(Of String, String) From {{"__EVENTTARGET", "入出2"}, {"入出", "入出2"}})
+        web.SelectRadio("入出", "入出2")
         Assert.Contains("地単データの入力処理を行います。", web.Html)
-        Dim fields As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(web.Html, "<input[^>]*>", RegexOptions.IgnoreCase)
-            Dim name As Match = Regex.Match(m.Value, "\sname=""([^""]*)""")
-            If Not name.Success Then Continue For
-            Dim type As String = Regex.Match(m.Value, "\stype=""([^""]*)""").Groups(1).Value.ToLower
-            If type = "submit" OrElse type = "file" Then Continue For
-            If type = "radio" AndAlso Not m.Value.Contains("checked") Then Continue For
-            Dim value As Match = Regex.Match(m.Value, "\svalue=""([^""]*)""")
-            fields(name.Groups(1).Value) = WebUtility.HtmlDecode(value.Groups(1).Value)
-        Next
-        fields("事業年報保険者") = "事業年報保険者"
-        Dim boundary As String = "----aux" & Guid.NewGuid().ToString("N")
-        Dim body As New MemoryStream
-        Dim put = Sub(s As String)
-                      Dim b As Byte() = Encoding.UTF8.GetBytes(s)
-                      body.Write(b, 0, b.Length)
-                  End Sub
-        For Each kv In fields
-            put("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & kv.Key & """" & vbCrLf & vbCrLf & kv.Value & vbCrLf)
-        Next
-        put("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""FileUp市""; filename=""" & fileName & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
-        body.Write(data, 0, data.Length)
-        put(vbCrLf & "--" & boundary & "--" & vbCrLf)
-
-        Dim req As HttpWebRequest = CType(WebRequest.Create(New Uri(New Uri(web.Url), "CSV_ATMN.aspx")), HttpWebRequest)
-        req.Method = "POST"
-        req.ContentType = "multipart/form-data; boundary=" & boundary
-        req.Headers("Cookie") = String.Join("; ", web.Cookies.Select(Function(kv) kv.Key & "=" & kv.Value))
-        Dim bytes As Byte() = body.ToArray()
-        Using s = req.GetRequestStream() : s.Write(bytes, 0, bytes.Length) : End Using
-        Using res As HttpWebResponse = CType(req.GetResponse(), HttpWebResponse)
-            Using r As New StreamReader(res.GetResponseStream(), Encoding.UTF8)
-                web.Html = r.ReadToEnd()
-            End Using
-        End Using
+        web.PostFile("事業年報保険者", Nothing, "FileUp市", fileName, "application/octet-stream", data)
     End Sub
 
     <Fact>
@@ -393,20 +291,20 @@ Public Class AuxiliaryMenuTest
     Public Sub CSV_ATMNの入力は出力したLZHを読み込んで行を戻す()
         Dim lzh As Byte() = 出力する(CSV_ATMN(1))
         Try
-            Exec("update 地単事業名 set 事業名 = '書換え' where TCD = 5 and HCD = 1 and NO = 7")
-            Exec("update 地単事業設定 set 一般被保険者数 = 1 where TCD = 5 and HCD = 1 and NO = 1 and NENDO = '" & 年度 & "'")
+            WebSession.Execute("update 地単事業名 set 事業名 = '書換え' where TCD = 5 and HCD = 1 and NO = 7")
+            WebSession.Execute("update 地単事業設定 set 一般被保険者数 = 1 where TCD = 5 and HCD = 1 and NO = 1 and NENDO = '" & 年度 & "'")
             Dim web As WebSession = CSV_ATMN(1)
             入力ファイルを送る(web, "titan_data.lzh", lzh)
-            Assert.Equal("", Field(web.Html, "MSG_STR"))
+            Assert.Equal("", WebSession.InputValue(web.Html, "MSG_STR"))
             Assert.Contains("地単データの入力処理を行います。", web.Html)
             確認する(web, "読込処理")
-            Post(web, "Button3")
-            Assert.Equal("「地単事業」データ入力処理が完了しました。", Field(web.Html, "MSG_STR"))
-            Assert.Equal("その他", Sql("select 事業名 from 地単事業名 where TCD = 5 and HCD = 1 and NO = 7"))
-            Assert.Equal(52000, CInt(Sql("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 1 and NO = 1 and NENDO = '" & 年度 & "'")))
+            web.PostBack("Button3")
+            Assert.Equal("「地単事業」データ入力処理が完了しました。", WebSession.InputValue(web.Html, "MSG_STR"))
+            Assert.Equal("その他", WebSession.Scalar("select 事業名 from 地単事業名 where TCD = 5 and HCD = 1 and NO = 7"))
+            Assert.Equal(52000, CInt(WebSession.Scalar("select 一般被保険者数 from 地単事業設定 where TCD = 5 and HCD = 1 and NO = 1 and NENDO = '" & 年度 & "'")))
         Finally
-            Exec("update 地単事業名 set 事業名 = 'その他' where TCD = 5 and HCD = 1 and NO = 7")
-            Exec("update 地単事業設定 set 一般被保険者数 = 52000 where TCD = 5 and HCD = 1 and NO = 1 and NENDO = '" & 年度 & "'")
+            WebSession.Execute("update 地単事業名 set 事業名 = 'その他' where TCD = 5 and HCD = 1 and NO = 7")
+            WebSession.Execute("update 地単事業設定 set 一般被保険者数 = 52000 where TCD = 5 and HCD = 1 and NO = 1 and NENDO = '" & 年度 & "'")
         End Try
     End Sub
 
@@ -414,36 +312,36 @@ Public Class AuxiliaryMenuTest
     Public Sub CSV_ATMNの入力はLZHでないファイルと他の保険者のデータを断りButton4で送ったファイルを消す()
         Dim web As WebSession = CSV_ATMN(2)
         入力ファイルを送る(web, "titan_data.csv", {1, 2, 3})
-        Assert.Equal("入力ファイルには、圧縮ファイル（拡張子：ＬＺＨ）を指定して下さい。", Field(web.Html, "MSG_STR"))
+        Assert.Equal("入力ファイルには、圧縮ファイル（拡張子：ＬＺＨ）を指定して下さい。", WebSession.InputValue(web.Html, "MSG_STR"))
 
         ' 保険者 001 の出力を 002 で読み込む
         Dim lzh As Byte() = 出力する(CSV_ATMN(1))
         web = CSV_ATMN(2)
         入力ファイルを送る(web, "titan_data.lzh", lzh)
         確認する(web, "読込処理")
-        Post(web, "Button3")
-        Assert.Equal("対象保険者のデータではありません。", Field(web.Html, "MSG_STR"))
+        web.PostBack("Button3")
+        Assert.Equal("対象保険者のデータではありません。", WebSession.InputValue(web.Html, "MSG_STR"))
 
         ' LZH でない中身は展開できない
         web = CSV_ATMN(1)
         入力ファイルを送る(web, "titan_data.lzh", Encoding.ASCII.GetBytes("not an archive"))
         確認する(web, "読込処理")
-        Post(web, "Button3")
-        Assert.Equal("ファイルの解凍に失敗しました。", Field(web.Html, "MSG_STR"))
+        web.PostBack("Button3")
+        Assert.Equal("ファイルの解凍に失敗しました。", WebSession.InputValue(web.Html, "MSG_STR"))
 
         ' 送ったファイルを Button4 で消すと、読込処理は読むファイルが無い
         web = CSV_ATMN(1)
         入力ファイルを送る(web, "titan_data.lzh", lzh)
-        Post(web, "Button4")
+        web.PostBack("Button4")
         確認する(web, "読込処理")
-        Post(web, "Button3")
-        Assert.Contains("Nothing Session", Field(web.Html, "MSG_STR"))
+        web.PostBack("Button3")
+        Assert.Contains("Nothing Session", WebSession.InputValue(web.Html, "MSG_STR"))
     End Sub
 
     <Fact>
     Public Sub CSV_ATMNの終了は補助MENUへ戻る()
         Dim web As WebSession = CSV_ATMN(1)
-        Post(web, "終了")
+        web.PostBack("終了")
         Assert.Contains("/BRINOVAN/補助MENU.aspx", Uri.UnescapeDataString(web.Url))
     End Sub
 

@@ -1,4 +1,3 @@
-Imports System.Text.RegularExpressions
 Imports BRINOVAN
 
 ''' <summary>
@@ -10,20 +9,10 @@ Public Class CalculationMenuTest
 
     Private Const 年度 As String = "date_trunc('year', current_date - interval '5 months')::date"
 
-    Private Shared Function Query(ByVal sql As String) As DataTable
-        Dim db As New OdbcDatabase
-        db.Connect("kokuho", "kokuho", "kokuho", -1)
-        Try
-            Return db.ExecuteSql3(sql, -1).Tables(0)
-        Finally
-            db.Disconnect()
-        End Try
-    End Function
-
     Private Shared Function Scalar(ByVal sql As String) As Decimal
-        Dim t As DataTable = Query(sql)
-        If t.Rows.Count = 0 OrElse IsDBNull(t.Rows(0)(0)) Then Return 0
-        Return CDec(t.Rows(0)(0))
+        Dim v As Object = WebSession.Scalar(sql)
+        If v Is Nothing OrElse IsDBNull(v) Then Return 0
+        Return CDec(v)
     End Function
 
     ''' <summary>保険者 05-001 の月次の表 pSource の列 pCol を、年度の初めから pFrom～pTo か月目の月で DIV ごとに足した額。</summary>
@@ -32,70 +21,14 @@ Public Class CalculationMenuTest
                       " and TUKI between " & 年度 & " + interval '" & pFrom & " months' and " & 年度 & " + interval '" & pTo & " months'")
     End Function
 
-    ''' <summary>
-    ''' Response.Redirect の Location は UTF-8 のまま届き（ブラウザは UTF-8 として読む）、WebSession は Latin-1 として読むので、
-    ''' （Latin-1 の範囲の文字だけなら）UTF-8 に読み直して宛先を確かめ、行き着けなかったときはその宛先を開き直す。
-    ''' </summary>
-    Private Shared Function Arrive(ByVal web As WebSession, ByVal page As String) As String
-        Dim target As String = Uri.UnescapeDataString(web.Url)
-        If target.All(Function(ch) AscW(ch) < 256) Then target = Encoding.UTF8.GetString(Encoding.GetEncoding(28591).GetBytes(target))
-        Assert.EndsWith("/BRINOVAN/" & page, target)
-        ' 404（二重に符号化された宛先）か、その要求で FastCGI の応答が乱れた 502
-        For i As Integer = 1 To 3
-            If web.Status = 200 Then Exit For
-            web.GetPage("/BRINOVAN/" & page)
-        Next
-        Assert.Equal(200, web.Status)
-        Return web.Html
-    End Function
-
     ''' <summary>TMENU の 算出 から 算出MENU を開く。</summary>
     Private Shared Function OpenMenu(ByVal web As WebSession, Optional ByVal hcd As Integer = 1) As String
-        web.SignIn(TMENUTest.KlParam(hcd))
-        web.GetPage("/BRINOVAN/TMENU.aspx")
-        web.PostBack("算出")
-        Return Arrive(web, "算出MENU.aspx")
+        Return web.OpenFromTMENU(hcd, "算出", "算出MENU.aspx")
     End Function
 
     ''' <summary>種別 n のラジオを押す（AutoPostBack）。</summary>
     Private Shared Function 種別(ByVal web As WebSession, ByVal n As Integer) As String
-        Return web.PostBack("", New Dictionary(Of String, String) From {{"種別", "種別" & n}, {"__EVENTTARGET", "種別" & n}})
-    End Function
-
-    ''' <summary>応答の起動スクリプトが window.open で開く先。</summary>
-    Private Shared Function Opened(ByVal html As String) As List(Of String)
-        Return Regex.Matches(html, "window\.open\('([^']*)'").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
-    End Function
-
-    Private Shared Function Alerts(ByVal html As String) As String
-        Return String.Join(" / ", Regex.Matches(html, "alert\('([^']*)'\)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
-    End Function
-
-    ''' <summary>window.open で開いたページを同じセッションで取り、PDF ならその文字を返す。</summary>
-    Private Shared Function PdfOf(ByVal web As WebSession, ByVal page As String) As String
-        web.GetPage("/BRINOVAN/" & page)
-        Return PdfText(web)
-    End Function
-
-    ''' <summary>TPRINT.aspx?P=… を開き、起動スクリプトの代わりに自分へポストして出来た PDF の文字を返す。</summary>
-    Private Shared Function TprintPdf(ByVal web As WebSession, ByVal page As String) As String
-        web.GetPage("/BRINOVAN/" & page)
-        web.PostBack("")
-        Return PdfText(web)
-    End Function
-
-    Private Shared Function PdfText(ByVal web As WebSession) As String
-        Assert.True(web.Body.Length > 4 AndAlso Encoding.ASCII.GetString(web.Body, 0, 4) = "%PDF", "PDF でない: " & web.Url & " " & web.Html)
-        Dim psi As New System.Diagnostics.ProcessStartInfo("pdftotext", "- -") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
-            .StandardOutputEncoding = Encoding.UTF8}
-        Using p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
-            Dim reader = p.StandardOutput.ReadToEndAsync()
-            p.StandardInput.BaseStream.Write(web.Body, 0, web.Body.Length)
-            p.StandardInput.Close()
-            p.WaitForExit()
-            Return reader.Result
-        End Using
+        Return web.SelectRadio("種別", "種別" & n)
     End Function
 
     ''' <summary>チェック（種別1）で開く ﾁｪｯｸ表C画 に数字を入れて登録し、閉じる前の親画面の再送信までを行う。</summary>
@@ -104,7 +37,7 @@ Public Class CalculationMenuTest
         種別(web, 1)
         Dim menu As String = web.PostBack("チェック")
         Dim menuUrl As String = web.Url
-        Assert.Contains("ﾁｪｯｸ表C画.aspx", Opened(menu))
+        Assert.Contains("ﾁｪｯｸ表C画.aspx", WebSession.Opened(menu))
         web.GetPage("/BRINOVAN/ﾁｪｯｸ表C画.aspx")
         Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {
             {"N902", n902}, {"N903", n903}, {"N908", n908}, {"N909", n909}})
@@ -136,8 +69,8 @@ Public Class CalculationMenuTest
         OpenMenu(web)
         種別(web, n)
         Dim html As String = web.PostBack("算出表")
-        Assert.Equal("", Alerts(html))
-        Assert.Contains(print, Opened(html))
+        Assert.Equal("", WebSession.Alerts(html))
+        Assert.Contains(print, WebSession.Opened(html))
         ' 一般（DIV 1）の 計 の費用額 T11 は保険給付 T53 の、70現（DIV 3）の療養費の費用額 T411 は秋田療養費 RK272 の、その月々の和
         Dim w As String = " from " & table & " where NENDO = " & 年度 & " and TCD = 5 and HCD = 1"
         Dim t11 As Decimal = 月次の和("保険給付", "T53", 1, pFrom, pTo)
@@ -145,7 +78,7 @@ Public Class CalculationMenuTest
         Assert.Equal(t11, Scalar("select T11" & w & " and DIV = 1"))
         Assert.Equal(月次の和("秋田療養費", "RK272", 3, pFrom, pTo), Scalar("select T411" & w & " and DIV = 3"))
         Assert.Equal(5, CInt(Scalar("select count(*)" & w)))
-        Dim pdf As String = PdfOf(web, print)
+        Dim pdf As String = web.GetPdf(print)
         Assert.Contains(Replace(print, ".aspx", ""), pdf)
         Assert.Contains(CLng(t11).ToString(), pdf)
         Assert.Contains("秋田市", pdf)
@@ -158,8 +91,8 @@ Public Class CalculationMenuTest
         OpenMenu(web, 3)
         種別(web, 2)
         Dim html As String = web.PostBack("算出表")
-        Assert.Contains("の「退職被保険者振替整理簿」が入力されておりません。確認してください。", Alerts(html))
-        Assert.Empty(Opened(html))
+        Assert.Contains("の「退職被保険者振替整理簿」が入力されておりません。確認してください。", WebSession.Alerts(html))
+        Assert.Empty(WebSession.Opened(html))
         Assert.Equal(0, CInt(Scalar("select count(*) from 算出表B where TCD = 5 and HCD = 3")))
     End Sub
 
@@ -172,14 +105,14 @@ Public Class CalculationMenuTest
         種別(web, n)
         web.PostBack("算出表")
         Dim html As String = web.PostBack("チェック")
-        Assert.Equal("", Alerts(html))
-        Assert.Contains(print, Opened(html))
+        Assert.Equal("", WebSession.Alerts(html))
+        Assert.Contains(print, WebSession.Opened(html))
         ' 補助表の T11 は算出表の T11 の全 DIV の和
         Dim w As String = " where NENDO = " & 年度 & " and TCD = 5 and HCD = 1"
         Dim t11 As Decimal = Scalar("select sum(T11) from " & table & w)
         Assert.True(t11 > 0)
         Assert.Equal(t11, Scalar("select T11 from " & check & w))
-        Dim pdf As String = TprintPdf(web, print)
+        Dim pdf As String = web.OpenTPrint(print).PdfText()
         Assert.Contains(report, pdf)
         Assert.Contains(CLng(t11).ToString(), pdf)
     End Sub
@@ -195,10 +128,10 @@ Public Class CalculationMenuTest
         ' ﾁｪｯｸ表C画 の ②③⑥⑦ は ALL_WK に（全角の数字も半角に直して）、補助表Ｃには T902 ほかとして入る
         Assert.Equal(1234D, Scalar("select SUUJI01 from ALL_WK" & k & " and DIV = 0"))
         Assert.Equal(1213D, Scalar("select SUUJI04 from ALL_WK" & k & " and DIV = 0"))
-        Assert.Contains("TPRINT.aspx?P=TCC", Opened(html))
+        Assert.Contains("TPRINT.aspx?P=TCC", WebSession.Opened(html))
         Assert.Equal(1234D, Scalar("select T902 from ﾁｪｯｸ表C" & k))
         Assert.Equal(Scalar("select sum(T11) from 算出表C" & k), Scalar("select T11 from ﾁｪｯｸ表C" & k))
-        Dim pdf As String = TprintPdf(web, "TPRINT.aspx?P=TCC")
+        Dim pdf As String = web.OpenTPrint("TPRINT.aspx?P=TCC").PdfText()
         Assert.Contains("ﾁｪｯｸ表C2印2", pdf)
         Assert.Contains("91011", pdf)
     End Sub
@@ -215,7 +148,7 @@ Public Class CalculationMenuTest
         Assert.Contains("value=""" & 月次の和("食事差額", "T141", 2, 5, 16).ToString("#,##0") & """", html)
         Dim before As Decimal = Scalar("select count(*) from ALL_WK where SUUJI03 = 777")
         html = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"N902", "12x"}, {"N908", "777"}})
-        Assert.Contains("入力内容を確認して下さい。", Alerts(html))
+        Assert.Contains("入力内容を確認して下さい。", WebSession.Alerts(html))
         Assert.DoesNotContain("window.close()", html)
         Assert.Equal(before, Scalar("select count(*) from ALL_WK where SUUJI03 = 777"))
     End Sub
@@ -233,7 +166,7 @@ Public Class CalculationMenuTest
         web.Html = menu
         web.Url = menuUrl
         html = web.PostBack("")
-        Assert.Empty(Opened(html))
+        Assert.Empty(WebSession.Opened(html))
     End Sub
 
     <Theory>
@@ -259,7 +192,7 @@ Public Class CalculationMenuTest
         End If
         Dim figure As Decimal = Scalar("select " & col & " from " & check & " where NENDO = " & 年度 & " and TCD = 5 and HCD = 1")
         Assert.True(figure > 0)
-        Dim pdf As String = PdfOf(web, page & ".aspx")
+        Dim pdf As String = web.GetPdf(page & ".aspx")
         Assert.Contains(CLng(figure).ToString(), pdf)
         Assert.Contains("秋田市", pdf)
     End Sub
@@ -271,7 +204,7 @@ Public Class CalculationMenuTest
         web.PostBack("算出表ＣＳＶ出力へ")
         Assert.Contains("/BRINOVAN/CSV_MENU.aspx", web.Url)
         ' 集計表選択3（算出表Ｃ）と被保険者区分6（ALL）
-        web.PostBack("", New Dictionary(Of String, String) From {{"集計表選択", "集計表選択3"}, {"__EVENTTARGET", "集計表選択3"}})
+        web.SelectRadio("集計表選択", "集計表選択3")
         Dim html As String = web.PostBack("CSVボタン", New Dictionary(Of String, String) From {{"被保険者区分", "被保険者区分6"}})
         Assert.Contains("算出表Ｃ（実績報告用）のＣＳＶ出力を行いますか？", html)
         Assert.Contains("value=""出力処理""", html)
@@ -292,11 +225,11 @@ Public Class CalculationMenuTest
     Public Sub ヘルプは説明書を開き終了は元のメニューへ戻す()
         Dim web As New WebSession
         OpenMenu(web)
-        Assert.Contains("PDF/HELP_PELNENIA03.pdf", Opened(web.PostBack("ヘルプ")))
+        Assert.Contains("PDF/HELP_PELNENIA03.pdf", WebSession.Opened(web.PostBack("ヘルプ")))
         web.PostBack("算出表ＣＳＶ出力へ")
-        Assert.Contains("PDF/HELP_PELNENIA03.pdf", Opened(web.PostBack("ヘルプ")))
+        Assert.Contains("PDF/HELP_PELNENIA03.pdf", WebSession.Opened(web.PostBack("ヘルプ")))
         web.PostBack("終了ボタン")
-        Arrive(web, "算出MENU.aspx")
+        web.Arrive("算出MENU.aspx")
         web.PostBack("終了")
         Assert.Contains("/BRINOVAN/TMENU.aspx", web.Url)
         web.GetPage("/BRINOVAN/PDF/HELP_PELNENIA03.pdf")

@@ -28,12 +28,8 @@ Public Class DeleteMenuTest
     Private Shared Function OpenMenu() As WebSession
         Dim web As WebSession = SignIn(New WebSession)
         web.PostBack("削除")
-        AnnualMenuTest.Arrive(web, "削除MENU.aspx")
+        web.Arrive("削除MENU.aspx")
         Return web
-    End Function
-
-    Private Shared Function Alerts(ByVal html As String) As String
-        Return String.Join("|", Regex.Matches(html, "alert\('([^']*)'\)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
     End Function
 
     Private Shared Function Checked(ByVal html As String, ByVal id As String) As Boolean
@@ -41,13 +37,7 @@ Public Class DeleteMenuTest
     End Function
 
     Private Shared Function Count(ByVal sql As String) As Integer
-        Dim db As New OdbcDatabase
-        db.Connect()
-        Try
-            Return CInt(db.ExecuteSql3(sql, -1).Tables(0).Rows(0)(0))
-        Finally
-            db.Disconnect()
-        End Try
+        Return CInt(WebSession.Scalar(sql))
     End Function
 
     ''' <summary>保険者 05-002 の、作業年月から back か月前の月の行数。</summary>
@@ -87,7 +77,7 @@ Public Class DeleteMenuTest
     <Fact>
     Public Sub 年度の様式を選ぶと年度の範囲を入れられる()
         Dim web As WebSession = OpenMenu()
-        Dim html As String = web.PostBack("", New Dictionary(Of String, String) From {{"CHK_11", "on"}, {"__EVENTTARGET", "CHK_11"}})
+        Dim html As String = web.SetCheckBox("CHK_11", True)
         Assert.True(Checked(html, "CHK_11"))
         Assert.Contains("<input type=""text"" value=""" & 年度 & """ name=""SYY""", html)
         Assert.Contains("<input type=""text"" value=""" & 年度 & """ name=""EYY""", html)
@@ -108,7 +98,7 @@ Public Class DeleteMenuTest
         values("SYM") = 年月.AddMonths(-1).ToString("yyyy/MM")
         values("EYM") = 年月.ToString("yyyy/MM")
         Dim html As String = web.PostBack("地単月報データ削除処理の実行", values)
-        Assert.Equal("削除完了\n選択された様式を削除しました。", Alerts(html))
+        Assert.Equal("削除完了\n選択された様式を削除しました。", WebSession.Alerts(html))
         For Each t As String In 月報
             Assert.True(MonthRows(t, 0) = 0, t & " 作業月")
             Assert.True(MonthRows(t, 1) = 0, t & " 前月")
@@ -123,14 +113,14 @@ Public Class DeleteMenuTest
     <Fact>
     Public Sub 様式を選ばずに実行すると選ぶよう求める()
         Dim html As String = OpenMenu().PostBack("地単月報データ削除処理の実行")
-        Assert.Equal("削除条件設定エラー\n削除する様式を選択して下さい。", Alerts(html))
+        Assert.Equal("削除条件設定エラー\n削除する様式を選択して下さい。", WebSession.Alerts(html))
     End Sub
 
     <Fact>
     Public Sub 終わりの月が始めより前なら条件を求め何も消さない()
         Dim html As String = OpenMenu().PostBack("地単月報データ削除処理の実行", New Dictionary(Of String, String) From {
             {"CHK_01", "on"}, {"SYM", 年月.ToString("yyyy/MM")}, {"EYM", 年月.AddMonths(-2).ToString("yyyy/MM")}})
-        Assert.Equal("削除条件設定エラー\n削除条件を全て指定して下さい。", Alerts(html))
+        Assert.Equal("削除条件設定エラー\n削除条件を全て指定して下さい。", WebSession.Alerts(html))
         Assert.Equal(1, MonthRows("TFPDDATA", 2))
     End Sub
 

@@ -12,32 +12,11 @@ Public Class InputScreensTest
     ''' <summary>TMENU → 月次 → 処理1 → 分類のボタンで入力画面を開く。</summary>
     Private Shared Function OpenScreen(ByVal button As String, ByVal page As String) As WebSession
         Dim web As New WebSession
-        web.SignIn(TMENUTest.KlParam(1))
-        web.GetPage("/BRINOVAN/TMENU.aspx")
-        web.PostBack("月次")
-        Assert.EndsWith("/BRINOVAN/TGMENU.aspx", web.Url)
-        ' 処理1 のラジオボタン（AutoPostBack）：name と value はビューの書き方に従う
-        Dim radio As String = Regex.Match(web.Html, "<input[^>]*id=""処理1""[^>]*>").Value
-        Dim name As String = Regex.Match(radio, "name=""([^""]*)""").Groups(1).Value
-        Dim value As String = Regex.Match(radio, "value=""([^""]*)""").Groups(1).Value
-        web.PostBack("", New Dictionary(Of String, String) From {{name, value}, {"__EVENTTARGET", "処理1"}})
+        web.OpenFromTMENU(1, "月次", "TGMENU.aspx")
+        web.SelectRadio("処理", "処理1")
         web.PostBack(button)
-        Arrive(web, page)
+        web.Arrive(page)
         Return web
-    End Function
-
-    ''' <summary>
-    ''' Response.Redirect の Location は UTF-8 のまま送られる（ブラウザは UTF-8 として読む）。
-    ''' 日本語のページ名へのリダイレクトで 404 になったときは、そのページを開き直す（Session は設定済み）。
-    ''' </summary>
-    Private Shared Sub Arrive(ByVal web As WebSession, ByVal page As String)
-        If Not Uri.UnescapeDataString(web.Url).EndsWith("/" & page) Then web.GetPage("/BRINOVAN/" & page)
-        Assert.Equal(200, web.Status)
-        Assert.EndsWith("/" & page, Uri.UnescapeDataString(web.Url))
-    End Sub
-
-    Private Shared Function Alerts(ByVal html As String) As String
-        Return String.Join("|", Regex.Matches(html, "alert\('([^']*)'\)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
     End Function
 
     ''' <summary>画面のテキストボックスの値。</summary>
@@ -47,27 +26,17 @@ Public Class InputScreensTest
         Return WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
     End Function
 
-    Private Shared Function Query(ByVal sql As String) As DataTable
-        Dim db As New OdbcDatabase
-        db.Connect()
-        Try
-            Return db.ExecuteSql3(sql, -1).Tables(0)
-        Finally
-            db.Disconnect()
-        End Try
-    End Function
-
     Private Const ThisMonth As String = "TUKI = date_trunc('month', current_date)::date and TCD = 5 and HCD = 1"
 
     ''' <summary>表 table の保険者 05-001・今月・区分 div の行（無ければ Nothing）。</summary>
     Private Shared Function Row(ByVal table As String, ByVal div As Integer) As DataRow
-        Dim t As DataTable = Query("select * from " & table & " where " & ThisMonth & " and DIV = " & div)
+        Dim t As DataTable = WebSession.Query("select * from " & table & " where " & ThisMonth & " and DIV = " & div)
         Return If(t.Rows.Count = 0, Nothing, t.Rows(0))
     End Function
 
     ''' <summary>全体分の列 col から 70一〜未就（DIV 2-4）の計を引いた額。</summary>
     Private Shared Function Rest(ByVal table As String, ByVal col As String) As Decimal
-        Return CDec(Query("select coalesce(sum(case when DIV = 0 then " & col & " else -" & col & " end), 0) from " & table &
+        Return CDec(WebSession.Query("select coalesce(sum(case when DIV = 0 then " & col & " else -" & col & " end), 0) from " & table &
                           " where " & ThisMonth & " and DIV in (0, 2, 3, 4)").Rows(0)(0))
     End Function
 
@@ -78,7 +47,7 @@ Public Class InputScreensTest
 
         Public Sub New(ParamArray tables As String())
             For Each t As String In tables
-                _saved.Add(New KeyValuePair(Of String, DataTable)(t, Query("select * from " & t & " where " & ThisMonth)))
+                _saved.Add(New KeyValuePair(Of String, DataTable)(t, WebSession.Query("select * from " & t & " where " & ThisMonth)))
             Next
         End Sub
 
@@ -109,7 +78,7 @@ Public Class InputScreensTest
         Using New Keep("徴収金")
             Dim web As WebSession = OpenScreen("徴収01", "徴収金画.aspx")
             Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Cell11", "1200"}, {"Cell21", "３４"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.Equal("1,234", Box(html, "Cell51"))
             Dim r As DataRow = Row("徴収金", 1)
             Assert.Equal(1200D, CDec(r("T11")))
@@ -128,10 +97,7 @@ Public Class InputScreensTest
     <Fact>
     Public Sub 徴収金画は登録せずに戻ると開いたときに作った行を消す()
         Using New Keep("徴収金")
-            Dim db As New OdbcDatabase
-            db.Connect()
-            db.ExecuteSql5("delete from 徴収金 where " & ThisMonth & " and DIV = 1", -1)
-            db.Disconnect()
+            WebSession.Execute("delete from 徴収金 where " & ThisMonth & " and DIV = 1")
             Dim web As WebSession = OpenScreen("徴収01", "徴収金画.aspx")
             Assert.NotNull(Row("徴収金", 1))
             web.PostBack("戻るボタン")
@@ -145,9 +111,9 @@ Public Class InputScreensTest
         Using New Keep("徴収金")
             Dim first As WebSession = OpenScreen("徴収01", "徴収金画.aspx")
             Dim second As WebSession = OpenScreen("徴収01", "徴収金画.aspx")
-            Assert.Contains("入力したデータを登録しました。", Alerts(first.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Cell11", "500"}})))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(first.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Cell11", "500"}})))
             Dim html As String = second.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Cell11", "700"}})
-            Assert.Contains("他のユーザが処理しました。メニューに戻ってください。", Alerts(html))
+            Assert.Contains("他のユーザが処理しました。メニューに戻ってください。", WebSession.Alerts(html))
             Assert.Equal(500D, CDec(Row("徴収金", 1)("T11")))
         End Using
     End Sub
@@ -167,7 +133,7 @@ Public Class InputScreensTest
                     End Using
                 Next
             End Using
-            Dim sums As DataRow = Query("select sum(T11), sum(T12) from 保険給付 where " & ThisMonth & " and DIV between 1 and 4").Rows(0)
+            Dim sums As DataRow = WebSession.Query("select sum(T11), sum(T12) from 保険給付 where " & ThisMonth & " and DIV between 1 and 4").Rows(0)
 
             Dim web As WebSession = OpenScreen("CTableButton00", "保険給付画.aspx")
             Assert.Equal(CDec(sums(0)).ToString("#,0"), Box(web.Html, "InputRow1Col1"))
@@ -185,7 +151,7 @@ Public Class InputScreensTest
         Using New Keep("食事差額")
             Dim web As WebSession = OpenScreen("食事01", "食事差額画.aspx")
             Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"T11", "5"}, {"T12", "3000"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Dim r As DataRow = Row("食事差額", 1)
             Assert.Equal(5D, CDec(r("T11")))
             Assert.Equal(3000D, CDec(r("T12")))
@@ -208,7 +174,7 @@ Public Class InputScreensTest
             Dim web As WebSession = OpenScreen("療養02", "療養費画.aspx")
             Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {
                 {"RK71", "4"}, {"RK72", "5000"}, {"RK73", "1500"}, {"RK74", "500"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.Equal("3,000", Box(html, "RK75"))
             Dim r As DataRow = Row("秋田療養費", 2)
             Assert.Equal(4D, CDec(r("RK71")))
@@ -227,7 +193,7 @@ Public Class InputScreensTest
             Dim web As WebSession = OpenScreen("療養00", "療養費画.aspx")
             Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {
                 {"KeyRow1Col2Box", "5000"}, {"KeyRow1Col3Box", "1500"}, {"RK62", "700"}, {"InputBox301", "0"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.Equal("5,700", Box(html, "RK72"))
             Assert.Equal("1,500", Box(html, "RK73"))
             Assert.Contains("★ #0073 と #0301 が一致しておりません。", html)
@@ -236,7 +202,7 @@ Public Class InputScreensTest
             Assert.Equal(1500D, CDec(r("RK73")))
 
             html = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"InputBox301", "1,500"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.DoesNotContain("★ #0073 と #0301 が一致しておりません。", html)
             Assert.Equal(1500D, CDec(Row("秋田療養費", 0)("RK301")))
         End Using
@@ -248,7 +214,7 @@ Public Class InputScreensTest
             Dim web As WebSession = OpenScreen("移送02", "移送費画.aspx")
             Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {
                 {"IK11", "2"}, {"IK12", "7000"}, {"IK13", "2000"}, {"IK14", "1000"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.Equal("4,000", Box(html, "IK15"))
             Dim r As DataRow = Row("秋田移送費", 2)
             Assert.Equal(2D, CDec(r("IK11")))
@@ -279,7 +245,7 @@ Public Class InputScreensTest
             Assert.Equal(t12.ToString("#,0"), Box(web.Html, "Group1Value2"))
             Assert.Equal((t12 - t13).ToString("#,0"), Box(web.Html, "Group1Value1"))
             Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Group2Value2", "9000"}, {"Group2Value3", "2500"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.Equal("6,500", Box(html, "Group2Value1"))
             Dim r As DataRow = Row("高額療養", 1)
             Assert.Equal(6500D, CDec(r("T21")))
@@ -302,7 +268,7 @@ Public Class InputScreensTest
             Assert.Equal(t12.ToString("#,0"), Box(web.Html, "Block1Input2"))
             Assert.Equal((t12 - t13).ToString("#,0"), Box(web.Html, "Block1Input1"))
             Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Block2Input2", "9000"}, {"Block2Input3", "2500"}})
-            Assert.Contains("入力したデータを登録しました。", Alerts(html))
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.Equal("6,500", Box(html, "Block2Input1"))
             Dim r As DataRow = Row("高介合算", 1)
             Assert.Equal(6500D, CDec(r("T21")))
@@ -329,8 +295,8 @@ Public Class InputScreensTest
                 Dim web As WebSession = OpenScreen(c(0), c(1))
                 Dim before As Decimal = CDec(Row(c(3), CInt(c(5)))(c(4)))
                 Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{c(2), "12a"}})
-                Assert.Contains("入力内容を確認して下さい。", Alerts(html))
-                Assert.DoesNotContain("入力したデータを登録しました。", Alerts(html))
+                Assert.Contains("入力内容を確認して下さい。", WebSession.Alerts(html))
+                Assert.DoesNotContain("入力したデータを登録しました。", WebSession.Alerts(html))
                 Assert.Equal("0", Box(html, c(2)))
                 Assert.Equal(before, CDec(Row(c(3), CInt(c(5)))(c(4))))
             Next

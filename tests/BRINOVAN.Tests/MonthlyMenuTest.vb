@@ -21,94 +21,21 @@ Public Class MonthlyMenuTest
         Return web
     End Function
 
-    ''' <summary>処理区分のラジオボタン（GroupName 処理）を選ぶ（AutoPostBack）。</summary>
-    Private Shared Function SelectMode(ByVal web As WebSession, ByVal mode As String) As String
-        Return web.PostBack("", New Dictionary(Of String, String) From {{"処理", mode}, {"__EVENTTARGET", mode}})
-    End Function
-
-    Private Shared Function Opened(ByVal html As String) As List(Of String)
-        Return Regex.Matches(html, "window\.open\('([^']*)'").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
-    End Function
-
-    Private Shared Function Alerts(ByVal html As String) As String
-        Return String.Join("|", Regex.Matches(html, "alert\('([^']*)'\)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
-    End Function
-
-    ''' <summary>同じセッション（クッキー）の別ウィンドウでページを開く。</summary>
-    Private Shared Function OpenWindow(ByVal web As WebSession, ByVal target As String) As WebSession
-        Dim win As New WebSession
-        For Each kv In web.Cookies : win.Cookies(kv.Key) = kv.Value : Next
-        win.GetPage("/BRINOVAN/" & target)
-        Return win
-    End Function
-
-    ''' <summary>TPRINT は最初の GET の起動スクリプトが subdisp=true へ自分を送り直し、その要求で印刷する。</summary>
-    Private Shared Function OpenTPrint(ByVal web As WebSession, ByVal target As String) As WebSession
-        Dim win As WebSession = OpenWindow(web, target)
-        Dim action As Match = Regex.Match(win.Html, "\.action = ""([^""]*)""")
-        Assert.True(action.Success, win.Html)
-        win.Html = Regex.Replace(win.Html, "(<form[^>]*action="")[^""]*", "${1}" & action.Groups(1).Value)
-        win.PostBack("")
-        Return win
-    End Function
-
-    Private Shared Function PdfText(ByVal pdf As Byte()) As String
-        Dim psi As New ProcessStartInfo("pdftotext", "- -") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
-            .StandardOutputEncoding = Encoding.UTF8}
-        Using p As Process = Process.Start(psi)
-            p.StandardInput.BaseStream.Write(pdf, 0, pdf.Length)
-            p.StandardInput.Close()
-            Dim text As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return text
-        End Using
-    End Function
-
     ''' <summary>各ページの 1 行目（スタンドインの PDF ではレポート名）。</summary>
     Private Shared Function Titles(ByVal text As String) As List(Of String)
         Return text.TrimEnd(ChrW(12), ControlChars.Lf).Split(ChrW(12)).Select(Function(p) p.Split(ControlChars.Lf)(0)).ToList()
-    End Function
-
-    Private Shared Function Query(ByVal sql As String) As DataTable
-        Dim db As New OdbcDatabase
-        db.Connect()
-        Try
-            Return db.ExecuteSql3(sql, -1).Tables(0)
-        Finally
-            db.Disconnect()
-        End Try
     End Function
 
     Private Shared Function Key(ByVal ym As Date) As String
         Return " TUKI = '" & ym.ToString("yyyy-MM-dd") & "' and TCD = 5 and HCD = " & 横手市
     End Function
 
-    ''' <summary>
-    ''' リダイレクト先の URL（日本語のページ名）。Location は UTF-8 のまま届き、Latin-1 で読まれていれば
-    ''' ブラウザと同じく UTF-8 に読み直す。
-    ''' </summary>
-    Private Shared Function Landed(ByVal web As WebSession) As String
-        Dim url As String = Uri.UnescapeDataString(web.Url)
-        If url.All(Function(ch) AscW(ch) < 256) Then url = Encoding.UTF8.GetString(Encoding.GetEncoding(28591).GetBytes(url))
-        Return url
-    End Function
-
-    ''' <summary>TKOUSHIN の Timer1 を、結果ファイルが書かれて画面が移るまで送る（ブラウザの 10 秒ごとの代わり）。</summary>
-    Private Shared Sub RunTimer(ByVal web As WebSession)
-        For i As Integer = 1 To 60
-            If Not web.Url.Contains("TKOUSHIN.aspx") Then Exit Sub
-            web.PostBack("", New Dictionary(Of String, String) From {{"__EVENTTARGET", "Timer1"}, {"__EVENTARGUMENT", ""}})
-            Threading.Thread.Sleep(500)
-        Next
-    End Sub
-
     <Fact>
     Public Sub 月次で月次メニューが年月と保険者と入力済みの有無を示して開く()
         Dim web As WebSession = OpenMenu(M6)
         Dim html As String = web.Html
         Assert.EndsWith("/BRINOVAN/TGMENU.aspx", web.Url)
-        Assert.Equal("", Alerts(html))
+        Assert.Equal("", WebSession.Alerts(html))
         Assert.Contains("value=""横手市""", html)
         Assert.Contains("value=""秋田県""", html)
         Assert.Matches("<option selected=""selected"" value=""" & M6.Month & """>" & M6.Month & " 月</option>", html)
@@ -119,7 +46,7 @@ Public Class MonthlyMenuTest
         Assert.Matches("name=""処理"" value=""処理1"" checked", html)
         Assert.DoesNotMatch("name=""徴収00""[^>]*disabled", html)
         ' 状況ファイルの行（地単状況F DIV G）がある
-        Assert.Equal(1, Query("select * from 地単状況F where DIV = 'G' and" & Key(M6)).Rows.Count)
+        Assert.Equal(1, WebSession.Query("select * from 地単状況F where DIV = 'G' and" & Key(M6)).Rows.Count)
     End Sub
 
     <Fact>
@@ -140,27 +67,27 @@ Public Class MonthlyMenuTest
     Public Sub 入力処理のボタンは当月の行を用意して入力画面を開く(ByVal button As String, ByVal page As String, ByVal table As String, ByVal div As Integer)
         Dim web As WebSession = OpenMenu(M6)
         web.PostBack(button)
-        Assert.EndsWith("/BRINOVAN/" & page, Landed(web))
-        Assert.Equal(1, Query("select * from " & table & " where DIV = " & div & " and" & Key(M6)).Rows.Count)
+        web.Arrive(page)
+        Assert.Equal(1, WebSession.Query("select * from " & table & " where DIV = " & div & " and" & Key(M6)).Rows.Count)
     End Sub
 
     <Fact>
     Public Sub 徴収金の全体分の印刷はTPRINTで徴収金等整理簿のPDFを出し印刷日時を示す()
         Dim web As WebSession = OpenMenu(M6)
-        SelectMode(web, "処理3")
+        web.SelectRadio("処理", "処理3")
         Assert.DoesNotMatch("name=""徴収00""[^>]*disabled", web.Html)
         Dim html As String = web.PostBack("徴収00")
-        Assert.Equal({"TPRINT.aspx?P=TG"}, Opened(html).ToArray())
+        Assert.Equal({"TPRINT.aspx?P=TG"}, WebSession.Opened(html).ToArray())
         ' TGSJ印：状況ファイルに印刷済みと日付
-        Dim st As DataRow = Query("select 印刷F, 印刷日付 from 地単状況F where DIV = 'G' and" & Key(M6)).Rows(0)
+        Dim st As DataRow = WebSession.Query("select 印刷F, 印刷日付 from 地単状況F where DIV = 'G' and" & Key(M6)).Rows(0)
         Assert.Equal(1, CInt(st(0)))
         Assert.Equal(Today, CDate(st(1)))
         Assert.Matches("id=""印刷日時"">令和[^<]*" & Today.Month & "月" & Today.Day & "日", html)
 
-        Dim win As WebSession = OpenTPrint(web, "TPRINT.aspx?P=TG")
+        Dim win As WebSession = web.OpenTPrint("TPRINT.aspx?P=TG")
         Assert.Equal("application/pdf", win.ContentType)
         Assert.Matches("/BRINOVAN/pdf/Pdfg003[0-9]+\.pdf$", win.Url)
-        Dim text As String = PdfText(win.Body)
+        Dim text As String = win.PdfText()
         Assert.Equal({"徴収金印"}, Titles(text).ToArray())
         Assert.Contains("4321000", text)
         Assert.Contains("横手市", text)
@@ -169,22 +96,22 @@ Public Class MonthlyMenuTest
     <Fact>
     Public Sub 選択した項目だけを選択処理で印刷し選ばなければ一括処理になる()
         Dim web As WebSession = OpenMenu(M6)
-        SelectMode(web, "処理3")
+        web.SelectRadio("処理", "処理3")
         Assert.Matches("id=""一括処理""[^>]*value=""一括処理""|value=""一括処理""[^>]*id=""一括処理""", web.Html)
-        Dim html As String = web.PostBack("", New Dictionary(Of String, String) From {{"SEL_001", "on"}, {"__EVENTTARGET", "SEL_001"}})
+        Dim html As String = web.SetCheckBox("SEL_001", True)
         Assert.Matches("value=""選択処理""", html)
         ' チェックされたボックスはブラウザと同じく "on" を送る
         html = web.PostBack("一括処理", New Dictionary(Of String, String) From {{"SEL_001", "on"}})
-        Assert.Equal({"TPRINT.aspx?P=TG"}, Opened(html).ToArray())
-        Dim win As WebSession = OpenTPrint(web, "TPRINT.aspx?P=TG")
+        Assert.Equal({"TPRINT.aspx?P=TG"}, WebSession.Opened(html).ToArray())
+        Dim win As WebSession = web.OpenTPrint("TPRINT.aspx?P=TG")
         Assert.Equal("application/pdf", win.ContentType)
-        Assert.Equal({"徴収金印"}, Titles(PdfText(win.Body)).ToArray())
+        Assert.Equal({"徴収金印"}, Titles(win.PdfText()).ToArray())
         ' 選択を外すと一括処理：全体分から未就学児分まで、入力のあるものすべて
-        html = web.PostBack("", New Dictionary(Of String, String) From {{"SEL_001", Nothing}, {"__EVENTTARGET", "SEL_001"}})
+        html = web.SetCheckBox("SEL_001", False)
         Assert.Matches("value=""一括処理""", html)
         web.PostBack("一括処理")
-        win = OpenTPrint(web, "TPRINT.aspx?P=TG")
-        Dim printed As List(Of String) = Titles(PdfText(win.Body))
+        win = web.OpenTPrint("TPRINT.aspx?P=TG")
+        Dim printed As List(Of String) = Titles(win.PdfText())
         Assert.Equal("徴収金印", printed(0))
         Assert.True(printed.Count > 1)
     End Sub
@@ -192,33 +119,27 @@ Public Class MonthlyMenuTest
     <Fact>
     Public Sub データの無い月の一括印刷は印刷データが無いと告げる()
         Dim web As WebSession = OpenMenu(M7)
-        SelectMode(web, "処理3")
+        web.SelectRadio("処理", "処理3")
         web.PostBack("一括処理")
-        Dim win As WebSession = OpenTPrint(web, "TPRINT.aspx?P=TG")
+        Dim win As WebSession = web.OpenTPrint("TPRINT.aspx?P=TG")
         Assert.StartsWith("text/html", win.ContentType)
-        Assert.Equal("月次一括印刷\n印刷データが有りません。", Alerts(win.Html))
+        Assert.Equal("月次一括印刷\n印刷データが有りません。", WebSession.Alerts(win.Html))
     End Sub
 
     <Fact>
     Public Sub 更新処理の徴収金はTKOUSHINで全体分を計算し直して月次メニューへ戻る()
-        Dim db As New OdbcDatabase
-        db.Connect()
-        Try
-            db.ExecuteSql5("update 徴収金 set T11 = 0, T12 = 0 where DIV = 0 and" & Key(M6), -1)
-        Finally
-            db.Disconnect()
-        End Try
+        WebSession.Execute("update 徴収金 set T11 = 0, T12 = 0 where DIV = 0 and" & Key(M6))
         Dim web As WebSession = OpenMenu(M6)
-        SelectMode(web, "処理2")
+        web.SelectRadio("処理", "処理2")
         web.PostBack("徴収00")
         Assert.EndsWith("/BRINOVAN/TKOUSHIN.aspx?P=TG,01", Uri.UnescapeDataString(web.Url))
         Assert.Contains("更新処理実行中", web.Html)
-        RunTimer(web)
+        web.RunUpdateTimer()
         Assert.EndsWith("/BRINOVAN/TGMENU.aspx", web.Url)
-        Assert.Equal("", Alerts(web.Html))
+        Assert.Equal("", WebSession.Alerts(web.Html))
         ' 戻った月次メニューは更新処理のまま
         Assert.Matches("name=""処理"" value=""処理2"" checked", web.Html)
-        Dim row As DataRow = Query("select T11, T12 from 徴収金 where DIV = 0 and" & Key(M6)).Rows(0)
+        Dim row As DataRow = WebSession.Query("select T11, T12 from 徴収金 where DIV = 0 and" & Key(M6)).Rows(0)
         Assert.Equal(7D, CDec(row(0)))
         Assert.Equal(4321000D, CDec(row(1)))
     End Sub
@@ -226,55 +147,55 @@ Public Class MonthlyMenuTest
     <Fact>
     Public Sub 一括更新で完了となり転記前プレビューがC表の見込みをPDFで示す()
         Dim web As WebSession = OpenMenu(M6)
-        SelectMode(web, "処理2")
+        web.SelectRadio("処理", "処理2")
         web.PostBack("一括処理")
         Assert.EndsWith("/BRINOVAN/TKOUSHIN.aspx?P=TG,99", Uri.UnescapeDataString(web.Url))
-        RunTimer(web)
+        web.RunUpdateTimer()
         Assert.EndsWith("/BRINOVAN/TGMENU.aspx", web.Url)
-        Assert.Equal(1, CInt(Query("select 完了F from 地単状況F where DIV = 'G' and" & Key(M6)).Rows(0)(0)))
+        Assert.Equal(1, CInt(WebSession.Query("select 完了F from 地単状況F where DIV = 'G' and" & Key(M6)).Rows(0)(0)))
         Assert.Contains("value=""▼"" readonly=""ReadOnly"" name=""矢1""", web.Html)
 
         Dim html As String = web.PostBack("転記前プレC1")
-        Assert.Equal("", Alerts(html))
-        Assert.Equal({"GC0印61_AK.aspx"}, Opened(html).ToArray())
-        Dim win As WebSession = OpenWindow(web, "GC0印61_AK.aspx")
+        Assert.Equal("", WebSession.Alerts(html))
+        Assert.Equal({"GC0印61_AK.aspx"}, WebSession.Opened(html).ToArray())
+        Dim win As WebSession = web.OpenWindow("GC0印61_AK.aspx")
         Assert.Equal("application/pdf", win.ContentType.ToLower)
-        Dim text As String = PdfText(win.Body)
+        Dim text As String = win.PdfText()
         Assert.Equal({"GC0印61_AK"}, Titles(text).ToArray())
         ' 前期高齢者分（GETUC05_AK）：食事差額 T114 と 秋田療養費 RK272
         Assert.Contains("56700", text)
         Assert.Contains("54321", text)
 
         html = web.PostBack("転記前プレC3")
-        Assert.Equal({"GC0印53_AK.aspx"}, Opened(html).ToArray())
-        win = OpenWindow(web, "GC0印53_AK.aspx")
-        Assert.Equal({"GC0印53_AK"}, Titles(PdfText(win.Body)).ToArray())
+        Assert.Equal({"GC0印53_AK.aspx"}, WebSession.Opened(html).ToArray())
+        win = web.OpenWindow("GC0印53_AK.aspx")
+        Assert.Equal({"GC0印53_AK"}, Titles(win.PdfText()).ToArray())
     End Sub
 
     <Fact>
     Public Sub 月報転記は事業月報C表へ転記し月報プレビューがPDFで示す()
         Dim web As WebSession = OpenMenu(M6)
         Dim html As String = web.PostBack("月報転記")
-        Assert.Equal("転記完了\n事業月報Ｃ表への転記を行いました。", Alerts(html))
+        Assert.Equal("転記完了\n事業月報Ｃ表への転記を行いました。", WebSession.Alerts(html))
         For Each t As String In {"GETUC0", "GETUC02", "GETUC03", "GETUC04", "GETUC05"}
-            Assert.Equal(1, Query("select * from " & t & " where" & Key(M6)).Rows.Count)
+            Assert.Equal(1, WebSession.Query("select * from " & t & " where" & Key(M6)).Rows.Count)
         Next
-        Dim c5 As DataRow = Query("select G0C540, G0C541, G0C544, G0C545 from GETUC05 where" & Key(M6)).Rows(0)
+        Dim c5 As DataRow = WebSession.Query("select G0C540, G0C541, G0C544, G0C545 from GETUC05 where" & Key(M6)).Rows(0)
         Assert.Equal({2D, 56700D, 3D, 54321D}, c5.ItemArray.Select(Function(v) CDec(v)).ToArray())
 
         html = web.PostBack("月報C1プレ")
-        Assert.Equal({"GC0印61.aspx"}, Opened(html).ToArray())
-        Dim win As WebSession = OpenWindow(web, "GC0印61.aspx")
+        Assert.Equal({"GC0印61.aspx"}, WebSession.Opened(html).ToArray())
+        Dim win As WebSession = web.OpenWindow("GC0印61.aspx")
         Assert.Equal("application/pdf", win.ContentType.ToLower)
-        Dim text As String = PdfText(win.Body)
+        Dim text As String = win.PdfText()
         Assert.Equal({"GC0印61"}, Titles(text).ToArray())
         Assert.Contains("56700", text)
         Assert.Contains("横手市国保係", Regex.Replace(text, "\s", ""))
 
         html = web.PostBack("月報C3プレ")
-        Assert.Equal({"GC0印53.aspx"}, Opened(html).ToArray())
-        win = OpenWindow(web, "GC0印53.aspx")
-        Assert.Equal({"GC0印53"}, Titles(PdfText(win.Body)).ToArray())
+        Assert.Equal({"GC0印53.aspx"}, WebSession.Opened(html).ToArray())
+        win = web.OpenWindow("GC0印53.aspx")
+        Assert.Equal({"GC0印53"}, Titles(win.PdfText()).ToArray())
     End Sub
 
     <Fact>
@@ -282,17 +203,17 @@ Public Class MonthlyMenuTest
         Dim web As WebSession = OpenMenu(M7)
         Assert.Matches("id=""有無01""[^>]*>無<", web.Html)
         Dim html As String = web.PostBack("月報C1プレ")
-        Assert.Equal("注意\n「事業月報転記」が実行されていません！\n「事業月報転記」ボタンを実行して下さい。", Alerts(html))
-        Assert.Empty(Opened(html))
+        Assert.Equal("注意\n「事業月報転記」が実行されていません！\n「事業月報転記」ボタンを実行して下さい。", WebSession.Alerts(html))
+        Assert.Empty(WebSession.Opened(html))
         html = web.PostBack("月報C3プレ")
-        Assert.Contains("「事業月報転記」が実行されていません！", Alerts(html))
+        Assert.Contains("「事業月報転記」が実行されていません！", WebSession.Alerts(html))
         html = web.PostBack("転記前プレC1")
-        Assert.Equal("注意\n「更新処理」が終了していません！\n「更新処理」を行って下さい。", Alerts(html))
-        Assert.Empty(Opened(html))
-        SelectMode(web, "処理2")
+        Assert.Equal("注意\n「更新処理」が終了していません！\n「更新処理」を行って下さい。", WebSession.Alerts(html))
+        Assert.Empty(WebSession.Opened(html))
+        web.SelectRadio("処理", "処理2")
         html = web.PostBack("一括処理")
         Assert.EndsWith("/BRINOVAN/TGMENU.aspx", web.Url)
-        Assert.Equal("入力処理が終了していません！\n入力処理を行って下さい。", Alerts(html))
+        Assert.Equal("入力処理が終了していません！\n入力処理を行って下さい。", WebSession.Alerts(html))
     End Sub
 
     <Fact>
@@ -301,18 +222,18 @@ Public Class MonthlyMenuTest
         Assert.Matches("id=""有無01""[^>]*>有<", web.Html)
         Dim html As String = web.PostBack("", New Dictionary(Of String, String) From {
             {"NenGetsuY", M7.Year & "/01/01 0:00:00"}, {"NenGetsuM", M7.Month.ToString()}, {"__EVENTTARGET", "NenGetsuM"}})
-        Assert.Equal("", Alerts(html))
+        Assert.Equal("", WebSession.Alerts(html))
         Assert.Matches("<option selected=""selected"" value=""" & M7.Month & """>", html)
         Assert.Matches("id=""有無01""[^>]*>無<", html)
-        Assert.Equal(1, Query("select * from 地単有無表 where DIV = 1 and" & Key(M7)).Rows.Count)
+        Assert.Equal(1, WebSession.Query("select * from 地単有無表 where DIV = 1 and" & Key(M7)).Rows.Count)
     End Sub
 
     <Fact>
     Public Sub ヘルプは説明書のPDFを開き終了はTMENUへ戻る()
         Dim web As WebSession = OpenMenu(M6)
         Dim html As String = web.PostBack("ヘルプ")
-        Assert.Equal({"PDF/HELP_PELNENIA01.pdf"}, Opened(html).ToArray())
-        Dim win As WebSession = OpenWindow(web, "PDF/HELP_PELNENIA01.pdf")
+        Assert.Equal({"PDF/HELP_PELNENIA01.pdf"}, WebSession.Opened(html).ToArray())
+        Dim win As WebSession = web.OpenWindow("PDF/HELP_PELNENIA01.pdf")
         Assert.Equal(200, win.Status)
         Assert.Equal("application/pdf", win.ContentType)
         web.PostBack("終了")

@@ -1,5 +1,3 @@
-Imports System.Diagnostics
-Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' PDF を返す帳票ページ（印・印0/印1・月印）：セッションの保険者・月の数字を問い合わせ、
@@ -8,31 +6,9 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class ReportPagesTest
 
-    ''' <summary>PDF の本文（pdftotext）。</summary>
-    Friend Shared Function PdfText(ByVal pdf As Byte()) As String
-        Dim psi As New ProcessStartInfo("pdftotext", "- -") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
-            .StandardOutputEncoding = Encoding.UTF8}
-        Using p As Process = Process.Start(psi)
-            p.StandardInput.BaseStream.Write(pdf, 0, pdf.Length)
-            p.StandardInput.Close()
-            Dim text As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return text
-        End Using
-    End Function
-
-    ''' <summary>ページを開き、PDF が返ったことを確かめてその本文を返す。</summary>
-    Friend Shared Function GetPdf(ByVal web As WebSession, ByVal page As String) As String
-        web.GetPage("/BRINOVAN/" & page)
-        Assert.Equal(200, web.Status)
-        Assert.Equal("application/pdf", web.ContentType.ToLower)
-        Return PdfText(web.Body)
-    End Function
-
     Private Shared Function SignedIn(ByVal hcd As Integer) As WebSession
         Dim web As New WebSession
-        web.SignIn(TMENUTest.KlParam(hcd))
+        web.SignIn(WebSession.KlParam(hcd))
         web.GetPage("/BRINOVAN/TMENU.aspx")
         Return web
     End Function
@@ -45,22 +21,15 @@ Public Class ReportPagesTest
     <InlineData("食事差額印", "65400")>
     <InlineData("高額療養印", "987600")>
     <InlineData("高介合算印", "543200")>
-    Public Sub 印ページは当月の数字をPDFで返す(ByVal page As String, ByVal figure As String)
-        Dim text As String = GetPdf(SignedIn(2), page & ".aspx")
-        Assert.Contains(page, text)
-        Assert.Contains(figure, text)
-        Assert.Contains("能代市", text)
-    End Sub
-
-    <Theory>
     <InlineData("療養費印0", "432100")>
     <InlineData("療養費印1", "432100")>
     <InlineData("移送費印0", "76500")>
     <InlineData("移送費印1", "76500")>
-    Public Sub 印0と印1のページも当月の数字をPDFで返す(ByVal page As String, ByVal figure As String)
-        Dim text As String = GetPdf(SignedIn(2), page & ".aspx")
+    Public Sub 印ページは当月の数字をPDFで返す(ByVal page As String, ByVal figure As String)
+        Dim text As String = SignedIn(2).GetPdf(page & ".aspx")
         Assert.Contains(page, text)
         Assert.Contains(figure, text)
+        Assert.Contains("能代市", text)
     End Sub
 
     ''' <summary>集計MENU で表と内訳を選び、印刷ボタンの開く月印ページの PDF を受け取る。</summary>
@@ -75,16 +44,17 @@ Public Class ReportPagesTest
     <InlineData(4, 1, "高額療養月印", "815300")>
     <InlineData(6, 1, "高介合算月印", "629100")>
     Public Sub 月印ページは集計した月の数字をPDFで返す(ByVal table As Integer, ByVal group As Integer, ByVal page As String, ByVal figure As String)
-        Dim web As WebSession = AggregationMenuTest.OpenMenu(2)
-        AggregationMenuTest.Pick(web, "選択ボタン1", 1)
-        If table <> 0 Then AggregationMenuTest.ChooseTable(web, table)
+        Dim web As New WebSession
+        web.OpenFromTMENU(2, "集計", "集計MENU.aspx")
+        web.ChooseOnSelectionScreen(1, "選択ボタン1")
+        If table <> 0 Then web.SelectRadio("集計表選択", "集計表選択" & table)
         If group >= 0 Then
-            AggregationMenuTest.Pick(web, "選択ボタン2", group)
-            AggregationMenuTest.Pick(web, "選択ボタン3", 0)
+            web.ChooseOnSelectionScreen(group, "選択ボタン2")
+            web.ChooseOnSelectionScreen(0, "選択ボタン3")
         End If
         web.PostBack("印刷ボタン")
-        Assert.Equal(page & ".aspx", AggregationMenuTest.Opened(web))
-        Dim text As String = GetPdf(web, page & ".aspx")
+        Assert.Equal(page & ".aspx", WebSession.Opened(web.Html).FirstOrDefault())
+        Dim text As String = web.GetPdf(page & ".aspx")
         Assert.Contains(page, text)
         Assert.Contains(figure, text)
     End Sub

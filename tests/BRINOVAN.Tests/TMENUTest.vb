@@ -3,12 +3,6 @@
 ''' </summary>
 Public Class TMENUTest
 
-    ''' <summary>今日の年月で klparam を作る（db/seed.sql の地単事業設定は今日の年度で入っている）。</summary>
-    Friend Shared Function KlParam(ByVal hcd As Integer) As String
-        Dim ym As Date = New Date(Today.Year, Today.Month, 1)
-        Return "user01,5," & hcd & "," & ym.ToString("yyyy/MM/dd") & "," & ym.ToString("yyyy") & "/04/01,1,05,0,1"
-    End Function
-
     <Fact>
     Public Sub サインインのフォームからTMENUが開き都道府県と保険者の名前を示す()
         Dim web As New WebSession
@@ -27,7 +21,7 @@ Public Class TMENUTest
     <Fact>
     Public Sub 被保険者数の無い保険者では注意を示す()
         Dim web As New WebSession
-        web.SignIn(KlParam(3))
+        web.SignIn(WebSession.KlParam(3))
         Dim html As String = web.GetPage("/BRINOVAN/TMENU.aspx")
         Assert.Contains("横手市", html)
         Assert.Contains("被保険者数等設定を実行", html)
@@ -43,11 +37,11 @@ Public Class TMENUTest
     <Fact>
     Public Sub 終了はクッキーを返してKLMENUへ戻す()
         Dim web As New WebSession
-        web.SignIn(KlParam(1))
+        web.SignIn(WebSession.KlParam(1))
         web.GetPage("/BRINOVAN/TMENU.aspx")
         Dim html As String = web.PostBack("終了")
         Assert.Contains("/KLKYO/KLMENU.aspx", web.Url)
-        Assert.Contains(KlParam(1), html)
+        Assert.Contains(WebSession.KlParam(1), html)
     End Sub
 
 End Class

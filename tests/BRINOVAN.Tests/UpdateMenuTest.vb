@@ -9,39 +9,9 @@ Public Class UpdateMenuTest
 
     Private Const 年度 As String = "date_trunc('year', current_date - interval '5 months')::date"
 
-    Private Shared Function Scalar(ByVal sql As String) As Object
-        Dim db As New OdbcDatabase
-        db.Connect("kokuho", "kokuho", "kokuho", -1)
-        Try
-            Dim ds As DataSet = db.ExecuteSql3(sql, -1)
-            If ds.Tables(0).Rows.Count = 0 Then Return Nothing
-            Return ds.Tables(0).Rows(0)(0)
-        Finally
-            db.Disconnect()
-        End Try
-    End Function
-
-    Private Shared Sub Execute(ByVal sql As String)
-        Dim db As New OdbcDatabase
-        db.Connect("kokuho", "kokuho", "kokuho", -1)
-        Try
-            db.ExecuteSql(sql, -1)
-        Finally
-            db.Disconnect()
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' TMENU の 更新 から 更新MENU を開く。Response.Redirect の Location は UTF-8 のまま送られ（ブラウザは
-    ''' UTF-8 として読む）、WebSession は Latin-1 として読むので、日本語のページ名で 404 なら開き直す。
-    ''' </summary>
+    ''' <summary>TMENU の 更新 から 更新MENU を開く。</summary>
     Private Shared Function OpenMenu(ByVal web As WebSession, ByVal hcd As Integer) As String
-        web.SignIn(TMENUTest.KlParam(hcd))
-        web.GetPage("/BRINOVAN/TMENU.aspx")
-        Dim html As String = web.PostBack("更新")
-        If web.Status = 404 AndAlso web.Url.EndsWith("MENU.aspx") Then html = web.GetPage("/BRINOVAN/更新MENU.aspx")
-        Assert.Equal(200, web.Status)
-        Return html
+        Return web.OpenFromTMENU(hcd, "更新", "更新MENU.aspx")
     End Function
 
     <Fact>
@@ -71,14 +41,14 @@ Public Class UpdateMenuTest
         Assert.Contains("変更申請への更新が完了しました。", html)
         Dim w As String = " NENDO = " & 年度 & " And TCD = 5 And HCD = 1"
         ' 事業 NO 4（大CD 14 中CD 01 小CD 01）：保険給付の費用額 420000、附表事業名の調整率 0.95
-        Assert.Equal("140101", Scalar("select H0001 from HENY09F11 where" & w & " And DIV = 1"))
-        Assert.Equal(420000D, CDec(Scalar("select H0011 from HENY09F11 where" & w & " And DIV = 1")))
-        Assert.Equal(0.95D, CDec(Scalar("select H0017 from HENY09F11 where" & w & " And DIV = 1")))
-        Assert.Equal(399000D, CDec(Scalar("select H0018 from HENY09F11 where" & w & " And DIV = 1")))   ' 420000 × 0.95
+        Assert.Equal("140101", WebSession.Scalar("select H0001 from HENY09F11 where" & w & " And DIV = 1"))
+        Assert.Equal(420000D, CDec(WebSession.Scalar("select H0011 from HENY09F11 where" & w & " And DIV = 1")))
+        Assert.Equal(0.95D, CDec(WebSession.Scalar("select H0017 from HENY09F11 where" & w & " And DIV = 1")))
+        Assert.Equal(399000D, CDec(WebSession.Scalar("select H0018 from HENY09F11 where" & w & " And DIV = 1")))   ' 420000 × 0.95
         ' 附表の合計（DIV 1-15 の H0011）：420000 + 450000 + 480000
-        Assert.Equal(1350000D, CDec(Scalar("select H1501 from HENY09F12 where" & w)))
-        Assert.Equal(1350000D, CDec(Scalar("select H0021 from HENY091 where" & w)))
-        Assert.True(CInt(Scalar("select count(*) from log情報 where 業務 = '地単更新' And 動作内容 = '変更申請'")) >= 1)
+        Assert.Equal(1350000D, CDec(WebSession.Scalar("select H1501 from HENY09F12 where" & w)))
+        Assert.Equal(1350000D, CDec(WebSession.Scalar("select H0021 from HENY091 where" & w)))
+        Assert.True(CInt(WebSession.Scalar("select count(*) from log情報 where 業務 = '地単更新' And 動作内容 = '変更申請'")) >= 1)
     End Sub
 
     <Fact>
@@ -88,16 +58,16 @@ Public Class UpdateMenuTest
         Dim html As String = web.PostBack("実績報告の附表へ更新")
         Assert.Contains("実績報告への更新が完了しました。", html)
         Dim w As String = " NENDO = " & 年度 & " And TCD = 5 And HCD = 1"
-        Assert.Equal("240101", Scalar("select J0001 from JISY08F121 where" & w & " And DIV = 1"))
-        Assert.Equal(420000D, CDec(Scalar("select J0011 from JISY08F121 where" & w & " And DIV = 1")))
-        Assert.Equal(378000D, CDec(Scalar("select J0018 from JISY08F121 where" & w & " And DIV = 1")))   ' 420000 × 0.9
-        Assert.Equal(1350000D, CDec(Scalar("select J1501 from JISY08F122 where" & w)))
+        Assert.Equal("240101", WebSession.Scalar("select J0001 from JISY08F121 where" & w & " And DIV = 1"))
+        Assert.Equal(420000D, CDec(WebSession.Scalar("select J0011 from JISY08F121 where" & w & " And DIV = 1")))
+        Assert.Equal(378000D, CDec(WebSession.Scalar("select J0018 from JISY08F121 where" & w & " And DIV = 1")))   ' 420000 × 0.9
+        Assert.Equal(1350000D, CDec(WebSession.Scalar("select J1501 from JISY08F122 where" & w)))
         ' 実更B1転：翌年5月の事業月報Ｂ表 G0B114 2500000 − 食事差額 DIV 0（無し）
-        Assert.Equal(2500000D, CDec(Scalar("select J0011 from JISNB where" & w)))
+        Assert.Equal(2500000D, CDec(WebSession.Scalar("select J0011 from JISNB where" & w)))
         ' 実更C1転：6月-5月の GETUC0 G0C003 700000 + 800000、J1023 = J1021 500 − G0C183 (100 + 20)
-        Assert.Equal(1500000D, CDec(Scalar("select J1012 from JISNC11 where" & w)))
-        Assert.Equal(380D, CDec(Scalar("select J1023 from JISNC11 where" & w)))
-        Assert.True(CInt(Scalar("select count(*) from log情報 where 業務 = '地単更新' And 動作内容 = '実績報告'")) >= 1)
+        Assert.Equal(1500000D, CDec(WebSession.Scalar("select J1012 from JISNC11 where" & w)))
+        Assert.Equal(380D, CDec(WebSession.Scalar("select J1023 from JISNC11 where" & w)))
+        Assert.True(CInt(WebSession.Scalar("select count(*) from log情報 where 業務 = '地単更新' And 動作内容 = '実績報告'")) >= 1)
     End Sub
 
     <Fact>
@@ -108,31 +78,31 @@ Public Class UpdateMenuTest
         Assert.Contains("変更決定への更新が完了しました。", html)
         Dim w As String = " 年度 = " & 年度 & " And 都道府県番号 = 5 And 保険者番号 = 1 And DIV = 1"
         ' 様式Y11 の事業行 3：事業 NO 4 の名称・地単被保険者数01 (4000)・給付割合01 (0.8)・費用額 420000
-        Assert.Equal("母子家庭等医療", Scalar("select Y300 from 様式Y11 where" & w))
-        Assert.Equal(4000D, CDec(Scalar("select Y301 from 様式Y11 where" & w)))
-        Assert.Equal(0.8D, CDec(Scalar("select Y306 from 様式Y11 where" & w)))
-        Assert.Equal(420000D, CDec(Scalar("select Y307 from 様式Y11 where" & w)))
-        Assert.Equal(1L, CLng(Scalar("select count(*) from 様式Y21 where" & w)))
+        Assert.Equal("母子家庭等医療", WebSession.Scalar("select Y300 from 様式Y11 where" & w))
+        Assert.Equal(4000D, CDec(WebSession.Scalar("select Y301 from 様式Y11 where" & w)))
+        Assert.Equal(0.8D, CDec(WebSession.Scalar("select Y306 from 様式Y11 where" & w)))
+        Assert.Equal(420000D, CDec(WebSession.Scalar("select Y307 from 様式Y11 where" & w)))
+        Assert.Equal(1L, CLng(WebSession.Scalar("select count(*) from 様式Y21 where" & w)))
     End Sub
 
     <Fact>
     Public Sub 被保険者数等設定の無い年度では止まり附表を消さない()
         Dim web As New WebSession
         Dim where As String = " NENDO = " & 年度 & " And TCD = 5 And HCD = 3"
-        Execute("insert into HENY09F11 (NENDO, TCD, HCD, DIV, H0011) values (" & 年度 & ", 5, 3, 1, 777)")
-        Execute("insert into JISY08F121 (NENDO, TCD, HCD, DIV, J0011) values (" & 年度 & ", 5, 3, 1, 888)")
+        WebSession.Execute("insert into HENY09F11 (NENDO, TCD, HCD, DIV, H0011) values (" & 年度 & ", 5, 3, 1, 777)")
+        WebSession.Execute("insert into JISY08F121 (NENDO, TCD, HCD, DIV, J0011) values (" & 年度 & ", 5, 3, 1, 888)")
         Try
             OpenMenu(web, 3)
             Dim html As String = web.PostBack("変更申請の附表へ更新")
             Assert.Contains("の被保険者数等設定が設定されていません。", html)
             Assert.DoesNotContain("更新が完了しました", html)
-            Assert.Equal(777D, CDec(Scalar("select H0011 from HENY09F11 where" & where)))
+            Assert.Equal(777D, CDec(WebSession.Scalar("select H0011 from HENY09F11 where" & where)))
             html = web.PostBack("実績報告の附表へ更新")
             Assert.Contains("の被保険者数等設定が設定されていません。", html)
-            Assert.Equal(888D, CDec(Scalar("select J0011 from JISY08F121 where" & where)))
+            Assert.Equal(888D, CDec(WebSession.Scalar("select J0011 from JISY08F121 where" & where)))
         Finally
-            Execute("delete from HENY09F11 where" & where)
-            Execute("delete from JISY08F121 where" & where)
+            WebSession.Execute("delete from HENY09F11 where" & where)
+            WebSession.Execute("delete from JISY08F121 where" & where)
         End Try
     End Sub
 
