@@ -1,7 +1,7 @@
 Imports System.Data.Odbc
 Imports System.Web
 ''' <summary>
-''' Lists every SRTWK row in tblData1 on the first load of the page. A Param_Struct must be in
+''' Lists the SRTWK rows in tblData1, 頁行数 rows a page (前頁/次頁). A Param_Struct must be in
 ''' Session("Param"), or the page sends the user to the login page.
 ''' </summary>
 Public Class FDDTDISP
@@ -28,6 +28,19 @@ Public Class FDDTDISP
     Private gchkkey As String                 'データ更新チェック用
     Private gupdchk() As String = {"", "", "", "", "", "", "", "", ""}
 #End Region
+
+    '１頁に示す行数
+    Private Const 頁行数 As Integer = 20
+
+    '示している頁（0 から）
+    Private Property 頁() As Integer
+        Get
+            Return If(ViewState("頁") Is Nothing, 0, CInt(ViewState("頁")))
+        End Get
+        Set(ByVal value As Integer)
+            ViewState("頁") = value
+        End Set
+    End Property
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Session("Param") Is Nothing Then
@@ -137,6 +150,7 @@ Public Class FDDTDISP
         Dim odbc1 As New OdbcDatabase
         Dim objRow As System.Web.UI.WebControls.TableRow
         Dim objCell As System.Web.UI.WebControls.TableCell
+        Dim 行 As Integer = 0
 
         Gamen_Set = False
 
@@ -158,6 +172,9 @@ Public Class FDDTDISP
             ' When SRTWK has no rows, the table shows only the header row.
             If objReader.HasRows = True Then                            'あり
                 Do While objReader.Read = True
+                    '示す頁の行だけ表に加える
+                    行 += 1
+                    If 行 <= 頁 * 頁行数 OrElse 行 > (頁 + 1) * 頁行数 Then Continue Do
                     objRow = New System.Web.UI.WebControls.TableRow
                     objRow.Style.Add("height", "30px")                  'TR
                     Me.tblData1.Rows.Add(objRow)
@@ -203,6 +220,7 @@ Public Class FDDTDISP
                     objRow.Cells.Add(objCell)
                 Loop
             End If
+            ViewState("全行数") = 行
         Catch ex As Exception
             Dim strUserHostAddress As String = HttpContext.Current.Request.UserHostAddress
             Dim strBrowserName As String = Request.Browser.Browser & Request.Browser.Version
@@ -295,11 +313,15 @@ Public Class FDDTDISP
     End Sub
 
     Protected Sub 前頁_Click(sender As Object, e As EventArgs) Handles 前頁.Click
-
+        If 頁 > 0 Then 頁 -= 1
+        Tbl_Set()
+        Gamen_Set()
     End Sub
 
     Protected Sub 次頁_Click(sender As Object, e As EventArgs) Handles 次頁.Click
-
+        If (頁 + 1) * 頁行数 < CInt(ViewState("全行数")) Then 頁 += 1
+        Tbl_Set()
+        Gamen_Set()
     End Sub
 
     Private Sub Window_Open(ByVal pName As String, Optional ByVal pTitle As String = "印刷画面")

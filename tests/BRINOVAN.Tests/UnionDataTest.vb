@@ -291,10 +291,18 @@ Public Class UnionDataTest
         Assert.Equal(200, web.Status)
         Assert.Contains("ＦＤ年月", html)
         Assert.Matches(">" & nendo & "</td><td[^>]*>" & tuki.ToString("yyyy/MM/dd") & "</td><td[^>]*>横手市</td><td[^>]*>月　報</td>", html)
-        html = web.PostBack("次頁")
-        Assert.Equal(200, web.Status)
-        html = web.PostBack("前頁")
-        Assert.Equal(200, web.Status)
+
+        ' 頁行数（20 行）ずつ：作業行を 25 行足し、次頁で残りの行、前頁で最初の 20 行
+        WebSession.Execute("INSERT INTO SRTWKDSP (TCD, HCD, KIND, YMKIND, 年度, 年月) SELECT '5', '3', '頁', '1', '頁', '頁' FROM generate_series(1, 25)")
+        Try
+            Dim total As Integer = CInt(WebSession.Scalar("SELECT count(*) FROM SRTWK"))
+            Dim rows As Func(Of String, Integer) = Function(h) Regex.Matches(h, "<tr[^>]*height:30px").Count
+            Assert.Equal(20, rows(web.GetPage("/BRINOVAN/FDDTDISP.aspx")))
+            Assert.Equal(Math.Min(20, total - 20), rows(web.PostBack("次頁")))
+            Assert.Equal(20, rows(web.PostBack("前頁")))
+        Finally
+            WebSession.Execute("DELETE FROM SRTWKDSP WHERE KIND = '頁'")
+        End Try
     End Sub
 
     <Fact>
