@@ -22,5 +22,12 @@ if [ -n "$missing" ]; then
     $SUDO apt-get update
     $SUDO -E apt-get install -y -o Dpkg::Options::=--force-confdef -o Dpkg::Options::=--force-confold $missing
 fi
+# the program runs its own PostgreSQL cluster on 127.0.0.1:5432 (scripts/db.sh): a system cluster
+# that the package started would hold the port
+if command -v pg_lsclusters >/dev/null; then
+    pg_lsclusters -h | while read -r ver name port status rest; do
+        [ "$status" = online ] && $SUDO pg_ctlcluster "$ver" "$name" stop || true
+    done
+fi
 command -v dotnet >/dev/null || echo "install.sh: note: dotnet (.NET SDK) not found on PATH; the build and stubs/vbnc need it" >&2
 echo "install.sh: all packages present"
