@@ -108,63 +108,64 @@ Partial Public Class ClsKousin月年
 
         sql &= " from GETUC05 as tb1"
 
-        sql &= " where tb1.TUKI = '" & YearMonth & "' and tb1.TCD = " & PrefectureCode.ToString & " and tb1.HCD = " & InsurerNumber.ToString & ";"
+        sql &= " where tb1.TUKI = ? and tb1.TCD = ? and tb1.HCD = ?;"
 
         Try
-            rd = _database.ExecuteSql2(sql)
+            rd = _database.ExecuteSql2(sql, -1, YearMonth, PrefectureCode, InsurerNumber)
 
             Dim strSql As String
 
             If rd.HasRows Then
                 While rd.Read()
 
+                    Dim 値 As New List(Of Object)
                     strSql = "UPDATE GETUC05 SET "
-                    strSql &= " G0C530 =  " & Refer2("保険給付", "T281", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C531 =  " & Refer2("保険給付", "T283", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C532 =  " & Refer2("保険給付", "T284", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C533 =  " & Refer2("保険給付", "T285", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C534 =  " & Refer2("保険給付", "T286", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C535 =  " & Refer2("保険給付", "T261", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C536 =  " & Refer2("保険給付", "T263", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C537 =  " & Refer2("保険給付", "T264", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C538 =  " & Refer2("保険給付", "T265", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C539 =  " & Refer2("保険給付", "T266", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C540 =  " & Refer2("食事差額", "T111", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C541 =  " & Refer2("食事差額", "T114", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C542 =  " & Refer2("食事差額", "T115", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C543 =  " & Refer2("食事差額", "T116", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C544 =  " & Refer2("秋田療養費", "RK271", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C545 =  " & Refer2("秋田療養費", "RK272", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C546 =  " & Refer2("秋田療養費", "RK273", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C547 =  " & Refer2("秋田療養費", "RK274", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C548 =  " & Refer2("秋田療養費", "RK275", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C549 =  " & Refer2("秋田移送費", "IK31", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C550 =  " & Refer2("秋田移送費", "IK32", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C551 =  " & Refer2("秋田移送費", "IK33", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C552 =  " & Refer2("秋田移送費", "IK34", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C553 =  " & Refer2("秋田移送費", "IK35", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C603 =  " & Refer2("保険給付", "T11", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C604 =  " & Refer2("保険給付", "T12", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C605 =  " & Refer2("保険給付", "T13", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C606 =  " & Refer2("保険給付", "T21", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C607 =  " & Refer2("保険給付", "T22", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C608 =  " & Refer2("保険給付", "T23", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C609 =  " & Refer2("保険給付", "T31", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C610 =  " & Refer2("保険給付", "T32", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C611 =  " & Refer2("保険給付", "T33", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C615 =  " & Refer2("保険給付", "T41", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C616 =  " & Refer2("保険給付", "T42", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C617 =  " & Refer2("保険給付", "T43", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C618 =  " & Refer2("保険給付", "T261", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C619 =  " & Refer2("保険給付", "T262", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C620 =  " & Refer2("保険給付", "T263", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C621 =  " & Refer2("保険給付", "T271", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C622 =  " & Refer2("保険給付", "T272", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
-                    strSql &= ",G0C623 =  " & Refer2("保険給付", "T273", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", "")
+                    strSql &= " G0C530 = ?" : 値.Add(Refer2("保険給付", "T281", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C531 = ?" : 値.Add(Refer2("保険給付", "T283", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C532 = ?" : 値.Add(Refer2("保険給付", "T284", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C533 = ?" : 値.Add(Refer2("保険給付", "T285", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C534 = ?" : 値.Add(Refer2("保険給付", "T286", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C535 = ?" : 値.Add(Refer2("保険給付", "T261", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C536 = ?" : 値.Add(Refer2("保険給付", "T263", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C537 = ?" : 値.Add(Refer2("保険給付", "T264", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C538 = ?" : 値.Add(Refer2("保険給付", "T265", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C539 = ?" : 値.Add(Refer2("保険給付", "T266", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C540 = ?" : 値.Add(Refer2("食事差額", "T111", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C541 = ?" : 値.Add(Refer2("食事差額", "T114", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C542 = ?" : 値.Add(Refer2("食事差額", "T115", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C543 = ?" : 値.Add(Refer2("食事差額", "T116", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C544 = ?" : 値.Add(Refer2("秋田療養費", "RK271", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C545 = ?" : 値.Add(Refer2("秋田療養費", "RK272", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C546 = ?" : 値.Add(Refer2("秋田療養費", "RK273", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C547 = ?" : 値.Add(Refer2("秋田療養費", "RK274", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C548 = ?" : 値.Add(Refer2("秋田療養費", "RK275", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C549 = ?" : 値.Add(Refer2("秋田移送費", "IK31", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C550 = ?" : 値.Add(Refer2("秋田移送費", "IK32", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C551 = ?" : 値.Add(Refer2("秋田移送費", "IK33", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C552 = ?" : 値.Add(Refer2("秋田移送費", "IK34", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C553 = ?" : 値.Add(Refer2("秋田移送費", "IK35", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C603 = ?" : 値.Add(Refer2("保険給付", "T11", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C604 = ?" : 値.Add(Refer2("保険給付", "T12", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C605 = ?" : 値.Add(Refer2("保険給付", "T13", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C606 = ?" : 値.Add(Refer2("保険給付", "T21", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C607 = ?" : 値.Add(Refer2("保険給付", "T22", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C608 = ?" : 値.Add(Refer2("保険給付", "T23", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C609 = ?" : 値.Add(Refer2("保険給付", "T31", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C610 = ?" : 値.Add(Refer2("保険給付", "T32", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C611 = ?" : 値.Add(Refer2("保険給付", "T33", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C615 = ?" : 値.Add(Refer2("保険給付", "T41", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C616 = ?" : 値.Add(Refer2("保険給付", "T42", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C617 = ?" : 値.Add(Refer2("保険給付", "T43", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C618 = ?" : 値.Add(Refer2("保険給付", "T261", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C619 = ?" : 値.Add(Refer2("保険給付", "T262", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C620 = ?" : 値.Add(Refer2("保険給付", "T263", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C621 = ?" : 値.Add(Refer2("保険給付", "T271", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C622 = ?" : 値.Add(Refer2("保険給付", "T272", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
+                    strSql &= ",G0C623 = ?" : 値.Add(Refer2("保険給付", "T273", "TUKI = '" & rd("tb1_TUKI") & "' And TCD = " & rd("tb1_TCD") & " And HCD = " & rd("tb1_HCD") & " And DIV = 5", ""))
 
-                    strSql += " where PKSEQ = " & rd("tb1_PKSEQ") & ";"
+                    strSql += " where PKSEQ = ?;" : 値.Add(rd("tb1_PKSEQ"))
 
-                    _database.ExecuteSql(strSql)
+                    _database.ExecuteSql(strSql, -1, 値.ToArray)
 
                 End While
             End If
@@ -248,64 +249,66 @@ Partial Public Class ClsKousin月年
         SQL += ",tb1.G0C631 as tb1_G0C631"
         SQL += " from GETUC05_AK as tb1"
 
-        SQL += " where tb1.TUKI = '" & YearMonth & "' and tb1.TCD = " & PrefectureCode.ToString & " and tb1.HCD = " & InsurerNumber.ToString & ";"
+        SQL += " where tb1.TUKI = ? and tb1.TCD = ? and tb1.HCD = ?;"
 
         Try
-            reader = _database.ExecuteSql2(SQL)
+            reader = _database.ExecuteSql2(SQL, -1, YearMonth, PrefectureCode, InsurerNumber)
             If reader.HasRows = True Then
                 While reader.Read = True
 
+                    Dim 値 As New List(Of Object)
                     Dim SQL2 As String = "UPDATE GETUC05_AK SET "
-                    SQL2 &= " G0C530 =  " & Refer2("保険給付", "T281", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C531 =  " & Refer2("保険給付", "T283", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C532 =  " & Refer2("保険給付", "T284", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C533 =  " & Refer2("保険給付", "T285", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C534 =  " & Refer2("保険給付", "T286", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C535 =  " & Refer2("保険給付", "T261", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C536 =  " & Refer2("保険給付", "T263", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C537 =  " & Refer2("保険給付", "T264", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C538 =  " & Refer2("保険給付", "T265", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C539 =  " & Refer2("保険給付", "T266", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C540 =  " & Refer2("食事差額", "T111", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C541 =  " & Refer2("食事差額", "T114", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C542 =  " & Refer2("食事差額", "T115", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C543 =  " & Refer2("食事差額", "T116", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C544 =  " & Refer2("秋田療養費", "RK271", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C545 =  " & Refer2("秋田療養費", "RK272", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C546 =  " & Refer2("秋田療養費", "RK273", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C547 =  " & Refer2("秋田療養費", "RK274", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C548 =  " & Refer2("秋田療養費", "RK275", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C549 =  " & Refer2("秋田移送費", "IK31", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C550 =  " & Refer2("秋田移送費", "IK32", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C551 =  " & Refer2("秋田移送費", "IK33", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C552 =  " & Refer2("秋田移送費", "IK34", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C553 =  " & Refer2("秋田移送費", "IK35", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C603 =  " & Refer2("保険給付", "T11", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C604 =  " & Refer2("保険給付", "T12", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C605 =  " & Refer2("保険給付", "T13", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C606 =  " & Refer2("保険給付", "T21", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C607 =  " & Refer2("保険給付", "T22", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C608 =  " & Refer2("保険給付", "T23", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C609 =  " & Refer2("保険給付", "T31", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C610 =  " & Refer2("保険給付", "T32", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C611 =  " & Refer2("保険給付", "T33", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C615 =  " & Refer2("保険給付", "T41", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C616 =  " & Refer2("保険給付", "T42", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C617 =  " & Refer2("保険給付", "T43", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C618 =  " & Refer2("保険給付", "T261", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C619 =  " & Refer2("保険給付", "T262", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C620 =  " & Refer2("保険給付", "T263", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C621 =  " & Refer2("保険給付", "T271", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C622 =  " & Refer2("保険給付", "T272", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
-                    SQL2 &= ",G0C623 =  " & Refer2("保険給付", "T273", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", "")
+                    SQL2 &= " G0C530 = ?" : 値.Add(Refer2("保険給付", "T281", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C531 = ?" : 値.Add(Refer2("保険給付", "T283", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C532 = ?" : 値.Add(Refer2("保険給付", "T284", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C533 = ?" : 値.Add(Refer2("保険給付", "T285", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C534 = ?" : 値.Add(Refer2("保険給付", "T286", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C535 = ?" : 値.Add(Refer2("保険給付", "T261", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C536 = ?" : 値.Add(Refer2("保険給付", "T263", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C537 = ?" : 値.Add(Refer2("保険給付", "T264", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C538 = ?" : 値.Add(Refer2("保険給付", "T265", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C539 = ?" : 値.Add(Refer2("保険給付", "T266", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C540 = ?" : 値.Add(Refer2("食事差額", "T111", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C541 = ?" : 値.Add(Refer2("食事差額", "T114", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C542 = ?" : 値.Add(Refer2("食事差額", "T115", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C543 = ?" : 値.Add(Refer2("食事差額", "T116", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C544 = ?" : 値.Add(Refer2("秋田療養費", "RK271", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C545 = ?" : 値.Add(Refer2("秋田療養費", "RK272", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C546 = ?" : 値.Add(Refer2("秋田療養費", "RK273", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C547 = ?" : 値.Add(Refer2("秋田療養費", "RK274", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C548 = ?" : 値.Add(Refer2("秋田療養費", "RK275", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C549 = ?" : 値.Add(Refer2("秋田移送費", "IK31", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C550 = ?" : 値.Add(Refer2("秋田移送費", "IK32", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C551 = ?" : 値.Add(Refer2("秋田移送費", "IK33", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C552 = ?" : 値.Add(Refer2("秋田移送費", "IK34", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C553 = ?" : 値.Add(Refer2("秋田移送費", "IK35", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C603 = ?" : 値.Add(Refer2("保険給付", "T11", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C604 = ?" : 値.Add(Refer2("保険給付", "T12", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C605 = ?" : 値.Add(Refer2("保険給付", "T13", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C606 = ?" : 値.Add(Refer2("保険給付", "T21", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C607 = ?" : 値.Add(Refer2("保険給付", "T22", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C608 = ?" : 値.Add(Refer2("保険給付", "T23", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C609 = ?" : 値.Add(Refer2("保険給付", "T31", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C610 = ?" : 値.Add(Refer2("保険給付", "T32", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C611 = ?" : 値.Add(Refer2("保険給付", "T33", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C615 = ?" : 値.Add(Refer2("保険給付", "T41", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C616 = ?" : 値.Add(Refer2("保険給付", "T42", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C617 = ?" : 値.Add(Refer2("保険給付", "T43", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C618 = ?" : 値.Add(Refer2("保険給付", "T261", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C619 = ?" : 値.Add(Refer2("保険給付", "T262", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C620 = ?" : 値.Add(Refer2("保険給付", "T263", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C621 = ?" : 値.Add(Refer2("保険給付", "T271", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C622 = ?" : 値.Add(Refer2("保険給付", "T272", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
+                    SQL2 &= ",G0C623 = ?" : 値.Add(Refer2("保険給付", "T273", "TUKI = '" & reader("tb1_TUKI") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 5", ""))
                     SQL2 &= ",G0C627 = 0"
                     SQL2 &= ",G0C628 = 0"
                     SQL2 &= ",G0C629 = 0"
                     SQL2 &= ",G0C630 = 0"
                     SQL2 &= ",G0C631 = 0"
-                    SQL2 += " where TUKI = '" & reader("tb1_TUKI") & "' and TCD = " & reader("tb1_TCD") & " and HCD = " & reader("tb1_HCD") & ";"
+                    SQL2 += " where TUKI = ? and TCD = ? and HCD = ?;"
+                    値.AddRange({reader("tb1_TUKI"), reader("tb1_TCD"), reader("tb1_HCD")})
 
-                    _database.ExecuteSql(SQL2)
+                    _database.ExecuteSql(SQL2, -1, 値.ToArray)
 
                 End While
             End If
@@ -329,7 +332,7 @@ Partial Public Class ClsKousin月年
     ''' </summary>
     Public Function 退職振全更(gikbn1 As Integer) As Boolean
         Try
-            退職振書込(gikbn1, 0, 退職振合計("tb1.KBN = " & gikbn1 & " and tb1.DIV >= 1 and tb1.DIV <= 4"))
+            退職振書込(gikbn1, 0, 退職振合計("tb1.KBN = ? and tb1.DIV >= 1 and tb1.DIV <= 4", gikbn1))
         Catch ex As Exception
             Throw New Exception("退職振全更 " & ex.Message, ex)
         End Try
@@ -343,8 +346,8 @@ Partial Public Class ClsKousin月年
     ''' </summary>
     Public Function 退職振03更(gDIV As Integer) As Boolean
         Try
-            Dim 退職分(,) As Decimal = 退職振合計("tb1.KBN = 1 and tb1.DIV = " & gDIV)
-            Dim 徴収分(,) As Decimal = 退職振合計("tb1.KBN = 2 and tb1.DIV = " & gDIV)
+            Dim 退職分(,) As Decimal = 退職振合計("tb1.KBN = 1 and tb1.DIV = ?", gDIV)
+            Dim 徴収分(,) As Decimal = 退職振合計("tb1.KBN = 2 and tb1.DIV = ?", gDIV)
             For g As Integer = 1 To 26
                 For k As Integer = 1 To 5
                     退職分(g, k) -= 徴収分(g, k)
@@ -359,9 +362,9 @@ Partial Public Class ClsKousin月年
 
     ''' <summary>
     ''' 退職振替の金額項目 T11～T265（T{行 1～26}{列 1～5}）を、FiscalYear・PrefectureCode・InsurerNumber と
-    ''' pCond に合う行について合計して返す（添字は (行, 列)）。合う行がなければすべて 0。
+    ''' pCond（? の値は pValues）に合う行について合計して返す（添字は (行, 列)）。合う行がなければすべて 0。
     ''' </summary>
-    Private Function 退職振合計(ByVal pCond As String) As Decimal(,)
+    Private Function 退職振合計(ByVal pCond As String, ByVal ParamArray pValues() As Object) As Decimal(,)
         Dim dr As OdbcDataReader = Nothing
         Dim 金額(26, 5) As Decimal
         Dim SQL As String = "select "
@@ -371,12 +374,12 @@ Partial Public Class ClsKousin月年
             Next
         Next
         SQL &= " from 退職振替 as tb1"
-        SQL &= " where tb1.NENDO = '" & FiscalYear & "'"
-        SQL &= " and tb1.TCD = " & PrefectureCode
-        SQL &= " and tb1.HCD = " & InsurerNumber
+        SQL &= " where tb1.NENDO = ?"
+        SQL &= " and tb1.TCD = ?"
+        SQL &= " and tb1.HCD = ?"
         SQL &= " and " & pCond & ";"
         Try
-            dr = _database.ExecuteSql2(SQL)
+            dr = _database.ExecuteSql2(SQL, -1, New Object() {FiscalYear, PrefectureCode, InsurerNumber}.Concat(pValues).ToArray)
             If dr.Read Then
                 For g As Integer = 1 To 26
                     For k As Integer = 1 To 5
@@ -395,17 +398,20 @@ Partial Public Class ClsKousin月年
     ''' </summary>
     Private Sub 退職振書込(ByVal gikbn1 As Integer, ByVal gDIV As Integer, ByVal 金額(,) As Decimal)
         Dim SQL As String = "UPDATE 退職振替 SET "
+        Dim 値 As New List(Of Object)
         For g As Integer = 1 To 26
             For k As Integer = 1 To 5
-                SQL &= If(g = 1 And k = 1, " ", ",") & "T" & g & k & " = " & 金額(g, k)
+                SQL &= If(g = 1 And k = 1, " ", ",") & "T" & g & k & " = ?"
+                値.Add(金額(g, k))
             Next
         Next
-        SQL &= " where NENDO = '" & FiscalYear & "'"
-        SQL &= " and TCD = " & PrefectureCode
-        SQL &= " and HCD = " & InsurerNumber
-        SQL &= " and KBN = " & gikbn1
-        SQL &= " and DIV = " & gDIV & ";"
-        _database.ExecuteSql(SQL)
+        SQL &= " where NENDO = ?"
+        SQL &= " and TCD = ?"
+        SQL &= " and HCD = ?"
+        SQL &= " and KBN = ?"
+        SQL &= " and DIV = ?;"
+        値.AddRange({FiscalYear, PrefectureCode, InsurerNumber, gikbn1, gDIV})
+        _database.ExecuteSql(SQL, -1, 値.ToArray)
     End Sub
 
 End Class

@@ -111,19 +111,22 @@ Partial Public Class ClsKousin算出
             StrSel &= ",coalesce(sum(tb2." & p項目(i)(1) & "),0) as " & p項目(i)(0)
         Next
         StrSel &= " from " & pSource & " as tb2"
-        StrSel &= " where tb2.TUKI between '" & gS_TUKI & "' and '" & gE_TUKI & "'"
-        StrSel &= " and tb2.TCD = " & PrefectureCode & " and tb2.HCD = " & InsurerNumber
+        StrSel &= " where tb2.TUKI between ? and ?"
+        StrSel &= " and tb2.TCD = ? and tb2.HCD = ?"
         StrSel &= " group by tb2.DIV"
+        Dim 値 As New List(Of Object) From {CDate(gS_TUKI), CDate(gE_TUKI), PrefectureCode, InsurerNumber}
 
         StrSql &= " from (" & StrSel & ") as k"
-        StrSql &= " where tb1.NENDO = '" & FiscalYear & "' and tb1.TCD = " & PrefectureCode & " and tb1.HCD = " & InsurerNumber & " and tb1.DIV = k.DIV"
+        StrSql &= " where tb1.NENDO = ? and tb1.TCD = ? and tb1.HCD = ? and tb1.DIV = k.DIV"
+        値.AddRange({FiscalYear, PrefectureCode, InsurerNumber})
         'gDIV=0は全て
         If gDIV <> 0 Then
-            StrSql &= " and tb1.DIV = " & gDIV
+            StrSql &= " and tb1.DIV = ?"
+            値.Add(gDIV)
         End If
         StrSql &= ";"
 
-        _database.ExecuteSql(StrSql, -1)
+        _database.ExecuteSql(StrSql, -1, 値.ToArray)
     End Sub
 
     ''' <summary>
@@ -180,13 +183,13 @@ Partial Public Class ClsKousin算出
             Dim N906 As Decimal = If(N902 <> 0 And N903 <> 0, N901 - (N902 + N903), 0)
             Dim N912 As Decimal = If(N908 <> 0 And N909 <> 0, N907 - (N908 + N909), 0)
 
-            Dim 追加 As String = ",T901 = " & N901 & ",T902 = " & N902 & ",T903 = " & N903 & ",T904 = " & (N902 + N903) & ",T906 = " & N906 &
-                ",T907 = " & N907 & ",T908 = " & N908 & ",T909 = " & N909 & ",T910 = " & (N908 + N909) & ",T912 = " & N912
+            Dim 追加 As String = ",T901 = ?,T902 = ?,T903 = ?,T904 = ?,T906 = ?,T907 = ?,T908 = ?,T909 = ?,T910 = ?,T912 = ?"
 
             Call ﾁｪｯｸ表集計("ﾁｪｯｸ表C", "算出表C", "T11,T12,T21,T22,T31,T32,T41,T42,T51,T52,T53,T55,T63,T65,T73,T75,T83,T85," &
                 "T91,T92,T93,T94,T101,T102,T103,T104,T111,T112,T113,T114,T214,T221,T222,T223,T224,T231,T232,T233,T234," &
                 "T241,T242,T243,T244,T251,T252,T253,T254,T261,T262,T263,T264,T271,T272,T273,T274,T281,T282,T283,T284," &
-                "T291,T292,T293,T294,T301,T302,T303,T304,T631,T632,T633,T634", 追加, N906 = 0 And N912 = 0)
+                "T291,T292,T293,T294,T301,T302,T303,T304,T631,T632,T633,T634", 追加, N906 = 0 And N912 = 0,
+                N901, N902, N903, N902 + N903, N906, N907, N908, N909, N908 + N909, N912)
             ﾁｪｯｸ表C023 = True
         Catch ex As Exception
             Throw New Exception("ﾁｪｯｸ表C023 " & ex.Message, ex)
@@ -195,11 +198,12 @@ Partial Public Class ClsKousin算出
 
     ''' <summary>
     ''' Updates the pTable row for FiscalYear, PrefectureCode and InsurerNumber: each item in p項目
-    ''' gets the sum of the same column of pSource over the divisions, p追加 adds further SET items,
+    ''' gets the sum of the same column of pSource over the divisions, p追加 adds further SET items
+    ''' (their ? take p追加値),
     ''' and ALL_OK is 1 when pSource has rows for the year, in every one of them each 計 row (T1x,
     ''' T21x) equals the sum of its 事業 rows and 一般 row, and pOK holds; otherwise 0.
     ''' </summary>
-    Private Sub ﾁｪｯｸ表集計(ByVal pTable As String, ByVal pSource As String, ByVal p項目 As String, ByVal p追加 As String, ByVal pOK As Boolean)
+    Private Sub ﾁｪｯｸ表集計(ByVal pTable As String, ByVal pSource As String, ByVal p項目 As String, ByVal p追加 As String, ByVal pOK As Boolean, ByVal ParamArray p追加値() As Object)
         Dim キー As String = "NENDO = '" & FiscalYear & "' and TCD = " & PrefectureCode & " and HCD = " & InsurerNumber
         Dim 不一致 As String = ""
         Dim r As Integer
@@ -220,18 +224,21 @@ Partial Public Class ClsKousin算出
         Dim 件数 As Decimal = Refer2(pSource, "count(*)", キー, "")
         Dim 不一致件数 As Decimal = Refer2(pSource, "count(*)", キー & " and (" & 不一致.Substring(4) & ")", "")
 
-        Dim StrSql As String = "UPDATE " & pTable & " as tb1 SET ALL_OK = " & If(件数 > 0 And 不一致件数 = 0 And pOK, 1, 0)
+        Dim StrSql As String = "UPDATE " & pTable & " as tb1 SET ALL_OK = ?"
+        Dim 値 As New List(Of Object) From {If(件数 > 0 And 不一致件数 = 0 And pOK, 1, 0)}
         Dim StrSel As String = ""
         For Each 項 As String In p項目.Split(","c)
             StrSql &= "," & 項 & " = k." & 項
             StrSel &= If(StrSel = "", "select ", ",") & "coalesce(sum(tb2." & 項 & "),0) as " & 項
         Next
         StrSql &= p追加
+        値.AddRange(p追加値)
         StrSql &= " from (" & StrSel & " from " & pSource & " as tb2"
-        StrSql &= " where tb2.NENDO = '" & FiscalYear & "' and tb2.TCD = " & PrefectureCode & " and tb2.HCD = " & InsurerNumber & ") as k"
-        StrSql &= " where tb1.NENDO = '" & FiscalYear & "' and tb1.TCD = " & PrefectureCode & " and tb1.HCD = " & InsurerNumber & ";"
+        StrSql &= " where tb2.NENDO = ? and tb2.TCD = ? and tb2.HCD = ?) as k"
+        StrSql &= " where tb1.NENDO = ? and tb1.TCD = ? and tb1.HCD = ?;"
+        値.AddRange({FiscalYear, PrefectureCode, InsurerNumber, FiscalYear, PrefectureCode, InsurerNumber})
 
-        _database.ExecuteSql(StrSql, -1)
+        _database.ExecuteSql(StrSql, -1, 値.ToArray)
     End Sub
 
 End Class

@@ -38,26 +38,30 @@ Partial Public Class ClsKousinH
         SQL &= " from " & pGoukei & " as tb1"
         ' gikbn1 = 0 selects only this insurer; gikbn1 = 1 selects every insurer in the prefecture
         ' whose master SEL is 1 (the same filter as H08xF更1).
-        SQL &= "  where tb1.NENDO =  '" & FiscalYear & "'  and  tb1.TCD =  " & PrefectureNumber.ToString & "  and  ((tb1.HCD =  " & InsurerNumber.ToString & "  and   " & gikbn1.ToString & " = 0) or ( (select SEL from 保険者マスタ where  TCD = tb1.TCD  and  HCD = tb1.HCD)  = 1  and   " & gikbn1.ToString & "= 1))  and  tb1.HCD between 001 and 887 "
+        SQL &= "  where tb1.NENDO =  ?  and  tb1.TCD =  ?  and  ((tb1.HCD =  ?  and   ? = 0) or ( (select SEL from 保険者マスタ where  TCD = tb1.TCD  and  HCD = tb1.HCD)  = 1  and   ?= 1))  and  tb1.HCD between 001 and 887 "
 
         Try
-            dr = _database.ExecuteSql2(SQL)
+            dr = _database.ExecuteSql2(SQL, -1, FiscalYear, PrefectureNumber, InsurerNumber, gikbn1, gikbn1)
             If dr.HasRows Then
                 While dr.Read
                     SQL = "UPDATE " & pGoukei & " SET "
+                    Dim 値 As New List(Of Object)
                     For 区分 As Integer = 1 To 4
                         Dim 条件 As String = "NENDO = '" & dr("tb1_NENDO") & "' And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") _
                                            & " And DIV between " & ((区分 - 1) * pGyo + 1) & " And " & (区分 * pGyo)
                         For Each 列 As Integer In New Integer() {1, 2, 3, 4, 5, 6, 8, 9}
-                            SQL &= If(区分 = 1 And 列 = 1, " ", ",") & "H" & 区分 & pRetu & 列 & " =  " & Refer2(pMeisai, "sum(H001" & 列 & ")", 条件, "")
+                            SQL &= If(区分 = 1 And 列 = 1, " ", ",") & "H" & 区分 & pRetu & 列 & " =  ?"
+                            値.Add(Refer2(pMeisai, "sum(H001" & 列 & ")", 条件, ""))
                         Next
                         If pH0161 And 区分 <= 2 Then
-                            SQL &= ",H" & 区分 & "311 =  " & Refer2(pMeisai, "sum(H0161)", 条件, "")
+                            SQL &= ",H" & 区分 & "311 =  ?"
+                            値.Add(Refer2(pMeisai, "sum(H0161)", 条件, ""))
                         End If
                     Next
-                    SQL &= " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
+                    SQL &= " where PKSEQ = ?;"
+                    値.Add(dr("tb1_PKSEQ"))
 
-                    _database.ExecuteSql(SQL)
+                    _database.ExecuteSql(SQL, -1, 値.ToArray())
                 End While
             End If
 

@@ -42,37 +42,41 @@ Partial Public Class ClsKousinJ
         ' gikbn1 = 0 limits the run to InsurerNumber. gikbn1 = 1 takes every insurer whose
         ' 保険者マスタ.SEL is 1 (the same filter as J070x1F更1).
         strSQL = strSQL & " " _
-                & " where tb1.NENDO =  '" & FiscalYear & "' " _
-                & " and  tb1.TCD =  " & PrefectureNumber.ToString & " " _
+                & " where tb1.NENDO =  ? " _
+                & " and  tb1.TCD =  ? " _
                 & " and " _
-                & " ((tb1.HCD =  " & InsurerNumber.ToString & "  and   " & gikbn1.ToString & " = 0) or ( " _
+                & " ((tb1.HCD =  ?  and   ? = 0) or ( " _
                 & "(select SEL from 保険者マスタ where  TCD = tb1.TCD  and  HCD = tb1.HCD)  = 1 " _
-                & " and   " & gikbn1.ToString & "= 1))" _
+                & " and   ?= 1))" _
                 & " " _
                 & " and  tb1.HCD between 001 and 887 "
 
         Try
 
-            rc = _database.ExecuteSql2(strSQL)
+            rc = _database.ExecuteSql2(strSQL, -1, FiscalYear, PrefectureNumber, InsurerNumber, gikbn1, gikbn1)
 
             If rc.HasRows Then
 
                 While rc.Read
 
                     strSQL = "UPDATE " & pGoukei & " SET "
+                    Dim 値 As New List(Of Object)
                     For 区分 As Integer = 1 To 4
                         Dim 条件 As String = "NENDO = '" & rc("tb1_NENDO") & "' And TCD = " & rc("tb1_TCD") & " And HCD = " & rc("tb1_HCD") _
                                            & " And DIV between " & ((区分 - 1) * pGyo + 1) & " And " & (区分 * pGyo)
                         For Each 列 As Integer In New Integer() {1, 2, 3, 4, 5, 6, 8, 9}
-                            strSQL = strSQL & If(区分 = 1 And 列 = 1, " ", ",") & "J" & 区分 & "50" & 列 & " =  " & Refer2(pMeisai, "coalesce(sum(J001" & 列 & "), 0)", 条件, "")
+                            strSQL = strSQL & If(区分 = 1 And 列 = 1, " ", ",") & "J" & 区分 & "50" & 列 & " =  ?"
+                            値.Add(Refer2(pMeisai, "coalesce(sum(J001" & 列 & "), 0)", 条件, ""))
                         Next
                         If pJ0161 And 区分 <= 2 Then
-                            strSQL = strSQL & ",J" & 区分 & "311 =  " & Refer2(pMeisai, "coalesce(sum(J0161), 0)", 条件, "")
+                            strSQL = strSQL & ",J" & 区分 & "311 =  ?"
+                            値.Add(Refer2(pMeisai, "coalesce(sum(J0161), 0)", 条件, ""))
                         End If
                     Next
-                    strSQL &= " where PKSEQ = " & rc("tb1_PKSEQ") & ";"
+                    strSQL &= " where PKSEQ = ?;"
+                    値.Add(rc("tb1_PKSEQ"))
 
-                    _database.ExecuteSql(strSQL)
+                    _database.ExecuteSql(strSQL, -1, 値.ToArray())
 
                 End While
 

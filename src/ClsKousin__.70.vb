@@ -45,31 +45,34 @@ Partial Public Class ClsKousin更新
         Next
         SS &= " from " & pTBL & " as tb1"
         ' NENDO is compared as quoted text, while TCD and HCD are compared as numbers.
-        SS &= " where tb1.NENDO = '" & FiscalYear & "' and tb1.TCD = " & PrefectureNumber.ToString & " and tb1.HCD = " & InsurerNumber.ToString & ";"
+        SS &= " where tb1.NENDO = ? and tb1.TCD = ? and tb1.HCD = ?;"
 
         Try
 
-            Dr1 = _database.ExecuteSql2(SS, -1)
+            Dr1 = _database.ExecuteSql2(SS, -1, FiscalYear, PrefectureNumber, InsurerNumber)
 
             If Dr1.HasRows = True Then
 
                 While Dr1.Read
 
                     SS = "UPDATE " & pTBL & " SET "
+                    Dim 値 As New List(Of Object)
                     For wKBN As Integer = pKBN1 To pKBN2
                         Dim wKEI As Decimal = 0
                         For wNO As Integer = 1 To 9
                             Dim wX As String = pP & wKBN & "0%%" & wNO.ToString("d2")
                             Dim w大CD As String = Dr1("tb1_" & wX.Replace("%%", "02")) & ""
                             Dim wCNT As Decimal = If(w大CD <> "", Refer2("附表分解F", "地単被保険者数", "TCD = " & Dr1("tb1_TCD") & " And HCD = " & Dr1("tb1_HCD") & " And NENDO = '" & Dr1("tb1_NENDO") & "' And 大CD = '" & w大CD & "' And 中CD = '" & Dr1("tb1_" & wX.Replace("%%", "03")) & "' And 小CD = '" & Dr1("tb1_" & wX.Replace("%%", "04")) & "' And DIV = " & wKBN & " And 療食区分 = 1 And F0007 = '" & Dr1("tb1_" & wX.Replace("%%", "41")) & "'", ""), 0)
-                            SS &= If(wKBN = pKBN1 And wNO = 1, " ", ",") & wX.Replace("%%", "44") & " =  " & wCNT
+                            SS &= If(wKBN = pKBN1 And wNO = 1, " ", ",") & wX.Replace("%%", "44") & " =  ?"
+                            値.Add(wCNT)
                             wKEI += wCNT
                         Next
-                        If pGoukei Then SS &= "," & pP & wKBN & "204 =  " & wKEI
+                        If pGoukei Then SS &= "," & pP & wKBN & "204 =  ?" : 値.Add(wKEI)
                     Next
-                    SS &= " where PKSEQ = " & Dr1("tb1_PKSEQ") & ";"
+                    SS &= " where PKSEQ = ?;"
+                    値.Add(Dr1("tb1_PKSEQ"))
 
-                    _database.ExecuteSql(SS, -1)
+                    _database.ExecuteSql(SS, -1, 値.ToArray())
 
                 End While
             End If

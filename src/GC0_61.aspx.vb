@@ -89,15 +89,16 @@ Public Class GC0印61
         Dim oDs As New System.Data.DataSet("DataSet1")
         Dim data1 As New ReportDataSource
         Dim LSSQL As String
+        Dim LSVALUES As New List(Of Object)
 
         ' The SQL is built outside the Try, using the values just read from the session.
-        LSSQL = Sql_Select_Set()
+        LSSQL = Sql_Select_Set(LSVALUES)
 
         Try
 
             oDbDef.Connect("kokuho", "kokuho", "kokuho", -1)
 
-            oDs = oDbDef.ExecuteSql3(LSSQL, -1)
+            oDs = oDbDef.ExecuteSql3(LSSQL, -1, LSVALUES.ToArray())
 
             'レポートのローカルパスを設定
             ReportViewer1.Reset()
@@ -151,7 +152,7 @@ Public Class GC0印61
     ''' left joins keep the row when a master row is missing, leaving those columns null, and each
     ''' extra matching master row duplicates the report row.
     ''' </summary>
-    Private Function Sql_Select_Set() As String
+    Private Function Sql_Select_Set(ByVal pValues As List(Of Object)) As String
 
         Dim LS_SQL As String = ""
 
@@ -396,17 +397,19 @@ Public Class GC0印61
         ' gm1 is the era covering the fiscal-year date, and gm2 is the era covering the month
         ' date. Both sides compare as fixed-width yyyyMMdd text, so text order matches date order.
         ' Neither join refers to tb1, so every row carries the same era columns.
-        LS_SQL = LS_SQL & " left join GENGO as gm1 on gm1.SDATE <= '" & gﾈﾝﾄﾞ.ToString("yyyyMMdd") & "' AND gm1.EDATE >= '" & gﾈﾝﾄﾞ.ToString("yyyyMMdd") & "'"
-        LS_SQL = LS_SQL & " left join GENGO as gm2 on gm2.SDATE <= '" & gﾈﾝｹﾞﾂ.ToString("yyyyMMdd") & "' AND gm2.EDATE >= '" & gﾈﾝｹﾞﾂ.ToString("yyyyMMdd") & "'"
+        LS_SQL = LS_SQL & " left join GENGO as gm1 on gm1.SDATE <= ? AND gm1.EDATE >= ?"
+        LS_SQL = LS_SQL & " left join GENGO as gm2 on gm2.SDATE <= ? AND gm2.EDATE >= ?"
+        pValues.AddRange({gﾈﾝﾄﾞ.ToString("yyyyMMdd"), gﾈﾝﾄﾞ.ToString("yyyyMMdd"), gﾈﾝｹﾞﾂ.ToString("yyyyMMdd"), gﾈﾝｹﾞﾂ.ToString("yyyyMMdd")})
 
         ' The insurer range is 1 to 887, since 001 is a numeric literal. With gikbn1 = 0 only the
         ' session's insurer is printed. With gikbn1 = 1 every insurer whose 保険者マスタ.SEL is 1 is
         ' printed. Any other value matches no row and gives an empty report.
-        LS_SQL = LS_SQL & "  where tb1.TUKI =  '" & gﾈﾝｹﾞﾂ & "' " &
-                          " and  tb1.TCD =  " & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ.ToString() & " " &
-                          " and  tb1.HCD between 001 and 887  and  (( " & gikbn1.ToString() & " = 0 " &
-                          " and  tb1.HCD =  " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ.ToString() & ")  or  ( " & gikbn1.ToString() & "= 1 " &
+        LS_SQL = LS_SQL & "  where tb1.TUKI =  ? " &
+                          " and  tb1.TCD =  ? " &
+                          " and  tb1.HCD between 001 and 887  and  (( ? = 0 " &
+                          " and  tb1.HCD =  ?)  or  ( ?= 1 " &
                           " and   (select SEL from 保険者マスタ where  TCD = tb1.TCD and HCD = tb1.HCD)  = 1))"
+        pValues.AddRange({gﾈﾝｹﾞﾂ, gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ, gikbn1, gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ, gikbn1})
 
         ' Rows come sorted by prefecture, then insurer, which sets the order of the report's
         ' pages.

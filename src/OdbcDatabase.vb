@@ -83,6 +83,37 @@ Public Class OdbcDatabase
     End Function
 
     '------------------------------------------------------------
+    ' パラメータ付き SQL（? の順に pValues の値）
+    '------------------------------------------------------------
+    Private Function CreateCommand(ByVal pSql As String, ByVal pTimeout As Integer, ByVal pValues() As Object) As OdbcCommand
+        Dim cmd As OdbcCommand = CreateCommand(pSql, pTimeout)
+        For i As Integer = 0 To pValues.Length - 1
+            cmd.Parameters.AddWithValue("p" & i, If(pValues(i), DBNull.Value))
+        Next
+        Return cmd
+    End Function
+
+    Public Function ExecuteSql(ByVal pSql As String, ByVal pTimeout As Integer, ByVal ParamArray pValues() As Object) As Integer
+        Using cmd As OdbcCommand = CreateCommand(pSql, pTimeout, pValues)
+            Return cmd.ExecuteNonQuery()
+        End Using
+    End Function
+
+    Public Function ExecuteSql2(ByVal pSql As String, ByVal pTimeout As Integer, ByVal ParamArray pValues() As Object) As OdbcDataReader
+        Return CreateCommand(pSql, pTimeout, pValues).ExecuteReader()
+    End Function
+
+    Public Function ExecuteSql3(ByVal pSql As String, ByVal pTimeout As Integer, ByVal ParamArray pValues() As Object) As DataSet
+        Dim ds As New DataSet
+        Using cmd As OdbcCommand = CreateCommand(pSql, pTimeout, pValues)
+            Using da As New OdbcDataAdapter(cmd)
+                da.Fill(ds)
+            End Using
+        End Using
+        Return ds
+    End Function
+
+    '------------------------------------------------------------
     ' SQL 実行（更新系）　戻値：処理件数
     '------------------------------------------------------------
     Public Function ExecuteSql(ByVal pSql As String, Optional ByVal pTimeout As Integer = -1) As Integer

@@ -16,7 +16,7 @@ Partial Public Class TGFD画
         strSQL = Sql_Select_Set()
         Try
             g.Connect("kokuho", "kokuho", "kokuho", -1)                 'DB接続
-            rs = g.ExecuteSql2(strSQL, -1)
+            rs = g.ExecuteSql2(strSQL, -1, fiscalMonth, prefectureCode, insurerCode, _division)
             If rs.HasRows Then
                 rs.Read()
                 Call Gamen_Set(rs)                                          '画面にセット
@@ -41,7 +41,7 @@ Partial Public Class TGFD画
         'SQL文のセット
         strSQL = Sql_Select_Set()
         Try
-            rs = g.ExecuteSql2(strSQL, -1)
+            rs = g.ExecuteSql2(strSQL, -1, fiscalMonth, prefectureCode, insurerCode, _division)
             If rs.HasRows Then
                 rs.Read()
                 Call Gamen_Set(rs)                                          '画面にセット
@@ -108,7 +108,7 @@ Partial Public Class TGFD画
         Next
         strSQL = strSQL & "tb1.UPDCHK as tb1_UPDCHK"
         strSQL = strSQL & " from TFPDDATA as tb1"
-        strSQL = strSQL & "  where tb1.TUKI =  '" & fiscalMonth & "'  and  tb1.TCD =  " & prefectureCode.ToString & "  and  tb1.HCD =  " & insurerCode.ToString & "  and  tb1.DIV =  " & _division & ";"
+        strSQL = strSQL & "  where tb1.TUKI =  ?  and  tb1.TCD =  ?  and  tb1.HCD =  ?  and  tb1.DIV =  ?;"
         Return strSQL
     End Function
 

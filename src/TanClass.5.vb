@@ -31,14 +31,14 @@ Partial Public Class TanClass
             STRsql = STRsql & " tb1.TCD as tb1_TCD"
             STRsql = STRsql & ",tb1.HCD as tb1_HCD"
             STRsql = STRsql & " from 保険者マスタ as tb1"
-            STRsql = STRsql & " where tb1.TCD = " & gTCD
-            STRsql = STRsql & " and tb1.HCD = " & gHCD
-            STRsql = STRsql & " and " & " NOT EXISTS(SELECT HCD FROM 地単状況F WHERE HCD = tb1.HCD and TUKI = '" & gTUKI & "' and TCD = tb1.TCD and DIV = 'G')"
+            STRsql = STRsql & " where tb1.TCD = ?"
+            STRsql = STRsql & " and tb1.HCD = ?"
+            STRsql = STRsql & " and " & " NOT EXISTS(SELECT HCD FROM 地単状況F WHERE HCD = tb1.HCD and TUKI = ? and TCD = tb1.TCD and DIV = 'G')"
             STRsql = STRsql & ";"
 
             _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
 
-            dr1 = _database.ExecuteSql2(STRsql, -1)               'SQL実行（Reader取得）
+            dr1 = _database.ExecuteSql2(STRsql, -1, gTCD, gHCD, gTUKI)               'SQL実行（Reader取得）
             If dr1.HasRows Then
                 Do While dr1.Read()
 
@@ -61,9 +61,9 @@ Partial Public Class TanClass
                     STRsql = STRsql & ") Values ("
                     ' 月次の行は NENDO を Null とし、TUKI と DIV 'G' で探す
                     STRsql = STRsql & " Null"
-                    STRsql = STRsql & ",'" & gTUKI & "'"
-                    STRsql = STRsql & "," & dr1("tb1_TCD")
-                    STRsql = STRsql & "," & dr1("tb1_HCD")
+                    STRsql = STRsql & ",?"
+                    STRsql = STRsql & ",?"
+                    STRsql = STRsql & ",?"
                     STRsql = STRsql & ",'G'"
                     STRsql = STRsql & ",0"
                     STRsql = STRsql & ",0"
@@ -77,7 +77,7 @@ Partial Public Class TanClass
                     STRsql = STRsql & ")"
                     STRsql = STRsql & ";"
 
-                    _database.ExecuteSql5(STRsql, -1)
+                    _database.ExecuteSql(STRsql, -1, gTUKI, dr1("tb1_TCD"), dr1("tb1_HCD"))
 
                 Loop
             End If
@@ -102,15 +102,15 @@ Partial Public Class TanClass
         Try
 
             STRsql = " SELECT * FROM 地単状況F as t1"
-            STRsql = STRsql & "  WHERE t1.TUKI ='" & gTUKI & "'"
-            STRsql = STRsql & " AND t1.TCD = " & gTCD
-            STRsql = STRsql & " AND t1.HCD = " & gHCD
+            STRsql = STRsql & "  WHERE t1.TUKI = ?"
+            STRsql = STRsql & " AND t1.TCD = ?"
+            STRsql = STRsql & " AND t1.HCD = ?"
             STRsql = STRsql & " AND DIV = 'G'"
             STRsql = STRsql & ";"
 
             _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
 
-            dr1 = _database.ExecuteSql2(STRsql, -1)
+            dr1 = _database.ExecuteSql2(STRsql, -1, gTUKI, gTCD, gHCD)
             If dr1.HasRows Then
                 Do While dr1.Read()
 
@@ -122,24 +122,23 @@ Partial Public Class TanClass
                     If ChkCnt > 0 Then STRsql = STRsql & "1" Else STRsql = STRsql & "0"      '画面F
                     STRsql = STRsql & "    ,更新F = "
                     If ChkCnt > 0 Then STRsql = STRsql & "1" Else STRsql = STRsql & "0"      '更新F
-                    STRsql = STRsql & "    ,印刷F = "
+                    STRsql = STRsql & "    ,印刷F = ?"
+                    Dim w印刷F As Object = 0             '印刷F
                     If dr1("完了F") = 1 Then             '完了してれば
-                        STRsql = STRsql & dr1("印刷F")   '印刷Fは今のまま
-                    Else
-                        STRsql = STRsql & "0"            '印刷F
+                        w印刷F = dr1("印刷F")            '印刷Fは今のまま
                     End If
                     If ChkCnt = 0 Then STRsql = STRsql & "    ,ﾁｪｯｸ日付 = Null"
                     If ChkCnt = 0 Then STRsql = STRsql & "    ,ﾁｪｯｸ時間 = Null"
                     If dr1("完了F") = 0 Then STRsql = STRsql & "    ,印刷日付 = Null"
                     If dr1("完了F") = 0 Then STRsql = STRsql & "    ,印刷時間 = Null"
 
-                    STRsql = STRsql & " WHERE TUKI ='" & dr1("TUKI") & "'"
-                    STRsql = STRsql & "   AND TCD   = " & dr1("TCD")
-                    STRsql = STRsql & "   AND HCD   = " & dr1("HCD")
-                    STRsql = STRsql & "   AND DIV   ='" & dr1("DIV") & "'"
+                    STRsql = STRsql & " WHERE TUKI = ?"
+                    STRsql = STRsql & "   AND TCD   = ?"
+                    STRsql = STRsql & "   AND HCD   = ?"
+                    STRsql = STRsql & "   AND DIV   = ?"
                     STRsql = STRsql & ";"
 
-                    _database.ExecuteSql5(STRsql, -1)
+                    _database.ExecuteSql(STRsql, -1, w印刷F, dr1("TUKI"), dr1("TCD"), dr1("HCD"), dr1("DIV"))
 
                 Loop
             End If
@@ -163,13 +162,13 @@ Partial Public Class TanClass
         Dim clsCom As New ClsCommon
         Try
             STRsql = " SELECT * FROM 地単状況F as t1"
-            STRsql = STRsql & "  WHERE t1.TUKI ='" & gTUKI & "'"
-            STRsql = STRsql & " AND t1.TCD = " & gTCD
-            STRsql = STRsql & " AND t1.HCD = " & gHCD
+            STRsql = STRsql & "  WHERE t1.TUKI = ?"
+            STRsql = STRsql & " AND t1.TCD = ?"
+            STRsql = STRsql & " AND t1.HCD = ?"
             STRsql = STRsql & " AND DIV = 'G'"
             STRsql = STRsql & ";"
             _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
-            dr1 = _database.ExecuteSql2(STRsql, -1)
+            dr1 = _database.ExecuteSql2(STRsql, -1, gTUKI, gTCD, gHCD)
             If dr1.HasRows Then
                 Do While dr1.Read()
 
@@ -184,12 +183,12 @@ Partial Public Class TanClass
                     STRsql = STRsql & "    ,印刷日付 = Null"
                     STRsql = STRsql & "    ,印刷時間 = Null"
 
-                    STRsql = STRsql & " WHERE TUKI ='" & dr1("TUKI") & "'"
-                    STRsql = STRsql & "   AND TCD   = " & dr1("TCD")
-                    STRsql = STRsql & "   AND HCD   = " & dr1("HCD")
-                    STRsql = STRsql & "   AND DIV   ='" & dr1("DIV") & "'"
+                    STRsql = STRsql & " WHERE TUKI = ?"
+                    STRsql = STRsql & "   AND TCD   = ?"
+                    STRsql = STRsql & "   AND HCD   = ?"
+                    STRsql = STRsql & "   AND DIV   = ?"
                     STRsql = STRsql & ";"
-                    _database.ExecuteSql5(STRsql, -1)
+                    _database.ExecuteSql(STRsql, -1, dr1("TUKI"), dr1("TCD"), dr1("HCD"), dr1("DIV"))
 
                 Loop
             End If
@@ -212,24 +211,24 @@ Partial Public Class TanClass
         '地単状況F
         Try
             sql = " SELECT * FROM 地単状況F as t1"
-            sql &= "  WHERE t1.TUKI =" & "'" & gTUKI & "'" & " AND t1.TCD = " & gTCD & " AND t1.HCD = " & gHCD & " AND DIV = 'G'"
+            sql &= "  WHERE t1.TUKI = ?" & " AND t1.TCD = ?" & " AND t1.HCD = ?" & " AND DIV = 'G'"
             sql &= ";"
 
             _database.Connect("kokuho", "kokuho", "kokuho", -1)
-            dr = _database.ExecuteSql2(sql, -1)
+            dr = _database.ExecuteSql2(sql, -1, gTUKI, gTCD, gHCD)
             If dr.HasRows = True Then
                 While dr.Read
                     ' 地単状況Fデータのを更新
                     sql = "UPDATE 地単状況F"
                     sql &= " SET 印刷F = 1"
-                    sql &= "    ,印刷日付 = " & "'" & Date.Today & "'"
-                    sql &= "    ,印刷時間 = " & "'" & Date.Now.ToLongTimeString & "'"
-                    sql &= " WHERE TUKI =" & "'" & dr("TUKI") & "'"
-                    sql &= "   AND TCD   = " & dr("TCD")
-                    sql &= "   AND HCD   = " & dr("HCD")
-                    sql &= "   AND DIV   =" & "'" & dr("DIV") & "'"
+                    sql &= "    ,印刷日付 = ?"
+                    sql &= "    ,印刷時間 = ?"
+                    sql &= " WHERE TUKI = ?"
+                    sql &= "   AND TCD   = ?"
+                    sql &= "   AND HCD   = ?"
+                    sql &= "   AND DIV   = ?"
                     sql &= ";"
-                    _database.ExecuteSql5(sql, -1)
+                    _database.ExecuteSql(sql, -1, Date.Today, Date.Now.ToLongTimeString, dr("TUKI"), dr("TCD"), dr("HCD"), dr("DIV"))
 
                 End While
             End If
@@ -252,11 +251,11 @@ Partial Public Class TanClass
         '地単状況F
         Try
             sql = " SELECT * FROM 地単状況F as t1"
-            sql &= "  WHERE t1.TUKI BETWEEN " & "'" & gSTUKI & "'" & " AND " & "'" & gETUKI & "'" & " AND t1.TCD = " & gTCD & " AND t1.HCD = " & gHCD & " AND DIV = 'G'"
+            sql &= "  WHERE t1.TUKI BETWEEN ?" & " AND ?" & " AND t1.TCD = ?" & " AND t1.HCD = ?" & " AND DIV = 'G'"
             sql &= ";"
 
             _database.Connect("kokuho", "kokuho", "kokuho", -1)
-            dr = _database.ExecuteSql2(sql, -1)
+            dr = _database.ExecuteSql2(sql, -1, gSTUKI, gETUKI, gTCD, gHCD)
             If dr.HasRows = True Then
                 While dr.Read
                     Dim ktcnt = Convert.ToInt32(cm.Refer2("地単有無表", "TOTAL02", "TUKI ='" & dr("TUKI") & "' AND TCD = " & gTCD & " AND HCD = " & gHCD & " AND DIV = 1", ""))
@@ -280,12 +279,12 @@ Partial Public Class TanClass
                     sql &= "    ,ﾁｪｯｸ時間 = Null"
                     sql &= "    ,印刷日付 = Null"
                     sql &= "    ,印刷時間 = Null"
-                    sql &= " WHERE TUKI =" & "'" & dr("TUKI") & "'"
-                    sql &= "   AND TCD   = " & dr("TCD")
-                    sql &= "   AND HCD   = " & dr("HCD")
-                    sql &= "   AND DIV   =" & "'" & dr("DIV") & "'"
+                    sql &= " WHERE TUKI = ?"
+                    sql &= "   AND TCD   = ?"
+                    sql &= "   AND HCD   = ?"
+                    sql &= "   AND DIV   = ?"
                     sql &= ";"
-                    _database.ExecuteSql5(sql, -1)
+                    _database.ExecuteSql(sql, -1, dr("TUKI"), dr("TCD"), dr("HCD"), dr("DIV"))
 
                 End While
             End If

@@ -45,14 +45,14 @@ Partial Public Class TanClass
             STRsql = STRsql & " tb1.TCD as tb1_TCD"
             STRsql = STRsql & ",tb1.HCD as tb1_HCD"
             STRsql = STRsql & " from 保険者マスタ as tb1"
-            STRsql = STRsql & " where tb1.TCD = " & gTCD
-            STRsql = STRsql & " and tb1.HCD = " & gHCD
-            STRsql = STRsql & " and " & " NOT EXISTS(SELECT HCD FROM 地単有無表 WHERE HCD = tb1.HCD and " & pKey & " = '" & pDate & "' and TCD = tb1.TCD and DIV = " & pDIV & ")"
+            STRsql = STRsql & " where tb1.TCD = ?"
+            STRsql = STRsql & " and tb1.HCD = ?"
+            STRsql = STRsql & " and " & " NOT EXISTS(SELECT HCD FROM 地単有無表 WHERE HCD = tb1.HCD and " & pKey & " = ? and TCD = tb1.TCD and DIV = ?)"
             STRsql = STRsql & ";"
 
             _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
 
-            dr1 = _database.ExecuteSql2(STRsql, -1)               'SQL実行（Reader取得）
+            dr1 = _database.ExecuteSql2(STRsql, -1, gTCD, gHCD, pDate, pDIV)               'SQL実行（Reader取得）
             If dr1.HasRows Then
                 Do While dr1.Read()
                     STRsql = "INSERT INTO 地単有無表"
@@ -74,10 +74,10 @@ Partial Public Class TanClass
                     STRsql = STRsql & "  ,TOTAL02"
                     STRsql = STRsql & "  ,TOTAL03"
                     STRsql = STRsql & ") Values ("
-                    STRsql = STRsql & " '" & pDate & "'"
-                    STRsql = STRsql & "," & dr1("tb1_TCD")
-                    STRsql = STRsql & "," & dr1("tb1_HCD")
-                    STRsql = STRsql & "," & pDIV
+                    STRsql = STRsql & " ?"
+                    STRsql = STRsql & ",?"
+                    STRsql = STRsql & ",?"
+                    STRsql = STRsql & ",?"
                     ' フラグと総数は 0 で作成し、更新処理（TR更新・TG更新・TN更新）で設定する
                     For i As Integer = 1 To 93
                         STRsql = STRsql & ",0"
@@ -85,7 +85,7 @@ Partial Public Class TanClass
                     STRsql = STRsql & ")"
                     STRsql = STRsql & ";"
 
-                    _database.ExecuteSql5(STRsql, -1)
+                    _database.ExecuteSql(STRsql, -1, pDate, dr1("tb1_TCD"), dr1("tb1_HCD"), pDIV)
                 Loop
             End If
             dr1.Dispose()
@@ -105,7 +105,7 @@ Partial Public Class TanClass
     '*************************************************************
     Public Function TR更新(gTUKI As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Try
-            連合有無更新("tb1.TUKI ='" & gTUKI & "'", gTCD, gHCD)
+            連合有無更新(gTUKI, gTUKI, gTCD, gHCD)
         Catch ex As Exception
             Throw New Exception("TR更新 " & ex.Message, ex)
         End Try
@@ -118,14 +118,15 @@ Partial Public Class TanClass
     '*************************************************************
     Public Function TR更新削(gSTUKI As Date, gETUKI As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Try
-            連合有無更新("tb1.TUKI between '" & gSTUKI & "' and '" & gETUKI & "'", gTCD, gHCD)
+            連合有無更新(gSTUKI, gETUKI, gTCD, gHCD)
         Catch ex As Exception
             Throw New Exception("TR更新削 " & ex.Message, ex)
         End Try
         Return True
     End Function
 
-    Private Sub 連合有無更新(pTukiCond As String, gTCD As Integer, gHCD As Integer)
+    ' 年月 pSTUKI ～ pETUKI（1か月なら同じ年月）の DIV = 0 行
+    Private Sub 連合有無更新(pSTUKI As Date, pETUKI As Date, gTCD As Integer, gHCD As Integer)
         Dim sql As String = ""
         Dim dbReader As OdbcDataReader = Nothing
         Try
@@ -134,12 +135,12 @@ Partial Public Class TanClass
             sql += ",tb1.TCD as tb1_TCD"
             sql += ",tb1.HCD as tb1_HCD"
             sql += " from 地単有無表 as tb1"
-            sql += " where " & pTukiCond & " and tb1.TCD = " & gTCD & " and tb1.HCD = " & gHCD & " and tb1.DIV = 0"
+            sql += " where tb1.TUKI between ? and ? and tb1.TCD = ? and tb1.HCD = ? and tb1.DIV = 0"
             sql += ";"
 
             _database.Connect("kokuho", "kokuho", "kokuho", -1)
 
-            dbReader = _database.ExecuteSql2(sql, -1)
+            dbReader = _database.ExecuteSql2(sql, -1, pSTUKI, pETUKI, gTCD, gHCD)
             If dbReader.HasRows Then
                 Do While dbReader.Read()
                     Dim iTotal01 As Integer = 0
@@ -161,14 +162,14 @@ Partial Public Class TanClass
                     sql += ",FLG0108 = 0"
                     sql += ",FLG0109 = 0"
                     sql += ",FLG0110 = 0"
-                    sql += "   ,TOTAL01  = " & iTotal01
-                    sql &= " WHERE TUKI  ='" & dbReader("tb1_TUKI") & "'"
-                    sql &= "   AND TCD   = " & dbReader("tb1_TCD")
-                    sql &= "   AND HCD   = " & dbReader("tb1_HCD")
+                    sql += "   ,TOTAL01  = ?"
+                    sql &= " WHERE TUKI  = ?"
+                    sql &= "   AND TCD   = ?"
+                    sql &= "   AND HCD   = ?"
                     sql += "   AND DIV   = 0"
                     sql += ";"
 
-                    _database.ExecuteSql5(sql, -1)
+                    _database.ExecuteSql(sql, -1, iTotal01, dbReader("tb1_TUKI"), dbReader("tb1_TCD"), dbReader("tb1_HCD"))
                 Loop
             End If
             dbReader.Dispose()

@@ -11,6 +11,18 @@ Partial Public Class 算出表A印
     Dim gﾈﾝﾄﾞ As Date
     Dim cm As New ClsCommon
     Dim pm As ClsCommon.Param_Struct = New ClsCommon.Param_Struct
+    Dim gValues As New List(Of Object)     'SQL の ? に渡す値（順に）
+
+    '算出表（算出表C印は 算出表C）
+    Protected Overridable Function 表名() As String
+        Return "算出表A"
+    End Function
+
+    '見出しの支出負担行為月の始め（算出表C印は 6 月から）
+    Protected Overridable Function 開始月(ByVal pﾈﾝﾄﾞ As Date) As Date
+        Return pﾈﾝﾄﾞ
+    End Function
+
     ''' <summary>
     ''' 算出MENU opens this page after 算出表A00, A01 and A023 have filled 算出表A (the model is 算出表B印).
     ''' Copies the session parameters and renders 算出表A印.rdlc to a PDF written straight to the
@@ -46,12 +58,12 @@ Partial Public Class 算出表A印
 
             objDB.Connect("kokuho", "kokuho", "kokuho", -1)
 
-            objDr = objDB.ExecuteSql3(strSql, -1)
+            objDr = objDB.ExecuteSql3(strSql, -1, gValues.ToArray())
             ' Reset clears the previous report definition and data sources before the path and
             ' data are set.
             ReportViewer1.Reset()
             ' The report file is read from the application root folder, not this page's folder.
-            ReportViewer1.LocalReport.ReportPath = strPath & "算出表A印.rdlc"
+            ReportViewer1.LocalReport.ReportPath = strPath & 表名() & "印.rdlc"
 
             ' This name must match the dataset name declared in the rdlc, or the report finds no
             ' data.
@@ -253,33 +265,47 @@ Partial Public Class 算出表A印
         strSql += ",tb1.T634 as tb1_T634"
 
         '見出1(T326)
-        strSql += ",'支出負担行為月 " & cm.GetWarekiR(gﾈﾝﾄﾞ, False) & "年" &
-            cm.Right(" " & gﾈﾝﾄﾞ.ToString("M月"), 3) & "～" &
-            cm.GetWarekiR(DateAdd("m", 11, gﾈﾝﾄﾞ), False) & "年" &
-            cm.Right(" " & DateAdd("m", 11, gﾈﾝﾄﾞ).ToString("M月"), 3) & "にかかる分（" &
-            cm.GetWarekiR(DateAdd("m", -1, gﾈﾝﾄﾞ), False) & "年" &
-            cm.Right(" " & DateAdd("m", -1, gﾈﾝﾄﾞ).ToString("M月"), 3) & "～" &
-            cm.GetWarekiR(DateAdd("m", 10, gﾈﾝﾄﾞ), False) & "年" &
-            cm.Right(" " & DateAdd("m", 10, gﾈﾝﾄﾞ).ToString("M月"), 3) &
-            "診療月 にかかる分）' as 見出１"
+        Dim g開始月 As Date = 開始月(gﾈﾝﾄﾞ)
+        strSql += ",? as 見出１"
+        gValues.Add("支出負担行為月 " & cm.GetWarekiR(g開始月, False) & "年" &
+            cm.Right(" " & g開始月.ToString("M月"), 3) & "～" &
+            cm.GetWarekiR(DateAdd("m", 11, g開始月), False) & "年" &
+            cm.Right(" " & DateAdd("m", 11, g開始月).ToString("M月"), 3) & "にかかる分（" &
+            cm.GetWarekiR(DateAdd("m", -1, g開始月), False) & "年" &
+            cm.Right(" " & DateAdd("m", -1, g開始月).ToString("M月"), 3) & "～" &
+            cm.GetWarekiR(DateAdd("m", 10, g開始月), False) & "年" &
+            cm.Right(" " & DateAdd("m", 10, g開始月).ToString("M月"), 3) &
+            "診療月 にかかる分）")
 
         '年度
-        strSql += ",'" & cm.GetWarekiR(DateAdd("m", 5, gﾈﾝﾄﾞ), False) & "年度' as 年度R"
+        strSql += ",? as 年度R"
+        gValues.Add(cm.GetWarekiR(DateAdd("m", 5, gﾈﾝﾄﾞ), False) & "年度")
 
         ' Era labels for gﾈﾝﾄﾞ and each of the five years after and before it, with spaces
         ' removed.
-        strSql += ",'" & cm.GetWarekiR(gﾈﾝﾄﾞ, False).Replace(" ", "") & "' as Wareki"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", 1, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki1"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", 2, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki2"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", 3, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki3"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", 4, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki4"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", 5, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki5"
+        strSql += ",? as Wareki"
+        gValues.Add(cm.GetWarekiR(gﾈﾝﾄﾞ, False).Replace(" ", ""))
+        strSql += ",? as Wareki1"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", 1, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki2"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", 2, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki3"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", 3, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki4"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", 4, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki5"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", 5, gﾈﾝﾄﾞ), False).Replace(" ", ""))
 
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", -1, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki01"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", -2, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki02"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", -3, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki03"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", -4, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki04"
-        strSql += ",'" & cm.GetWarekiR(DateAdd("yyyy", -5, gﾈﾝﾄﾞ), False).Replace(" ", "") & "' as Wareki05"
+        strSql += ",? as Wareki01"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", -1, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki02"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", -2, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki03"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", -3, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki04"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", -4, gﾈﾝﾄﾞ), False).Replace(" ", ""))
+        strSql += ",? as Wareki05"
+        gValues.Add(cm.GetWarekiR(DateAdd("yyyy", -5, gﾈﾝﾄﾞ), False).Replace(" ", ""))
 
         '保険者
         strSql += ", hm1.TNM as hm1_TNM"
@@ -305,50 +331,76 @@ Partial Public Class 算出表A印
         ' Insurer numbers 0, 1–299 and 999 print the month three before gﾈﾝｹﾞﾂ; others print two
         ' before. For June, that is March or April. VB's And binds tighter than Or, which gives
         ' this grouping. The date is written as text in the current culture's format.
-        strSql += ",'" & w_date & "' as stuki"
+        strSql += ",? as stuki"
+        gValues.Add(CStr(w_date))
 
         '事業名
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=1 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_高齢身障"
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=2 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_重度身障"
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=3 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_乳幼児"
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=4 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_母子家庭"
+        strSql += ",? as tb1_高齢身障"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=1 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_重度身障"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=2 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_乳幼児"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=3 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_母子家庭"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=4 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
 
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=5 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_父子家庭"
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=6 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_単独"
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=7 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_その他"
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=8 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_その他１"
-        strSql += "," & cm.Refer2("地単事業設定", "CD", "NO=9 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & " as tb1_その他２"
+        strSql += ",? as tb1_父子家庭"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=5 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_単独"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=6 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_その他"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=7 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_その他１"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=8 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_その他２"
+        gValues.Add(cm.Refer2("地単事業設定", "CD", "NO=9 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
 
         ' The Refer result is wrapped in quotes here, unlike the code columns above.
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=1 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_高齢身障名"
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=2 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_重度身障名"
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=3 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_乳幼児名"
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=4 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_母子家庭名"
+        strSql += ",? as tb1_高齢身障名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=1 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_重度身障名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=2 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_乳幼児名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=3 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_母子家庭名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=4 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
 
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=5 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_父子家庭名"
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=6 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_単独名"
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=7 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_その他名"
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=8 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_その他１名"
-        strSql += ",'" & cm.Refer("地単事業設定", "事業名", "NO=9 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", "") & "' as tb1_その他２名"
+        strSql += ",? as tb1_父子家庭名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=5 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_単独名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=6 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_その他名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=7 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_その他１名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=8 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
+        strSql += ",? as tb1_その他２名"
+        gValues.Add(cm.Refer("地単事業設定", "事業名", "NO=9 and TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " and HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " and NENDO='" & gﾈﾝﾄﾞ & "'", ""))
 
         '算出表A
-        strSql += " from 算出表A as tb1"
+        strSql += " from " & 表名() & " as tb1"
         ' Left joins keep the 算出表A row even when the insurer or prefecture master has no match;
         ' the name columns are then NULL.
         strSql += " left join 保険者マスタ as hm1 on hm1.TCD = tb1.TCD and  hm1.HCD = tb1.HCD"
         strSql += " left join 都道府県ﾏｽﾀ as tm1 on tm1.TCD = tb1.TCD"
         '現年度
-        strSql += " left join GENGO as gm1 on gm1.SDATE <= '" & gﾈﾝﾄﾞ.ToString("yyyyMMdd") & "' AND gm1.EDATE >= '" & gﾈﾝﾄﾞ.ToString("yyyyMMdd") & "'"
+        strSql += " left join GENGO as gm1 on gm1.SDATE <= ? AND gm1.EDATE >= ?"
+        gValues.Add(gﾈﾝﾄﾞ.ToString("yyyyMMdd"))
+        gValues.Add(gﾈﾝﾄﾞ.ToString("yyyyMMdd"))
         '現年月(会計更新月)
-        strSql += " left join GENGO as gm2 on gm2.SDATE <= '" & gﾈﾝｹﾞﾂ.ToString("yyyyMMdd") & "' AND gm2.EDATE >= '" & gﾈﾝｹﾞﾂ.ToString("yyyyMMdd") & "'"
+        strSql += " left join GENGO as gm2 on gm2.SDATE <= ? AND gm2.EDATE >= ?"
+        gValues.Add(gﾈﾝｹﾞﾂ.ToString("yyyyMMdd"))
+        gValues.Add(gﾈﾝｹﾞﾂ.ToString("yyyyMMdd"))
         '帳票年月
-        strSql += " left join GENGO as gm3 on gm3.SDATE <= '" & w_date.ToString("yyyyMMdd") & "' AND gm3.EDATE >= '" & w_date.ToString("yyyyMMdd") & "'"
+        strSql += " left join GENGO as gm3 on gm3.SDATE <= ? AND gm3.EDATE >= ?"
+        gValues.Add(w_date.ToString("yyyyMMdd"))
+        gValues.Add(w_date.ToString("yyyyMMdd"))
 
         ' NENDO is compared as text built from the Date's default string form. It matches only
         ' rows stored in that same form; the 地単事業設定 lookups above use the same form.
-        strSql += "  where tb1.NENDO =  '" & gﾈﾝﾄﾞ & "' " &
-               "  and   tb1.TCD =  " & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ.ToString & " " &
-               "  and   tb1.HCD =  " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ.ToString
+        strSql += "  where tb1.NENDO = ? and tb1.TCD = ? and tb1.HCD = ?"
+        gValues.Add(gﾈﾝﾄﾞ)
+        gValues.Add(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ)
+        gValues.Add(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ)
 
         ' Sorts on tb1_div2, not DIV. Each value is a single digit, so text order matches numeric
         ' order.

@@ -18,7 +18,7 @@ Partial Public Class 徴収金画
             '接続
             dbcIf.Connect("kokuho", "kokuho", "kokuho", -1)
             '取得データセット処理
-            rs = dbcIf.ExecuteSql2(strSQL, -1)
+            rs = dbcIf.ExecuteSql2(strSQL, -1, yearMonth, todofukenNumber, hokenshaNumber, _divisionCode)
             If rs.HasRows Then
                 rs.Read()
                 '画面にセット
@@ -45,7 +45,7 @@ Partial Public Class 徴収金画
         'SQL文のセット
         strSQL = Sql_Select_Set()
         Try
-            rs = db.ExecuteSql2(strSQL, -1)
+            rs = db.ExecuteSql2(strSQL, -1, yearMonth, todofukenNumber, hokenshaNumber, _divisionCode)
             If rs.HasRows Then
                 rs.Read()
                 '画面にセット
@@ -105,8 +105,7 @@ Partial Public Class 徴収金画
         Next
         sCom &= "tb1.UPDCHK as tb1_UPDCHK"
         sCom &= " from 徴収金 as tb1"
-        sCom &= "  where tb1.TUKI =  '" & yearMonth & "'  and  tb1.TCD =  " & todofukenNumber.ToString &
-                "  and  tb1.HCD =  " & hokenshaNumber.ToString & "  and  tb1.DIV =  " & _divisionCode & ";"
+        sCom &= "  where tb1.TUKI =  ?  and  tb1.TCD =  ?  and  tb1.HCD =  ?  and  tb1.DIV =  ?;"
         Return sCom
     End Function
 
