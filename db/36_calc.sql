@@ -1,13 +1,6 @@
 -- calc: what 算出MENU and CSV_MENU need beyond 23_sanshutsu.sql. Loaded after the other db files.
--- KLNENDO (shared klkyo database, here the same database kokuho): the target years of the 変更申請 (KLHEN),
--- 実績報告 (KLJIS) and 変更決定 (CHHEN) as years; the menus take January 1st of each (the form gﾈﾝﾄﾞ has) and
--- use it when it is not later than the session's fiscal year. 更新MENU reads the same table, so it may
--- already exist; the row goes in only when the table is empty.
-CREATE TABLE IF NOT EXISTS KLNENDO (
-    KLHEN    integer      NOT NULL,
-    KLJIS    integer      NOT NULL,
-    CHHEN    integer      NOT NULL
-);
+-- KLNENDO (db/35_update.sql): the target years of the 変更申請 (KLHEN), 実績報告 (KLJIS) and 変更決定
+-- (CHHEN); the row goes in only when the table is empty.
 INSERT INTO KLNENDO (KLHEN, KLJIS, CHHEN)
 SELECT y, y, y FROM (SELECT extract(year FROM current_date - interval '5 months')::integer AS y) AS n
 WHERE NOT EXISTS (SELECT 1 FROM KLNENDO);

@@ -29,14 +29,7 @@ CREATE TABLE IF NOT EXISTS 附表大区分 (
     大名称 varchar(60) NOT NULL DEFAULT ''
 );
 
--- 附表事業名: item names and 調整率 by 大CD / 中CD / 小CD (NENDO '0001/01/01' = every year)
-CREATE TABLE IF NOT EXISTS 附表事業名 (
-    NENDO  date,
-    区分   integer       NOT NULL DEFAULT 0,
-    CD     varchar(20)   NOT NULL DEFAULT '',
-    中名称 varchar(60)   NOT NULL DEFAULT '',
-    調整率 numeric(15,4) NOT NULL DEFAULT 0
-);
+-- 附表事業名 (db/35_update.sql): item names and 調整率 by 大CD / 中CD / 小CD (NENDO '0001/01/01' = every year)
 ALTER TABLE 附表事業名 ADD COLUMN IF NOT EXISTS 大CD     varchar(10) NOT NULL DEFAULT '';
 ALTER TABLE 附表事業名 ADD COLUMN IF NOT EXISTS 中CD     varchar(10) NOT NULL DEFAULT '';
 ALTER TABLE 附表事業名 ADD COLUMN IF NOT EXISTS 小CD     varchar(10) NOT NULL DEFAULT '';
