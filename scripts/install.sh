@@ -20,7 +20,7 @@ for p in $PKGS; do
 done
 if [ -n "$missing" ]; then
     $SUDO apt-get update
-    $SUDO -E apt-get install -y -o Dpkg::Options::=--force-confdef -o Dpkg::Options::=--force-confold $missing
+    $SUDO ${SUDO:+-E} apt-get install -y -o Dpkg::Options::=--force-confdef -o Dpkg::Options::=--force-confold $missing
 fi
 # the program runs its own PostgreSQL cluster on 127.0.0.1:5432 (scripts/db.sh): a system cluster
 # that the package started would hold the port

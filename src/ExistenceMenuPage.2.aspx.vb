@@ -99,6 +99,10 @@ Partial Public Class ExistenceMenuPage
                 InsurerCodeBox.Text = insurerCode.ToString("000")
                 InsurerNameBox.Text = _common.Refer("保険者マスタ", "HNM", "HCD = " & InsurerCodeBox.Text, "")
 
+                '一括更新処理（TKOUSHIN）のエラーメッセージ（msg=表題,内容）
+                Dim sMsg As String = Request.QueryString("msg")
+                If sMsg <> "" Then JMsgBox(Split(sMsg, ",")(0), Mid(sMsg, InStr(sMsg, ",") + 1))
+
             End If
 
             ' This runs on every request, postbacks included, so a failure is reported each time.

@@ -313,6 +313,8 @@ Public Class 算出MENU
                     ku2.PrefectureCode = gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ
                     ku2.InsurerNumber = gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ
                     ku2.Division = gdiv
+                    pm.gﾈﾝﾄﾞ = gﾈﾝﾄﾞ
+                    Session.Item("Param") = pm
                     ' Each table type pairs its own rebuild call with its own print-data call, A
                     ' with RebuildCheckTable, C with RegenerateCheckTable2 and B with
                     ' RegenerateCheckTable, so keep each pair together.
@@ -340,6 +342,8 @@ Public Class 算出MENU
                     ku2.PrefectureCode = gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ
                     ku2.InsurerNumber = gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ
                     ku2.Division = gdiv
+                    pm.gﾈﾝﾄﾞ = gﾈﾝﾄﾞ
+                    Session.Item("Param") = pm
                     ku2.RegenerateCheckTable()
                     ku2.ﾁｪｯｸ表B023()
                     Call Window_Open("TPRINT.aspx?P=TCB", "一括印刷")
