@@ -118,6 +118,27 @@ Public Class CalculationMenuTest
     End Sub
 
     <Fact>
+    Public Sub チェックＡは算出表Ｃの後でも対象年度Ｈの補助表をPDFにする()
+        ' 実績報告の年度（対象年度Ｊ）を 1 年前にし、算出表Ｃ の後にチェックＡ を押す：TPRINT は Param の年度で印刷する
+        WebSession.Execute("update KLNENDO set KLJIS = KLJIS - 1")
+        Try
+            Dim web As New WebSession
+            OpenMenu(web)
+            web.PostBack("算出表")
+            種別(web, 1)
+            web.PostBack("算出表")
+            種別(web, 0)
+            Assert.Contains("TPRINT.aspx?P=TCA", WebSession.Opened(web.PostBack("チェック")))
+            Dim t11 As Decimal = Scalar("select T11 from ﾁｪｯｸ表A where NENDO = " & 年度 & " and TCD = 5 and HCD = 1")
+            Assert.True(t11 > 0)
+            Dim pdf As String = web.OpenTPrint("TPRINT.aspx?P=TCA").PdfText()
+            Assert.Contains(CLng(t11).ToString(), pdf)
+        Finally
+            WebSession.Execute("update KLNENDO set KLJIS = KLJIS + 1")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 補助表Cは減免額の振り分けを登録して作り直しTPRINTでPDFにする()
         Dim web As New WebSession
         OpenMenu(web)
