@@ -145,6 +145,23 @@ Public Class MonthlyMenuTest
     End Sub
 
     <Fact>
+    Public Sub 更新処理が失敗すると月次メニューへ戻りその旨を告げる()
+        ' 8 か月前の月：全体分へ足すと T12 が桁あふれする 2 行（徴収金全更が失敗する）
+        Dim ym As Date = M7.AddMonths(-1)
+        WebSession.Execute("insert into 徴収金 (TUKI, TCD, HCD, DIV, T12) select '" & ym.ToString("yyyy-MM-dd") & "', 5, " & 横手市 & ", d, 999999999999999 from generate_series(1, 2) as d")
+        Try
+            Dim web As WebSession = OpenMenu(ym)
+            web.SelectRadio("処理", "処理2")
+            web.PostBack("徴収00")
+            web.RunUpdateTimer()
+            Assert.EndsWith("/BRINOVAN/TGMENU.aspx?msg=一括更新処理,地単一括更新処理エラー", Uri.UnescapeDataString(web.Url))
+            Assert.Equal("一括更新処理\n地単一括更新処理エラー", WebSession.Alerts(web.Html))
+        Finally
+            WebSession.Execute("delete from 徴収金 where" & Key(ym))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 一括更新で完了となり転記前プレビューがC表の見込みをPDFで示す()
         Dim web As WebSession = OpenMenu(M6)
         web.SelectRadio("処理", "処理2")
