@@ -43,7 +43,7 @@ XML
 [ -f "$ROOT/src/bin/BRINOVAN.dll" ] || echo "start.sh: note: src/bin/BRINOVAN.dll is missing; build the program first (BRINOVAN pages will fail)" >&2
 
 # environment of the web server: vbnc stand-in first on PATH, Japanese-friendly locale
-export PATH="$ROOT/stubs:$PATH"
+export PATH="$ROOT/stubs:$PATH:/usr/sbin"   # nginx is in /usr/sbin, not on a plain user's PATH
 export MONO_IOMAP=all
 if locale -a 2>/dev/null | grep -qix 'ja_JP.utf8'; then export LANG=ja_JP.UTF-8; else export LANG=C.UTF-8; fi
 unset LC_ALL || true

@@ -4,6 +4,7 @@
 set -uo pipefail
 ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
 RUN="${BRINOVAN_RUN:-$ROOT/run}"
+PATH="$PATH:/usr/sbin"   # nginx
 
 stop_pid() {   # pid file, name
     [ -s "$1" ] || return 0
