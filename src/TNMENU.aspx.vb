@@ -202,7 +202,7 @@ Public Class MenuPage
                 InsurerNameBox.Text = cm.Refer("保険者マスタ", "HNM", "HCD = " & InsurerCodeBox.Text, "")
 
                 '一括更新処理（TKOUSHIN）のエラーメッセージ（msg=表題,内容）
-                Dim sMsg As String = Request.QueryString("msg")
+                Dim sMsg As String = HttpUtility.JavaScriptStringEncode(Request.QueryString("msg"))
                 If sMsg <> "" Then JMsgBox(Split(sMsg, ",")(0), Mid(sMsg, InStr(sMsg, ",") + 1))
 
             End If
