@@ -54,9 +54,13 @@ CROSS JOIN (VALUES ('01', '01', '01', '一般医療', 0.9860),
                    ('01', '02', '01', '老人医療', 0.9800),
                    ('02', '01', '01', '高額療養', 0.9500)) AS d (大CD, 中CD, 小CD, 中名称, 調整率);
 
--- 実績報告 (区分 2) reads its 70歳現役 column from 小CD 23-29 (実績設定01), 変更申請 from 19-25
+-- 実績報告 (区分 2) reads its 70歳現役 column from 小CD 23-29 (実績設定01), 変更申請 from 19-25;
+-- 大CD 24-26 are insurer 001's rows 4-6 (db/35_update.sql)
 INSERT INTO 附表事業名 (NENDO, 区分, CD, 大CD, 中CD, 小CD, 中名称, 調整率, 市組区分)
-VALUES (date_trunc('year', current_date - interval '5 months')::date, 2, '010123', '01', '01', '23', '一般医療', 0.9950, 0);
+VALUES (date_trunc('year', current_date - interval '5 months')::date, 2, '010123', '01', '01', '23', '一般医療', 0.9950, 0),
+       (date_trunc('year', current_date - interval '5 months')::date, 2, '240123', '24', '01', '23', '母子家庭等医療', 0.9000, 0),
+       (date_trunc('year', current_date - interval '5 months')::date, 2, '250123', '25', '01', '23', '父子家庭医療', 0.9000, 0),
+       (date_trunc('year', current_date - interval '5 months')::date, 2, '260123', '26', '01', '23', '単独事業', 0.9000, 0);
 
 -- db/seed.sql loads after this file: the rows below name their values themselves.
 -- 地単事業名 holds NO 1-9 for every insurer (SubsidyData.事業登録前 makes all nine; 事業登録 saves

@@ -221,6 +221,25 @@ Public Class AuxiliaryMenuTest
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub 実績設定01の70歳現役は選択画面で選んだ小区分と調整率を登録する()
+        行4で("実績報告", "01", "01",
+            Sub()
+                Try
+                    Dim web As WebSession = 補助MENU(1)
+                    web.PostBack("実績報告コード")
+                    ' 区分 2・大CD 01・中CD 01 の小CD 23-29（db/37_aux.sql）
+                    Assert.Contains("0.9950", web.ChooseOnSelectionScreen(0, "調整率設定43"))
+                    Assert.Equal("23", WebSession.InputValue(web.Html, "小CD304"))
+                    Assert.Equal("0.9950", WebSession.InputValue(web.Html, "調整率304").Trim())
+                    Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(web.PostBack("登録ボタン")))
+                    Assert.Equal("23", WebSession.Scalar("select 実績報告_小CD03 from 地単事業設定" & 行4))
+                Finally
+                    WebSession.Execute("update 地単事業設定 set 実績報告_小CD03 = ''" & 行4)
+                End Try
+            End Sub)
+    End Sub
+
     ' ---- CSV_ATMN ----
 
     Private Shared Function CSV_ATMN(ByVal hcd As Integer) As WebSession
