@@ -550,6 +550,10 @@ Public Class CSV_ATMN
             Catch teae As System.Threading.ThreadAbortException
                 '' 中断例外を無視する
             Catch ex As Exception
+                System.Web.HttpContext.Current.Response.ClearHeaders()
+                System.Web.HttpContext.Current.Response.ContentEncoding = System.Text.Encoding.UTF8
+                MSG_STR.Value = "ERR:" & ex.Message
+                MSG_KBN.Value = "1"
             End Try
 
 
@@ -764,6 +768,7 @@ Public Class CSV_ATMN
             Dim proc As System.Diagnostics.Process = System.Diagnostics.Process.Start(System.Web.HttpContext.Current.Server.MapPath("./") & "/bin/LHA32.EXE", 処理区分 & " " & ｵﾌﾟｼｮﾝ & " " & lha作成ﾌﾙﾊﾟｽ & " " & 圧縮対象ﾌｫﾙﾀﾞ)
             proc.WaitForExit()
             Dim 解凍結果 As Long = proc.ExitCode
+            proc.Dispose()
             If 解凍結果 <> 0 Then
                 MSG_STR.Value = "ファイルの圧縮に失敗しました。" & "ERR:" & ErrorMessage_Unlha32(解凍結果)
                 MSG_KBN.Value = "1"
@@ -926,6 +931,7 @@ Public Class CSV_ATMN
             Dim proc As System.Diagnostics.Process = System.Diagnostics.Process.Start(System.Web.HttpContext.Current.Server.MapPath("./") & "/bin/LHA32.EXE", 処理区分 & " " & ｵﾌﾟｼｮﾝ & " " & lha作成ﾌﾙﾊﾟｽ & " " & 圧縮対象ﾌｫﾙﾀﾞ)
             proc.WaitForExit()
             Dim 解凍結果 As Long = proc.ExitCode
+            proc.Dispose()
 
             System.IO.File.Delete(lhaPATH & lhaNAME)
 
