@@ -307,7 +307,7 @@ Public Class CSV_MENU
             strSQL = strSQL & ";"
 
             JRdr = odb.ExecuteSql2(strSQL, -1)
-            If JRdr.HasRows = True Then
+            If JRdr.Read() = True Then
                 g対象年度H = (JRdr.Item("KLHEN") & "/01/01")
                 g対象年度J = (JRdr.Item("KLJIS") & "/01/01")
                 g対象年度K = (JRdr.Item("CHHEN") & "/01/01")
@@ -319,8 +319,14 @@ Public Class CSV_MENU
 
             ret = True
         Catch ex As Exception
+            cm.LogWrite(ex.Source & ":" & ex.Message)
+            g対象年度H = gﾈﾝﾄﾞ
+            g対象年度J = gﾈﾝﾄﾞ
+            g対象年度K = gﾈﾝﾄﾞ
         Finally
-            JRdr.Dispose()
+            If JRdr IsNot Nothing Then
+                JRdr.Dispose()
+            End If
             odb.Dispose()
             odb.Disconnect()
         End Try
@@ -405,6 +411,10 @@ Public Class CSV_MENU
                 Rsp.Flush()
                 Rsp.SuppressContent = True
             Catch ex As Exception
+                System.Web.HttpContext.Current.Response.ClearHeaders()
+                System.Web.HttpContext.Current.Response.ContentEncoding = System.Text.Encoding.UTF8
+                MSG_STR.Value = "ERR:" & ex.Message
+                MSG_KBN.Value = "1"
             End Try
         End If
 
