@@ -118,7 +118,6 @@ Partial Public Class CheckTableB2PrintPage
             Response.End()
 
 
-            sops.Disconnect()
             ds.Dispose()
             rd = Nothing
 
@@ -127,6 +126,8 @@ Partial Public Class CheckTableB2PrintPage
         Catch ex As Exception
             ' Other errors are shown as a browser alert instead of being rethrown.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            sops.Disconnect()
         End Try
 
         'NO199---------------------------------------------------------------------END
@@ -303,7 +304,7 @@ Partial Public Class CheckTableB2PrintPage
     Private Sub JMsgBox(ByVal pMsg1 As String, pMsg2 As String)
         Dim strHTML As String
         strHTML = "<script language=javascript>"
-        strHTML = strHTML & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        strHTML = strHTML & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         strHTML = strHTML & "</script>"
 
         Response.Write(strHTML)
