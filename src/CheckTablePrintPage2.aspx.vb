@@ -84,8 +84,10 @@ Public Class CheckTablePrintPage2
         ReportSource = New Microsoft.Reporting.WebForms.ReportDataSource
 
         strSQL = Sql_Select_Set()
+        Dim connected As Boolean = False
         Try
             odbc_db.Connect("kokuho", "kokuho", "kokuho", -1)
+            connected = True
             ds = odbc_db.ExecuteSql3(strSQL, -1)
 
             ' Reset clears any earlier report definition and data sources, so the single source
@@ -109,7 +111,6 @@ Public Class CheckTablePrintPage2
             ' from reaching the general handler and its alert.
             Response.End()
 
-            odbc_db.Disconnect()
             ds.Dispose()
             ReportSource = Nothing
 
@@ -119,6 +120,10 @@ Public Class CheckTablePrintPage2
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
 
+        Finally
+            If connected Then
+                odbc_db.Disconnect()
+            End If
         End Try
 
 
