@@ -269,9 +269,11 @@ Public Class ClsCommon
 
         Catch ex As Exception
             Throw New Exception("Refer " + ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
+            MyDb.Dispose()
         End Try
 
-        MyDb.Dispose()
         Return rtn
 
     End Function
@@ -323,9 +325,11 @@ Public Class ClsCommon
 
         Catch ex As Exception
             Throw New Exception("Refer2 " + ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
+            MyDb.Dispose()
         End Try
 
-        MyDb.Dispose()
         Return rtn
 
     End Function
@@ -371,9 +375,9 @@ Public Class ClsCommon
 
         Catch ex As Exception
             Throw New Exception("Exist " + ex.Message, ex)
+        Finally
+            MyDb.Dispose()
         End Try
-
-        MyDb.Dispose()
 
     End Function
 
@@ -418,9 +422,9 @@ Public Class ClsCommon
 
         Catch ex As Exception
             Throw New Exception("Exist " + ex.Message, ex)
+        Finally
+            MyDb.Dispose()
         End Try
-
-        MyDb.Dispose()
 
     End Function
 
@@ -465,9 +469,9 @@ Public Class ClsCommon
 
         Catch ex As Exception
             Throw New Exception("Exist " + ex.Message, ex)
+        Finally
+            MyDb.Dispose()
         End Try
-
-        MyDb.Dispose()
 
     End Function
 
@@ -971,13 +975,19 @@ Public Class ClsCommon
 
         Try
 
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            If pDsn = "" Then
+                MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            Else
+                MyDb.Connect(pDsn, "kokuho", "kokuho", -1)
+            End If
 
             myReader = MyDb.ExecuteSql2(sql, -1)
 
             If myReader.HasRows Then
                 myReader.Read()
-                rtn = CDec(myReader(0))
+                If Not IsDBNull(myReader(0)) Then
+                    rtn = CDec(myReader(0))
+                End If
             End If
 
             'クローズ
@@ -986,6 +996,9 @@ Public Class ClsCommon
 
         Catch ex As Exception
             Throw New Exception("Refer3 " + ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
+            MyDb.Dispose()
         End Try
 
         Return rtn
