@@ -71,10 +71,11 @@ Public Class ClsCommon2
                 End If
             End If
 
-            cnDB.Disconnect()
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer " & ex.Message, ex)
+        Finally
+            cnDB.Disconnect()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
 
         Return wValue
@@ -135,10 +136,11 @@ Public Class ClsCommon2
                 End If
             End If
 
-            cnDB.Disconnect()
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
+        Finally
+            cnDB.Disconnect()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
 
         Return wValue
@@ -167,12 +169,11 @@ Public Class ClsCommon2
                 wValue = wGengo + " " + wNen.ToString()
             End If
 
-            cnDB.Disconnect()
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("GetWareki " & ex.Message, ex)
         Finally
-
+            cnDB.Disconnect()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
 
         Return wValue
@@ -211,12 +212,11 @@ Public Class ClsCommon2
                     End If
                 End If
 
-                cnDB.Disconnect()
-                myReader.Dispose()
             Catch ex As Exception
                 Throw New Exception("GetWarekiR " & ex.Message, ex)
             Finally
-
+                cnDB.Disconnect()
+                If myReader IsNot Nothing Then myReader.Dispose()
             End Try
         End If
 
@@ -244,12 +244,11 @@ Public Class ClsCommon2
                 wValue = wSeiki.ToString() + pDate.Substring(2)
             End If
 
-            cnDB.Disconnect()
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("GetSeireki " & ex.Message, ex)
         Finally
-
+            cnDB.Disconnect()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
 
         Return wValue
@@ -272,12 +271,11 @@ Public Class ClsCommon2
                 wValue = myReader.Item("GENGO")
             End If
 
-            cnDB.Disconnect()
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("GetGengou " & ex.Message, ex)
         Finally
-
+            cnDB.Disconnect()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
 
         Return wValue
