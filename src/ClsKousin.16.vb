@@ -515,7 +515,7 @@ Partial Public Class ClsKousin算出
             Throw New Exception("ﾁｪｯｸ表C01 " & ex.Message, ex)
 
         Finally
-            sqlret.Dispose()
+            If sqlret IsNot Nothing Then sqlret.Dispose()
 
         End Try
 
