@@ -339,10 +339,11 @@ Partial Public Class ClsKousin算出
                 End If
             Else
             End If
-            db.Disconnect()
-            accessor.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If accessor IsNot Nothing Then accessor.Dispose()
+            db.Disconnect()
         End Try
 
         Return RefValue
@@ -375,13 +376,16 @@ Partial Public Class ClsKousin算出
 
             If accessor.HasRows Then
                 accessor.Read()
-                RefValue = CDec(accessor(0))
+                If Not IsDBNull(accessor(0)) Then
+                    RefValue = CDec(accessor(0))
+                End If
             Else
             End If
-            db.Disconnect()
-            accessor.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If accessor IsNot Nothing Then accessor.Dispose()
+            db.Disconnect()
         End Try
 
         Return RefValue
