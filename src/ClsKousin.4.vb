@@ -180,6 +180,8 @@ Partial Public Class ClsKousin更新
             hReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer " & ex.Message, ex)
+        Finally
+            If hReader IsNot Nothing Then hReader.Dispose()
         End Try
         Return RtnVal
     End Function
@@ -211,6 +213,8 @@ Partial Public Class ClsKousin更新
             hReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
+        Finally
+            If hReader IsNot Nothing Then hReader.Dispose()
         End Try
         Return RtnVal
     End Function
@@ -240,10 +244,11 @@ Partial Public Class ClsKousin更新
                     RtnVal = 0
                 End If
             End If
-            db.Disconnect()
-            hReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If hReader IsNot Nothing Then hReader.Dispose()
+            db.Disconnect()
         End Try
         Return RtnVal
     End Function
@@ -267,12 +272,13 @@ Partial Public Class ClsKousin更新
             hReader = db.ExecuteSql2(SQL, -1)
             If hReader.HasRows Then
                 hReader.Read()
-                RtnVal = hReader.Item(0)
+                If IsDBNull(hReader.Item(0)) = False Then RtnVal = hReader.Item(0)
             End If
-            db.Disconnect()
-            hReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If hReader IsNot Nothing Then hReader.Dispose()
+            db.Disconnect()
         End Try
         Return RtnVal
     End Function
@@ -280,7 +286,7 @@ Partial Public Class ClsKousin更新
     Public Function Exist(ByVal pKbn As Integer, ByVal pData As String, ByVal pTable As String, ByVal pItem As String, Optional ByVal pCond As String = "") As Boolean
         '既存データが存在するか？
         Dim RtnVal As Boolean = False
-        Dim hReader As OdbcDataReader
+        Dim hReader As OdbcDataReader = Nothing
         Dim SQL As String = ""
 
         SQL = "SELECT " & pItem & " FROM " & pTable & " Where " & pItem & " = '" & Replace(pData, "'", "''") & "'"
@@ -309,6 +315,8 @@ Partial Public Class ClsKousin更新
             hReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Exist " & ex.Message, ex)
+        Finally
+            If hReader IsNot Nothing Then hReader.Dispose()
         End Try
         Return RtnVal
 
@@ -317,7 +325,7 @@ Partial Public Class ClsKousin更新
     Public Function Exist(ByVal pKbn As Integer, ByVal pData As Long, ByVal pTable As String, ByVal pItem As String, Optional ByVal pCond As String = "") As Boolean
         '既存データが存在するか？
         Dim RtnVal As Boolean = False
-        Dim hReader As OdbcDataReader
+        Dim hReader As OdbcDataReader = Nothing
         Dim SQL As String = ""
 
         SQL = "SELECT " & pItem & " FROM " & pTable & " Where " & pItem & " = " & pData
@@ -346,6 +354,8 @@ Partial Public Class ClsKousin更新
             hReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Exist " & ex.Message, ex)
+        Finally
+            If hReader IsNot Nothing Then hReader.Dispose()
         End Try
         Return RtnVal
 
@@ -354,7 +364,7 @@ Partial Public Class ClsKousin更新
     Public Function Exist(ByVal pKbn As Integer, ByVal pData As Decimal, ByVal pTable As String, ByVal pItem As String, Optional ByVal pCond As String = "") As Boolean
         '既存データが存在するか？
         Dim RtnVal As Boolean = False
-        Dim hReader As OdbcDataReader
+        Dim hReader As OdbcDataReader = Nothing
         Dim SQL As String = ""
 
         SQL = "SELECT " & pItem & " FROM " & pTable & " Where " & pItem & " = " & pData
@@ -383,6 +393,8 @@ Partial Public Class ClsKousin更新
             hReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Exist " & ex.Message, ex)
+        Finally
+            If hReader IsNot Nothing Then hReader.Dispose()
         End Try
         Return RtnVal
 
@@ -412,7 +424,7 @@ Partial Public Class ClsKousin更新
         Catch ex As Exception
             Throw New Exception("GetWareki " & ex.Message, ex)
         Finally
-
+            If hReader IsNot Nothing Then hReader.Dispose()
         End Try
         Return RtnVal
 
@@ -439,7 +451,7 @@ Partial Public Class ClsKousin更新
         Catch ex As Exception
             Throw New Exception("GetSeireki " & ex.Message, ex)
         Finally
-
+            If hReader IsNot Nothing Then hReader.Dispose()
         End Try
         Return RtnVal
 
