@@ -50,7 +50,7 @@ Partial Public Class ClsKousin月年
             ' the inner one.
             Throw New Exception("食事差額前 " & ex.Message, ex)
         Finally
-            oReader.Dispose()
+            If oReader IsNot Nothing Then oReader.Dispose()
         End Try
     End Function
 End Class
