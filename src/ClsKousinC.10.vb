@@ -151,7 +151,7 @@ Partial Public Class ClsKousinC
                     SQL = SQL & ",A1202 =  " & A定額比
                     ' Written as 0 when A第3号率 is 0, avoiding division by zero.
                     SQL = SQL & ",A1203 =  " & If(A第3号率 = 0, 0, _commonHelper.Round(A定額比 / A第3号率, 2, 1))
-                    SQL = SQL & ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = '" & pkseq42 & "' And TCD = " & 都道府県 & " And HCD = " & 保険者, "") & "'"
+                    SQL = SQL & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & pkseq42 & "' And TCD = " & 都道府県 & " And HCD = " & 保険者, ""), "'", "''") & "'"
                     ' Each row is updated by its own PKSEQ while the reader is still open on the
                     ' selected rows.
                     SQL += " where PKSEQ = " & rs("tb1_PKSEQ") & ";"
