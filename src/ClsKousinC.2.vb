@@ -209,7 +209,7 @@ Partial Public Class ClsKousinC
             ' InnerException.
             Throw New Exception("変03更 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
         Return blnRtn
     End Function
