@@ -313,7 +313,7 @@ Partial Public Class ClsKousinC
                     ' insurer, not by the class fields. This matters when gikbn1 is 1 and several
                     ' insurers are updated in one run.
                     Dim w省令8条 As String = Refer("算定省令", "変更", "NENDO = '" & w連01_年度 & "' And TCD = " & w連01_都道府県番号 & " And HCD = " & w連01_保険者番号, "")
-                    SQLSTR1 += ",省令8条 =  '" & w省令8条 & "'"
+                    SQLSTR1 += ",省令8条 =  '" & Replace(w省令8条, "'", "''") & "'"
 
                     ' Each row is updated by its primary key as soon as it is computed, while the
                     ' reader is still open on the selected set.
@@ -328,7 +328,9 @@ Partial Public Class ClsKousinC
             ' as the inner exception.
             Throw New Exception("連01更 " & ex.Message, ex)
         Finally
-            rs.Dispose()
+            If rs IsNot Nothing Then
+                rs.Dispose()
+            End If
         End Try
         Exit Function
     End Function
