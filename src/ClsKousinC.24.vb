@@ -142,9 +142,9 @@ Partial Public Class ClsKousinC
                     Dim 割合選択C As Decimal = _commonHelper.Round(被保険者負担率_調整後_第2号X112A, 12, 0)
                     Dim 対象額Ｃ As Decimal = Ｃ合計 * 割合選択C
                     Dim 負担率差額C As Decimal = Refer2("様式X4", "X162A", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
-                    Dim 割合選択D As Decimal = _commonHelper.Round(_commonHelper.Round(CDec(If(CBool(被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082), 2, 0) <= 被保険者率X092), CInt(被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082), CInt(被保険者率X092)), 2, 0)
+                    Dim 割合選択D As Decimal = _commonHelper.Round(If(_commonHelper.Round(被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082, 2, 0) <= 被保険者率X092, 被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082, 被保険者率X092), 2, 0)
                     Dim 対象額D As Decimal = 割合選択D * 基準率A048 / 1000
-                    Dim 割合選択E As Decimal = _commonHelper.Round(_commonHelper.Round(CDec(If(CBool(被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112), 6, 0) <= 国負担率_調整前_第2号X122), CInt(被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112), CInt(国負担率_調整前_第2号X122)), 6, 0)
+                    Dim 割合選択E As Decimal = _commonHelper.Round(If(_commonHelper.Round(被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112, 6, 0) <= 国負担率_調整前_第2号X122, 被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112, 国負担率_調整前_第2号X122), 6, 0)
                     Dim 加算額E As Decimal = 負担相当額 * 割合選択E
                     Dim 対象額G As Decimal = 対象額D + 加算額E
                     Dim 減額額G As Decimal = 対象額 - 対象額G
