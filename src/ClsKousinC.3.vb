@@ -165,8 +165,8 @@ Partial Public Class ClsKousinC
                     ' A1203 is 0 when A1201 is 0. Otherwise it is rounded to 2 places in mode 1.
                     str2 = str2 & ",A1203 =  " & If(0 = A1201, 0, _commonHelper.Round(第一号被保険者の加重平均要介護度_小数0 / A1201, 2, 1)) '(その他（要支援者）分　算定額（円）/（利用者人数（認知症自立度Ⅱ以上の8割））)
                     '制度改正　令和2年10月～　_算定要件　「8条」 1	「要支援」及び「要介護」の利用者（昭和37年４月１日から昭和38年４月１日までの間に生まれた被保険者）の数 	被保険者がその事業所を利用した日数（月途中での要支援度区分等の変更があった場合においては、当該事業所の利用日数が最も多い要支援度区分等を記録することとして差し支えない） 
-                    str2 = str2 & ",省令8条 =  '" & Refer("算定省令", "変更",
-                                   "NENDO = '" & w年度 & "' " & "And TCD = " & 都道府県番号 & " " & "And HCD = " & 保険者番号, "") & "'"
+                    str2 = str2 & ",省令8条 =  '" & (Refer("算定省令", "変更",
+                                   "NENDO = '" & w年度 & "' " & "And TCD = " & 都道府県番号 & " " & "And HCD = " & 保険者番号, "") & "").Replace("'", "''") & "'"
                     ' PKSEQ is taken from the row just read, so only that row is rewritten.
                     str2 += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(str2)
@@ -293,8 +293,8 @@ Partial Public Class ClsKousinC
                     ' A1193 is 0 when A1191 is 0. Otherwise it is rounded to 2 places in mode 1.
                     str2 = str2 & ",A1193 =  " & If(A1191 = 0, 0, _commonHelper.Round(同一建物居住者人数及び算定月数小数点以下第0 / A1191, 2, 1)) '(その他（要介護度４及び５）分　算定額（円）/（利用者人数（認知症自立度Ⅲ以上の6割））)
                     '制度改正　令和2年10月～　_算定要件　「8条」 1	「要支援」及び「要介護」の利用者（昭和37年４月１日から昭和38年４月１日までの間に生まれた被保険者）の数 	被保険者がその事業所を利用した日数（月途中での要支援度区分等の変更があった場合においては、当該事業所の利用日数が最も多い要支援度区分等を記録することとして差し支えない） 
-                    str2 = str2 & ",省令8条 =  '" & Refer("算定省令", "変更",
-                                "NENDO = '" & w年度 & "' " & "And TCD = " & 都道府県番号 & " " & "And HCD = " & 保険者番号, "") & "'"
+                    str2 = str2 & ",省令8条 =  '" & (Refer("算定省令", "変更",
+                                "NENDO = '" & w年度 & "' " & "And TCD = " & 都道府県番号 & " " & "And HCD = " & 保険者番号, "") & "").Replace("'", "''") & "'"
 
                     str2 += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(str2)
