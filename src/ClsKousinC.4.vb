@@ -206,7 +206,7 @@ Partial Public Class ClsKousinC
                     wSQL &= ",O104 =  " & If(wO103 > 0, _commonHelper.Round(wO102 * wO103, 0, 1), wO102)
                     ' 省令8条 is refreshed from 算定省令.変更 for the same year, prefecture and insurer on
                     ' every run.
-                    wSQL &= ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = " & "'" & wｗkNENDO & "' And TCD = " & wTCD & " And HCD = " & wHCD, "") & "'"
+                    wSQL &= ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = " & "'" & wｗkNENDO & "' And TCD = " & wTCD & " And HCD = " & wHCD, ""), "'", "''") & "'"
                     ' Single quotes are doubled so the value stays one SQL string literal.
                     wSQL &= ",F011 = " & "'" & Replace(wｗF011, "'", "''") & "'"
                     wSQL &= ",F013 = " & "'" & Replace(wｗF013, "'", "''") & "'"
@@ -233,7 +233,7 @@ Partial Public Class ClsKousinC
             ' the inner exception.
             Throw New Exception("変0F更 " & ex.Message, ex)
         Finally
-            rs.Dispose()
+            If rs IsNot Nothing Then rs.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -393,7 +393,7 @@ Partial Public Class ClsKousinC
                     ' When 入力フラグ is 1, the stored T044 is written back unchanged. Only other rows
                     ' get the recalculated value.
                     wSQL += ",T044 =  " & If(rs("tb1_入力フラグ") <> 1, wT043, rs("tb1_T044"))
-                    wSQL &= ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = " & "'" & wｗkNENDO & "' And TCD = " & wｗkTCD & " And HCD = " & wｗkHCD, "") & "'"
+                    wSQL &= ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = " & "'" & wｗkNENDO & "' And TCD = " & wｗkTCD & " And HCD = " & wｗkHCD, ""), "'", "''") & "'"
                     wSQL += " where PKSEQ = " & rs("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(wSQL)
                 Loop
@@ -403,7 +403,7 @@ Partial Public Class ClsKousinC
         Catch ex As Exception
             Throw New Exception("変0T更 " & ex.Message, ex)
         Finally
-            rs.Dispose()
+            If rs IsNot Nothing Then rs.Dispose()
         End Try
     End Function
 #End Region
