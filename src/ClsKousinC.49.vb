@@ -410,10 +410,10 @@ Partial Public Class ClsKousinC
                 retValue = sqlda(0)
             End If
 
-            sqlda.Dispose()
-
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
+        Finally
+            If sqlda IsNot Nothing Then sqlda.Dispose()
         End Try
 
         Return retValue
@@ -444,7 +444,7 @@ Partial Public Class ClsKousinC
 
             If sqlda.HasRows = True Then
                 sqlda.Read()
-                retValue = sqlda(0)
+                If Not IsDBNull(sqlda(0)) Then retValue = sqlda(0)
             End If
 
             sqlda.Dispose()
@@ -485,15 +485,14 @@ Partial Public Class ClsKousinC
 
             If sqlda.HasRows = True Then
                 sqlda.Read()
-                retValue = sqlda(0)
+                If Not IsDBNull(sqlda(0)) Then retValue = sqlda(0)
             End If
-
-            clsMe.Disconnect()
-
-            sqlda.Dispose()
 
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If sqlda IsNot Nothing Then sqlda.Dispose()
+            clsMe.Disconnect()
         End Try
 
         Return retValue
