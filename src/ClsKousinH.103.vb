@@ -152,7 +152,7 @@ Partial Public Class ClsKousinH
 
                     ' The ratio is rounded to 5 digits here, before it is multiplied, and is
                     ' written back with the same rounding.
-                    koumoku0134 = _commonHelper.Round(Refer2("HENY1011", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, 0)                  '「様式Ⅱ.第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
+                    koumoku0134 = _commonHelper.Round(Refer2("HENY10111", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, 0)                  '「様式Ⅱ.第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
                     koumoku0211 = Refer2("HENY08021", "H2187", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.一般・第２期　男性の計画対象者数×加算係数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータの「H2187」を引用する。
                     koumoku0212 = rs.Item("tb1_H0212")                                                                          '実績値による入力 
 
