@@ -133,6 +133,9 @@ Partial Public Class ClsKousinH
             ' the inner exception.
             Throw New System.Exception("HK31公集2 " & ex.Message, ex)
         Finally
+            If READ_DR_HENK03_WK IsNot Nothing Then
+                READ_DR_HENK03_WK.Dispose()
+            End If
             If READ_DR_HENK03 IsNot Nothing Then
                 READ_DR_HENK03.Dispose()
             End If
