@@ -70,17 +70,17 @@ Partial Public Class ClsKousinH
                     strINS &= "," & dsDataReader.Item("tb1_TCD").ToString
                     strINS &= "," & dsDataReader.Item("tb1_HCD").ToString
                     strINS &= ",02"
-                    strINS &= ",'" & dsDataReader.Item("tb1_HGYO2") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_CHKKEY") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_HGYO2").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2001") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2002") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2003") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2004") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2040") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2041") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2043") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H2047") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2001").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2002").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2003").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2004").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2040").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2041").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2043").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H2047").ToString.Replace("'", "''") & "'"
                     strINS &= ");"
 
                     _database.ExecuteSql(strINS)
@@ -171,18 +171,18 @@ Partial Public Class ClsKousinH
                     strINS &= "," & dsDataReader.Item("tb1_HCD").ToString
                     strINS &= ",'" & dsDataReader.Item("tb1_DIV") + 30 & "'"
                     strINS &= ",'" & dsDataReader.Item("tb1_DIV") + 30 & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_CHKKEY").ToString.Substring(0, 15) & dsDataReader.Item("tb1_DIV") + 30 & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H0001") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H0002") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H0003") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H0004") & "'"
-                    strINS &= ",'" & dsDataReader.Item("tb1_H0010") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_CHKKEY").ToString.Substring(0, 15).Replace("'", "''") & dsDataReader.Item("tb1_DIV") + 30 & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H0001").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H0002").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H0003").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H0004").ToString.Replace("'", "''") & "'"
+                    strINS &= ",'" & dsDataReader.Item("tb1_H0010").ToString.Replace("'", "''") & "'"
                     '          20140411移行対応
 
                     strINS &= "," & Refer2("HENY08WK2", "sum(H0042)", "NENDO = '" & dsDataReader.Item("tb1_NENDO") & "'" & " And " _
                                            & "TCD" & " = " & dsDataReader.Item("tb1_TCD") & " And " _
                                            & "HCD" & " = " & dsDataReader.Item("tb1_HCD") & " And " _
-                                           & "H0001" & " = " & "'" & dsDataReader.Item("tb1_H0001") & "'" & " And " _
+                                           & "H0001" & " = " & "'" & dsDataReader.Item("tb1_H0001").ToString.Replace("'", "''") & "'" & " And " _
                                            & "GYO" & " = " & dsDataReader.Item("tb1_DIV") + 30, "") + 0
 
                     strINS &= ",0"
@@ -191,7 +191,7 @@ Partial Public Class ClsKousinH
                     strINS &= "," & Refer2("HENY08WK2", "sum(H0044)", "NENDO = '" & dsDataReader.Item("tb1_NENDO") & "'" & " And " _
                                            & "TCD" & " = " & dsDataReader.Item("tb1_TCD") & " And " _
                                            & "HCD" & " = " & dsDataReader.Item("tb1_HCD") & " And " _
-                                           & "H0001" & " = " & "'" & dsDataReader.Item("tb1_H0001") & "'" & " And " _
+                                           & "H0001" & " = " & "'" & dsDataReader.Item("tb1_H0001").ToString.Replace("'", "''") & "'" & " And " _
                                            & "GYO" & " = " & dsDataReader.Item("tb1_DIV") + 30, "") + 0
 
                     strINS &= ",0"
@@ -201,7 +201,7 @@ Partial Public Class ClsKousinH
                     strINS &= "," & Refer2("HENY08WK2", "sum(H0048)", "NENDO = '" & dsDataReader.Item("tb1_NENDO") & "'" & " And " _
                                            & "TCD" & " = " & dsDataReader.Item("tb1_TCD") & " And " _
                                            & "HCD" & " = " & dsDataReader.Item("tb1_HCD") & " And " _
-                                           & "H0001" & " = " & "'" & dsDataReader.Item("tb1_H0001") & "'" & " And " _
+                                           & "H0001" & " = " & "'" & dsDataReader.Item("tb1_H0001").ToString.Replace("'", "''") & "'" & " And " _
                                            & "GYO" & " = " & dsDataReader.Item("tb1_DIV") + 30, "") + 0
                     strINS &= ");"
 
