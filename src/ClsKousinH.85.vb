@@ -52,13 +52,13 @@ Partial Public Class ClsKousinH
 
                     wSql = "UPDATE HENY09F11 SET "
                     ' This repeats the lookup for Wk地単コード. Keep both identical, or H0001 will
-                    ' disagree with H0002–H0004. Substring is zero-based and skips the first
-                    ' character: "X123456" gives H0002 "12", H0003 "34", H0004 "56". The code
-                    ' needs at least seven characters.
+                    ' disagree with H0002–H0004. Mid is one-based and skips the first
+                    ' character: "X123456" gives H0002 "12", H0003 "34", H0004 "56". A shorter
+                    ' code gives shorter or empty parts.
                     wSql = wSql & " H0001 =  '" & If(dw("tb1_DIV") >= "01" And dw("tb1_DIV") <= "15" = True, Refer("地単コード", "CD1Rd!tb1_DIV-00", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dw("tb1_TCD") & " And " & "HCD" & " = " & dw("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "1", ""), If(dw("tb1_DIV") >= "16" And dw("tb1_DIV") <= "30" = True, Refer("地単コード", "CD2Rd!tb1_DIV-15", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dw("tb1_TCD") & " And " & "HCD" & " = " & dw("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "1", ""), If(dw("tb1_DIV") >= "31" And dw("tb1_DIV") <= "45" = True, Refer("地単コード", "CD1Rd!tb1_DIV-30", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dw("tb1_TCD") & " And " & "HCD" & " = " & dw("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "1", ""), If(dw("tb1_DIV") >= "46" And dw("tb1_DIV") <= "60" = True, Refer("地単コード", "CD2Rd!tb1_DIV-45", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dw("tb1_TCD") & " And " & "HCD" & " = " & dw("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "1", ""), "")))) & "'" _
-                              & ",H0002 =  '" & Wk地単コード.Substring(1, 2) & "'" _
-                              & ",H0003 =  '" & Wk地単コード.Substring(3, 2) & "'" _
-                              & ",H0004 =  '" & Wk地単コード.Substring(5, 2) & "'" _
+                              & ",H0002 =  '" & Mid(Wk地単コード, 2, 2) & "'" _
+                              & ",H0003 =  '" & Mid(Wk地単コード, 4, 2) & "'" _
+                              & ",H0004 =  '" & Mid(Wk地単コード, 6, 2) & "'" _
                               & ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & Wk地単コード & "'", ""), 4, 0)
                     ' Each row is updated by its own key while the reader stays open.
                     wSql = wSql + (" where PKSEQ = " & dw("tb1_PKSEQ") & ";")
@@ -75,7 +75,7 @@ Partial Public Class ClsKousinH
             ' returns True or throws.
             Throw New Exception("H081F更T " & ex.Message, ex)
         Finally
-            dw.Dispose()
+            If dw IsNot Nothing Then dw.Dispose()
 
         End Try
 
