@@ -44,9 +44,9 @@ Partial Public Class ClsKousinH
 						strSQL1 = strSQL1 & " H0001 =  '" & If((.Item("tb1_DIV") >= "01" And .Item("tb1_DIV") <= "15"), Refer("地単コード", "CD1Rd!tb1_DIV-00", "NENDO = '" & .Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & .Item("tb1_TCD") & " And " & "HCD" & " = " & .Item("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "5", ""), If((.Item("tb1_DIV") >= "16" And .Item("tb1_DIV") <= "30"), Refer("地単コード", "CD2Rd!tb1_DIV-15", "NENDO = '" & .Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & .Item("tb1_TCD") & " And " & "HCD" & " = " & .Item("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "5", ""), If((.Item("tb1_DIV") >= "31" And .Item("tb1_DIV") <= "45"), Refer("地単コード", "CD1Rd!tb1_DIV-30", "NENDO = '" & .Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & .Item("tb1_TCD") & " And " & "HCD" & " = " & .Item("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "5", ""), If((.Item("tb1_DIV") >= "46" And .Item("tb1_DIV") <= "60"), Refer("地単コード", "CD2Rd!tb1_DIV-45", "NENDO = '" & .Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & .Item("tb1_TCD") & " And " & "HCD" & " = " & .Item("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "5", ""), "")))) & "'"
 						' The parts skip the first character; for example, code "X123456" gives
 						' "12", "34" and "56".
-						strSQL1 = strSQL1 & ",H0002 =  '" & wk1.Substring(1, 2) & "'"
-						strSQL1 = strSQL1 & ",H0003 =  '" & wk1.Substring(3, 2) & "'"
-						strSQL1 = strSQL1 & ",H0004 =  '" & wk1.Substring(5, 2) & "'"
+						strSQL1 = strSQL1 & ",H0002 =  '" & Mid(wk1, 2, 2) & "'"
+						strSQL1 = strSQL1 & ",H0003 =  '" & Mid(wk1, 4, 2) & "'"
+						strSQL1 = strSQL1 & ",H0004 =  '" & Mid(wk1, 6, 2) & "'"
 						' The rate is looked up by the same code under 区分 = 1, then rounded.
 						strSQL1 = strSQL1 & ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & .Item("tb1_NENDO") & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & wk1 & "'", ""), 4, 0)
 						' Each row is updated by its own PKSEQ while the reader is still open.
@@ -60,7 +60,7 @@ Partial Public Class ClsKousinH
 			' The function name is prefixed so the caller can tell which update failed.
 			Throw New Exception("H082FZ更T " & ex.Message, ex)
 		Finally
-			myReader.Dispose()
+			If myReader IsNot Nothing Then myReader.Dispose()
 		End Try
 	End Function
 
