@@ -139,7 +139,9 @@ Partial Public Class ClsKousinH
 
         Finally
 
-            rN2.Dispose()
+            If rN2 IsNot Nothing Then
+                rN2.Dispose()
+            End If
 
         End Try
 
