@@ -64,9 +64,9 @@ Partial Public Class ClsKousinH
                         If(rsA!tb1_DIV >= "28" And rsA!tb1_DIV <= "36",
                         Refer("地単コード", "CD2Rd!tb1_DIV-27", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         "")))) & "'"
-                    strSQL &= ",H0002 =  '" & strH0001.Substring(1, 2) & "'"
-                    strSQL &= ",H0003 =  '" & strH0001.Substring(3, 2) & "'"
-                    strSQL &= ",H0004 =  '" & strH0001.Substring(5, 2) & "'"
+                    strSQL &= ",H0002 =  '" & Mid(strH0001, 2, 2) & "'"
+                    strSQL &= ",H0003 =  '" & Mid(strH0001, 4, 2) & "'"
+                    strSQL &= ",H0004 =  '" & Mid(strH0001, 6, 2) & "'"
                     strSQL &= ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & strH0001 & "'", ""), 4, 0)
 
                     strSQL &= " where PKSEQ = " & rsA!tb1_PKSEQ & ";"
