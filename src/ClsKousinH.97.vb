@@ -177,7 +177,7 @@ Partial Public Class ClsKousinH
             ' inner exception.
             Throw New Exception("H091F更1 " & ex.Message, ex)
         Finally
-            tmpDr.Dispose() 'DataReaderの解放
+            If tmpDr IsNot Nothing Then tmpDr.Dispose() 'DataReaderの解放
         End Try
 
         Return result
