@@ -431,7 +431,7 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06006更52 " & ex.Message, ex)
 
         Finally
-            dr52.Dispose()
+            If dr52 IsNot Nothing Then dr52.Dispose()
 
         End Try
 
