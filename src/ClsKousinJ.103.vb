@@ -55,6 +55,18 @@ Partial Public Class ClsKousinJ
         strSelect = strSelect & ",tb1.J5302 as tb1_J5302"
         strSelect = strSelect & ",tb1.J5311 as tb1_J5311"
         strSelect = strSelect & ",tb1.J5312 as tb1_J5312"
+        strSelect = strSelect & ",tb2.H5241 as tb2_H5241"
+        strSelect = strSelect & ",tb2.H5252 as tb2_H5252"
+        strSelect = strSelect & ",tb2.H5211 as tb2_H5211"
+        strSelect = strSelect & ",tb2.H5272 as tb2_H5272"
+        strSelect = strSelect & ",tb2.H5291 as tb2_H5291"
+        strSelect = strSelect & ",tb2.H5292 as tb2_H5292"
+        strSelect = strSelect & ",tb2.H5321 as tb2_H5321"
+        strSelect = strSelect & ",tb2.H5322 as tb2_H5322"
+        strSelect = strSelect & ",tb2.H5301 as tb2_H5301"
+        strSelect = strSelect & ",tb2.H5302 as tb2_H5302"
+        strSelect = strSelect & ",tb2.H5311 as tb2_H5311"
+        strSelect = strSelect & ",tb2.H5312 as tb2_H5312"
 
         strSelect = strSelect & " from JISY07001C as tb1"
         strSelect = strSelect & " inner join HENY08002 as tb2 on tb1.NENDO =  tb2.NENDO and tb1.TCD =  tb2.TCD and tb1.HCD =  tb2.HCD"
@@ -117,7 +129,7 @@ Partial Public Class ClsKousinJ
             ' the inner exception.
             Throw New Exception("J0600B転 " & ex.Message, ex)
         Finally
-            myOdbcReader.Dispose()
+            If myOdbcReader IsNot Nothing Then myOdbcReader.Dispose()
         End Try
 
         Return flag
