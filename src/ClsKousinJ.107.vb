@@ -133,7 +133,7 @@ Partial Public Class ClsKousinJ
                         strSQL = strSQL & ",J0003 =  '" & tb1_J0001.Substring(2, 2).Replace("'", "''") & "'"
                         strSQL = strSQL & ",J0004 =  '" & tb1_J0001.Substring(4, 2).Replace("'", "''") & "'"
                     End If
-                    strSQL = strSQL & ",J0010 =  '" & Refer("附表事業名", "中名称", "NENDO = '" & tb1_NENDO & "' And 区分 = 2 And CD = '" & tb1_J0001Sql & "'", "") & "'"        '附表事業名．中名称
+                    strSQL = strSQL & ",J0010 =  '" & ("" & Refer("附表事業名", "中名称", "NENDO = '" & tb1_NENDO & "' And 区分 = 2 And CD = '" & tb1_J0001Sql & "'", "")).Replace("'", "''") & "'"        '附表事業名．中名称
                     ' J0013 is recomputed on every update from the stored counts, whatever the
                     ' flag is.
                     strSQL = strSQL & ",J0013 =  " & (tb1_J0011 - tb1_J0012 - tb1_J0014 - tb1_J0015)         'J0013	算定対象者数（一般）
