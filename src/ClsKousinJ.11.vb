@@ -82,11 +82,11 @@ Partial Public Class ClsKousinJ
                     sql2 += "," + reader("tb1_HCD").ToString
                     sql2 += ",'" & reader("tb1_DIV") & "'"
                     sql2 += ",'" & reader("tb1_CHKKEY") & "'"
-                    sql2 += ",'" & reader("tb1_J0001") & "'"
-                    sql2 += ",'" & reader("tb1_J0002") & "'"
-                    sql2 += ",'" & reader("tb1_J0003") & "'"
-                    sql2 += ",'" & reader("tb1_J0004") & "'"
-                    sql2 += ",'" & reader("tb1_J0010") & "'"
+                    sql2 += ",'" & reader("tb1_J0001").ToString().Replace("'", "''") & "'"
+                    sql2 += ",'" & reader("tb1_J0002").ToString().Replace("'", "''") & "'"
+                    sql2 += ",'" & reader("tb1_J0003").ToString().Replace("'", "''") & "'"
+                    sql2 += ",'" & reader("tb1_J0004").ToString().Replace("'", "''") & "'"
+                    sql2 += ",'" & reader("tb1_J0010").ToString().Replace("'", "''") & "'"
                     ' J0041 adds J0011-J0014 for KBN '7114' from the DIV row and the DIV+30 row.
                     ' For example, DIV 5 combines DIV 5 and DIV 35.
                     sql2 += "," & (Refer2("JISY08KF711", "J0011-J0014", "NENDO = '" & reader("tb1_NENDO") & "'" _
