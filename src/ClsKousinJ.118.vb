@@ -440,7 +440,7 @@ Partial Public Class ClsKousinJ
             ' as the inner exception.
             Throw New Exception("J07022更 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return flag
