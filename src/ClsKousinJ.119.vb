@@ -102,8 +102,8 @@ Partial Public Class ClsKousinJ
                         sql = sql + ",J0003 = " & " '" & J0001.Substring(2, 2) & "'"
                         sql = sql + ",J0004 = " & " '" & J0001.Substring(4, 2) & "'"
                     End If
-                    sql = sql + ",J0010 = " & " '" & Refer("附表事業名", "中名称", "NENDO = '" & 年度 & "' And " _
-                    & "区分" & " = " + "2" & " And " & "CD" & " = '" & J0001 & "'", "") & "'"
+                    sql = sql + ",J0010 = " & " '" & (Refer("附表事業名", "中名称", "NENDO = '" & 年度 & "' And " _
+                    & "区分" & " = " + "2" & " And " & "CD" & " = '" & J0001 & "'", "") & "").Replace("'", "''") & "'"
                     sql = sql + ",J0013 =  " & J0011 - J0012 - J0014 - J0015
                     ' The stored columns are one step behind the locals: J0017 receives the
                     ' adjustment rate, J0018 the adjusted amount J0019, and J0019 the chosen
