@@ -147,7 +147,7 @@ Partial Public Class ClsKousinJ
                         sSQL = sSQL & ",J0004 =  '" & strebi.Substring(4, 2).Replace("'", "''") & "'"
                     End If
                     '2020.02.03 mod ie
-                    sSQL = sSQL & ",J0010 =  " & "'" & Refer("附表事業名", "中名称", "NENDO = '" & wyy & "' And 区分 = 2 And CD = '" & (strebi.Replace("'", "''")) & "'", "") & "'"
+                    sSQL = sSQL & ",J0010 =  " & "'" & ("" & Refer("附表事業名", "中名称", "NENDO = '" & wyy & "' And 区分 = 2 And CD = '" & (strebi.Replace("'", "''")) & "'", "")).Replace("'", "''") & "'"
                     ' Example: 1000 - 100 - 200 - 50 stores 650.
                     sSQL = sSQL & ",J0013 =  " & wc0 - wc1 - wc3 - wc4
                     sSQL = sSQL & ",J0017 =  " & wc7
