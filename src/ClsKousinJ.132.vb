@@ -547,7 +547,9 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J07033更 " + ex.Message, ex)
 
         Finally
-            rs.Dispose()
+            If rs IsNot Nothing Then
+                rs.Dispose()
+            End If
         End Try
 
         Return rt
