@@ -115,30 +115,30 @@ Partial Public Class ClsKousinJ
                     Dim sql1 As String
                     sql1 = "UPDATE JISY08F31D SET "
                     sql1 = sql1 & " J0001 = " & " " _
-                         & "'" & Refer("JISY08F111", "J0001", "NENDO = '" & dr("tb1_NENDO") & "' And " _
+                         & "'" & (Refer("JISY08F111", "J0001", "NENDO = '" & dr("tb1_NENDO") & "' And " _
                                                               & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                               & "HCD" & " = " & dr("tb1_HCD") & " And " _
-                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "'" _
+                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                          & ",J0002 = " & " " _
-                         & "'" & Refer("JISY08F111", "J0002", "NENDO = '" & dr("tb1_NENDO") & "' And " _
+                         & "'" & (Refer("JISY08F111", "J0002", "NENDO = '" & dr("tb1_NENDO") & "' And " _
                                                               & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                               & "HCD" & " = " & dr("tb1_HCD") & " And " _
-                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "'" _
+                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                          & ",J0003 = " & " " _
-                         & "'" & Refer("JISY08F111", "J0003", "NENDO = '" & dr("tb1_NENDO") & "' And " _
+                         & "'" & (Refer("JISY08F111", "J0003", "NENDO = '" & dr("tb1_NENDO") & "' And " _
                                                               & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                               & "HCD" & " = " & dr("tb1_HCD") & " And " _
-                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "'" _
+                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                          & ",J0004 = " & " " _
-                         & "'" & Refer("JISY08F111", "J0004", "NENDO = '" & dr("tb1_NENDO") & "' And " _
+                         & "'" & (Refer("JISY08F111", "J0004", "NENDO = '" & dr("tb1_NENDO") & "' And " _
                                                               & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                               & "HCD" & " = " & dr("tb1_HCD") & " And " _
-                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "'" _
+                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                          & ",J0010 = " & " " _
-                         & "'" & Refer("JISY08F111", "J0010", "NENDO = '" & dr("tb1_NENDO") & "' And " _
+                         & "'" & (Refer("JISY08F111", "J0010", "NENDO = '" & dr("tb1_NENDO") & "' And " _
                                                               & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                               & "HCD" & " = " & dr("tb1_HCD") & " And " _
-                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "'" _
+                                                              & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                          & ",J0013 = " & " " _
                          & DB_J0011 - DB_J0012 - DB_J0014 - DB_J0015
                     ' Column J0018 receives the newly computed J0014 share. Column J0013 above
