@@ -543,7 +543,7 @@ Partial Public Class ClsKousinJ
             ' before the failure.
             Throw New Exception("J07035更 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return (returnValue)
