@@ -138,39 +138,39 @@ Partial Public Class ClsKousinJ
                 ' J0001 to J0010 are copied as quoted text from the JISY08F111 row with the same
                 ' year, prefecture, insurer and division.
                 sqlupd &= " J0001 =  " _
-                               & "'" & Refer("JISY08F111", "J0001",
+                               & "'" & (Refer("JISY08F111", "J0001",
                                "NENDO = '" & myreader("tb1_NENDO") & "'" _
                                & " And " & "TCD" & " = " & myreader("tb1_TCD") _
                                & " And " & "HCD" & " = " & myreader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "'" _
+                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                              & ""
                 sqlupd &= ",J0002 =  " _
-                               & "'" & Refer("JISY08F111", "J0002",
+                               & "'" & (Refer("JISY08F111", "J0002",
                                "NENDO = '" & myreader("tb1_NENDO") & "'" _
                                & " And " & "TCD" & " = " & myreader("tb1_TCD") _
                                & " And " & "HCD" & " = " & myreader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "'" _
+                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                              & ""
                 sqlupd &= ",J0003 =  " _
-                               & "'" & Refer("JISY08F111", "J0003",
+                               & "'" & (Refer("JISY08F111", "J0003",
                                "NENDO = '" & myreader("tb1_NENDO") & "'" _
                                & " And " & "TCD" & " = " & myreader("tb1_TCD") _
                                & " And " & "HCD" & " = " & myreader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "'" _
+                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                              & ""
                 sqlupd &= ",J0004 =  " _
-                               & "'" & Refer("JISY08F111", "J0004",
+                               & "'" & (Refer("JISY08F111", "J0004",
                                "NENDO = '" & myreader("tb1_NENDO") & "'" _
                                & " And " & "TCD" & " = " & myreader("tb1_TCD") _
                                & " And " & "HCD" & " = " & myreader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "'" _
+                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                              & ""
                 sqlupd &= ",J0010 =  " _
-                               & "'" & Refer("JISY08F111", "J0010",
+                               & "'" & (Refer("JISY08F111", "J0010",
                                "NENDO = '" & myreader("tb1_NENDO") & "'" _
                                & " And " & "TCD" & " = " & myreader("tb1_TCD") _
                                & " And " & "HCD" & " = " & myreader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "'" _
+                               & " And " & "DIV" & " = " & myreader("tb1_DIV"), "") & "").Replace("'", "''") & "'" _
                              & ""
                 ' J0013 is 分子 - 分母 - 認定者数 - p1率まえ, using the values as read before this update.
                 sqlupd &= ",J0013 =  " _
