@@ -88,35 +88,35 @@ Partial Public Class ClsKousinJ
                     Dim J0019 As Decimal = If(_myReader("tb1_DIV") >= 1 And _myReader("tb1_DIV") <= 9, 福祉用具数量分, If(_myReader("tb1_DIV") >= 10 And _myReader("tb1_DIV") <= 18, 自動償還払いの計上額, 高額該当数量分))
 
                     strSQL = "UPDATE JISY08F41A SET "
-                    strSQL = strSQL & " J0001 =  '" & Refer("JISY08F41", "J0001",
+                    strSQL = strSQL & " J0001 =  '" & (Refer("JISY08F41", "J0001",
                                                                  "NENDO = '" & _myReader("tb1_NENDO") & "'" _
                                                                  & " And " & "TCD" & " = " & _myReader("tb1_TCD") _
                                                                  & " And " & "HCD" & " = " & _myReader("tb1_HCD") _
-                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") _
+                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") & "").Replace("'", "''") _
                                                                  & "'"
-                    strSQL = strSQL & ",J0002 =  '" & Refer("JISY08F41", "J0002",
+                    strSQL = strSQL & ",J0002 =  '" & (Refer("JISY08F41", "J0002",
                                                                  "NENDO = '" & _myReader("tb1_NENDO") & "'" _
                                                                  & " And " & "TCD" & " = " & _myReader("tb1_TCD") _
                                                                  & " And " & "HCD" & " = " & _myReader("tb1_HCD") _
-                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") _
+                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") & "").Replace("'", "''") _
                                                                  & "'"
-                    strSQL = strSQL & ",J0003 =  '" & Refer("JISY08F41", "J0003",
+                    strSQL = strSQL & ",J0003 =  '" & (Refer("JISY08F41", "J0003",
                                                                  "NENDO = '" & _myReader("tb1_NENDO") & "'" _
                                                                  & " And " & "TCD" & " = " & _myReader("tb1_TCD") _
                                                                  & " And " & "HCD" & " = " & _myReader("tb1_HCD") _
-                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") _
+                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") & "").Replace("'", "''") _
                                                                  & "'"
-                    strSQL = strSQL & ",J0004 =  '" & Refer("JISY08F41", "J0004",
+                    strSQL = strSQL & ",J0004 =  '" & (Refer("JISY08F41", "J0004",
                                                                  "NENDO = '" & _myReader("tb1_NENDO") & "'" _
                                                                  & " And " & "TCD" & " = " & _myReader("tb1_TCD") _
                                                                  & " And " & "HCD" & " = " & _myReader("tb1_HCD") _
-                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") _
+                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") & "").Replace("'", "''") _
                                                                  & "'"
-                    strSQL = strSQL & ",J0010 =  '" & Refer("JISY08F41", "J0010",
+                    strSQL = strSQL & ",J0010 =  '" & (Refer("JISY08F41", "J0010",
                                                                  "NENDO = '" & _myReader("tb1_NENDO") & "'" _
                                                                  & " And " & "TCD" & " = " & _myReader("tb1_TCD") _
                                                                  & " And " & "HCD" & " = " & _myReader("tb1_HCD") _
-                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") _
+                                                                 & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "") & "").Replace("'", "''") _
                                                                  & "'"
                     strSQL = strSQL & ",J0013 =  " & 被保険者数 - 居宅サービス別予防給付費計算表用資料作成件数 - 福祉用具貸与の減数 - 自動償還払いは減数
                     strSQL = strSQL & ",J0017 =  " & 受給者一人あたり給付費Ａ
