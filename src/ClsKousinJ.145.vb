@@ -86,36 +86,36 @@ Partial Public Class ClsKousinJ
                     w = "UPDATE JISY08F41B SET "
                     ' J0001-J0010 are copied as quoted text from the same JISY08F41 row used for
                     ' J0017.
-                    w &= " J0001 =  " & "'" & Refer("JISY08F41", "J0001", "NENDO = " _
+                    w &= " J0001 =  " & "'" & (Refer("JISY08F41", "J0001", "NENDO = " _
                                                     & "'" & rs("tb1_NENDO") & "'" _
                                                     & " And " & "TCD" & " = " & rs("tb1_TCD") _
                                                     & " And " & "HCD" & " = " & rs("tb1_HCD") _
                                                     & " And " & "DIV" & " = " & rs("tb1_DIV") _
-                                                    , "") & "'"
-                    w &= ",J0002 =  " & "'" & Refer("JISY08F41", "J0002", "NENDO = " _
+                                                    , "") & "").Replace("'", "''") & "'"
+                    w &= ",J0002 =  " & "'" & (Refer("JISY08F41", "J0002", "NENDO = " _
                                                     & "'" & rs("tb1_NENDO") & "'" _
                                                     & " And " & "TCD" & " = " & rs("tb1_TCD") _
                                                     & " And " & "HCD" & " = " & rs("tb1_HCD") _
                                                     & " And " & "DIV" & " = " & rs("tb1_DIV") _
-                                                    , "") & "'"
-                    w &= ",J0003 =  " & "'" & Refer("JISY08F41", "J0003", "NENDO = " _
+                                                    , "") & "").Replace("'", "''") & "'"
+                    w &= ",J0003 =  " & "'" & (Refer("JISY08F41", "J0003", "NENDO = " _
                                                     & "'" & rs("tb1_NENDO") & "'" _
                                                     & " And " & "TCD" & " = " & rs("tb1_TCD") _
                                                     & " And " & "HCD" & " = " & rs("tb1_HCD") _
                                                     & " And " & "DIV" & " = " & rs("tb1_DIV") _
-                                                    , "") & "'"
-                    w &= ",J0004 =  " & "'" & Refer("JISY08F41", "J0004", "NENDO = " _
+                                                    , "") & "").Replace("'", "''") & "'"
+                    w &= ",J0004 =  " & "'" & (Refer("JISY08F41", "J0004", "NENDO = " _
                                                     & "'" & rs("tb1_NENDO") & "'" _
                                                     & " And " & "TCD" & " = " & rs("tb1_TCD") _
                                                     & " And " & "HCD" & " = " & rs("tb1_HCD") _
                                                     & " And " & "DIV" & " = " & rs("tb1_DIV") _
-                                                    , "") & "'"
-                    w &= ",J0010 =  " & "'" & Refer("JISY08F41", "J0010", "NENDO = " _
+                                                    , "") & "").Replace("'", "''") & "'"
+                    w &= ",J0010 =  " & "'" & (Refer("JISY08F41", "J0010", "NENDO = " _
                                                     & "'" & rs("tb1_NENDO") & "'" _
                                                     & " And " & "TCD" & " = " & rs("tb1_TCD") _
                                                     & " And " & "HCD" & " = " & rs("tb1_HCD") _
                                                     & " And " & "DIV" & " = " & rs("tb1_DIV") _
-                                                    , "") & "'"
+                                                    , "") & "").Replace("'", "''") & "'"
                     ' The subtraction happens before the & concatenation, so the difference is
                     ' what gets stored.
                     w &= ",J0013 =  " & d_j0011 - d_j0012 - d_j0014 - d_j0015
