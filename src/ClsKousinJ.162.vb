@@ -149,7 +149,9 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J070111F更1 " & ex.Message, ex)
         Finally
-            Call OdrReader.Dispose()    'DataReaderオブジェクト開放
+            If OdrReader IsNot Nothing Then
+                Call OdrReader.Dispose()    'DataReaderオブジェクト開放
+            End If
         End Try
     End Function
 #End Region
