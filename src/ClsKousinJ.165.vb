@@ -726,7 +726,7 @@ Partial Public Class ClsKousinJ
             ' InnerException for the caller.
             Throw New Exception("J070112更 " & ex.Message, ex)
         Finally
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
 
         Return rtn
