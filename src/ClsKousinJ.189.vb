@@ -509,7 +509,7 @@ Partial Public Class ClsKousinJ
             ' False.
             Throw New Exception("J070323更 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return wf
