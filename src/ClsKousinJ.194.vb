@@ -79,11 +79,11 @@ Partial Public Class ClsKousinJ
                     sql = "UPDATE JISY08KF741 SET "
                     ' J0001 to J0004 and J0010 are copied as quoted text from the JISY08F41 row
                     ' with the same year, TCD, HCD and DIV.
-                    sql += " J0001 =  " & "'" & Refer("JISY08F41", "J0001", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "") & "'"
-                    sql += ",J0002 =  " & "'" & Refer("JISY08F41", "J0002", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "") & "'"
-                    sql += ",J0003 =  " & "'" & Refer("JISY08F41", "J0003", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "") & "'"
-                    sql += ",J0004 =  " & "'" & Refer("JISY08F41", "J0004", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "") & "'"
-                    sql += ",J0010 =  " & "'" & Refer("JISY08F41", "J0010", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "") & "'"
+                    sql += " J0001 =  " & "'" & Replace(CStr(Refer("JISY08F41", "J0001", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "")), "'", "''") & "'"
+                    sql += ",J0002 =  " & "'" & Replace(CStr(Refer("JISY08F41", "J0002", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "")), "'", "''") & "'"
+                    sql += ",J0003 =  " & "'" & Replace(CStr(Refer("JISY08F41", "J0003", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "")), "'", "''") & "'"
+                    sql += ",J0004 =  " & "'" & Replace(CStr(Refer("JISY08F41", "J0004", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "")), "'", "''") & "'"
+                    sql += ",J0010 =  " & "'" & Replace(CStr(Refer("JISY08F41", "J0010", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), "")), "'", "''") & "'"
                     ' J0013 is not rounded. It is J0011 less J0012, J0014 and J0015.
                     sql += ",J0013 =  " & tb1_J0011 - tb1_J0012 - tb1_J0014 - tb1_J0015
                     sql += ",J0017 =  " & r
