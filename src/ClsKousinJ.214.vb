@@ -367,7 +367,7 @@ Partial Public Class ClsKousinJ
             ' kept as the inner exception so its stack trace is preserved.
             Throw New Exception("J06011Z更CL1 " + ex.Message, ex)
         Finally
-            Dr.Dispose()
+            If Dr IsNot Nothing Then Dr.Dispose()
         End Try
     End Function
 
