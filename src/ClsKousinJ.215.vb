@@ -216,7 +216,7 @@ Partial Public Class ClsKousinJ
             ' as InnerException.
             Throw New Exception("J06011Z更22 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
     End Function
@@ -392,7 +392,7 @@ Partial Public Class ClsKousinJ
             ' as InnerException.
             Throw New Exception("J06011Z更23 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
     End Function
