@@ -150,7 +150,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06011Z更51 " & ex.Message, ex)
         Finally
-            dbRecha.Dispose()
+            If dbRecha IsNot Nothing Then dbRecha.Dispose()
         End Try
 
     End Function
@@ -203,7 +203,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06011Z更24 " & ex.Message, ex)
         Finally
-            dbRecha.Dispose()
+            If dbRecha IsNot Nothing Then dbRecha.Dispose()
         End Try
 
     End Function
@@ -314,7 +314,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06011更31 " & ex.Message, ex)
         Finally
-            dbRecha.Dispose()
+            If dbRecha IsNot Nothing Then dbRecha.Dispose()
         End Try
 
     End Function
