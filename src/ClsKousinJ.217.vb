@@ -248,7 +248,7 @@ Partial Public Class ClsKousinJ
             ' The original exception is kept as the inner exception.
             Throw New Exception("J06011更32 " & ex.Message, ex)
         Finally
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
 
         Return wRtn
@@ -422,7 +422,7 @@ Partial Public Class ClsKousinJ
             ' the inner exception.
             Throw New Exception("J06011更33 " & ex.Message, ex)
         Finally
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
 
         Return wRtn
