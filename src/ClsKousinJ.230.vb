@@ -479,7 +479,7 @@ Partial Public Class ClsKousinJ
         Finally
             ' This runs on both the success and failure paths, so the reader is released even when
             ' one of the updates throws.
-            tb1.Dispose()
+            If tb1 IsNot Nothing Then tb1.Dispose()
         End Try
 
     End Function
