@@ -399,11 +399,11 @@ Partial Public Class ClsKousinJ
                     ' A DIV of 3 formats as "03", so "J3001" becomes J300103 and "J3345" becomes
                     ' J334503.
                     Dim ss As Integer = dc1("tb2_DIV")
-                    SQL += ",J3001" & ss.ToString("d2") & "='" & dc1("tb2_J0001") & "'" '保険者区分
-                    SQL += ",J3002" & ss.ToString("d2") & "='" & dc1("tb2_J0002") & "'" '保険者コード
-                    SQL += ",J3003" & ss.ToString("d2") & "='" & dc1("tb2_J0003") & "'" '保険者名
-                    SQL += ",J3004" & ss.ToString("d2") & "='" & dc1("tb2_J0004") & "'" '会計区分
-                    SQL += ",J3040" & ss.ToString("d2") & "='" & dc1("tb2_J0040") & "'" '保険者種類
+                    SQL += ",J3001" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0001")).Replace("'", "''") & "'" '保険者区分
+                    SQL += ",J3002" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0002")).Replace("'", "''") & "'" '保険者コード
+                    SQL += ",J3003" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0003")).Replace("'", "''") & "'" '保険者名
+                    SQL += ",J3004" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0004")).Replace("'", "''") & "'" '会計区分
+                    SQL += ",J3040" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0040")).Replace("'", "''") & "'" '保険者種類
 
                     SQL += ",J3041" & ss.ToString("d2") & "=" & 被保険者数 ' J0041:被保険者数
                     SQL += ",J3044" & ss.ToString("d2") & "=" & 決定率 ' J0044:　均等割決定率
