@@ -88,12 +88,12 @@ Partial Public Class ClsKousinJ
                     insSql = insSql & "," & rc("tb1_TCD").ToString
                     insSql = insSql & "," & rc("tb1_HCD").ToString
                     insSql = insSql & ",'" & rc("tb1_DIV") & "'"
-                    insSql = insSql & ",'" & rc("tb1_CHKKEY") & "'"
-                    insSql = insSql & ",'" & rc("tb1_J0001") & "'"
-                    insSql = insSql & ",'" & rc("tb1_J0002") & "'"
-                    insSql = insSql & ",'" & rc("tb1_J0003") & "'"
-                    insSql = insSql & ",'" & rc("tb1_J0004") & "'"
-                    insSql = insSql & ",'" & rc("tb1_J0010") & "'"
+                    insSql = insSql & ",'" & rc("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
+                    insSql = insSql & ",'" & rc("tb1_J0001").ToString.Replace("'", "''") & "'"
+                    insSql = insSql & ",'" & rc("tb1_J0002").ToString.Replace("'", "''") & "'"
+                    insSql = insSql & ",'" & rc("tb1_J0003").ToString.Replace("'", "''") & "'"
+                    insSql = insSql & ",'" & rc("tb1_J0004").ToString.Replace("'", "''") & "'"
+                    insSql = insSql & ",'" & rc("tb1_J0010").ToString.Replace("'", "''") & "'"
                     ' & binds looser than + and -, so the figure is worked out first and appended
                     ' as one number. J0040 is J0011 - J0014 of this row plus the same difference
                     ' from the row at DIV+18. For example, DIV 05 with 100 - 30, and DIV 23 with
