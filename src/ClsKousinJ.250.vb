@@ -153,7 +153,9 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J060121更31 " & ex.Message, ex)
 
         Finally
-            sR.Dispose()
+            If sR IsNot Nothing Then
+                sR.Dispose()
+            End If
         End Try
 
         Return 処理フラグ
