@@ -405,7 +405,7 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J060121更51 " + ex.Message, ex)
 
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
 
