@@ -194,7 +194,7 @@ Partial Public Class ClsKousinJ
             ' Prefixes the method name and keeps the original exception as the inner one.
             Throw New Exception("J06021Z更51 " + ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
     End Function
@@ -277,7 +277,7 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06021Z更24 " + ex.Message, ex)
         Finally
             ' The reader is closed on both success and failure.
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
     End Function
@@ -433,7 +433,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06021更31 " + ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
     End Function
