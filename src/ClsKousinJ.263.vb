@@ -97,7 +97,7 @@ Partial Public Class ClsKousinJ
             ' inner exception.
             Throw New Exception("J06021更41 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return rtn
@@ -263,7 +263,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06021更42 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return rtn
