@@ -310,7 +310,7 @@ Partial Public Class ClsKousinJ
             ' the inner exception.
             Throw New Exception("J06022更CL2 " & ex.Message, ex)
         Finally
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
         Return flg_ret
     End Function
@@ -444,7 +444,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06022更21 " & ex.Message, ex)
         Finally
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
         Return flg_ret
     End Function
