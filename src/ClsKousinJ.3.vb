@@ -9,6 +9,7 @@ Partial Public Class ClsKousinJ
     ''' </summary>
     Public Function JBG公集2() As Boolean
         Dim wkReader As OdbcDataReader = Nothing
+        Dim wkReader2 As OdbcDataReader = Nothing
         Dim strSQL As String
         Dim rtn As Boolean = False
 
@@ -80,7 +81,7 @@ Partial Public Class ClsKousinJ
                     ' stays open.
                     strSQL &= " where PKSEQ = " & wkReader("tb1_PKSEQ") & ";"
 
-                    Dim wkReader2 As OdbcDataReader = _database.ExecuteSql2(strSQL)
+                    wkReader2 = _database.ExecuteSql2(strSQL)
                     ' The row is expected to exist because its PKSEQ came from the outer query.
                     wkReader2.Read()
 
@@ -187,7 +188,10 @@ Partial Public Class ClsKousinJ
             ' always True.
             Throw New Exception("JBG公集2 " & ex.Message, ex)
         Finally
-            ' The outer reader is disposed whether the loop finishes or fails.
+            ' Both readers are disposed whether the loop finishes or fails.
+            If wkReader2 IsNot Nothing Then
+                wkReader2.Dispose()
+            End If
             If wkReader IsNot Nothing Then
                 wkReader.Dispose()
             End If
