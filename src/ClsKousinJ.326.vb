@@ -134,7 +134,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J070216FZ更1 " & ex.Message, ex)
         Finally
-            rs.Dispose()
+            If rs IsNot Nothing Then rs.Dispose()
         End Try
 
     End Function
