@@ -79,7 +79,7 @@ Partial Public Class ClsKousinJ
             ' inner exception.
             Throw New Exception("J060122更ST " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return ret
@@ -246,7 +246,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J070114F更1 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return ret
