@@ -13,6 +13,7 @@ Partial Public Class ClsKousinJ
     Function J09001公集2() As Boolean
 
         Dim myReader As OdbcDataReader = Nothing
+        Dim Reader2 As OdbcDataReader = Nothing
 
         'UPDATE JISY10公
         J09001公集2 = False
@@ -58,7 +59,7 @@ Partial Public Class ClsKousinJ
                     ' Each row is read again by its PKSEQ only to get J0081.
                     sql += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"
                     'SQL実行 select
-                    Dim Reader2 As OdbcDataReader = _database.ExecuteSql2(sql)
+                    Reader2 = _database.ExecuteSql2(sql)
 
                     '読込み
                     Reader2.Read()
@@ -81,6 +82,9 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J09001公集2 " & ex.Message, ex)
         Finally
+            If Reader2 IsNot Nothing Then
+                Reader2.Dispose()
+            End If
             If myReader IsNot Nothing Then
                 myReader.Dispose()
             End If
@@ -176,6 +180,10 @@ Partial Public Class ClsKousinJ
 
         Catch ex As Exception
             Throw New Exception("Refer " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
 
         Return R
@@ -224,6 +232,10 @@ Partial Public Class ClsKousinJ
 
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
 
         Return R
@@ -264,13 +276,19 @@ Partial Public Class ClsKousinJ
             If myReader.HasRows = True Then
                 myReader.Read()
 
-                R = CDec(myReader(0))
+                If Not myReader.IsDBNull(0) Then
+                    R = CDec(myReader(0))
+                End If
             End If
 
             myReader.Dispose()
 
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
 
         Return R
@@ -286,6 +304,7 @@ Partial Public Class ClsKousinJ
         Dim R As Integer = 0
         Dim myReader As OdbcDataReader = Nothing
         Dim db As New OdbcDatabase
+        Dim isConnected As Boolean = False
         Dim sql As String = ""
         Dim tblSchema As DataTable = New DataTable
 
@@ -303,6 +322,7 @@ Partial Public Class ClsKousinJ
 
         Try
             db.Connect("kokuho", "kokuho", "kokuho", -1)
+            isConnected = True
             'SQL実行 select
 
             myReader = db.ExecuteSql2(sql, -1)
@@ -313,11 +333,15 @@ Partial Public Class ClsKousinJ
                 R = CInt(myReader(0))
             End If
 
-            db.Disconnect()
-            myReader.Dispose()
-
         Catch ex As Exception
             Throw New Exception("Refer5 " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
+            If isConnected Then
+                db.Disconnect()
+            End If
         End Try
 
         Return R
@@ -507,6 +531,9 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("GetWareki " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
 
     End Function
@@ -545,6 +572,9 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("GetSeireki " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
 
     End Function
