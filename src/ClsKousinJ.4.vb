@@ -188,7 +188,8 @@ Partial Public Class ClsKousinJ
             ' to the message.
             Throw New Exception("J10公集2 " + oExcept.Message, oExcept)
         Finally
-            ' The outer reader is released whether the loop finishes or fails.
+            ' Both readers are released whether the loop finishes or fails.
+            If tdr IsNot Nothing Then tdr.Dispose()
             If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
