@@ -570,7 +570,7 @@ Partial Public Class ClsKousinJ
 
             ' This runs on both the success path and the error path, after every update for the
             ' rows read so far.
-            dr1.Dispose()    'OdbcDataReaderオブジェクトの解放
+            If dr1 IsNot Nothing Then dr1.Dispose()    'OdbcDataReaderオブジェクトの解放
 
         End Try
 
