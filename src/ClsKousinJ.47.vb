@@ -568,7 +568,7 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06001Z更51 " + ex.Message, ex)
         Finally
             'ＤＢクロ－ズ
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return bRet
