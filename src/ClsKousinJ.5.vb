@@ -12,6 +12,7 @@ Partial Public Class ClsKousinJ
     Public Function JK41公集2() As Boolean
 
         Dim OdbcDataReader1 As OdbcDataReader = Nothing
+        Dim OdbcDataReader2 As OdbcDataReader = Nothing
         Dim bRet As Boolean = False
 
         Dim w_sql As String = ""
@@ -75,7 +76,7 @@ Partial Public Class ClsKousinJ
                     w_sql &= ",tb1.CDATE as tb1_CDATE"
                     w_sql &= " from JISK04公 as tb1"
                     w_sql += " where PKSEQ = " & OdbcDataReader1("tb1_PKSEQ") & ";"
-                    Dim OdbcDataReader2 As OdbcDataReader = _database.ExecuteSql2(w_sql)
+                    OdbcDataReader2 = _database.ExecuteSql2(w_sql)
                     OdbcDataReader2.Read()
                     ' Each column is converted to Decimal. A DBNull value fails the conversion,
                     ' and the whole call ends in the Catch block.
@@ -126,6 +127,9 @@ Partial Public Class ClsKousinJ
             ' the inner exception.
             Throw New Exception("JK41公集2 " & ex.Message, ex)
         Finally
+            If OdbcDataReader2 IsNot Nothing Then
+                OdbcDataReader2.Dispose()
+            End If
             If OdbcDataReader1 IsNot Nothing Then
                 OdbcDataReader1.Dispose()
             End If
@@ -211,6 +215,9 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("JK41B公集2 " & ex.Message, ex)
         Finally
+            If OdbcDataReader2 IsNot Nothing Then
+                OdbcDataReader2.Dispose()
+            End If
             If OdbcDataReader1 IsNot Nothing Then
                 OdbcDataReader1.Dispose()
             End If
