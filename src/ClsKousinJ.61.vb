@@ -236,7 +236,7 @@ Partial Public Class ClsKousinJ
             ' the inner exception.
             Throw New Exception("J06002更32 " & ex.Message, ex)
         Finally
-            drd.Dispose()
+            If drd IsNot Nothing Then drd.Dispose()
         End Try
 
         Return RET
@@ -419,7 +419,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06002更33 " & ex.Message, ex)
         Finally
-            drd.Dispose()
+            If drd IsNot Nothing Then drd.Dispose()
         End Try
 
         Return RET
