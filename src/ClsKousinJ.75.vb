@@ -400,7 +400,7 @@ Partial Public Class ClsKousinJ
             ' InnerException.
             Throw New Exception("J06003更CL2 " & ex.Message, ex)
         Finally
-            dbReader.Dispose()
+            If dbReader IsNot Nothing Then dbReader.Dispose()
         End Try
 
         Return ret
@@ -484,7 +484,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06003更ST " & ex.Message, ex)
         Finally
-            dbReader.Dispose()
+            If dbReader IsNot Nothing Then dbReader.Dispose()
         End Try
 
         Return ret
