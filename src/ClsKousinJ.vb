@@ -279,7 +279,8 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J01公集2 " & ex.Message, ex)
         Finally
-            ' Only dr is disposed here. dr2 is disposed inside the loop.
+            ' dr and dr2 are both disposed here. dr2 is also disposed inside the loop.
+            If dr2 IsNot Nothing Then dr2.Dispose()
             If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
@@ -291,6 +292,7 @@ Partial Public Class ClsKousinJ
     Public Function J0600B公集2() As Boolean
 
         Dim dr As Odbc.OdbcDataReader = Nothing
+        Dim dr2 As Odbc.OdbcDataReader = Nothing
 
         J0600B公集2 = False
 
@@ -346,7 +348,6 @@ Partial Public Class ClsKousinJ
                     wSQL += (" where PKSEQ = " & dr("tb1_PKSEQ") & ";")
 
 
-                    Dim dr2 As Odbc.OdbcDataReader
                     dr2 = _database.ExecuteSql2(wSQL)
                     dr2.Read()
 
@@ -400,6 +401,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J0600B公集2 " & ex.Message, ex)
         Finally
+            If dr2 IsNot Nothing Then dr2.Dispose()
             If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
