@@ -62,7 +62,7 @@ Partial Public Class ClsKousin更新
             ' inner exception.
             Throw New Exception("変表Y転014 " & ex.Message, ex)
         Finally
-            dt.Dispose()
+            If dt IsNot Nothing Then dt.Dispose()
         End Try
     End Function
 
@@ -148,7 +148,7 @@ Partial Public Class ClsKousin更新
         Catch ex As Exception
             Throw New Exception("変表Y転02 " & ex.Message, ex)
         Finally
-            dt.Dispose()
+            If dt IsNot Nothing Then dt.Dispose()
         End Try
     End Function
 
