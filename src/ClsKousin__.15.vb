@@ -97,7 +97,7 @@ Partial Public Class ClsKousin更新
             ' inner exception.
             Throw New Exception("実更71F転 " & ex.Message, ex)
         Finally
-            rs.Dispose()
+            If rs IsNot Nothing Then rs.Dispose()
         End Try
 
     End Function
