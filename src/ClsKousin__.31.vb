@@ -201,7 +201,7 @@ Partial Public Class ClsKousin月年
         Catch ex As Exception
             Throw New Exception("高介合算一更 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
         Return rt
     End Function
@@ -266,7 +266,7 @@ Partial Public Class ClsKousin月年
         Catch ex As Exception
             Throw New Exception("退職振替前 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
         Return rt
     End Function
