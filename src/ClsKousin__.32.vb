@@ -162,6 +162,7 @@ Partial Public Class ClsKousin月年
             'log情報です
             strSQL = "Delete From log情報 Where TUKI ='" & gTUKI & "' And 業務 = '事業月報' And 動作内容 = '県への報告（成功）';"
             _database.ExecuteSql5(strSQL)
+            rtn = True
 
         Catch ex As Exception
             Throw New Exception("GS画 " & ex.Message, ex)
