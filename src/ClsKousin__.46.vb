@@ -394,7 +394,7 @@ Partial Public Class ClsKousin算出
         Finally
             ' This runs after both success and failure, so the reader is closed before the result
             ' or the exception reaches the caller.
-            reader.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
 
         End Try
 
