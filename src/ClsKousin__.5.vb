@@ -190,7 +190,7 @@ Partial Public Class ClsKousin更新
         Catch ex As Exception
             Throw New Exception("変更82転 " & ex.Message, ex)
         Finally
-            rdr1.Dispose()
+            If rdr1 IsNot Nothing Then rdr1.Dispose()
         End Try
 
         Return RtnSts
