@@ -103,7 +103,7 @@ Partial Public Class ClsKousin集計
             ' as the inner one.
             Throw New Exception("高介合算分02 " & ex.Message, ex)
         Finally
-            rd.Dispose()
+            If rd IsNot Nothing Then rd.Dispose()
         End Try
         Return rtn
     End Function
@@ -180,7 +180,7 @@ Partial Public Class ClsKousin集計
         Catch ex As Exception
             Throw New Exception("高介合算分03 " & ex.Message, ex)
         Finally
-            rd.Dispose()
+            If rd IsNot Nothing Then rd.Dispose()
         End Try
         Return rtn
     End Function
@@ -257,7 +257,7 @@ Partial Public Class ClsKousin集計
         Catch ex As Exception
             Throw New Exception("高介合算分04 " & ex.Message, ex)
         Finally
-            rd.Dispose()
+            If rd IsNot Nothing Then rd.Dispose()
         End Try
         Return rtn
     End Function
@@ -334,7 +334,7 @@ Partial Public Class ClsKousin集計
         Catch ex As Exception
             Throw New Exception("高介合算分05 " & ex.Message, ex)
         Finally
-            rd.Dispose()
+            If rd IsNot Nothing Then rd.Dispose()
         End Try
         Return rtn
     End Function
