@@ -53,7 +53,7 @@ Partial Public Class ClsKousin更新
                     sql2 += ",H0003 =  '" & dr("tb2_中CD") & "'"
                     sql2 += ",H0004 =  '" & dr("tb2_小CD") & "'"
 
-                    sql2 += ",H0010 =  '" & Refer("附表事業名", "中名称", "NENDO = '" & 年度 & "' And 区分 = 1 And CD = '" & 大中小CD & "'", "") & "'"
+                    sql2 += ",H0010 =  '" & Convert.ToString(Refer("附表事業名", "中名称", "NENDO = '" & 年度 & "' And 区分 = 1 And CD = '" & 大中小CD & "'", "")).Replace("'", "''") & "'"
                     sql2 += ",H0011 =  " & dr("tb2_F0001") 'H0011 = 実施予定箇所数
                     sql2 += ",H0012 =  " & dr("tb2_F0002") 'H0012 = 事業期間
                     sql2 += ",H0013 =  " & dr("tb2_F0003") 'H0013 = 事業量
