@@ -81,7 +81,7 @@ Partial Public Class ClsKousin集計
                     ' empty, the label is the fixed prefix plus 事業名, read from 地単事業設定 by NO 9 and
                     ' by this row's NENDO, TCD and HCD, so each year, prefecture and insurer gets
                     ' its own business name.
-                    wStr &= "," & "'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Refer("地単事業設定", "事業名", "NO = " & wFieldsNO & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")) & "'"
+                    wStr &= "," & "'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & wFieldsNO & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), "'", "''")) & "'"
                     wStr &= "," & 9
                     ' 事業CD is read with the same key as the label above, and is placed without
                     ' quotes, so the text it yields goes into the statement as a bare value.
@@ -108,7 +108,7 @@ Partial Public Class ClsKousin集計
             ' as the inner one.
             Throw New Exception("高介合算分10 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
     '---------------------------------------------------
@@ -192,7 +192,7 @@ Partial Public Class ClsKousin集計
         Catch ex As Exception
             Throw New Exception("高介合算分11 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
     '---------------------------------------------------
@@ -276,7 +276,7 @@ Partial Public Class ClsKousin集計
         Catch ex As Exception
             Throw New Exception("高介合算分12 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
     '---------------------------------------------------
@@ -360,7 +360,7 @@ Partial Public Class ClsKousin集計
         Catch ex As Exception
             Throw New Exception("高介合算分13 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
     '---------------------------------------------------
@@ -444,7 +444,7 @@ Partial Public Class ClsKousin集計
         Catch ex As Exception
             Throw New Exception("高介合算分14 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
 
