@@ -295,7 +295,7 @@ Partial Public Class ClsKousin集計
             myMakeReader = _database.ExecuteSql2(SQL, -1)
             If myMakeReader.HasRows Then
                 myMakeReader.Read()
-                Refer2 = CDec(myMakeReader(0))
+                If Not IsDBNull(myMakeReader(0)) Then Refer2 = CDec(myMakeReader(0))
             End If
             myMakeReader.Dispose()
         Catch ex As Exception
@@ -326,10 +326,13 @@ Partial Public Class ClsKousin集計
                     Refer3 = 0
                 End If
             End If
-            db.Disconnect()
-            myMakeReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer3 " + ex.Message, ex)
+        Finally
+            If myMakeReader IsNot Nothing Then
+                myMakeReader.Dispose()
+            End If
+            db.Disconnect()
         End Try
     End Function
     Public Function Last(ByVal pTable As String, ByVal pItem As String, Optional ByVal pCond As String = "", Optional ByVal pDsn As String = "") As Decimal
@@ -354,10 +357,13 @@ Partial Public Class ClsKousin集計
                     Last = CDec(myMakeReader(0))
                 End If
             End If
-            db.Disconnect()
-            myMakeReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer3 " + ex.Message, ex)
+        Finally
+            If myMakeReader IsNot Nothing Then
+                myMakeReader.Dispose()
+            End If
+            db.Disconnect()
         End Try
     End Function
 
