@@ -108,10 +108,9 @@ Partial Public Class ClsTPrint
 
                 If Not IsNothing(reader.AcroForm) Then
                     writer.CopyAcroForm(reader)
-                    reader.Close()
-                    reader = Nothing
-
                 End If
+                reader.Close()
+                reader = Nothing
 
                 File.Delete(pPdf(i))
             Next
