@@ -172,6 +172,8 @@ Public Class DatabaseGateway
         Catch ex As Exception
             Throw New Exception(String.Format("{0} {1}", MethodBase.GetCurrentMethod().Name, ex.Message), ex)
         Finally
+            If readDr2 IsNot Nothing Then readDr2.Dispose()
+            If readDr IsNot Nothing Then readDr.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -264,6 +266,8 @@ Public Class DatabaseGateway
         Catch ex As Exception
             Throw New Exception(String.Format("{0} {1}", MethodBase.GetCurrentMethod().Name, ex.Message), ex)
         Finally
+            If readDr2 IsNot Nothing Then readDr2.Dispose()
+            If readDr IsNot Nothing Then readDr.Dispose()
         End Try
     End Function
 
@@ -358,6 +362,8 @@ Public Class DatabaseGateway
         Catch ex As Exception
             Throw New Exception("HS画", ex)
         Finally
+            If readDr2 IsNot Nothing Then readDr2.Dispose()
+            If readDr IsNot Nothing Then readDr.Dispose()
         End Try
     End Function
 
