@@ -198,7 +198,7 @@ Partial Public Class ExistenceMenuPage
 
             If MyFlg Then
                 MyDb.Disconnect()
-                MyOdbcDataReader.Dispose()
+                If MyOdbcDataReader IsNot Nothing Then MyOdbcDataReader.Dispose()
             End If
             ' MyDb is disposed on every path, including Exit Sub and exceptions.
             MyDb.Dispose()
