@@ -21,13 +21,16 @@ Partial Public Class ExistenceMenuPage
         Prs_ParamSet(4)  '高額療養
         If 処理1.Checked Then
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.高額療養前(_division)
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.高額療養前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             ' Redirect ends the request, so Close has to run before it. The 処理3 block below is not
             ' reached once this branch redirects.
             Response.Redirect("高額療養画.aspx")
@@ -47,13 +50,16 @@ Partial Public Class ExistenceMenuPage
         Prs_ParamSet(4)  '高額療養
         If 処理1.Checked Then
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.高介合算前(_division)
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.高介合算前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             ' As in 高額04_Click, Close runs before the redirect because the request stops at
             ' Redirect.
             Response.Redirect("高介合算画.aspx")
@@ -113,12 +119,12 @@ Partial Public Class ExistenceMenuPage
             _monthlyUpdater.月報転記5_前()
             _monthlyUpdater.GC0更41_AK(0)
             _monthlyUpdater.GC0更43_AK(0)
-            _monthlyUpdater.Close()
             _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerNameBox.Text, "地単月次", "転記前プレビューＣ表（１）", "")
             Window_Open("GC0印61_AK.aspx", "印刷画面")
         Catch ex As Exception
             JMsgBox("「転記前プレビュー」に失敗しました。", ex.Message)
         Finally
+            _monthlyUpdater.Close()
         End Try
     End Sub
 
@@ -162,12 +168,12 @@ Partial Public Class ExistenceMenuPage
             _monthlyUpdater.月報転記5_前()
             _monthlyUpdater.GC0更41_AK(0)
             _monthlyUpdater.GC0更43_AK(0)
-            _monthlyUpdater.Close()
             _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerNameBox.Text, "地単月次", "転記前プレビューＣ表（３）", "")
             Window_Open("GC0印53_AK.aspx", "印刷画面")
         Catch ex As Exception
             JMsgBox("「転記前プレビュー」に失敗しました。", ex.Message)
         Finally
+            _monthlyUpdater.Close()
         End Try
     End Sub
 
@@ -210,12 +216,12 @@ Partial Public Class ExistenceMenuPage
             _monthlyUpdater.GC0更41(0)
             _monthlyUpdater.GC0更42(0)
             _monthlyUpdater.GC0更43(0)
-            _monthlyUpdater.Close()
             _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerNameBox.Text, "地単月次", "月報転記", "")
             JMsgBox("転記完了", "事業月報Ｃ表への転記を行いました。")
         Catch ex As Exception
             JMsgBox("「事業月報転記」に失敗しました。", ex.Message)
         Finally
+            _monthlyUpdater.Close()
         End Try
     End Sub
 
