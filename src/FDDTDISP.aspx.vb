@@ -230,6 +230,11 @@ Public Class FDDTDISP
             cm.LogWrite(String.Format(cm.ErrorLogMessageFormat, strUserHostAddress, strBrowserName, guserid, "FDDTDISP", strMethodName, ex.Source, ex.Message))
 
             Throw ex
+        Finally
+            If objReader IsNot Nothing Then
+                objReader.Close()
+            End If
+            odbc1.Disconnect()
         End Try
 
     End Function
@@ -305,6 +310,8 @@ Public Class FDDTDISP
 
             Throw ex
 
+        Finally
+            odbc1.Disconnect()
         End Try
     End Function
 
