@@ -110,7 +110,6 @@ Public Class GC0印53
             Response.BinaryWrite(bytes)
             Response.End()
 
-            DbConText.Disconnect()
             ds.Dispose()
             rs = Nothing
 
@@ -118,6 +117,8 @@ Public Class GC0印53
         Catch ex As Exception
             Call JMsgBox("Page_Load", ex.Message)
             Exit Sub
+        Finally
+            DbConText.Disconnect()
         End Try
 
     End Sub
