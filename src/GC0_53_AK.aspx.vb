@@ -107,6 +107,8 @@ Public Class GC0印53_AK
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
             Exit Sub
+        Finally
+            cnDb.Disconnect()
         End Try
     End Sub
 
