@@ -129,18 +129,17 @@ Public Class GC0印61_AK
             'レスポンスの終了
             Response.End()
 
-
-            '*** 終了処理 ***
-            oDbDef.Disconnect()
-            oDs.Dispose()
-            data1 = Nothing
-
         Catch thx As System.Threading.ThreadAbortException
             '' Response.End時に発生するエラーを捕捉
         Catch ex As Exception
             ' Any other failure, in connecting, querying, loading the report or rendering, is
             ' reported as an alert instead of a PDF.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            '*** 終了処理 ***
+            oDbDef.Disconnect()
+            oDs.Dispose()
+            data1 = Nothing
         End Try
 
     End Sub
