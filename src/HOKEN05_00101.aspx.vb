@@ -48,6 +48,8 @@ Partial Public Class 保険給付画
 
         Catch ex As Exception
             ShowMessage("Data_Set", ex.Message)
+            If dr IsNot Nothing Then dr.Dispose()
+            cn.Disconnect()
 
         End Try
 
@@ -94,6 +96,7 @@ Partial Public Class 保険給付画
             strUAgent = Request.Browser.Browser + Request.Browser.Version
             Call _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, strUAddr, strUAgent, _
                            guserid, "保険給付画", strPrg, ex.Source, ex.Message))
+            If dr IsNot Nothing Then dr.Dispose()
             ' The error is logged first and then rethrown so the caller also sees it. Throw ex
             ' makes the stack trace start at this line.
             Throw ex
