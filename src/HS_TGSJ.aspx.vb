@@ -390,11 +390,12 @@ Public Class 食事差額画
                 Call Gamen_Set(rs)
             End If
             '切断
-            dbcIf.Disconnect()
-            rs.Dispose()
             Return True
         Catch ex As Exception
             Call JMsgBox("Data_Set", ex.Message)
+        Finally
+            dbcIf.Disconnect()
+            If rs IsNot Nothing Then rs.Dispose()
         End Try
     End Function
 
@@ -645,7 +646,7 @@ Public Class 食事差額画
         Else
             ' The value is shown again with grouping; the totals and Sql_Update_Set_01 parse this
             ' same text back.
-            T11.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T11.Text))
+            T11.Text = String.Format("{0:###,###,##0}", CDec(T11.Text))
         End If
         '数字チェック
         '' T12
@@ -657,7 +658,7 @@ Public Class 食事差額画
                 errobj = T12       'Set Error Focus
             End If
         Else
-            T12.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T12.Text))
+            T12.Text = String.Format("{0:###,###,##0}", CDec(T12.Text))
         End If
         '数字チェック
         '' T14
@@ -669,7 +670,7 @@ Public Class 食事差額画
                 errobj = T14       'Set Error Focus
             End If
         Else
-            T14.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T14.Text))
+            T14.Text = String.Format("{0:###,###,###,##0}", CDec(T14.Text))
         End If
         '数字チェック
         '' T16
@@ -681,7 +682,7 @@ Public Class 食事差額画
                 errobj = T16       'Set Error Focus
             End If
         Else
-            T16.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T16.Text))
+            T16.Text = String.Format("{0:###,###,###,##0}", CDec(T16.Text))
         End If
         '数字チェック
         '' T21
@@ -693,7 +694,7 @@ Public Class 食事差額画
                 errobj = T21       'Set Error Focus
             End If
         Else
-            T21.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T21.Text))
+            T21.Text = String.Format("{0:###,###,##0}", CDec(T21.Text))
         End If
         '数字チェック
         '' T22
@@ -705,7 +706,7 @@ Public Class 食事差額画
                 errobj = T22       'Set Error Focus
             End If
         Else
-            T22.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T22.Text))
+            T22.Text = String.Format("{0:###,###,##0}", CDec(T22.Text))
         End If
         '数字チェック
         '' T24
@@ -717,7 +718,7 @@ Public Class 食事差額画
                 errobj = T24       'Set Error Focus
             End If
         Else
-            T24.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T24.Text))
+            T24.Text = String.Format("{0:###,###,###,##0}", CDec(T24.Text))
         End If
         '数字チェック
         '' T26
@@ -729,7 +730,7 @@ Public Class 食事差額画
                 errobj = T26       'Set Error Focus
             End If
         Else
-            T26.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T26.Text))
+            T26.Text = String.Format("{0:###,###,###,##0}", CDec(T26.Text))
         End If
         '数字チェック
         '' T31
@@ -741,7 +742,7 @@ Public Class 食事差額画
                 errobj = T31       'Set Error Focus
             End If
         Else
-            T31.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T31.Text))
+            T31.Text = String.Format("{0:###,###,##0}", CDec(T31.Text))
         End If
         '数字チェック
         '' T32
@@ -753,7 +754,7 @@ Public Class 食事差額画
                 errobj = T32       'Set Error Focus
             End If
         Else
-            T32.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T32.Text))
+            T32.Text = String.Format("{0:###,###,##0}", CDec(T32.Text))
         End If
         '数字チェック
         '' T34
@@ -765,7 +766,7 @@ Public Class 食事差額画
                 errobj = T34       'Set Error Focus
             End If
         Else
-            T34.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T34.Text))
+            T34.Text = String.Format("{0:###,###,###,##0}", CDec(T34.Text))
         End If
         '数字チェック
         '' T36
@@ -777,7 +778,7 @@ Public Class 食事差額画
                 errobj = T36       'Set Error Focus
             End If
         Else
-            T36.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T36.Text))
+            T36.Text = String.Format("{0:###,###,###,##0}", CDec(T36.Text))
         End If
         '数字チェック
         '' T41
@@ -789,7 +790,7 @@ Public Class 食事差額画
                 errobj = T41       'Set Error Focus
             End If
         Else
-            T41.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T41.Text))
+            T41.Text = String.Format("{0:###,###,##0}", CDec(T41.Text))
         End If
         '数字チェック
         '' T42
@@ -801,7 +802,7 @@ Public Class 食事差額画
                 errobj = T42       'Set Error Focus
             End If
         Else
-            T42.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T42.Text))
+            T42.Text = String.Format("{0:###,###,##0}", CDec(T42.Text))
         End If
         '数字チェック
         '' T44
@@ -813,7 +814,7 @@ Public Class 食事差額画
                 errobj = T44       'Set Error Focus
             End If
         Else
-            T44.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T44.Text))
+            T44.Text = String.Format("{0:###,###,###,##0}", CDec(T44.Text))
         End If
         '数字チェック
         '' T46
@@ -825,7 +826,7 @@ Public Class 食事差額画
                 errobj = T46       'Set Error Focus
             End If
         Else
-            T46.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T46.Text))
+            T46.Text = String.Format("{0:###,###,###,##0}", CDec(T46.Text))
         End If
         '数字チェック
         '' T51
@@ -837,7 +838,7 @@ Public Class 食事差額画
                 errobj = T51       'Set Error Focus
             End If
         Else
-            T51.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T51.Text))
+            T51.Text = String.Format("{0:###,###,##0}", CDec(T51.Text))
         End If
         '数字チェック
         '' T52
@@ -849,7 +850,7 @@ Public Class 食事差額画
                 errobj = T52       'Set Error Focus
             End If
         Else
-            T52.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T52.Text))
+            T52.Text = String.Format("{0:###,###,##0}", CDec(T52.Text))
         End If
         '数字チェック
         '' T54
@@ -861,7 +862,7 @@ Public Class 食事差額画
                 errobj = T54       'Set Error Focus
             End If
         Else
-            T54.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T54.Text))
+            T54.Text = String.Format("{0:###,###,###,##0}", CDec(T54.Text))
         End If
         '数字チェック
         '' T56
@@ -873,7 +874,7 @@ Public Class 食事差額画
                 errobj = T56       'Set Error Focus
             End If
         Else
-            T56.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T56.Text))
+            T56.Text = String.Format("{0:###,###,###,##0}", CDec(T56.Text))
         End If
         '数字チェック
         '' T61
@@ -885,7 +886,7 @@ Public Class 食事差額画
                 errobj = T61       'Set Error Focus
             End If
         Else
-            T61.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T61.Text))
+            T61.Text = String.Format("{0:###,###,##0}", CDec(T61.Text))
         End If
         '数字チェック
         '' T62
@@ -897,7 +898,7 @@ Public Class 食事差額画
                 errobj = T62       'Set Error Focus
             End If
         Else
-            T62.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T62.Text))
+            T62.Text = String.Format("{0:###,###,##0}", CDec(T62.Text))
         End If
         '数字チェック
         '' T64
@@ -909,7 +910,7 @@ Public Class 食事差額画
                 errobj = T64       'Set Error Focus
             End If
         Else
-            T64.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T64.Text))
+            T64.Text = String.Format("{0:###,###,###,##0}", CDec(T64.Text))
         End If
         '数字チェック
         '' T66
@@ -921,7 +922,7 @@ Public Class 食事差額画
                 errobj = T66       'Set Error Focus
             End If
         Else
-            T66.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T66.Text))
+            T66.Text = String.Format("{0:###,###,###,##0}", CDec(T66.Text))
         End If
         '数字チェック
         '' T71
@@ -933,7 +934,7 @@ Public Class 食事差額画
                 errobj = T71       'Set Error Focus
             End If
         Else
-            T71.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T71.Text))
+            T71.Text = String.Format("{0:###,###,##0}", CDec(T71.Text))
         End If
         '数字チェック
         '' T72
@@ -945,7 +946,7 @@ Public Class 食事差額画
                 errobj = T72       'Set Error Focus
             End If
         Else
-            T72.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T72.Text))
+            T72.Text = String.Format("{0:###,###,##0}", CDec(T72.Text))
         End If
         '数字チェック
         '' T74
@@ -957,7 +958,7 @@ Public Class 食事差額画
                 errobj = T74       'Set Error Focus
             End If
         Else
-            T74.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T74.Text))
+            T74.Text = String.Format("{0:###,###,###,##0}", CDec(T74.Text))
         End If
         '数字チェック
         '' T76
@@ -969,7 +970,7 @@ Public Class 食事差額画
                 errobj = T76       'Set Error Focus
             End If
         Else
-            T76.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T76.Text))
+            T76.Text = String.Format("{0:###,###,###,##0}", CDec(T76.Text))
         End If
         '数字チェック
         '' T81
@@ -981,7 +982,7 @@ Public Class 食事差額画
                 errobj = T81       'Set Error Focus
             End If
         Else
-            T81.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T81.Text))
+            T81.Text = String.Format("{0:###,###,##0}", CDec(T81.Text))
         End If
         '数字チェック
         '' T82
@@ -993,7 +994,7 @@ Public Class 食事差額画
                 errobj = T82       'Set Error Focus
             End If
         Else
-            T82.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T82.Text))
+            T82.Text = String.Format("{0:###,###,##0}", CDec(T82.Text))
         End If
         '数字チェック
         '' T84
@@ -1005,7 +1006,7 @@ Public Class 食事差額画
                 errobj = T84       'Set Error Focus
             End If
         Else
-            T84.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T84.Text))
+            T84.Text = String.Format("{0:###,###,###,##0}", CDec(T84.Text))
         End If
         '数字チェック
         '' T86
@@ -1017,7 +1018,7 @@ Public Class 食事差額画
                 errobj = T86       'Set Error Focus
             End If
         Else
-            T86.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T86.Text))
+            T86.Text = String.Format("{0:###,###,###,##0}", CDec(T86.Text))
         End If
         '数字チェック
         '' T91
@@ -1029,7 +1030,7 @@ Public Class 食事差額画
                 errobj = T91       'Set Error Focus
             End If
         Else
-            T91.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T91.Text))
+            T91.Text = String.Format("{0:###,###,##0}", CDec(T91.Text))
         End If
         '数字チェック
         '' T92
@@ -1041,7 +1042,7 @@ Public Class 食事差額画
                 errobj = T92       'Set Error Focus
             End If
         Else
-            T92.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T92.Text))
+            T92.Text = String.Format("{0:###,###,##0}", CDec(T92.Text))
         End If
         '数字チェック
         '' T94
@@ -1053,7 +1054,7 @@ Public Class 食事差額画
                 errobj = T94       'Set Error Focus
             End If
         Else
-            T94.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T94.Text))
+            T94.Text = String.Format("{0:###,###,###,##0}", CDec(T94.Text))
         End If
         '数字チェック
         '' T96
@@ -1065,7 +1066,7 @@ Public Class 食事差額画
                 errobj = T96       'Set Error Focus
             End If
         Else
-            T96.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T96.Text))
+            T96.Text = String.Format("{0:###,###,###,##0}", CDec(T96.Text))
         End If
         '数字チェック
         '' T101
@@ -1077,7 +1078,7 @@ Public Class 食事差額画
                 errobj = T101       'Set Error Focus
             End If
         Else
-            T101.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T101.Text))
+            T101.Text = String.Format("{0:###,###,##0}", CDec(T101.Text))
         End If
         '数字チェック
         '' T102
@@ -1089,7 +1090,7 @@ Public Class 食事差額画
                 errobj = T102       'Set Error Focus
             End If
         Else
-            T102.Text = String.Format("{0:###,###,##0}", Decimal.Parse(T102.Text))
+            T102.Text = String.Format("{0:###,###,##0}", CDec(T102.Text))
         End If
         '数字チェック
         '' T104
@@ -1101,7 +1102,7 @@ Public Class 食事差額画
                 errobj = T104       'Set Error Focus
             End If
         Else
-            T104.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T104.Text))
+            T104.Text = String.Format("{0:###,###,###,##0}", CDec(T104.Text))
         End If
         '数字チェック
         '' T106
@@ -1113,7 +1114,7 @@ Public Class 食事差額画
                 errobj = T106       'Set Error Focus
             End If
         Else
-            T106.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T106.Text))
+            T106.Text = String.Format("{0:###,###,###,##0}", CDec(T106.Text))
         End If
         '数字チェック
         '' T121
@@ -1125,7 +1126,7 @@ Public Class 食事差額画
                 errobj = T121       'Set Error Focus
             End If
         Else
-            T121.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T121.Text))
+            T121.Text = String.Format("{0:###,###,###,##0}", CDec(T121.Text))
         End If
         '数字チェック
         '' T131
@@ -1137,7 +1138,7 @@ Public Class 食事差額画
                 errobj = T131       'Set Error Focus
             End If
         Else
-            T131.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(T131.Text))
+            T131.Text = String.Format("{0:###,###,###,##0}", CDec(T131.Text))
         End If
         ' Column 5 is the negated column 4 minus column 6. T14 = 1,000 and T16 = 200 give T15 =
         ' -1,200. The same rule holds for rows 2 to 10.
