@@ -191,7 +191,7 @@ Public Class InsuranceCsvExporter
         Catch ex As Exception
             Throw New Exception("GetWareki " & ex.Message, ex)
         Finally
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
     End Function
 
@@ -228,7 +228,7 @@ Public Class InsuranceCsvExporter
         Catch ex As Exception
             Throw New Exception("GetWarekiYM " & ex.Message, ex)
         Finally
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
     End Function
 
@@ -298,7 +298,7 @@ Public Class InsuranceCsvExporter
             Throw New Exception("GetWarekiYM2 " & ex.Message, ex)
         Finally
 
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
 
         End Try
     End Function
@@ -341,7 +341,7 @@ Public Class InsuranceCsvExporter
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 Or pItem.IndexOf("* ") >= 0 Or pItem.IndexOf("/ ") >= 0 Then
             AsItem = True
             wb = True
-            pItem += "As item"
+            pItem += " As item"
         End If
 
         mySQL = "SELECT " & pItem & " FROM " & pTable
@@ -402,6 +402,7 @@ Public Class InsuranceCsvExporter
             ' InnerException.
             Throw New Exception("Refer", ex)
         Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
     End Function
     '----------------------------------------------------------
@@ -438,6 +439,7 @@ Public Class InsuranceCsvExporter
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
         Return retData
     End Function
@@ -533,6 +535,7 @@ Public Class InsuranceCsvExporter
             ' The prefixes Exist1, Exist2 and Exist3 mark the string, Long and Decimal overloads.
             Throw New Exception("Exist1 " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -570,6 +573,7 @@ Public Class InsuranceCsvExporter
         Catch ex As Exception
             Throw New Exception("Exist2 " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -607,6 +611,7 @@ Public Class InsuranceCsvExporter
         Catch ex As Exception
             Throw New Exception("Exist3 " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then myReader.Dispose()
         End Try
     End Function
 #End Region
@@ -1189,7 +1194,7 @@ Public Class InsuranceCsvExporter
                 CheckCount = CheckCount + OUTCNT
             End If
 
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
 
         End Try
 
@@ -1713,7 +1718,7 @@ Public Class InsuranceCsvExporter
                 CheckCount = CheckCount + OUTCNT
             End If
 
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
 
         End Try
 
@@ -2250,7 +2255,7 @@ Public Class InsuranceCsvExporter
                 CheckCount = CheckCount + OUTCNT
             End If
 
-            myReader.Dispose()
+            If myReader IsNot Nothing Then myReader.Dispose()
 
         End Try
 
