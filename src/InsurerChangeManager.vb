@@ -174,7 +174,7 @@ Public Class InsurerChangeManager
                         sb.Append(", A012")
                     End If
                     '  ValueList(INSERT)
-                    sb.Append(String.Format(" ) Values ('{0}', {1}, {2}", gNENDO, gTCD, gHCD))
+                    sb.Append(String.Format(" ) Values ('{0}', {1}, {2}", gNENDO, wReader1("TCD"), wReader1("HCD")))
                     If Not gTBL.Equals("様式Y11") And Not gTBL.Equals("様式Y21") Then
                         sb.Append(String.Format(", '{0}'", ""))
                     End If
@@ -217,7 +217,8 @@ Public Class InsurerChangeManager
             Throw New Exception(String.Format("{0} {1}", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message), ex)
 
         Finally
-
+            If wReader2 IsNot Nothing Then wReader2.Dispose()
+            If wReader1 IsNot Nothing Then wReader1.Dispose()
         End Try
     End Function
 
@@ -241,11 +242,11 @@ Public Class InsurerChangeManager
         Else
             strSql += " And SEL =1"
         End If
-        strSql = strSql & " And NOT EXISTS(SELECT HCD FROM " & gTBL & " WHERE 年度 = '" & gNENDO & "' And TCD = " & gTCD & " And HCD = " & gHCD & " And DIV = " & gDIV & ")"
+        strSql = strSql & " And NOT EXISTS(SELECT 保険者番号 FROM " & gTBL & " WHERE 年度 = '" & gNENDO & "' And 都道府県番号 = 保険者マスタ.TCD And 保険者番号 = 保険者マスタ.HCD And DIV = " & gDIV & ")"
         If gTBL = "様式Y11" Or gTBL = "様式Y12" Then
-            strSql = strSql & " And (SELECT YY1" & gNO.ToString("00") & " FROM 変様式選択表 WHERE NENDO = '" & gNENDO & "' And TCD = " & gTCD & " And HCD = " & gHCD & ") = 1"
+            strSql = strSql & " And (SELECT YY1" & gNO.ToString("00") & " FROM 変様式選択表 WHERE NENDO = '" & gNENDO & "' And TCD = " & gTCD & " And HCD = 保険者マスタ.HCD) = 1"
         Else
-            strSql = strSql & " And (SELECT YY2" & gNO.ToString("00") & " FROM 変様式選択表 WHERE NENDO = '" & gNENDO & "' And TCD = " & gTCD & " And HCD = " & gHCD & ") = 1"
+            strSql = strSql & " And (SELECT YY2" & gNO.ToString("00") & " FROM 変様式選択表 WHERE NENDO = '" & gNENDO & "' And TCD = " & gTCD & " And HCD = 保険者マスタ.HCD) = 1"
         End If
         strSql += " Order By HCD"
         strSql += ";"
@@ -276,7 +277,7 @@ Public Class InsurerChangeManager
             Throw New Exception(String.Format("{0} {1}", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message), ex)
 
         Finally
-
+            If wReader1 IsNot Nothing Then wReader1.Dispose()
         End Try
     End Function
 
@@ -354,7 +355,8 @@ Public Class InsurerChangeManager
             Throw New Exception(String.Format("{0} {1}", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message), ex)
 
         Finally
-
+            If wReader2 IsNot Nothing Then wReader2.Dispose()
+            If wReader1 IsNot Nothing Then wReader1.Dispose()
         End Try
     End Function
 
@@ -473,6 +475,8 @@ Public Class InsurerChangeManager
             WrdReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer " & ex.Message, ex)
+        Finally
+            If WrdReader IsNot Nothing Then WrdReader.Dispose()
         End Try
     End Function
 
