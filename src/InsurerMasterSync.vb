@@ -161,6 +161,7 @@ Public Class InsurerMasterSync
         ' Creates a missing row in gTBL for year gNENDO and code gDIV for each matching insurer.
         ' Rows that already exist are left unchanged.
         Dim osl As OdbcDataReader = Nothing
+        Dim sl As OdbcDataReader = Nothing
         Dim rtn As Boolean = False
         Dim sSQL As String
 
@@ -190,7 +191,7 @@ Public Class InsurerMasterSync
             osl = db.ExecuteSql2(sSQL, -1)
 
             While osl.Read
-                Dim sl As OdbcDataReader = Nothing
+                sl = Nothing
 
                 ' --------------------------
                 ' データの有無をカウント
@@ -265,7 +266,8 @@ Public Class InsurerMasterSync
             ' inner exception.
             Throw New Exception("JIS前", ex)
         Finally
-
+            If sl IsNot Nothing Then sl.Dispose()
+            If osl IsNot Nothing Then osl.Dispose()
         End Try
         'End Try
 
@@ -282,6 +284,7 @@ Public Class InsurerMasterSync
 
         ' Same as JIS前, but the existence check and the new row also use the category gKBN.
         Dim osl As OdbcDataReader = Nothing
+        Dim sl As OdbcDataReader = Nothing
         Dim rtn As Boolean = False
         Dim sSQL As String
 
@@ -306,7 +309,7 @@ Public Class InsurerMasterSync
             osl = db.ExecuteSql2(sSQL, -1)
 
             While osl.Read
-                Dim sl As OdbcDataReader = Nothing
+                sl = Nothing
 
                 ' --------------------------
                 ' データの有無をカウント
@@ -377,7 +380,8 @@ Public Class InsurerMasterSync
         Catch ex As Exception
             Throw New Exception("JIS前07", ex)
         Finally
-
+            If sl IsNot Nothing Then sl.Dispose()
+            If osl IsNot Nothing Then osl.Dispose()
         End Try
         'End Try
 
@@ -393,6 +397,7 @@ Public Class InsurerMasterSync
                     , ByVal gSEL As Integer, ByVal gSHCD As Integer, ByVal gEHCD As Integer) As Boolean
         ' Same as JIS前, but each new row also stores DIVY7, which is derived from gDIV.
         Dim osl As OdbcDataReader = Nothing
+        Dim sl As OdbcDataReader = Nothing
         Dim rtn As Boolean = False
         Dim sSQL As String
 
@@ -418,7 +423,7 @@ Public Class InsurerMasterSync
             osl = db.ExecuteSql2(sSQL, -1)
 
             While osl.Read
-                Dim sl As OdbcDataReader = Nothing
+                sl = Nothing
 
                 ' --------------------------
                 ' データの有無をカウント
@@ -502,7 +507,8 @@ Public Class InsurerMasterSync
         Catch ex As Exception
             Throw New Exception("JIS前08", ex)
         Finally
-
+            If sl IsNot Nothing Then sl.Dispose()
+            If osl IsNot Nothing Then osl.Dispose()
         End Try
         'End Try
 
@@ -518,6 +524,7 @@ Public Class InsurerMasterSync
     Public Function JS画(ByVal gNENDO As Date, ByVal gTCD As Integer, ByVal gHCD As Integer, ByVal gFLG As Integer, ByVal gSEL As Integer, ByVal gSHCD As Integer, ByVal gEHCD As Integer) As Boolean
 
         Dim osl As OdbcDataReader = Nothing
+        Dim sl As OdbcDataReader = Nothing
         Dim rtn As Boolean = False
         Dim sSQL As String
 
@@ -543,7 +550,7 @@ Public Class InsurerMasterSync
             osl = db.ExecuteSql2(sSQL, -1)
 
             While osl.Read
-                Dim sl As OdbcDataReader = Nothing
+                sl = Nothing
 
                 ' --------------------------
                 ' データの有無をカウント
@@ -623,6 +630,8 @@ Public Class InsurerMasterSync
             Throw New Exception("HS画", ex)
 
         Finally
+            If sl IsNot Nothing Then sl.Dispose()
+            If osl IsNot Nothing Then osl.Dispose()
 
         End Try
         'End Try
