@@ -561,6 +561,10 @@ Partial Public Class PelneniaTransferCsvExporter
                 sw.Close()
             End If
 
+            If myReader IsNot Nothing Then
+                myReader.Close()
+            End If
+
             ' This runs on both success and failure. If a row fails after some lines were written,
             ' OUTCNT is already above zero, so the file is kept with those lines and they are
             ' counted.
