@@ -98,6 +98,9 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As System.Exception
             Throw New Exception("AKI0060OT " + ex.Message, ex)
         Finally
+            If objAdapter IsNot Nothing Then
+                objAdapter.Close()
+            End If
             If blnOPEN = True Then
                 writer.Close()
             End If
