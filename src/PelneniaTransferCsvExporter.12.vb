@@ -355,6 +355,9 @@ Partial Public Class PelneniaTransferCsvExporter
             ' exception. The Finally block still runs before the exception reaches the caller.
             Throw New Exception("AKI007AOT " & ex.Message, ex)
         Finally
+            If dr IsNot Nothing Then
+                dr.Close()
+            End If
             If blnSQL = True Then
                 sw.Close()
             End If
