@@ -350,6 +350,9 @@ Partial Public Class PelneniaTransferCsvExporter
             ' inner exception.
             Throw New Exception("ExportCsv " & ex.Message, ex)
         Finally
+            If reader IsNot Nothing Then
+                reader.Close()
+            End If
             ' On an exception the writer is still open. It is closed here so the file handle is
             ' released before the file can be deleted below.
             If wFILEOPEN = True Then
