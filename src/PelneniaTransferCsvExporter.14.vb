@@ -504,6 +504,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' exception. No value is returned; the exception propagates to the caller.
             Throw New Exception("AKI0110OT " & ex.Message, ex)
         Finally
+            If odr IsNot Nothing Then odr.Close()
             ' The writer is closed here only when the Try block did not close it. The handle must
             ' be released before the File.Delete below, or the delete would fail on an open file.
             If IsMakeOpen Then IOFILE.Close()
