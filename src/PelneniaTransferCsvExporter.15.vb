@@ -47,6 +47,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AKICNTLOT " & ex.Message, ex)
         Finally
+            If dr IsNot Nothing Then dr.Close()
             ' This close covers the exception path; the file has to be released before the delete
             ' below can succeed.
             If IsOPEN Then sw.Close()
@@ -142,6 +143,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AKWK010OT " & ex.Message, ex)
         Finally
+            If dr IsNot Nothing Then dr.Close()
             If IsOPEN Then sw.Close()
             ' ファイル削除
             If OUTCNT = 0 And System.IO.File.Exists(pPATH) Then
@@ -263,6 +265,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AMST010OT " & ex.Message, ex)
         Finally
+            If dr IsNot Nothing Then dr.Close()
             If IsOPEN Then sw.Close()
             ' ファイル削除
             If OUTCNT = 0 And System.IO.File.Exists(pPATH) Then
@@ -352,6 +355,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AMST020OT " & ex.Message, ex)
         Finally
+            If dr IsNot Nothing Then dr.Close()
             If IsOPEN Then sw.Close()
             ' ファイル削除
             If OUTCNT = 0 And System.IO.File.Exists(pPATH) Then
