@@ -85,8 +85,8 @@ Partial Public Class PelneniaTransferCsvExporter
         ' method name prefix and skips the Finally cleanup. False overwrites any existing file.
         Dim FILE_STREAM As New System.IO.StreamWriter(pPATH, False, enc)
         FILE_OPEN = True
+        Dim DR1 As System.Data.Odbc.OdbcDataReader = Nothing
         Try
-            Dim DR1 As System.Data.Odbc.OdbcDataReader = Nothing
             OUTCNT = 0
             DR1 = Database.ExecuteSql2(SQLcmd, -1)
             If DR1.HasRows Then
@@ -206,6 +206,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' the inner one.
             Throw New Exception("AMST030OT " & ex.Message, ex)
         Finally
+            If DR1 IsNot Nothing Then DR1.Close()
             If FILE_OPEN = True Then
                 FILE_STREAM.Close()
             End If
@@ -245,8 +246,8 @@ Partial Public Class PelneniaTransferCsvExporter
         Dim enc As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
         Dim FILE_STREAM As New System.IO.StreamWriter(pPATH, False, enc)
         FILE_OPEN = True
+        Dim DR1 As System.Data.Odbc.OdbcDataReader = Nothing
         Try
-            Dim DR1 As System.Data.Odbc.OdbcDataReader = Nothing
             OUTCNT = 0
             DR1 = Database.ExecuteSql2(SQLcmd, -1)
             If DR1.HasRows Then
@@ -277,6 +278,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AMST040OT " & ex.Message, ex)
         Finally
+            If DR1 IsNot Nothing Then DR1.Close()
             If FILE_OPEN = True Then
                 FILE_STREAM.Close()
             End If
