@@ -12,6 +12,8 @@ Partial Public Class PelneniaTransferCsvExporter
         ' read.
         ImportCsvFile = False
 
+        Dim tfp As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
+
         Try
 
             '存在チェック
@@ -35,7 +37,7 @@ Partial Public Class PelneniaTransferCsvExporter
                 System.Text.Encoding.GetEncoding(932)
 
             'TextFieldParserオブジェクトを作成する
-            Dim tfp As New Microsoft.VisualBasic.FileIO.TextFieldParser(
+            tfp = New Microsoft.VisualBasic.FileIO.TextFieldParser(
                 CSV_FILE, enc)
 
             Dim SQLSTR As String = ""
@@ -285,18 +287,21 @@ Partial Public Class PelneniaTransferCsvExporter
                 SQLSTR = SQLSTR & "   AND DIV   = " & stcsv2(4).TrimEnd.Replace("""", "")
 
                 stcsv2(0) = stcsv2(0).TrimEnd.Replace("""", "")
-                ' When field 0 is blank, no NENDO condition is added. The UPDATE then matches
-                ' every row with the same TCD, HCD and DIV, whatever its NENDO. The same holds for
-                ' TUKI below. The INSERT path stores NULL for a blank date instead.
+                ' When field 0 is blank, the UPDATE matches only rows whose NENDO is NULL, which
+                ' is what the INSERT path stores for a blank date. The same holds for TUKI below.
                 If Not stcsv2(0).Equals("") Then
                     ' Field 0 is read as yyyyMMdd, so "20240401" becomes '2024/04/01'. A non-blank
                     ' value shorter than eight characters makes Substring throw, which ends the
                     ' import through the Catch. Characters after the eighth are ignored.
                     SQLSTR = SQLSTR & "  AND NENDO  = '" & stcsv2(0).Substring(0, 4) & "/" & stcsv2(0).Substring(4, 2) & "/" & stcsv2(0).Substring(6, 2) & "'"
+                Else
+                    SQLSTR = SQLSTR & "  AND NENDO IS NULL"
                 End If
                 stcsv2(1) = stcsv2(1).TrimEnd.Replace("""", "")
                 If Not stcsv2(1).Equals("") Then
                     SQLSTR = SQLSTR & "  AND TUKI  = '" & stcsv2(1).Substring(0, 4) & "/" & stcsv2(1).Substring(4, 2) & "/" & stcsv2(1).Substring(6, 2) & "'"
+                Else
+                    SQLSTR = SQLSTR & "  AND TUKI IS NULL"
                 End If
 
                 ' A result of zero or less is treated as no existing row matched, and the same
@@ -728,6 +733,9 @@ Partial Public Class PelneniaTransferCsvExporter
             Throw New System.Exception("AKI0010IN " & ex.Message, ex)
 
         Finally
+            If tfp IsNot Nothing Then
+                tfp.Close()
+            End If
         End Try
 
     End Function
