@@ -15,6 +15,7 @@ Partial Public Class PelneniaTransferCsvExporter
         ' update result is zero or less. The function returns True only when at least one row was
         ' read. It stays False when the file does not exist or holds no rows.
         ImportFile = False
+        Dim MyReader As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
 
         Try
 
@@ -35,7 +36,7 @@ Partial Public Class PelneniaTransferCsvExporter
             Dim enc As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
             ' ReadFields throws on a line it cannot parse. That exception leaves the loop at once
             ' and is rewrapped by the Catch below.
-            Dim MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, enc)
+            MyReader = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, enc)
 
             Dim strSQL As String = ""                   'SQL文
 
@@ -328,16 +329,19 @@ Partial Public Class PelneniaTransferCsvExporter
                 ' values.
                 currentField(0) = currentField(0).TrimEnd.Replace("""", "")
 
-                ' NENDO joins the match only when field 0 is non-empty. With an empty field 0, the
-                ' update applies to every row with the same TCD, HCD and DIV, whatever its NENDO.
-                ' TUKI below follows the same rule. Both use the same 8-character split as CDATE
-                ' and throw the same way on a shorter value.
+                ' With an empty field 0 the update matches only rows whose NENDO is NULL, as the
+                ' insert stores it. TUKI below follows the same rule. Both use the same 8-character
+                ' split as CDATE and throw the same way on a shorter value.
                 If Not currentField(0).Equals("") Then
                     strSQL = strSQL & "  AND NENDO  = '" & currentField(0).Substring(0, 4) & "/" & currentField(0).Substring(4, 2) & "/" & currentField(0).Substring(6, 2) & "'"
+                Else
+                    strSQL = strSQL & "  AND NENDO IS NULL"
                 End If
                 currentField(1) = currentField(1).TrimEnd.Replace("""", "")
                 If Not currentField(1).Equals("") Then
                     strSQL = strSQL & "  AND TUKI  = '" & currentField(1).Substring(0, 4) & "/" & currentField(1).Substring(4, 2) & "/" & currentField(1).Substring(6, 2) & "'"
+                Else
+                    strSQL = strSQL & "  AND TUKI IS NULL"
                 End If
 
                 ' The insert is built only when the update result is zero or less; otherwise the
@@ -782,8 +786,7 @@ Partial Public Class PelneniaTransferCsvExporter
                         strSQL = strSQL & ",'" & currentField(206).Substring(0, 4) & "/" & currentField(206).Substring(4, 2) & "/" & currentField(206).Substring(6, 2) & "'"
                     End If
                     currentField(0) = currentField(0).TrimEnd.Replace("""", "")
-                    ' The update leaves an empty NENDO or TUKI out of the match, but the insert
-                    ' stores NULL for them.
+                    ' An empty NENDO or TUKI is stored as NULL, the value the update matched.
                     If currentField(0).Equals("") Then
                         strSQL = strSQL & ",NULL"
                     Else
@@ -831,7 +834,7 @@ Partial Public Class PelneniaTransferCsvExporter
             Throw New Exception("AKI0020IN " + ex.Message, ex)
 
         Finally
-
+            If MyReader IsNot Nothing Then MyReader.Close()
         End Try
 
     End Function
