@@ -10,6 +10,7 @@ Partial Public Class PelneniaTransferCsvExporter
         ' or an empty file leaves the result False and RecordCount unchanged. Every other failure
         ' comes back as an exception, not as False.
         ImportBenefitCsv = False
+        Dim objCSVParser As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
 
         Try
             Dim WW_ROW As Integer
@@ -27,7 +28,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' Code page 932 is the Japanese Shift_JIS (Windows-31J) encoding. Reading the file
             ' with any other encoding would garble the Japanese text.
             Dim WW_ENC As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
-            Dim objCSVParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, WW_ENC)
+            objCSVParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, WW_ENC)
 
             Dim WW_LINEstr As String = ""
             objCSVParser.TextFieldType = FileIO.FieldType.Delimited
@@ -275,19 +276,22 @@ Partial Public Class PelneniaTransferCsvExporter
                 WW_LINEstr = WW_LINEstr & " WHERE TCD   = " & strLINE(2).TrimEnd().Replace("""", "")
                 WW_LINEstr = WW_LINEstr & "   AND HCD   = " & strLINE(3).TrimEnd().Replace("""", "")
                 WW_LINEstr = WW_LINEstr & "   AND DIV   = " & strLINE(4).TrimEnd().Replace("""", "")
-                ' An empty NENDO in column 0 leaves NENDO out of the WHERE clause. The UPDATE then
-                ' matches every fiscal year for that TCD, HCD and DIV. A non-empty value uses the
-                ' same yyyyMMdd layout as CDATE: it needs at least eight characters or Substring
-                ' throws.
+                ' An empty NENDO in column 0 matches only rows whose NENDO is NULL, as the INSERT
+                ' stores it. A non-empty value uses the same yyyyMMdd layout as CDATE: it needs at
+                ' least eight characters or Substring throws.
                 strLINE(0) = strLINE(0).TrimEnd().Replace("""", "")
                 If Not strLINE(0).Equals("") Then
                     WW_LINEstr = WW_LINEstr & "  AND NENDO  = '" & strLINE(0).Substring(0, 4) & "/" & strLINE(0).Substring(4, 2) & "/" & strLINE(0).Substring(6, 2) & "'"
+                Else
+                    WW_LINEstr = WW_LINEstr & "  AND NENDO IS NULL"
                 End If
-                ' TUKI follows the same rules as NENDO. When it is empty, the condition is left
-                ' out and all months match.
+                ' TUKI follows the same rules as NENDO. When it is empty, only a NULL TUKI
+                ' matches.
                 strLINE(1) = strLINE(1).TrimEnd().Replace("""", "")
                 If Not strLINE(1).Equals("") Then
                     WW_LINEstr = WW_LINEstr & "  AND TUKI  = '" & strLINE(1).Substring(0, 4) & "/" & strLINE(1).Substring(4, 2) & "/" & strLINE(1).Substring(6, 2) & "'"
+                Else
+                    WW_LINEstr = WW_LINEstr & "  AND TUKI IS NULL"
                 End If
 
                 ' The INSERT below runs only when this call returns zero or less.
@@ -656,8 +660,8 @@ Partial Public Class PelneniaTransferCsvExporter
                         WW_LINEstr = WW_LINEstr & ",'" & strLINE(174).Substring(0, 4) & "/" & strLINE(174).Substring(4, 2) & "/" & strLINE(174).Substring(6, 2) & "'"
                     End If
                     strLINE(0) = strLINE(0).TrimEnd().Replace("""", "")
-                    ' Unlike the UPDATE, where an empty NENDO drops the condition, the INSERT
-                    ' stores NULL for it. TUKI below is handled the same way.
+                    ' An empty NENDO is stored as NULL, the value the UPDATE matched. TUKI below is
+                    ' handled the same way.
                     If strLINE(0).Equals("") Then
                         WW_LINEstr = WW_LINEstr & ",NULL"
                     Else
@@ -692,7 +696,9 @@ Partial Public Class PelneniaTransferCsvExporter
             Throw New Exception("AKI0030IN " + ex.Message, ex)
 
         Finally
-
+            If objCSVParser IsNot Nothing Then
+                objCSVParser.Close()
+            End If
         End Try
 
     End Function
