@@ -46,6 +46,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' ("Exist3") in wrapped errors.
             Throw New Exception("Exist2 " & ex.Message, ex)
         Finally
+            If DR IsNot Nothing Then DR.Dispose()
         End Try
     End Function
 
@@ -84,6 +85,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("Exist3 " & ex.Message, ex)
         Finally
+            If DR IsNot Nothing Then DR.Dispose()
         End Try
     End Function
 
@@ -285,6 +287,9 @@ Partial Public Class PelneniaTransferCsvExporter
             ReDim RTN_VAL(項目数 - 1)
 
             TBLDT = OBJ_SET(テーブル)
+            If TBLDT Is Nothing Then
+                Return RTN_VAL
+            End If
             ' The search starts at row ST_POS, so callers can resume after an earlier hit.
             For I = ST_POS To TBLDT.GetLength(1) - 1
                 COLNO = 0
@@ -378,6 +383,9 @@ Partial Public Class PelneniaTransferCsvExporter
             Next
 
             TBLDT = OBJ_SET(テーブル)
+            If TBLDT Is Nothing Then
+                Return RTN_VAL
+            End If
             For I = ST_POS To TBLDT.GetLength(1) - 1
                 COLNO = 0
                 For J = 0 To Y - 1
