@@ -20,7 +20,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' Code page 932 is the Japanese Shift_JIS variant; a file saved in any other encoding
             ' reads with garbled text fields.
             Dim sw_cp932 As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
-            Dim myReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, sw_cp932)
+            Using myReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, sw_cp932)
 
             Dim strSQL As String = ""
 
@@ -132,7 +132,7 @@ Partial Public Class PelneniaTransferCsvExporter
                 strSQL &= ",T131 = " & strField(61).TrimEnd().Replace("""", "")
                 strSQL &= ",T141 = " & strField(62).TrimEnd().Replace("""", "")
                 strSQL &= ",SEL = " & strField(63).TrimEnd().Replace("""", "")
-                strField(64).TrimEnd().Replace("""", "")
+                strField(64) = strField(64).TrimEnd().Replace("""", "")
 
                 ' Field 64 is read as yyyyMMdd and written as 'yyyy/MM/dd'. A non-empty value
                 ' shorter than 8 characters makes Substring throw.
@@ -150,20 +150,20 @@ Partial Public Class PelneniaTransferCsvExporter
 
                 strField(0) = strField(0).TrimEnd().Replace("""", "")
 
-                ' An empty NENDO leaves the column out of the WHERE clause, so the update then
-                ' matches rows of any NENDO for these keys.
+                ' An empty NENDO matches only rows whose NENDO is NULL, as the insert stores it.
                 If Not strField(0).Equals("") Then
                     strSQL &= "  AND NENDO  = '" & strField(0).Substring(0, 4) & "/" & strField(0).Substring(4, 2) & "/" & strField(0).Substring(6, 2) & "'"
                 Else
+                    strSQL &= "  AND NENDO IS NULL"
                 End If
 
                 strField(1) = strField(1).TrimEnd().Replace("""", "")
 
-                ' The same applies to TUKI: when it is empty, rows of every TUKI for these keys
-                ' are updated.
+                ' The same applies to TUKI: when it is empty, only a NULL TUKI matches.
                 If Not strField(1).Equals("") Then
                     strSQL &= "  AND TUKI  = '" & strField(1).Substring(0, 4) & "/" & strField(1).Substring(4, 2) & "/" & strField(1).Substring(6, 2) & "'"
                 Else
+                    strSQL &= "  AND TUKI IS NULL"
                 End If
 
                 ' The update's result decides the path. A result of zero or less sends the row to
@@ -303,8 +303,7 @@ Partial Public Class PelneniaTransferCsvExporter
                     strSQL &= "," & strField(62).TrimEnd().Replace("""", "")
                     strSQL &= "," & strField(63).TrimEnd().Replace("""", "")
                     strField(64) = strField(64).TrimEnd().Replace("""", "")
-                    ' Unlike the UPDATE, which omits empty date filters, an empty date field is
-                    ' stored as NULL here.
+                    ' As in the UPDATE, an empty date field is NULL here.
                     If strField(64).Equals("") Then
                         strSQL &= ",NULL"
                     Else
@@ -334,6 +333,7 @@ Partial Public Class PelneniaTransferCsvExporter
             End While
 
             myReader.Close()
+            End Using
 
             ' An empty file returns False and leaves RecordCount as it was.
             If Total_Count >= 0 Then
