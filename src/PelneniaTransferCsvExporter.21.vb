@@ -9,10 +9,11 @@ Partial Public Class PelneniaTransferCsvExporter
     ''' </summary>
     Public Function ImportFile2(ByVal gFILE As String) As Boolean
         ' Imports one Shift-JIS CSV into 秋田療養費. Each row updates the record matched by TCD, HCD,
-        ' DIV and the non-blank NENDO and TUKI, or is inserted when the update reports nothing.
+        ' DIV, NENDO and TUKI (a blank one matching NULL), or is inserted when the update reports nothing.
         ' Returns True only when the file exists and held at least one row.
         ImportFile2 = False
 
+        Dim MyReader As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
             ' A missing file returns False without raising. Every other failure raises instead of
             ' returning False.
@@ -27,7 +28,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' Code page 932 is Shift-JIS. The file is read in that encoding regardless of the
             ' machine's default.
             Dim shiftJIS As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
-            Dim MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, shiftJIS)
+            MyReader = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, shiftJIS)
 
             Dim strSQL As String
             strSQL = ""
@@ -217,21 +218,24 @@ Partial Public Class PelneniaTransferCsvExporter
                 strSQL += "   AND DIV   = " & Tstr(4).TrimEnd.Replace("""", "")
 
                 Tstr(0) = Tstr(0).TrimEnd.Replace("""", "")
-                ' A blank NENDO adds no condition here, so the update then matches records with
-                ' any NENDO for the same TCD, HCD and DIV. The insert below stores NULL for it
-                ' instead.
+                ' A blank NENDO matches only records whose NENDO is NULL, which is what the
+                ' insert below stores for it.
                 If Not Tstr(0).Equals("") Then
                     ' Same yyyyMMdd to 'yyyy/MM/dd' rewrite and length rule as CDATE. Field 0
                     ' holds NENDO.
                     strSQL += "  AND NENDO  = '" & Tstr(0).Substring(0, 4) & "/" & Tstr(0).Substring(4, 2) & "/" _
                         & Tstr(0).Substring(6, 2) & "'"
+                Else
+                    strSQL += "  AND NENDO IS NULL"
                 End If
                 Tstr(1) = Tstr(1).TrimEnd.Replace("""", "")
-                ' Same rule for TUKI. Blank means any month on update but NULL on insert.
+                ' Same rule for TUKI. Blank means NULL on update and on insert.
                 If Not Tstr(1).Equals("") Then
                     ' Field 1 holds TUKI, with the same date rewrite as NENDO.
                     strSQL += "  AND TUKI  = '" & Tstr(1).Substring(0, 4) & "/" & Tstr(1).Substring(4, 2) & "/" _
                         & Tstr(1).Substring(6, 2) & "'"
+                Else
+                    strSQL += "  AND TUKI IS NULL"
                 End If
 
                 Dim cnt As Long
@@ -486,8 +490,8 @@ Partial Public Class PelneniaTransferCsvExporter
                             & Tstr(112).Substring(6, 2) & "'"
                     End If
                     Tstr(0) = Tstr(0).TrimEnd.Replace("""", "")
-                    ' When NENDO is blank, the inserted record has NULL here, while a blank NENDO
-                    ' on update matched any value.
+                    ' When NENDO is blank, the inserted record has NULL here, the same value a blank
+                    ' NENDO matched on update.
                     If Tstr(0).Equals("") Then
                         strSQL += ",NULL"
                     Else
@@ -526,6 +530,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' kept as InnerException.
             Throw New Exception("AKI0050IN " & ex.Message, ex)
         Finally
+            If MyReader IsNot Nothing Then MyReader.Close()
         End Try
 
     End Function
