@@ -71,6 +71,21 @@ Public Class UpdateMenuTest
     End Sub
 
     <Fact>
+    Public Sub 実績報告の附表へ更新は引用符を含む事業名も附表に写す()
+        Dim web As New WebSession
+        Dim 事業 As String = " NENDO = " & 年度 & " And 区分 = 2 And CD = '240101'"
+        WebSession.Execute("update 附表事業名 set 中名称 = 'ひとり親家庭医療（''24改正）' where" & 事業)
+        Try
+            OpenMenu(web, 1)
+            Dim html As String = web.PostBack("実績報告の附表へ更新")
+            Assert.Contains("実績報告への更新が完了しました。", html)
+            Assert.Equal("ひとり親家庭医療（'24改正）", WebSession.Scalar("select J0010 from JISY08F121 where NENDO = " & 年度 & " And TCD = 5 And HCD = 1 And DIV = 1"))
+        Finally
+            WebSession.Execute("update 附表事業名 set 中名称 = '母子家庭等医療' where" & 事業)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 変更決定へ更新は算出表Bと事業設定から様式Yを作る()
         Dim web As New WebSession
         OpenMenu(web, 1)
