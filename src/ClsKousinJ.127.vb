@@ -118,8 +118,8 @@ Partial Public Class ClsKousinJ
                         SQL += ",J0003 =  '" & W事業CD.Substring(2, 2) & "'"
                         SQL += ",J0004 =  '" & W事業CD.Substring(4, 2) & "'"
                     End If
-                    SQL += ",J0010 =  '" & Me.Refer("附表事業名", "中名称",
-                              "NENDO = '" & W年度 & "' And 区分 = 2 And CD = '" & W事業CD & "'", "") & "'"
+                    SQL += ",J0010 =  '" & (Me.Refer("附表事業名", "中名称",
+                              "NENDO = '" & W年度 & "' And 区分 = 2 And CD = '" & W事業CD & "'", "") & "").Replace("'", "''") & "'"
                     SQL += ",J0013 =  " & W単位数計 - W請求額負担額参 - W補助額 - W弾力的算定額
                     SQL += ",J0017 =  " & W調整率
                     SQL += ",J0018 =  " & W単位数
