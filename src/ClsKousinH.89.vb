@@ -117,12 +117,11 @@ Partial Public Class ClsKousinH
                     " And " & "DIV" & " = " & "2", ""
                     ), "")))) & "'"
 
-                    ' TID needs at least seven characters, and index 0 is skipped. For example,
-                    ' "abcdefg" gives "bc", "de" and "fg". An empty or shorter code makes
-                    ' Substring throw, which stops the loop through the catch.
-                    S &= ",H0002 =  '" & TID.Substring(1, 2) & "'"
-                    S &= ",H0003 =  '" & TID.Substring(3, 2) & "'"
-                    S &= ",H0004 =  '" & TID.Substring(5, 2) & "'"
+                    ' The first character is skipped. For example, "abcdefg" gives "bc", "de"
+                    ' and "fg". An empty or shorter code gives shorter or empty parts.
+                    S &= ",H0002 =  '" & Mid(TID, 2, 2) & "'"
+                    S &= ",H0003 =  '" & Mid(TID, 4, 2) & "'"
+                    S &= ",H0004 =  '" & Mid(TID, 6, 2) & "'"
                     ' This is the adjustment rate for the same code, rounded to RoundDef places.
                     S &= ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率",
                                                 "NENDO = '" & R1("tb1_NENDO") & "'" &
