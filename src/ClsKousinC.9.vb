@@ -163,7 +163,7 @@ Partial Public Class ClsKousinC
                     SelectSQL += ",D104 = " & If(W_D103 < 3, 0, _commonHelper.Round(W_D101 * 0.5, 0, 1))
                     ' 省令8条 is copied as text from 算定省令.変更 for the same year, prefecture and
                     ' insurer.
-                    SelectSQL += ",省令8条 = " & "'" & Refer("算定省令", "変更", "NENDO = '" & W_年度 & "'" & " And TCD = " & W_都道府県番号 & " And HCD = " & W_保険者番号, "") & "'"
+                    SelectSQL += ",省令8条 = " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & W_年度 & "'" & " And TCD = " & W_都道府県番号 & " And HCD = " & W_保険者番号, ""), "'", "''") & "'"
                     ' Each row is updated on its own key, so other rows are never touched.
                     SelectSQL += " where PKSEQ = " & r("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(SelectSQL)
@@ -294,7 +294,7 @@ Partial Public Class ClsKousinC
                     SelectSQL += ",A067 = " & w_A067
                     ' A068 is per mille of A067 the same way, 0 when A067 is zero.
                     SelectSQL += ",A068 = " & _commonHelper.Round(If(w_A067 = 0, 0, w_A066 / w_A067 * 1000), 0, 0)
-                    SelectSQL += ",省令8条 = " & "'" & Refer("算定省令", "変更", "NENDO = '" & w_年度 & "'" & " And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, "") & "'"
+                    SelectSQL += ",省令8条 = " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & w_年度 & "'" & " And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, ""), "'", "''") & "'"
                     SelectSQL += " where PKSEQ = " & r("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(SelectSQL)
 
