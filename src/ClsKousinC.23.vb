@@ -488,8 +488,8 @@ Partial Public Class ClsKousinC
                     strSQL2 = strSQL2 & ",A056 =  " & A056
                     strSQL2 = strSQL2 & ",A057 =  " & A057
                     ' Taken from 算定省令 keyed by NENDO, TCD and HCD, and written as quoted text.
-                    strSQL2 = strSQL2 & ",省令8条 =  '" & Refer("算定省令", "変更", "NENDO = '" & nendo & "' And TCD = " & tdfknum _
-                            & " And HCD = " & hkensyanum, "") & "'"
+                    strSQL2 = strSQL2 & ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & nendo & "' And TCD = " & tdfknum _
+                            & " And HCD = " & hkensyanum, ""), "'", "''") & "'"
 
                     ' Each UPDATE targets the PKSEQ of the row just read, so every selected row is
                     ' rewritten once per run.
