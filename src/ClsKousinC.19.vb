@@ -196,7 +196,7 @@ Partial Public Class ClsKousinC
                     SQLSTR += ",Y1500 = '" & y1500.Replace("'", "''") & "'"
                     ' 省令8条 is keyed by NENDO, TCD and HCD in 算定省令, which correspond to the year,
                     ' prefecture and insurer of this row.
-                    SQLSTR += ",省令8条 =  '" & (Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県 & " And HCD = " & 保険者, "")) & "'"
+                    SQLSTR += ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県 & " And HCD = " & 保険者, ""), "'", "''") & "'"
 
                     SQLSTR += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
 
