@@ -87,7 +87,7 @@ Partial Public Class ClsKousinC
                     sql = sql & ",A023 =  " & tb1_A021s
                     ' 省令8条 is refreshed from 算定省令.変更 for the same year and insurer, and is written
                     ' as a quoted string.
-                    sql = sql & ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = " & "'" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, "") & "'"
+                    sql = sql & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = " & "'" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, ""), "'", "''") & "'"
                     ' Single quotes are doubled so the stored text can be embedded in the SQL
                     ' literal.
                     sql = sql & ",A031 = " & "'" & Replace(tb1_A031, "'", "''") & "'"
@@ -180,7 +180,7 @@ Partial Public Class ClsKousinC
                     sql = sql & " A011 =  " & tb1_A011as
                     ' A013 is capped by A012. For example, A011 = 5000 and A012 = 4000 give 4000.
                     sql = sql & ",A013 =  " & If(tb1_A011as >= tb1_A012, tb1_A012, tb1_A011as)
-                    sql = sql & ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = " & "'" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, "") & "'"
+                    sql = sql & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = " & "'" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, ""), "'", "''") & "'"
                     sql = sql & ",A021 = " & "'" & Replace(tb1_A021, "'", "''") & "'"
                     sql = sql & ",A031 = " & "'" & Replace(tb1_A031, "'", "''") & "'"
                     sql = sql & ",A041 = " & "'" & Replace(tb1_A041, "'", "''") & "'"
@@ -300,7 +300,7 @@ Partial Public Class ClsKousinC
                     ' A111 is the total of the two capped halves. For example, 1200 + 800 gives
                     ' 2000.
                     sql = sql & ",A111 =  " & tb1_A021s + tb1_A063s
-                    sql = sql & ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = " & "'" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, "") & "'"
+                    sql = sql & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = " & "'" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, ""), "'", "''") & "'"
                     sql = sql & ",A021 = " & "'" & Replace(tb1_A021, "'", "''") & "'"
                     sql = sql & ",A031 = " & "'" & Replace(tb1_A031, "'", "''") & "'"
                     sql = sql & ",A041 = " & "'" & Replace(tb1_A041, "'", "''") & "'"
