@@ -231,7 +231,7 @@ Partial Public Class ClsKousinC
                     sqlU = sqlU & ",C106 =  " & (C109 + C110) & ""
                     ' The ordinance reference is read from 算定省令 for the same year, prefecture and
                     ' insurer each time the row is written.
-                    sqlU = sqlU & ",省令8条 =  '" & Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県番号 & " And HCD = " & 保険者番号, "") & "'"
+                    sqlU = sqlU & ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県番号 & " And HCD = " & 保険者番号, ""), "'", "''") & "'"
                     ' Each row read is updated in place by its PKSEQ while the reader is still
                     ' open.
                     sqlU += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
