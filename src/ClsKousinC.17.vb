@@ -146,7 +146,7 @@ Partial Public Class ClsKousinC
 
                     ' 省令8条 is written as a quoted string taken from 算定省令.変更 for the same year,
                     ' prefecture and insurer.
-                    wstrsql2 = wstrsql2 & ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = '" & w_年度 & "' And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, "") & "'"
+                    wstrsql2 = wstrsql2 & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & w_年度 & "' And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, ""), "'", "''") & "'"
                     wstrsql2 += " where PKSEQ = " & dr1("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(wstrsql2)
 
@@ -259,7 +259,7 @@ Partial Public Class ClsKousinC
                     ' + 4 = 6, not a separately rounded total.
                     wstrsql1 = wstrsql1 & ",X314" & " =  " & (r283x + r284x)
 
-                    wstrsql1 = wstrsql1 & ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = '" & w_年度 & "' And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, "") & "'"
+                    wstrsql1 = wstrsql1 & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & w_年度 & "' And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, ""), "'", "''") & "'"
                     wstrsql1 += " where PKSEQ = " & dr1("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(wstrsql1)
                 Loop
@@ -400,7 +400,7 @@ Partial Public Class ClsKousinC
                     ' For example, 2 + 4 − 1 − 2 gives 3. A negative result is written as it is.
                     wstrsql1 = wstrsql1 & ",X314" & " =  " & (r1_要支援１の人数x + r1_要支援２の人数x - r1_要支援１の回数x - r1_要支援２の回数x)
 
-                    wstrsql1 = wstrsql1 & ",省令8条 =  " & "'" & Refer("算定省令", "変更", "NENDO = '" & w_年度 & "' And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, "") & "'"
+                    wstrsql1 = wstrsql1 & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & w_年度 & "' And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, ""), "'", "''") & "'"
                     wstrsql1 += " where PKSEQ = " & dr1("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(wstrsql1)
 
