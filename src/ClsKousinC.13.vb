@@ -260,7 +260,7 @@ Partial Public Class ClsKousinC
                     sSql += ",A601 =  " & If(myReader("tb1_入力フラグ") <> 1, If(WE_A464 + WE_A466 >= 0, WE_A464 + WE_A466, 0), myReader("tb1_A601"))
                     ' Looked up with the row's own year, prefecture and insurer, not the class
                     ' fields, and written inside quotes.
-                    sSql = sSql & ",省令8条 =  '" & Refer("算定省令", "変更", "NENDO = '" & DR_年度 & "' And TCD = " & DR_都道府県番号 & " And HCD = " & DR_保険者番号, "") & "'"
+                    sSql = sSql & ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & DR_年度 & "' And TCD = " & DR_都道府県番号 & " And HCD = " & DR_保険者番号, ""), "'", "''") & "'"
                     sSql += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sSql)
                 Loop
@@ -382,7 +382,7 @@ Partial Public Class ClsKousinC
                     ' As with A601, 入力フラグ = 1 keeps the stored A033. Unlike A601, this sum is not
                     ' floored at 0.
                     sSql += ",A033 =  " & If(myReader("tb1_入力フラグ") <> 1, WT_A034 + WT_A044, myReader("tb1_A033"))
-                    sSql = sSql & ",省令8条 =  '" & Refer("算定省令", "変更", "NENDO = '" & DR_年度 & "' And TCD = " & DR_都道府県番号 & " And HCD = " & DR_保険者番号, "") & "'"
+                    sSql = sSql & ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & DR_年度 & "' And TCD = " & DR_都道府県番号 & " And HCD = " & DR_保険者番号, ""), "'", "''") & "'"
                     sSql += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sSql)
                 Loop
