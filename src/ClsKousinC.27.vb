@@ -234,7 +234,7 @@ Partial Public Class ClsKousinC
                     sql = sql & ",AC182 =  " & wkAC182
                     ' 省令8条 is replaced on every run from 変更 of 算定省令 for the row's year, prefecture
                     ' and insurer, so the value read at the start is not kept.
-                    sql = sql & ",省令8条 =  '" & Me.Refer("算定省令", "変更", "NENDO = '" & wkNen & "' And TCD = " & wkTDFKCD & " And HCD = " & wkHKSCD, "") & "'"
+                    sql = sql & ",省令8条 =  '" & Replace(Me.Refer("算定省令", "変更", "NENDO = '" & wkNen & "' And TCD = " & wkTDFKCD & " And HCD = " & wkHKSCD, ""), "'", "''") & "'"
                     sql = sql & ",AC021 = '" & wkAC021.Replace("'", "''") & "'"
                     sql = sql & ",AC031 = '" & wkAC031.Replace("'", "''") & "'"
                     sql = sql & ",AC041 = '" & wkAC041.Replace("'", "''") & "'"
