@@ -163,7 +163,7 @@ Partial Public Class ClsKousinC
                     SQL_U &= ",D104 =  " & If(xD103 >= 3, Me._commonHelper.Round(xD101 * 0.8, 0, 1), 0)
                     ' 省令8条 is copied as text from 算定省令.変更 for the same year, prefecture and
                     ' insurer.
-                    SQL_U &= ",省令8条 =  '" & Me.Refer("算定省令", "変更", "NENDO = '" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, "") & "'"
+                    SQL_U &= ",省令8条 =  '" & Replace(Me.Refer("算定省令", "変更", "NENDO = '" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, ""), "'", "''") & "'"
                     SQL_U &= " where PKSEQ = " & DR1("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(SQL_U)
