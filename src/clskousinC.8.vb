@@ -180,7 +180,7 @@ Partial Public Class ClsKousinC
                     sql = sql & ",E161 =  " & E161
                     ' E162 is three quarters of E161, for example 400 → 300.
                     sql = sql & ",E162 =  " & _commonHelper.Round(E161 * 3 / 4, 0, 1)
-                    sql = sql & ",省令8条 =  '" & Refer("算定省令", "変更", "NENDO = '" & int_年度 & "' And TCD = " & int_都道府県番号 & " And HCD = " & int_保険者番号, "") & "'"
+                    sql = sql & ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & int_年度 & "' And TCD = " & int_都道府県番号 & " And HCD = " & int_保険者番号, ""), "'", "''") & "'"
                     ' PKSEQ identifies the row being read, so each update touches exactly that row
                     ' while the reader stays open.
                     sql += " where PKSEQ = " & dbReader.Item("tb1_PKSEQ") & ";"
