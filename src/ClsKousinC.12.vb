@@ -149,7 +149,7 @@ Partial Public Class ClsKousinC
                     strSQLu += ",A106 =  " & wkA106_wk
                     ' A104 is taken from the unclamped A064, not from A101, and is floored at 0.
                     strSQLu += ",A104 =  " & If(wkA06A - wkA106_wk > 0, wkA06A - wkA106_wk, 0)
-                    strSQLu += ",省令8条 =  '" & Refer("算定省令", "変更", "NENDO = '" & wk年度 & "' And TCD = " & wk都道府県番号 & " And HCD = " & wk保険者番号, "") & "'"
+                    strSQLu += ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & wk年度 & "' And TCD = " & wk都道府県番号 & " And HCD = " & wk保険者番号, ""), "'", "''") & "'"
                     ' Each row is written back by its own key while the reader is still open.
                     strSQLu += " where PKSEQ = " & dt("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(strSQLu)
