@@ -817,7 +817,7 @@ Partial Public Class ClsKousinC
                     strUpdate += ",Y057 =  " & (WY017 + WY027 + WY0027 + WY037 + WY047)
                     strUpdate += ",Y058 =  " & (WY018 + WY028 + WY0028 + WY038 + WY048)
                     ' 省令8条 is looked up by NENDO, TCD and HCD and written as a quoted string.
-                    strUpdate += ",省令8条 =  '" & Refer("算定省令", "変更", "NENDO = '" & dtNendo & "' And TCD = " & intTCode & " And HCD = " & intHCode, "") & "'"
+                    strUpdate += ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & dtNendo & "' And TCD = " & intTCode & " And HCD = " & intHCode, ""), "'", "''") & "'"
                     ' The row is matched by the PKSEQ read in the select, so only rows chosen by
                     ' the filter are changed.
                     strUpdate += " where PKSEQ = " & drT("tb1_PKSEQ") & ";"
