@@ -57,7 +57,7 @@ Partial Public Class ClsKousin更新
                     MySQL更新 += ",H0002 =  '" & drHENY09F21("tb2_大CD") & "'"
                     MySQL更新 += ",H0003 =  '" & drHENY09F21("tb2_中CD") & "'"
                     MySQL更新 += ",H0004 =  '" & drHENY09F21("tb2_小CD") & "'"
-                    MySQL更新 += ",H0010 =  '" & Refer("附表事業名", "中名称", "NENDO = '" & dtNENDO & "' And 区分 = 1 And CD = '" & strCD & "'", "") & "'"
+                    MySQL更新 += ",H0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & dtNENDO & "' And 区分 = 1 And CD = '" & strCD & "'", ""), "'", "''") & "'"
                     MySQL更新 += ",H0011 =  " & drHENY09F21("tb2_F0001")
                     MySQL更新 += ",H0012 =  " & drHENY09F21("tb2_F0002")
                     MySQL更新 += ",H0013 =  " & drHENY09F21("tb2_F0003")
