@@ -206,7 +206,7 @@ STP_END:
                     '内訳CD
                     wINSERT += "," & 6 & ""
                     '内訳NM
-                    wINSERT += ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費以外分　－　" & Refer("地単事業設定", "事業名", "NO = " & w地単事業NO & " And NENDO = '" & dr.Item("tb1_NENDO") & "' And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & "", "")) & "'"
+                    wINSERT += ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費以外分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & w地単事業NO & " And NENDO = '" & dr.Item("tb1_NENDO") & "' And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & "", ""), "'", "''")) & "'"
 
                     '事業No.
                     wINSERT += "," & 1 & ""
@@ -320,7 +320,7 @@ STP_END:
                     '内訳CD
                     wINSERT += "," & 7 & ""
                     '内訳NM
-                    wINSERT += ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費以外分　－　" & Refer("地単事業設定", "事業名", "NO = " & w地単事業NO & " And NENDO = '" & dr.Item("tb1_NENDO") & "' And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & "", "")) & "'"
+                    wINSERT += ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費以外分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & w地単事業NO & " And NENDO = '" & dr.Item("tb1_NENDO") & "' And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & "", ""), "'", "''")) & "'"
 
                     '事業No.
                     wINSERT += "," & 2 & ""
