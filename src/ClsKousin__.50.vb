@@ -92,7 +92,7 @@ Partial Public Class ClsKousin集計
                         ' The lookup is keyed by the current row's NENDO, TCD and HCD. A month
                         ' range that crosses fiscal years can therefore give rows with different
                         ' program names.
-                        sqlstr &= ",'" & "入院時食事療養費以外分　－　" & Refer("地単事業設定", "事業名", "NO = " & ncnt & " And NENDO = '" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD"), "") & "'"
+                        sqlstr &= ",'" & "入院時食事療養費以外分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & ncnt & " And NENDO = '" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD"), ""), "'", "''") & "'"
                     End If
                     sqlstr &= "," & "9"
                     ' The looked-up CD is written without quotes, so 事業CD is taken as a numeric
@@ -299,7 +299,7 @@ Partial Public Class ClsKousin集計
                     If g内訳NM <> "" Then
                         sqlstr &= ",'" & Replace(g内訳NM, "'", "''") & "'"
                     Else
-                        sqlstr &= ",'" & "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & ncnt & " And NENDO = '" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD"), "") & "'"
+                        sqlstr &= ",'" & "入院時食事療養費分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & ncnt & " And NENDO = '" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD"), ""), "'", "''") & "'"
                     End If
                     sqlstr &= "," & "1"
                     sqlstr &= "," & (Refer2("地単事業設定", "CD", "NO = " & ncnt & " And NENDO = '" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD"), ""))
