@@ -257,7 +257,7 @@ Partial Public Class ClsKousin集計
                     sqlstring &= "," & 1  '内訳CD 
                     ' The programme name is looked up only when no g内訳NM is given. The lookup uses
                     ' the source row's own NENDO, TCD and HCD, not the class fields.
-                    sqlstring &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "差額支給分　－　" & Refer("地単事業設定", "事業名", "NO = " & j & " And NENDO = '" & mydr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & mydr("tb1_TCD") & " And " & "HCD" & " = " & mydr("tb1_HCD"), "")) & "'" '内訳NM
+                    sqlstring &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "差額支給分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & j & " And NENDO = '" & mydr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & mydr("tb1_TCD") & " And " & "HCD" & " = " & mydr("tb1_HCD"), ""), "'", "''")) & "'" '内訳NM
                     sqlstring &= "," & 1  '事業NO
                     ' The CD lookup runs even when g内訳NM is given. Its result is written unquoted,
                     ' so it must produce numeric text.
@@ -352,7 +352,7 @@ Partial Public Class ClsKousin集計
                     sqlstring &= "," & 2  '帳票CD 2  食事差額 
                     sqlstring &= "," & gDIV  '被保CD
                     sqlstring &= "," & 2  '内訳CD 
-                    sqlstring &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "差額支給分　－　" & Refer("地単事業設定", "事業名", "NO = " & j & " And NENDO = '" & mydr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & mydr("tb1_TCD") & " And " & "HCD" & " = " & mydr("tb1_HCD"), "")) & "'" '内訳NM
+                    sqlstring &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "差額支給分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & j & " And NENDO = '" & mydr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & mydr("tb1_TCD") & " And " & "HCD" & " = " & mydr("tb1_HCD"), ""), "'", "''")) & "'" '内訳NM
                     sqlstring &= "," & 2  '事業NO
                     sqlstring &= "," & Refer2("地単事業設定", "CD", "NO = " & j & " And NENDO = '" & mydr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & mydr("tb1_TCD") & " And " & "HCD" & " = " & mydr("tb1_HCD"), "")
                     sqlstring &= "," & mydr("tb1_T21")
