@@ -84,7 +84,7 @@ Partial Public Class ClsKousin集計
                     ' The If operator evaluates only the chosen branch, so the 地単事業設定 name lookup
                     ' runs only when no label was passed. The lookup key is NO = PNO plus this
                     ' row's NENDO, TCD and HCD.
-                    strSQL = strSQL & "," & "'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "差額支給分　－　" & Refer("地単事業設定", "事業名", "NO = " & PNO & " And NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD"), "")) & "'"
+                    strSQL = strSQL & "," & "'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "差額支給分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & PNO & " And NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD"), ""), "'", "''")) & "'"
                     strSQL = strSQL & "," & 9
                     ' The project code lookup runs for every row, whether or not g内訳NM was given.
                     strSQL = strSQL & "," & Refer2("地単事業設定", "CD", "NO = " & PNO & " And NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD"), "")
