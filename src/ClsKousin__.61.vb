@@ -260,7 +260,7 @@ Partial Public Class ClsKousin集計
                         ' With no name given, the label is the program name looked up in 地単事業設定.
                         ' The lookup uses NO and this row's own NENDO, TCD and HCD, so each year,
                         ' prefecture and insurer can have its own program names.
-                        strSql &= ",'" & "地方単独事業分　－　" & Refer("地単事業設定", "事業名", "NO = " & NO & " And NENDO = '" & da("tb1_NENDO") & "'" & " And " & "TCD" & " = " & da("tb1_TCD") & " And " & "HCD" & " = " & da("tb1_HCD"), "") & "'" '内訳NM
+                        strSql &= ",'" & "地方単独事業分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & NO & " And NENDO = '" & da("tb1_NENDO") & "'" & " And " & "TCD" & " = " & da("tb1_TCD") & " And " & "HCD" & " = " & da("tb1_HCD"), ""), "'", "''") & "'" '内訳NM
                     End If
                     strSql &= "," & 1 '事業NO 
                     ' 事業CD is read from the same 地単事業設定 row as the label. NO must stay equal to
@@ -349,7 +349,7 @@ Partial Public Class ClsKousin集計
                         strSql &= ",'" & Replace(g内訳NM, "'", "''") & "'" '内訳NM
                     Else
                         ' Same lookup as for the first program, keyed by NO 2.
-                        strSql &= ",'" & "地方単独事業分　－　" & Refer("地単事業設定", "事業名", "NO = " & NO & " And NENDO = '" & da("tb1_NENDO") & "'" & " And " & "TCD" & " = " & da("tb1_TCD") & " And " & "HCD" & " = " & da("tb1_HCD"), "") & "'" '内訳NM
+                        strSql &= ",'" & "地方単独事業分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & NO & " And NENDO = '" & da("tb1_NENDO") & "'" & " And " & "TCD" & " = " & da("tb1_TCD") & " And " & "HCD" & " = " & da("tb1_HCD"), ""), "'", "''") & "'" '内訳NM
                     End If
                     strSql &= "," & 2 '事業NO 
                     ' NO 2 must stay equal to the 事業NO written just above.
