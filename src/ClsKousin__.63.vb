@@ -84,7 +84,7 @@ Partial Public Class ClsKousin集計
                     ' A non-empty g内訳NM replaces the looked-up program name for every row.
                     ' Otherwise the name comes from the settings row matching NO, year,
                     ' prefecture and insurer.
-                    sSql = sSql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Refer("地単事業設定", "事業名", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), "")) & "'"    '内訳NM
+                    sSql = sSql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), ""), "'", "''")) & "'"    '内訳NM
                     sSql = sSql & "," & 7                                       '事業NO
                     ' The code goes in without quotes, so the lookup must yield text the
                     ' database reads as a number.
@@ -181,7 +181,7 @@ Partial Public Class ClsKousin集計
                     sSql = sSql & "," & gDIV                                    '被保CD
                     ' The literal 09 is the integer 9.
                     sSql = sSql & "," & 09                                      '内訳CD
-                    sSql = sSql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Refer("地単事業設定", "事業名", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), "")) & "'"    '内訳NM
+                    sSql = sSql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), ""), "'", "''")) & "'"    '内訳NM
                     sSql = sSql & "," & 8                                       '事業NO
                     sSql = sSql & "," & Refer2("地単事業設定", "CD", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), "")  '事業CD
                     sSql = sSql & "," & OdbcReader("tb1_T91")
@@ -266,7 +266,7 @@ Partial Public Class ClsKousin集計
                     sSql = sSql & "," & 5                                       '帳票CD
                     sSql = sSql & "," & gDIV                                    '被保CD
                     sSql = sSql & "," & 10                                      '内訳CD
-                    sSql = sSql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Refer("地単事業設定", "事業名", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), "")) & "'"    '内訳NM
+                    sSql = sSql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "地方単独事業分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), ""), "'", "''")) & "'"    '内訳NM
                     sSql = sSql & "," & 9                                       '事業NO
                     sSql = sSql & "," & Refer2("地単事業設定", "CD", "NO = " & Ukey & " And NENDO = '" & OdbcReader("tb1_NENDO") & "' And " & "TCD" & " = " & OdbcReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcReader("tb1_HCD"), "")  '事業CD
                     sSql = sSql & "," & OdbcReader("tb1_T101")
