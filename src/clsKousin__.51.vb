@@ -76,7 +76,7 @@ Partial Public Class ClsKousin集計
 
                     ' When the caller gives no breakdown name, the name is a fixed prefix plus 事業名
                     ' from 地単事業設定. That row is matched on NO and on this row's NENDO, TCD and HCD.
-                    str &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")) & "'"
+                    str &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), "'", "''")) & "'"
 
                     str &= "," & 2
                     str &= "," & Refer2("地単事業設定", "CD", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
@@ -170,7 +170,7 @@ Partial Public Class ClsKousin集計
                     str &= "," & gDIV
                     str &= "," & 18
 
-                    str &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")) & "'"
+                    str &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), "'", "''")) & "'"
 
                     str &= "," & 3
                     str &= "," & Refer2("地単事業設定", "CD", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
@@ -256,7 +256,7 @@ Partial Public Class ClsKousin集計
                     str &= "," & gDIV
                     str &= "," & 19
 
-                    str &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")) & "'"
+                    str &= ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"), "入院時食事療養費分　－　" & Replace(Refer("地単事業設定", "事業名", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), "'", "''")) & "'"
 
                     str &= "," & 4
                     str &= "," & Refer2("地単事業設定", "CD", "NO = " & no & " And NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
