@@ -463,7 +463,7 @@ Partial Public Class PelneniaTransferCsvExporter
             reader = Database.ExecuteSql2(sql, -1)
             If reader.HasRows Then
                 reader.Read()
-                ret = CDec(reader(0))
+                If Not IsDBNull(reader(0)) Then ret = CDec(reader(0))
             End If
             reader.Dispose()
         Catch ex As Exception
