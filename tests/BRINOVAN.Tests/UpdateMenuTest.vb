@@ -86,6 +86,24 @@ Public Class UpdateMenuTest
     End Sub
 
     <Fact>
+    Public Sub 変更申請の附表へ更新はアポストロフィのある事業名も附表に写す()
+        Dim w As String = " NENDO = " & 年度 & " And TCD = 5 And HCD = 1"
+        ' 事業 NO 4 の 70現（小CD03・給付割合04）にも小CD 01 を付け、附表事業名 140101 の名称を Mother's 医療 にする
+        WebSession.Execute("update 地単事業設定 set 変更申請_小CD03 = '01', 給付割合04 = 0.8 where" & w & " And NO = 4")
+        WebSession.Execute("update 附表事業名 set 中名称 = 'Mother''s 医療' where NENDO = " & 年度 & " And 区分 = 1 And CD = '140101'")
+        Try
+            Dim web As New WebSession
+            OpenMenu(web, 1)
+            Assert.Contains("変更申請への更新が完了しました。", web.PostBack("変更申請の附表へ更新"))
+            Assert.Equal("Mother's 医療", WebSession.Scalar("select H0010 from HENY09F11 where" & w & " And DIV = 1"))
+            Assert.Equal("Mother's 医療", WebSession.Scalar("select H0010 from HENY09F31 where" & w & " And H0001 = '140101'"))
+        Finally
+            WebSession.Execute("update 地単事業設定 set 変更申請_小CD03 = '', 給付割合04 = 0 where" & w & " And NO = 4")
+            WebSession.Execute("update 附表事業名 set 中名称 = '母子家庭等医療' where NENDO = " & 年度 & " And 区分 = 1 And CD = '140101'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 変更決定へ更新は算出表Bと事業設定から様式Yを作る()
         Dim web As New WebSession
         OpenMenu(web, 1)
