@@ -80,12 +80,16 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQL += "  AND NENDO  = '" & SqlCSV(0).Substring(0, 4) & "/" &
                         SqlCSV(0).Substring(4, 2) & "/" &
                         SqlCSV(0).Substring(6, 2) & "'"
+                Else
+                    SQL += "  AND NENDO IS NULL"
                 End If
                 SqlCSV(1) = SqlCSV(1).TrimEnd().Replace("""", "")
                 If Not SqlCSV(1).Equals("") Then
                     SQL += "  AND TUKI  = '" & SqlCSV(1).Substring(0, 4) & "/" &
                         SqlCSV(1).Substring(4, 2) & "/" &
                         SqlCSV(1).Substring(6, 2) & "'"
+                Else
+                    SQL += "  AND TUKI IS NULL"
                 End If
                 If Me.Database.ExecuteSql5(SQL, -1) <= 0 Then
                     SQL = ""
