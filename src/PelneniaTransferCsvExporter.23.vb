@@ -248,17 +248,20 @@ Partial Public Class PelneniaTransferCsvExporter
                 wSQL += "   AND DIV   = " & (cbuf(4).TrimEnd).Replace("""", "")
 
                 cbuf(0) = (cbuf(0).TrimEnd).Replace("""", "")
-                ' With an empty NENDO no condition on it is added, so the UPDATE matches every
-                ' period for this office, insured person and division. The same holds for TUKI
-                ' below.
+                ' With an empty NENDO the UPDATE matches only rows whose NENDO is NULL, as the
+                ' INSERT stores it. The same holds for TUKI below.
                 If Not cbuf(0).Equals("") Then
                     ' NENDO follows the same yyyyMMdd rule as CDATE, and a value shorter than 8
                     ' characters throws.
                     wSQL += "  AND NENDO  = '" & cbuf(0).Substring(0, 4) & "/" & cbuf(0).Substring(4, 2) & "/" & cbuf(0).Substring(6, 2) & "'"
+                Else
+                    wSQL += "  AND NENDO IS NULL"
                 End If
                 cbuf(1) = (cbuf(1).TrimEnd).Replace("""", "")
                 If Not cbuf(1).Equals("") Then
                     wSQL += "  AND TUKI  = '" & cbuf(1).Substring(0, 4) & "/" & cbuf(1).Substring(4, 2) & "/" & cbuf(1).Substring(6, 2) & "'"
+                Else
+                    wSQL += "  AND TUKI IS NULL"
                 End If
 
                 ' Only a result above zero skips the insert. Zero or less sends this row to the
@@ -567,8 +570,7 @@ Partial Public Class PelneniaTransferCsvExporter
                         wSQL += ",'" & cbuf(141).Substring(0, 4) & "/" & cbuf(141).Substring(4, 2) & "/" & cbuf(141).Substring(6, 2) & "'"
                     End If
                     cbuf(0) = (cbuf(0).TrimEnd).Replace("""", "")
-                    ' Unlike the UPDATE, an empty NENDO or TUKI is stored here as NULL instead of
-                    ' being left out.
+                    ' An empty NENDO or TUKI is stored here as NULL, the value the UPDATE matched.
                     If cbuf(0).Equals("") Then
                         wSQL += ",NULL"
                     Else
