@@ -249,15 +249,18 @@ Partial Public Class PelneniaTransferCsvExporter
                 sql = sql & "   AND HCD   = " & clm(3).TrimEnd.Replace("""", "")
                 sql = sql & "   AND DIV   = " & clm(4).TrimEnd.Replace("""", "")
                 clm(0) = clm(0).TrimEnd.Replace("""", "")
-                ' An empty NENDO or TUKI leaves that condition out of the WHERE clause, so the
-                ' UPDATE then matches the key row whatever that column holds. The INSERT, by
-                ' contrast, stores NULL for an empty date.
+                ' An empty NENDO or TUKI matches only a NULL in that column, which is what the
+                ' INSERT stores for an empty date.
                 If Not clm(0).Equals("") Then
                     sql = sql & "  AND NENDO  = '" & clm(0).Substring(0, 4) & "/" & clm(0).Substring(4, 2) & "/" & clm(0).Substring(6, 2) & "'"
+                Else
+                    sql = sql & "  AND NENDO IS NULL"
                 End If
                 clm(1) = clm(1).TrimEnd.Replace("""", "")
                 If Not clm(1).Equals("") Then
                     sql = sql & "  AND TUKI  = '" & clm(1).Substring(0, 4) & "/" & clm(1).Substring(4, 2) & "/" & clm(1).Substring(6, 2) & "'"
+                Else
+                    sql = sql & "  AND TUKI IS NULL"
                 End If
 
                 ' A result of zero or less is taken to mean that no row matched, and only then
@@ -569,8 +572,8 @@ Partial Public Class PelneniaTransferCsvExporter
                     clm(0) = clm(0).TrimEnd.Replace("""", "")
 
                     ' NENDO and TUKI are stored as NULL when empty. A later UPDATE for the
-                    ' same record with empty dates does not filter on these columns, so it
-                    ' will still find this row.
+                    ' same record with empty dates matches NULL, so it will still find this
+                    ' row.
                     If clm(0).Equals("") Then
                         sql = sql & ",NULL"
                     Else
