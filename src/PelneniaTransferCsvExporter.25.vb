@@ -155,10 +155,14 @@ Partial Public Class PelneniaTransferCsvExporter
                 WORK_CSV(0) = WORK_CSV(0).TrimEnd.Replace("""", "")  '年度
                 If Not WORK_CSV(0).Equals("") Then
                     SQL = SQL & "  AND NENDO  = '" & WORK_CSV(0).Substring(0, 4) & "/" & WORK_CSV(0).Substring(4, 2) & "/" & WORK_CSV(0).Substring(6, 2) & "'"  '年度
+                Else
+                    SQL = SQL & "  AND NENDO IS NULL"  '年度
                 End If
                 WORK_CSV(1) = WORK_CSV(1).TrimEnd.Replace("""", "")  '時点
                 If Not WORK_CSV(1).Equals("") Then
                     SQL = SQL & "  AND TUKI  = '" & WORK_CSV(1).Substring(0, 4) & "/" & WORK_CSV(1).Substring(4, 2) & "/" & WORK_CSV(1).Substring(6, 2) & "'"  '時点
+                Else
+                    SQL = SQL & "  AND TUKI IS NULL"  '時点
                 End If
                 If Database.ExecuteSql5(SQL, -1) <= 0 Then
 
@@ -341,10 +345,14 @@ Partial Public Class PelneniaTransferCsvExporter
                 WORK_CSV(0) = WORK_CSV(0).TrimEnd.Replace("""", "")
                 If Not WORK_CSV(0).Equals("") Then
                     SQL = SQL & "  And NENDO  = '" & WORK_CSV(0).Substring(0, 4) & "/" & WORK_CSV(0).Substring(4, 2) & "/" & WORK_CSV(0).Substring(6, 2) & "'"  '年度
+                Else
+                    SQL = SQL & "  And NENDO IS NULL"  '年度
                 End If
                 WORK_CSV(1) = WORK_CSV(1).TrimEnd.Replace("""", "")
                 If Not WORK_CSV(1).Equals("") Then
                     SQL = SQL & "  AND TUKI  = '" & WORK_CSV(1).Substring(0, 4) & "/" & WORK_CSV(1).Substring(4, 2) & "/" & WORK_CSV(1).Substring(6, 2) & "'"  '時点
+                Else
+                    SQL = SQL & "  AND TUKI IS NULL"  '時点
                 End If
                 If Database.ExecuteSql5(SQL, -1) <= 0 Then
 
@@ -466,10 +474,14 @@ Partial Public Class PelneniaTransferCsvExporter
                 WORK_CSV(0) = WORK_CSV(0).TrimEnd.Replace("""", "")  '年度
                 If Not WORK_CSV(0).Equals("") Then
                     SQL = SQL & "  AND NENDO  = '" & WORK_CSV(0).Substring(0, 4) & "/" & WORK_CSV(0).Substring(4, 2) & "/" & WORK_CSV(0).Substring(6, 2) & "'"  '年度
+                Else
+                    SQL = SQL & "  AND NENDO IS NULL"  '年度
                 End If
                 WORK_CSV(1) = WORK_CSV(1).TrimEnd.Replace("""", "")  '時点
                 If Not WORK_CSV(1).Equals("") Then
                     SQL = SQL & "  AND TUKI  = '" & WORK_CSV(1).Substring(0, 4) & "/" & WORK_CSV(1).Substring(4, 2) & "/" & WORK_CSV(1).Substring(6, 2) & "'"  '時点
+                Else
+                    SQL = SQL & "  AND TUKI IS NULL"  '時点
                 End If
                 If Database.ExecuteSql5(SQL, -1) <= 0 Then
 
