@@ -448,6 +448,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' InnerException.
             Throw New Exception("AKI0010OT " & ex.Message, ex)
         Finally
+            If dBWK11 IsNot Nothing Then dBWK11.Close()
             If wOpened Then
                 objFile.Close()
             End If
