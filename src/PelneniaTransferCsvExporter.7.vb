@@ -500,6 +500,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' exception stays as InnerException.
             Throw New Exception("AKI0020OT " & oExcept.Message, oExcept)
         Finally
+            If cmd IsNot Nothing Then cmd.Close()
             ' On the error path this releases the file handle before the delete check below.
             If fileopenf = True Then
                 sw.Close()
