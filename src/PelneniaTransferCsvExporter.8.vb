@@ -442,6 +442,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' inner exception for tracing.
             Throw New Exception("AKI0030OT " & ex.Message, ex)
         Finally
+            If OdrRD IsNot Nothing Then OdrRD.Close()
             ' On failure the writer is still open here. It must be closed before the delete below,
             ' because File.Delete cannot remove a file that still has an open handle.
             If BlnFILE Then
