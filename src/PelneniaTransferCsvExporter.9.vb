@@ -206,6 +206,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' the inner exception.
             Throw New Exception("AKI0040OT " & ex.Message, ex)
         Finally
+            If objDR IsNot Nothing Then objDR.Close()
             If CSVFLG = True Then
                 'ファイルクローズ
                 SR.Close()
