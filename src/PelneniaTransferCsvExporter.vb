@@ -117,7 +117,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("GetWareki " & ex.Message, ex)
         Finally
-            reader.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
     End Function
 
@@ -145,7 +145,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("GetWarekiYM " & ex.Message, ex)
         Finally
-            reader.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
     End Function
 
@@ -192,7 +192,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("GetWarekiYM2 " & ex.Message, ex)
         Finally
-            reader.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
     End Function
 
@@ -440,6 +440,8 @@ Partial Public Class PelneniaTransferCsvExporter
             reader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer", ex)
+        Finally
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
         Return ret
     End Function
@@ -468,6 +470,8 @@ Partial Public Class PelneniaTransferCsvExporter
             reader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
+        Finally
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
         Return ret
     End Function
@@ -538,6 +542,8 @@ Partial Public Class PelneniaTransferCsvExporter
             Return ret
         Catch ex As Exception
             Throw New Exception("Exist1 " & ex.Message, ex)
+        Finally
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
     End Function
 End Class
