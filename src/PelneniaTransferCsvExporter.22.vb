@@ -14,6 +14,7 @@ Partial Public Class PelneniaTransferCsvExporter
 
     Public Function ImportCsvFile2(ByVal gFILE As String) As Boolean
         ImportCsvFile2 = False
+        Dim CsvReader As TextFieldParser = Nothing
         Try
             If System.IO.File.Exists(gFILE) = False Then
                 ImportCsvFile2 = False
@@ -24,7 +25,7 @@ Partial Public Class PelneniaTransferCsvExporter
 
             ' Shift-JISで取り込む
             Dim enc = System.Text.Encoding.GetEncoding(932)
-            Dim CsvReader As New TextFieldParser(gFILE, enc)
+            CsvReader = New TextFieldParser(gFILE, enc)
 
             Dim SQL As String = ""
 
@@ -173,6 +174,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AKI0060IN " & ex.Message, ex)
         Finally
+            If CsvReader IsNot Nothing Then CsvReader.Close()
         End Try
 
     End Function
