@@ -14,6 +14,7 @@ Partial Public Class PelneniaTransferCsvExporter
         ' Every failure below ends the whole import through the Catch, including an unreadable
         ' line, a bad number or a short date field. Rows already sent to the database in earlier
         ' passes of the loop are not undone by this method.
+        Dim tfp As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
             ' The result stays False unless at least one row is read. A missing file returns False
             ' without raising an exception.
@@ -33,7 +34,7 @@ Partial Public Class PelneniaTransferCsvExporter
                 System.Text.Encoding.GetEncoding(932)
 
             '文字列の取得 
-            Dim tfp As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, enc)
+            tfp = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, enc)
 
             '区切り文字　は カンマ 
             Dim wSQL As String = ""
@@ -614,6 +615,7 @@ Partial Public Class PelneniaTransferCsvExporter
             Throw New Exception("AKI007AIN " + ex.Message, ex)
 
         Finally
+            If tfp IsNot Nothing Then tfp.Close()
         End Try
 
     End Function
