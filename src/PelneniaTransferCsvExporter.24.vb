@@ -11,6 +11,7 @@ Partial Public Class PelneniaTransferCsvExporter
         ' Stays False unless the loop handles at least one record, so an empty file returns
         ' False.
         Dim FLAG As Boolean = False
+        Dim reader As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
             If Not System.IO.File.Exists(gFILE) Then
                 Return (False)
@@ -22,7 +23,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' Code page 932 is the Japanese Shift_JIS encoding. Reading with any other
             ' encoding would garble the Japanese text in the CHK fields.
             Dim sjis As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
-            Dim reader As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, sjis)
+            reader = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, sjis)
             Dim sql As String = ""
 
             ' Delimited mode with quote handling keeps a quoted field that contains commas as
@@ -606,6 +607,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' kept as the inner exception, so callers never see a False return for bad data.
             Throw New Exception("AKI007BIN " & ex.Message, ex)
         Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
         Return (FLAG)
     End Function
