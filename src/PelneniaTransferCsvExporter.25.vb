@@ -6,6 +6,7 @@ Partial Public Class PelneniaTransferCsvExporter
     Public Function AKICNTLIN(ByVal gFILE As String) As Boolean
 
         AKICNTLIN = False
+        Dim objTextParser As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
 
             If System.IO.File.Exists(gFILE) = False Then
@@ -19,7 +20,7 @@ Partial Public Class PelneniaTransferCsvExporter
             Dim WORK_CSV(500) As String
             i = -1
             j = 0
-            Dim objTextParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
+            objTextParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
             objTextParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited                  'Delimitedを設定
             objTextParser.SetDelimiters(",")                                                                'デリミタを設定
             '項目初期化
@@ -68,6 +69,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AKICNTLIN " & ex.Message, ex)
         Finally
+            If objTextParser IsNot Nothing Then objTextParser.Close()
         End Try
     End Function
     '********************************************************
@@ -76,6 +78,7 @@ Partial Public Class PelneniaTransferCsvExporter
     Public Function ImportAllWork(ByVal gFILE As String) As Boolean
 
         ImportAllWork = False
+        Dim objTextParser As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
 
             If System.IO.File.Exists(gFILE) = False Then
@@ -87,7 +90,7 @@ Partial Public Class PelneniaTransferCsvExporter
             Dim CSV() As String
             Dim WORK_CSV(500) As String
             i = -1
-            Dim objTextParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
+            objTextParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
             Dim SQL As String = ""          'SQL
 
             objTextParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited                  'Delimitedを設定
@@ -277,6 +280,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AKWK010IN " & ex.Message, ex)
         Finally
+            If objTextParser IsNot Nothing Then objTextParser.Close()
         End Try
     End Function
     '********************************************************
@@ -286,6 +290,7 @@ Partial Public Class PelneniaTransferCsvExporter
 
         AMST010IN = False
         Dim SQL As String = ""
+        Dim objTextParser As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
 
             If System.IO.File.Exists(gFILE) = False Then
@@ -298,7 +303,7 @@ Partial Public Class PelneniaTransferCsvExporter
             Dim WORK_CSV(500) As String
             i = -1
 
-            Dim objTextParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
+            objTextParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
 
             objTextParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited                  'Delimitedを設定
             objTextParser.SetDelimiters(",")                                                                'デリミタを設定
@@ -421,6 +426,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AMST010IN " & ex.Message, ex)
         Finally
+            If objTextParser IsNot Nothing Then objTextParser.Close()
         End Try
     End Function
     '********************************************************
@@ -429,6 +435,7 @@ Partial Public Class PelneniaTransferCsvExporter
     Public Function AMST020IN(ByVal gFILE As String) As Boolean
 
         AMST020IN = False
+        Dim objTextParser As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
 
             If System.IO.File.Exists(gFILE) = False Then
@@ -440,7 +447,7 @@ Partial Public Class PelneniaTransferCsvExporter
             Dim CSV() As String
             Dim WORK_CSV(500) As String
             i = -1
-            Dim objTextParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
+            objTextParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932)) '932-SHIFT JIS
             Dim SQL As String = ""          'SQL
 
             objTextParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited                  'Delimitedを設定
@@ -533,6 +540,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AMST020IN " & ex.Message, ex)
         Finally
+            If objTextParser IsNot Nothing Then objTextParser.Close()
         End Try
     End Function
     '数値項目をSQL数値リテラルとして取得
