@@ -10,6 +10,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Dim ioFile As String()
         Dim bufCOL As String()
         AMST030IN = False
+        Dim textFieldParser As FileIO.TextFieldParser = Nothing
         Try
             If System.IO.File.Exists(gFILE) = False Then
                 AMST030IN = False
@@ -18,8 +19,6 @@ Partial Public Class PelneniaTransferCsvExporter
             CNT = -1
 
             'データ処理
-            Dim textFieldParser As FileIO.TextFieldParser
-
             textFieldParser =
                 New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932))
             WW = ""
@@ -235,6 +234,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AMST030IN " & ex.Message, ex)
         Finally
+            If textFieldParser IsNot Nothing Then textFieldParser.Close()
         End Try
 
     End Function
@@ -245,6 +245,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Dim ioFile As String()
         Dim bufCOL As String()
         AMST040IN = False
+        Dim textFieldParser As FileIO.TextFieldParser = Nothing
         Try
             If System.IO.File.Exists(gFILE) = False Then
                 AMST040IN = False
@@ -254,8 +255,6 @@ Partial Public Class PelneniaTransferCsvExporter
             CNT = -1
 
             'データ処理
-            Dim textFieldParser As FileIO.TextFieldParser
-
             textFieldParser =
                 New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, System.Text.Encoding.GetEncoding(932))
             WW = ""
@@ -319,6 +318,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As Exception
             Throw New Exception("AMST040IN " & ex.Message, ex)
         Finally
+            If textFieldParser IsNot Nothing Then textFieldParser.Close()
         End Try
 
     End Function
