@@ -14,6 +14,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Dim strFILE As String
         Dim e As Boolean = False
         Dim cnt As Integer
+        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
 
             strFILE = gFILE
@@ -34,7 +35,7 @@ Partial Public Class PelneniaTransferCsvExporter
             'エンコーディングは必要に応じて指定する
             Dim Enc As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
             'TextFieldParserオブジェクトを作成
-            Dim parser As New Microsoft.VisualBasic.FileIO. _
+            parser = New Microsoft.VisualBasic.FileIO. _
                 TextFieldParser(strFILE, Enc)
 
             Dim strSQL As String
@@ -587,6 +588,7 @@ Partial Public Class PelneniaTransferCsvExporter
             ' text from the FormatException stays in the message after the prefix.
             Throw New Exception("AKI0110IN " & ex.Message, ex)
         Finally
+            If parser IsNot Nothing Then parser.Close()
         End Try
 
         Return e
