@@ -119,6 +119,20 @@ Public Class UpdateMenuTest
     End Sub
 
     <Fact>
+    Public Sub 変更決定へ更新は他の保険者に様式Yの行があっても自分の様式Yを作る()
+        Dim web As New WebSession
+        Dim other As String = " 年度 = " & 年度 & " And 都道府県番号 = 5 And 保険者番号 = 2 And DIV = 1"
+        WebSession.Execute("insert into 様式Y11 (年度, 都道府県番号, 保険者番号, DIV) values (" & 年度 & ", 5, 2, 1)")
+        Try
+            OpenMenu(web, 1)
+            Assert.Contains("変更決定への更新が完了しました。", web.PostBack("変更決定へ更新"))
+            Assert.Equal(420000D, CDec(WebSession.Scalar("select Y307 from 様式Y11 where 年度 = " & 年度 & " And 都道府県番号 = 5 And 保険者番号 = 1 And DIV = 1")))
+        Finally
+            WebSession.Execute("delete from 様式Y11 where" & other)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 被保険者数等設定の無い年度では止まり附表を消さない()
         Dim web As New WebSession
         Dim where As String = " NENDO = " & 年度 & " And TCD = 5 And HCD = 3"
