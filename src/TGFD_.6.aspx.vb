@@ -52,7 +52,7 @@ Partial Public Class TGFD画
             ' tested; sign and size are not limited here. Decimal.Parse accepts the separators
             ' this format writes, so running the check again on its own output gives the same
             ' text.
-            Item11Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item11Input.Text))
+            Item11Input.Text = String.Format("{0:###,###,##0}", CDec(Item11Input.Text))
         End If
         ' Each block below repeats the steps above for one box: narrow, test, then reset or
         ' reformat. A box added to the page is only checked if it gets its own block here. Its
@@ -65,7 +65,7 @@ Partial Public Class TGFD画
                 errControl = Item12Input
             End If
         Else
-            Item12Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item12Input.Text))
+            Item12Input.Text = String.Format("{0:###,###,##0}", CDec(Item12Input.Text))
         End If
         Item13Input.Text = StrConv(Item13Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item13Input.Text) Then
@@ -80,7 +80,7 @@ Partial Public Class TGFD画
             ' the pattern. So "###,###,###,##0" and "###,###,##0" give the same text for any
             ' value: 1234567890 is "1,234,567,890" under either. Choosing one pattern or the other
             ' does not change what is shown or saved.
-            Item13Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item13Input.Text))
+            Item13Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item13Input.Text))
         End If
         Item21Input.Text = StrConv(Item21Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item21Input.Text) Then
@@ -90,7 +90,7 @@ Partial Public Class TGFD画
                 errControl = Item21Input
             End If
         Else
-            Item21Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item21Input.Text))
+            Item21Input.Text = String.Format("{0:###,###,##0}", CDec(Item21Input.Text))
         End If
         Item22Input.Text = StrConv(Item22Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item22Input.Text) Then
@@ -100,7 +100,7 @@ Partial Public Class TGFD画
                 errControl = Item22Input
             End If
         Else
-            Item22Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item22Input.Text))
+            Item22Input.Text = String.Format("{0:###,###,##0}", CDec(Item22Input.Text))
         End If
         Item23Input.Text = StrConv(Item23Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item23Input.Text) Then
@@ -110,7 +110,7 @@ Partial Public Class TGFD画
                 errControl = Item23Input
             End If
         Else
-            Item23Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item23Input.Text))
+            Item23Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item23Input.Text))
         End If
         Item31Input.Text = StrConv(Item31Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item31Input.Text) Then
@@ -120,7 +120,7 @@ Partial Public Class TGFD画
                 errControl = Item31Input
             End If
         Else
-            Item31Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item31Input.Text))
+            Item31Input.Text = String.Format("{0:###,###,##0}", CDec(Item31Input.Text))
         End If
         Item32Input.Text = StrConv(Item32Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item32Input.Text) Then
@@ -130,7 +130,7 @@ Partial Public Class TGFD画
                 errControl = Item32Input
             End If
         Else
-            Item32Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item32Input.Text))
+            Item32Input.Text = String.Format("{0:###,###,##0}", CDec(Item32Input.Text))
         End If
         Item33Input.Text = StrConv(Item33Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item33Input.Text) Then
@@ -140,7 +140,7 @@ Partial Public Class TGFD画
                 errControl = Item33Input
             End If
         Else
-            Item33Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item33Input.Text))
+            Item33Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item33Input.Text))
         End If
         Item41Input.Text = StrConv(Item41Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item41Input.Text) Then
@@ -150,7 +150,7 @@ Partial Public Class TGFD画
                 errControl = Item41Input
             End If
         Else
-            Item41Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item41Input.Text))
+            Item41Input.Text = String.Format("{0:###,###,##0}", CDec(Item41Input.Text))
         End If
         Item42Input.Text = StrConv(Item42Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item42Input.Text) Then
@@ -160,7 +160,7 @@ Partial Public Class TGFD画
                 errControl = Item42Input
             End If
         Else
-            Item42Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item42Input.Text))
+            Item42Input.Text = String.Format("{0:###,###,##0}", CDec(Item42Input.Text))
         End If
         Item43Input.Text = StrConv(Item43Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item43Input.Text) Then
@@ -170,7 +170,7 @@ Partial Public Class TGFD画
                 errControl = Item43Input
             End If
         Else
-            Item43Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item43Input.Text))
+            Item43Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item43Input.Text))
         End If
         ' Item54 to Item57 are checked in the order 54, 57, 55, 56. The same 4, 7, 5, 6 order
         ' recurs in the Item7x, Item9x, Item11x to Item14x and FatherChild groups. When two of
@@ -184,7 +184,7 @@ Partial Public Class TGFD画
                 errControl = Item54Input
             End If
         Else
-            Item54Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item54Input.Text))
+            Item54Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item54Input.Text))
         End If
         Item57Input.Text = StrConv(Item57Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item57Input.Text) Then
@@ -194,7 +194,7 @@ Partial Public Class TGFD画
                 errControl = Item57Input
             End If
         Else
-            Item57Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item57Input.Text))
+            Item57Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item57Input.Text))
         End If
         Item55Input.Text = StrConv(Item55Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item55Input.Text) Then
@@ -204,7 +204,7 @@ Partial Public Class TGFD画
                 errControl = Item55Input
             End If
         Else
-            Item55Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item55Input.Text))
+            Item55Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item55Input.Text))
         End If
         Item56Input.Text = StrConv(Item56Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item56Input.Text) Then
@@ -214,7 +214,7 @@ Partial Public Class TGFD画
                 errControl = Item56Input
             End If
         Else
-            Item56Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item56Input.Text))
+            Item56Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item56Input.Text))
         End If
         ' The Elderly boxes are checked in plain order, 1 to 8. Boxes 1 and 2 use the shorter
         ' pattern and 3 to 8 the longer one, which gives the same output.
@@ -226,7 +226,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput1
             End If
         Else
-            ElderlyInput1.Text = String.Format("{0:###,###,##0}", Decimal.Parse(ElderlyInput1.Text))
+            ElderlyInput1.Text = String.Format("{0:###,###,##0}", CDec(ElderlyInput1.Text))
         End If
         ElderlyInput2.Text = StrConv(ElderlyInput2.Text, VbStrConv.Narrow)
         If Not IsNumeric(ElderlyInput2.Text) Then
@@ -236,7 +236,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput2
             End If
         Else
-            ElderlyInput2.Text = String.Format("{0:###,###,##0}", Decimal.Parse(ElderlyInput2.Text))
+            ElderlyInput2.Text = String.Format("{0:###,###,##0}", CDec(ElderlyInput2.Text))
         End If
         ElderlyInput3.Text = StrConv(ElderlyInput3.Text, VbStrConv.Narrow)
         If Not IsNumeric(ElderlyInput3.Text) Then
@@ -246,7 +246,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput3
             End If
         Else
-            ElderlyInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput3.Text))
+            ElderlyInput3.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput3.Text))
         End If
         ElderlyInput4.Text = StrConv(ElderlyInput4.Text, VbStrConv.Narrow)
         If Not IsNumeric(ElderlyInput4.Text) Then
@@ -256,7 +256,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput4
             End If
         Else
-            ElderlyInput4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput4.Text))
+            ElderlyInput4.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput4.Text))
         End If
         ElderlyInput5.Text = StrConv(ElderlyInput5.Text, VbStrConv.Narrow)
         If Not IsNumeric(ElderlyInput5.Text) Then
@@ -266,7 +266,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput5
             End If
         Else
-            ElderlyInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput5.Text))
+            ElderlyInput5.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput5.Text))
         End If
         ElderlyInput6.Text = StrConv(ElderlyInput6.Text, VbStrConv.Narrow)
         If Not IsNumeric(ElderlyInput6.Text) Then
@@ -276,7 +276,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput6
             End If
         Else
-            ElderlyInput6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput6.Text))
+            ElderlyInput6.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput6.Text))
         End If
         ElderlyInput7.Text = StrConv(ElderlyInput7.Text, VbStrConv.Narrow)
         If Not IsNumeric(ElderlyInput7.Text) Then
@@ -286,7 +286,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput7
             End If
         Else
-            ElderlyInput7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput7.Text))
+            ElderlyInput7.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput7.Text))
         End If
         ElderlyInput8.Text = StrConv(ElderlyInput8.Text, VbStrConv.Narrow)
         If Not IsNumeric(ElderlyInput8.Text) Then
@@ -296,7 +296,7 @@ Partial Public Class TGFD画
                 errControl = ElderlyInput8
             End If
         Else
-            ElderlyInput8.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput8.Text))
+            ElderlyInput8.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput8.Text))
         End If
         Item71Input.Text = StrConv(Item71Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item71Input.Text) Then
@@ -306,7 +306,7 @@ Partial Public Class TGFD画
                 errControl = Item71Input
             End If
         Else
-            Item71Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item71Input.Text))
+            Item71Input.Text = String.Format("{0:###,###,##0}", CDec(Item71Input.Text))
         End If
         Item72Input.Text = StrConv(Item72Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item72Input.Text) Then
@@ -316,7 +316,7 @@ Partial Public Class TGFD画
                 errControl = Item72Input
             End If
         Else
-            Item72Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item72Input.Text))
+            Item72Input.Text = String.Format("{0:###,###,##0}", CDec(Item72Input.Text))
         End If
         Item73Input.Text = StrConv(Item73Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item73Input.Text) Then
@@ -326,7 +326,7 @@ Partial Public Class TGFD画
                 errControl = Item73Input
             End If
         Else
-            Item73Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item73Input.Text))
+            Item73Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item73Input.Text))
         End If
         Item74Input.Text = StrConv(Item74Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item74Input.Text) Then
@@ -336,7 +336,7 @@ Partial Public Class TGFD画
                 errControl = Item74Input
             End If
         Else
-            Item74Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item74Input.Text))
+            Item74Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item74Input.Text))
         End If
         Item77Input.Text = StrConv(Item77Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item77Input.Text) Then
@@ -346,7 +346,7 @@ Partial Public Class TGFD画
                 errControl = Item77Input
             End If
         Else
-            Item77Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item77Input.Text))
+            Item77Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item77Input.Text))
         End If
         Item75Input.Text = StrConv(Item75Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item75Input.Text) Then
@@ -356,7 +356,7 @@ Partial Public Class TGFD画
                 errControl = Item75Input
             End If
         Else
-            Item75Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item75Input.Text))
+            Item75Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item75Input.Text))
         End If
         Item76Input.Text = StrConv(Item76Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item76Input.Text) Then
@@ -366,7 +366,7 @@ Partial Public Class TGFD画
                 errControl = Item76Input
             End If
         Else
-            Item76Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item76Input.Text))
+            Item76Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item76Input.Text))
         End If
         Item78Input.Text = StrConv(Item78Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item78Input.Text) Then
@@ -376,7 +376,7 @@ Partial Public Class TGFD画
                 errControl = Item78Input
             End If
         Else
-            Item78Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item78Input.Text))
+            Item78Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item78Input.Text))
         End If
         ' The Infant boxes also run 1 to 8 in plain order, unlike the FatherChild boxes further
         ' down, where 7 is checked before 5.
@@ -388,7 +388,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput1
             End If
         Else
-            InfantInput1.Text = String.Format("{0:###,###,##0}", Decimal.Parse(InfantInput1.Text))
+            InfantInput1.Text = String.Format("{0:###,###,##0}", CDec(InfantInput1.Text))
         End If
         InfantInput2.Text = StrConv(InfantInput2.Text, VbStrConv.Narrow)
         If Not IsNumeric(InfantInput2.Text) Then
@@ -398,7 +398,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput2
             End If
         Else
-            InfantInput2.Text = String.Format("{0:###,###,##0}", Decimal.Parse(InfantInput2.Text))
+            InfantInput2.Text = String.Format("{0:###,###,##0}", CDec(InfantInput2.Text))
         End If
         InfantInput3.Text = StrConv(InfantInput3.Text, VbStrConv.Narrow)
         If Not IsNumeric(InfantInput3.Text) Then
@@ -408,7 +408,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput3
             End If
         Else
-            InfantInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput3.Text))
+            InfantInput3.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput3.Text))
         End If
         InfantInput4.Text = StrConv(InfantInput4.Text, VbStrConv.Narrow)
         If Not IsNumeric(InfantInput4.Text) Then
@@ -418,7 +418,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput4
             End If
         Else
-            InfantInput4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput4.Text))
+            InfantInput4.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput4.Text))
         End If
         InfantInput5.Text = StrConv(InfantInput5.Text, VbStrConv.Narrow)
         If Not IsNumeric(InfantInput5.Text) Then
@@ -428,7 +428,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput5
             End If
         Else
-            InfantInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput5.Text))
+            InfantInput5.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput5.Text))
         End If
         InfantInput6.Text = StrConv(InfantInput6.Text, VbStrConv.Narrow)
         If Not IsNumeric(InfantInput6.Text) Then
@@ -438,7 +438,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput6
             End If
         Else
-            InfantInput6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput6.Text))
+            InfantInput6.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput6.Text))
         End If
         InfantInput7.Text = StrConv(InfantInput7.Text, VbStrConv.Narrow)
         If Not IsNumeric(InfantInput7.Text) Then
@@ -448,7 +448,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput7
             End If
         Else
-            InfantInput7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput7.Text))
+            InfantInput7.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput7.Text))
         End If
         InfantInput8.Text = StrConv(InfantInput8.Text, VbStrConv.Narrow)
         If Not IsNumeric(InfantInput8.Text) Then
@@ -458,7 +458,7 @@ Partial Public Class TGFD画
                 errControl = InfantInput8
             End If
         Else
-            InfantInput8.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput8.Text))
+            InfantInput8.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput8.Text))
         End If
         Item91Input.Text = StrConv(Item91Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item91Input.Text) Then
@@ -468,7 +468,7 @@ Partial Public Class TGFD画
                 errControl = Item91Input
             End If
         Else
-            Item91Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item91Input.Text))
+            Item91Input.Text = String.Format("{0:###,###,##0}", CDec(Item91Input.Text))
         End If
         Item92Input.Text = StrConv(Item92Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item92Input.Text) Then
@@ -478,7 +478,7 @@ Partial Public Class TGFD画
                 errControl = Item92Input
             End If
         Else
-            Item92Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item92Input.Text))
+            Item92Input.Text = String.Format("{0:###,###,##0}", CDec(Item92Input.Text))
         End If
         Item93Input.Text = StrConv(Item93Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item93Input.Text) Then
@@ -488,7 +488,7 @@ Partial Public Class TGFD画
                 errControl = Item93Input
             End If
         Else
-            Item93Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item93Input.Text))
+            Item93Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item93Input.Text))
         End If
         Item94Input.Text = StrConv(Item94Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item94Input.Text) Then
@@ -498,7 +498,7 @@ Partial Public Class TGFD画
                 errControl = Item94Input
             End If
         Else
-            Item94Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item94Input.Text))
+            Item94Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item94Input.Text))
         End If
         Item97Input.Text = StrConv(Item97Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item97Input.Text) Then
@@ -508,7 +508,7 @@ Partial Public Class TGFD画
                 errControl = Item97Input
             End If
         Else
-            Item97Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item97Input.Text))
+            Item97Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item97Input.Text))
         End If
         Item95Input.Text = StrConv(Item95Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item95Input.Text) Then
@@ -518,7 +518,7 @@ Partial Public Class TGFD画
                 errControl = Item95Input
             End If
         Else
-            Item95Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item95Input.Text))
+            Item95Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item95Input.Text))
         End If
         Item96Input.Text = StrConv(Item96Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item96Input.Text) Then
@@ -528,7 +528,7 @@ Partial Public Class TGFD画
                 errControl = Item96Input
             End If
         Else
-            Item96Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item96Input.Text))
+            Item96Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item96Input.Text))
         End If
         Item98Input.Text = StrConv(Item98Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item98Input.Text) Then
@@ -538,7 +538,7 @@ Partial Public Class TGFD画
                 errControl = Item98Input
             End If
         Else
-            Item98Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item98Input.Text))
+            Item98Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item98Input.Text))
         End If
         ' FatherChild boxes are checked 1, 2, 3, 4, 7, 5, 6, 8, so box 7 wins the focus over boxes
         ' 5 and 6 when they all fail.
@@ -550,7 +550,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput1
             End If
         Else
-            FatherChildInput1.Text = String.Format("{0:###,###,##0}", Decimal.Parse(FatherChildInput1.Text))
+            FatherChildInput1.Text = String.Format("{0:###,###,##0}", CDec(FatherChildInput1.Text))
         End If
         FatherChildInput2.Text = StrConv(FatherChildInput2.Text, VbStrConv.Narrow)
         If Not IsNumeric(FatherChildInput2.Text) Then
@@ -560,7 +560,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput2
             End If
         Else
-            FatherChildInput2.Text = String.Format("{0:###,###,##0}", Decimal.Parse(FatherChildInput2.Text))
+            FatherChildInput2.Text = String.Format("{0:###,###,##0}", CDec(FatherChildInput2.Text))
         End If
         FatherChildInput3.Text = StrConv(FatherChildInput3.Text, VbStrConv.Narrow)
         If Not IsNumeric(FatherChildInput3.Text) Then
@@ -570,7 +570,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput3
             End If
         Else
-            FatherChildInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherChildInput3.Text))
+            FatherChildInput3.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput3.Text))
         End If
         FatherChildInput4.Text = StrConv(FatherChildInput4.Text, VbStrConv.Narrow)
         If Not IsNumeric(FatherChildInput4.Text) Then
@@ -580,7 +580,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput4
             End If
         Else
-            FatherChildInput4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherChildInput4.Text))
+            FatherChildInput4.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput4.Text))
         End If
         FatherChildInput7.Text = StrConv(FatherChildInput7.Text, VbStrConv.Narrow)
         If Not IsNumeric(FatherChildInput7.Text) Then
@@ -590,7 +590,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput7
             End If
         Else
-            FatherChildInput7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherChildInput7.Text))
+            FatherChildInput7.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput7.Text))
         End If
         FatherChildInput5.Text = StrConv(FatherChildInput5.Text, VbStrConv.Narrow)
         If Not IsNumeric(FatherChildInput5.Text) Then
@@ -600,7 +600,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput5
             End If
         Else
-            FatherChildInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherChildInput5.Text))
+            FatherChildInput5.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput5.Text))
         End If
         FatherChildInput6.Text = StrConv(FatherChildInput6.Text, VbStrConv.Narrow)
         If Not IsNumeric(FatherChildInput6.Text) Then
@@ -610,7 +610,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput6
             End If
         Else
-            FatherChildInput6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherChildInput6.Text))
+            FatherChildInput6.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput6.Text))
         End If
         FatherChildInput8.Text = StrConv(FatherChildInput8.Text, VbStrConv.Narrow)
         If Not IsNumeric(FatherChildInput8.Text) Then
@@ -620,7 +620,7 @@ Partial Public Class TGFD画
                 errControl = FatherChildInput8
             End If
         Else
-            FatherChildInput8.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherChildInput8.Text))
+            FatherChildInput8.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput8.Text))
         End If
         Item111Input.Text = StrConv(Item111Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item111Input.Text) Then
@@ -630,7 +630,7 @@ Partial Public Class TGFD画
                 errControl = Item111Input
             End If
         Else
-            Item111Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item111Input.Text))
+            Item111Input.Text = String.Format("{0:###,###,##0}", CDec(Item111Input.Text))
         End If
         Item112Input.Text = StrConv(Item112Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item112Input.Text) Then
@@ -640,7 +640,7 @@ Partial Public Class TGFD画
                 errControl = Item112Input
             End If
         Else
-            Item112Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item112Input.Text))
+            Item112Input.Text = String.Format("{0:###,###,##0}", CDec(Item112Input.Text))
         End If
         Item113Input.Text = StrConv(Item113Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item113Input.Text) Then
@@ -650,7 +650,7 @@ Partial Public Class TGFD画
                 errControl = Item113Input
             End If
         Else
-            Item113Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item113Input.Text))
+            Item113Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item113Input.Text))
         End If
         Item114Input.Text = StrConv(Item114Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item114Input.Text) Then
@@ -660,7 +660,7 @@ Partial Public Class TGFD画
                 errControl = Item114Input
             End If
         Else
-            Item114Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item114Input.Text))
+            Item114Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item114Input.Text))
         End If
         Item117Input.Text = StrConv(Item117Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item117Input.Text) Then
@@ -670,7 +670,7 @@ Partial Public Class TGFD画
                 errControl = Item117Input
             End If
         Else
-            Item117Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item117Input.Text))
+            Item117Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item117Input.Text))
         End If
         Item115Input.Text = StrConv(Item115Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item115Input.Text) Then
@@ -680,7 +680,7 @@ Partial Public Class TGFD画
                 errControl = Item115Input
             End If
         Else
-            Item115Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item115Input.Text))
+            Item115Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item115Input.Text))
         End If
         Item116Input.Text = StrConv(Item116Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item116Input.Text) Then
@@ -690,7 +690,7 @@ Partial Public Class TGFD画
                 errControl = Item116Input
             End If
         Else
-            Item116Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item116Input.Text))
+            Item116Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item116Input.Text))
         End If
         Item118Input.Text = StrConv(Item118Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item118Input.Text) Then
@@ -700,7 +700,7 @@ Partial Public Class TGFD画
                 errControl = Item118Input
             End If
         Else
-            Item118Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item118Input.Text))
+            Item118Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item118Input.Text))
         End If
         Item121Input.Text = StrConv(Item121Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item121Input.Text) Then
@@ -710,7 +710,7 @@ Partial Public Class TGFD画
                 errControl = Item121Input
             End If
         Else
-            Item121Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item121Input.Text))
+            Item121Input.Text = String.Format("{0:###,###,##0}", CDec(Item121Input.Text))
         End If
         Item122Input.Text = StrConv(Item122Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item122Input.Text) Then
@@ -720,7 +720,7 @@ Partial Public Class TGFD画
                 errControl = Item122Input
             End If
         Else
-            Item122Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item122Input.Text))
+            Item122Input.Text = String.Format("{0:###,###,##0}", CDec(Item122Input.Text))
         End If
         Item123Input.Text = StrConv(Item123Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item123Input.Text) Then
@@ -730,7 +730,7 @@ Partial Public Class TGFD画
                 errControl = Item123Input
             End If
         Else
-            Item123Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item123Input.Text))
+            Item123Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item123Input.Text))
         End If
         Item124Input.Text = StrConv(Item124Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item124Input.Text) Then
@@ -740,7 +740,7 @@ Partial Public Class TGFD画
                 errControl = Item124Input
             End If
         Else
-            Item124Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item124Input.Text))
+            Item124Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item124Input.Text))
         End If
         Item127Input.Text = StrConv(Item127Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item127Input.Text) Then
@@ -750,7 +750,7 @@ Partial Public Class TGFD画
                 errControl = Item127Input
             End If
         Else
-            Item127Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item127Input.Text))
+            Item127Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item127Input.Text))
         End If
         Item125Input.Text = StrConv(Item125Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item125Input.Text) Then
@@ -760,7 +760,7 @@ Partial Public Class TGFD画
                 errControl = Item125Input
             End If
         Else
-            Item125Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item125Input.Text))
+            Item125Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item125Input.Text))
         End If
         Item126Input.Text = StrConv(Item126Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item126Input.Text) Then
@@ -770,7 +770,7 @@ Partial Public Class TGFD画
                 errControl = Item126Input
             End If
         Else
-            Item126Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item126Input.Text))
+            Item126Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item126Input.Text))
         End If
         Item128Input.Text = StrConv(Item128Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item128Input.Text) Then
@@ -780,7 +780,7 @@ Partial Public Class TGFD画
                 errControl = Item128Input
             End If
         Else
-            Item128Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item128Input.Text))
+            Item128Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item128Input.Text))
         End If
         Item131Input.Text = StrConv(Item131Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item131Input.Text) Then
@@ -790,7 +790,7 @@ Partial Public Class TGFD画
                 errControl = Item131Input
             End If
         Else
-            Item131Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item131Input.Text))
+            Item131Input.Text = String.Format("{0:###,###,##0}", CDec(Item131Input.Text))
         End If
         Item132Input.Text = StrConv(Item132Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item132Input.Text) Then
@@ -800,7 +800,7 @@ Partial Public Class TGFD画
                 errControl = Item132Input
             End If
         Else
-            Item132Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item132Input.Text))
+            Item132Input.Text = String.Format("{0:###,###,##0}", CDec(Item132Input.Text))
         End If
         Item133Input.Text = StrConv(Item133Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item133Input.Text) Then
@@ -810,7 +810,7 @@ Partial Public Class TGFD画
                 errControl = Item133Input
             End If
         Else
-            Item133Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item133Input.Text))
+            Item133Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item133Input.Text))
         End If
         Item134Input.Text = StrConv(Item134Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item134Input.Text) Then
@@ -820,7 +820,7 @@ Partial Public Class TGFD画
                 errControl = Item134Input
             End If
         Else
-            Item134Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item134Input.Text))
+            Item134Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item134Input.Text))
         End If
         Item137Input.Text = StrConv(Item137Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item137Input.Text) Then
@@ -830,7 +830,7 @@ Partial Public Class TGFD画
                 errControl = Item137Input
             End If
         Else
-            Item137Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item137Input.Text))
+            Item137Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item137Input.Text))
         End If
         Item135Input.Text = StrConv(Item135Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item135Input.Text) Then
@@ -840,7 +840,7 @@ Partial Public Class TGFD画
                 errControl = Item135Input
             End If
         Else
-            Item135Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item135Input.Text))
+            Item135Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item135Input.Text))
         End If
         Item136Input.Text = StrConv(Item136Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item136Input.Text) Then
@@ -850,7 +850,7 @@ Partial Public Class TGFD画
                 errControl = Item136Input
             End If
         Else
-            Item136Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item136Input.Text))
+            Item136Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item136Input.Text))
         End If
         Item138Input.Text = StrConv(Item138Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item138Input.Text) Then
@@ -860,7 +860,7 @@ Partial Public Class TGFD画
                 errControl = Item138Input
             End If
         Else
-            Item138Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item138Input.Text))
+            Item138Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item138Input.Text))
         End If
         Item141Input.Text = StrConv(Item141Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item141Input.Text) Then
@@ -870,7 +870,7 @@ Partial Public Class TGFD画
                 errControl = Item141Input
             End If
         Else
-            Item141Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item141Input.Text))
+            Item141Input.Text = String.Format("{0:###,###,##0}", CDec(Item141Input.Text))
         End If
         Item142Input.Text = StrConv(Item142Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item142Input.Text) Then
@@ -880,7 +880,7 @@ Partial Public Class TGFD画
                 errControl = Item142Input
             End If
         Else
-            Item142Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item142Input.Text))
+            Item142Input.Text = String.Format("{0:###,###,##0}", CDec(Item142Input.Text))
         End If
         Item143Input.Text = StrConv(Item143Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item143Input.Text) Then
@@ -890,7 +890,7 @@ Partial Public Class TGFD画
                 errControl = Item143Input
             End If
         Else
-            Item143Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item143Input.Text))
+            Item143Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item143Input.Text))
         End If
         Item144Input.Text = StrConv(Item144Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item144Input.Text) Then
@@ -900,7 +900,7 @@ Partial Public Class TGFD画
                 errControl = Item144Input
             End If
         Else
-            Item144Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item144Input.Text))
+            Item144Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item144Input.Text))
         End If
         Item147Input.Text = StrConv(Item147Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item147Input.Text) Then
@@ -910,7 +910,7 @@ Partial Public Class TGFD画
                 errControl = Item147Input
             End If
         Else
-            Item147Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item147Input.Text))
+            Item147Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item147Input.Text))
         End If
         Item145Input.Text = StrConv(Item145Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item145Input.Text) Then
@@ -920,7 +920,7 @@ Partial Public Class TGFD画
                 errControl = Item145Input
             End If
         Else
-            Item145Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item145Input.Text))
+            Item145Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item145Input.Text))
         End If
         Item146Input.Text = StrConv(Item146Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item146Input.Text) Then
@@ -930,7 +930,7 @@ Partial Public Class TGFD画
                 errControl = Item146Input
             End If
         Else
-            Item146Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item146Input.Text))
+            Item146Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item146Input.Text))
         End If
         Item148Input.Text = StrConv(Item148Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item148Input.Text) Then
@@ -940,7 +940,7 @@ Partial Public Class TGFD画
                 errControl = Item148Input
             End If
         Else
-            Item148Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item148Input.Text))
+            Item148Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item148Input.Text))
         End If
         ' From Item161 on, each group has five boxes ending with the sixth (1, 2, 3, 4, 6),
         ' checked in numeric order. The first two of each group use the shorter pattern.
@@ -952,7 +952,7 @@ Partial Public Class TGFD画
                 errControl = Item161Input
             End If
         Else
-            Item161Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item161Input.Text))
+            Item161Input.Text = String.Format("{0:###,###,##0}", CDec(Item161Input.Text))
         End If
         Item162Input.Text = StrConv(Item162Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item162Input.Text) Then
@@ -962,7 +962,7 @@ Partial Public Class TGFD画
                 errControl = Item162Input
             End If
         Else
-            Item162Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item162Input.Text))
+            Item162Input.Text = String.Format("{0:###,###,##0}", CDec(Item162Input.Text))
         End If
         Item163Input.Text = StrConv(Item163Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item163Input.Text) Then
@@ -972,7 +972,7 @@ Partial Public Class TGFD画
                 errControl = Item163Input
             End If
         Else
-            Item163Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item163Input.Text))
+            Item163Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item163Input.Text))
         End If
         Item164Input.Text = StrConv(Item164Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item164Input.Text) Then
@@ -982,7 +982,7 @@ Partial Public Class TGFD画
                 errControl = Item164Input
             End If
         Else
-            Item164Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item164Input.Text))
+            Item164Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item164Input.Text))
         End If
         Item166Input.Text = StrConv(Item166Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item166Input.Text) Then
@@ -992,7 +992,7 @@ Partial Public Class TGFD画
                 errControl = Item166Input
             End If
         Else
-            Item166Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item166Input.Text))
+            Item166Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item166Input.Text))
         End If
         Item171Input.Text = StrConv(Item171Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item171Input.Text) Then
@@ -1002,7 +1002,7 @@ Partial Public Class TGFD画
                 errControl = Item171Input
             End If
         Else
-            Item171Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item171Input.Text))
+            Item171Input.Text = String.Format("{0:###,###,##0}", CDec(Item171Input.Text))
         End If
         Item172Input.Text = StrConv(Item172Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item172Input.Text) Then
@@ -1012,7 +1012,7 @@ Partial Public Class TGFD画
                 errControl = Item172Input
             End If
         Else
-            Item172Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item172Input.Text))
+            Item172Input.Text = String.Format("{0:###,###,##0}", CDec(Item172Input.Text))
         End If
         Item173Input.Text = StrConv(Item173Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item173Input.Text) Then
@@ -1022,7 +1022,7 @@ Partial Public Class TGFD画
                 errControl = Item173Input
             End If
         Else
-            Item173Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item173Input.Text))
+            Item173Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item173Input.Text))
         End If
         Item174Input.Text = StrConv(Item174Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item174Input.Text) Then
@@ -1032,7 +1032,7 @@ Partial Public Class TGFD画
                 errControl = Item174Input
             End If
         Else
-            Item174Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item174Input.Text))
+            Item174Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item174Input.Text))
         End If
         Item176Input.Text = StrConv(Item176Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item176Input.Text) Then
@@ -1042,7 +1042,7 @@ Partial Public Class TGFD画
                 errControl = Item176Input
             End If
         Else
-            Item176Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item176Input.Text))
+            Item176Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item176Input.Text))
         End If
         Item181Input.Text = StrConv(Item181Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item181Input.Text) Then
@@ -1052,7 +1052,7 @@ Partial Public Class TGFD画
                 errControl = Item181Input
             End If
         Else
-            Item181Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item181Input.Text))
+            Item181Input.Text = String.Format("{0:###,###,##0}", CDec(Item181Input.Text))
         End If
         Item182Input.Text = StrConv(Item182Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item182Input.Text) Then
@@ -1062,7 +1062,7 @@ Partial Public Class TGFD画
                 errControl = Item182Input
             End If
         Else
-            Item182Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item182Input.Text))
+            Item182Input.Text = String.Format("{0:###,###,##0}", CDec(Item182Input.Text))
         End If
         Item183Input.Text = StrConv(Item183Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item183Input.Text) Then
@@ -1072,7 +1072,7 @@ Partial Public Class TGFD画
                 errControl = Item183Input
             End If
         Else
-            Item183Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item183Input.Text))
+            Item183Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item183Input.Text))
         End If
         Item184Input.Text = StrConv(Item184Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item184Input.Text) Then
@@ -1082,7 +1082,7 @@ Partial Public Class TGFD画
                 errControl = Item184Input
             End If
         Else
-            Item184Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item184Input.Text))
+            Item184Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item184Input.Text))
         End If
         Item186Input.Text = StrConv(Item186Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item186Input.Text) Then
@@ -1092,7 +1092,7 @@ Partial Public Class TGFD画
                 errControl = Item186Input
             End If
         Else
-            Item186Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item186Input.Text))
+            Item186Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item186Input.Text))
         End If
         Item191Input.Text = StrConv(Item191Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item191Input.Text) Then
@@ -1102,7 +1102,7 @@ Partial Public Class TGFD画
                 errControl = Item191Input
             End If
         Else
-            Item191Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item191Input.Text))
+            Item191Input.Text = String.Format("{0:###,###,##0}", CDec(Item191Input.Text))
         End If
         Item192Input.Text = StrConv(Item192Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item192Input.Text) Then
@@ -1112,7 +1112,7 @@ Partial Public Class TGFD画
                 errControl = Item192Input
             End If
         Else
-            Item192Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item192Input.Text))
+            Item192Input.Text = String.Format("{0:###,###,##0}", CDec(Item192Input.Text))
         End If
         Item193Input.Text = StrConv(Item193Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item193Input.Text) Then
@@ -1122,7 +1122,7 @@ Partial Public Class TGFD画
                 errControl = Item193Input
             End If
         Else
-            Item193Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item193Input.Text))
+            Item193Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item193Input.Text))
         End If
         Item194Input.Text = StrConv(Item194Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item194Input.Text) Then
@@ -1132,7 +1132,7 @@ Partial Public Class TGFD画
                 errControl = Item194Input
             End If
         Else
-            Item194Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item194Input.Text))
+            Item194Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item194Input.Text))
         End If
         Item196Input.Text = StrConv(Item196Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item196Input.Text) Then
@@ -1142,7 +1142,7 @@ Partial Public Class TGFD画
                 errControl = Item196Input
             End If
         Else
-            Item196Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item196Input.Text))
+            Item196Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item196Input.Text))
         End If
         Item201Input.Text = StrConv(Item201Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item201Input.Text) Then
@@ -1152,7 +1152,7 @@ Partial Public Class TGFD画
                 errControl = Item201Input
             End If
         Else
-            Item201Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item201Input.Text))
+            Item201Input.Text = String.Format("{0:###,###,##0}", CDec(Item201Input.Text))
         End If
         Item202Input.Text = StrConv(Item202Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item202Input.Text) Then
@@ -1162,7 +1162,7 @@ Partial Public Class TGFD画
                 errControl = Item202Input
             End If
         Else
-            Item202Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item202Input.Text))
+            Item202Input.Text = String.Format("{0:###,###,##0}", CDec(Item202Input.Text))
         End If
         Item203Input.Text = StrConv(Item203Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item203Input.Text) Then
@@ -1172,7 +1172,7 @@ Partial Public Class TGFD画
                 errControl = Item203Input
             End If
         Else
-            Item203Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item203Input.Text))
+            Item203Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item203Input.Text))
         End If
         Item204Input.Text = StrConv(Item204Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item204Input.Text) Then
@@ -1182,7 +1182,7 @@ Partial Public Class TGFD画
                 errControl = Item204Input
             End If
         Else
-            Item204Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item204Input.Text))
+            Item204Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item204Input.Text))
         End If
         Item206Input.Text = StrConv(Item206Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item206Input.Text) Then
@@ -1192,7 +1192,7 @@ Partial Public Class TGFD画
                 errControl = Item206Input
             End If
         Else
-            Item206Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item206Input.Text))
+            Item206Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item206Input.Text))
         End If
         Item211Input.Text = StrConv(Item211Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item211Input.Text) Then
@@ -1202,7 +1202,7 @@ Partial Public Class TGFD画
                 errControl = Item211Input
             End If
         Else
-            Item211Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item211Input.Text))
+            Item211Input.Text = String.Format("{0:###,###,##0}", CDec(Item211Input.Text))
         End If
         Item212Input.Text = StrConv(Item212Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item212Input.Text) Then
@@ -1212,7 +1212,7 @@ Partial Public Class TGFD画
                 errControl = Item212Input
             End If
         Else
-            Item212Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item212Input.Text))
+            Item212Input.Text = String.Format("{0:###,###,##0}", CDec(Item212Input.Text))
         End If
         Item213Input.Text = StrConv(Item213Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item213Input.Text) Then
@@ -1222,7 +1222,7 @@ Partial Public Class TGFD画
                 errControl = Item213Input
             End If
         Else
-            Item213Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item213Input.Text))
+            Item213Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item213Input.Text))
         End If
         Item214Input.Text = StrConv(Item214Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item214Input.Text) Then
@@ -1232,7 +1232,7 @@ Partial Public Class TGFD画
                 errControl = Item214Input
             End If
         Else
-            Item214Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item214Input.Text))
+            Item214Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item214Input.Text))
         End If
         Item216Input.Text = StrConv(Item216Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item216Input.Text) Then
@@ -1242,7 +1242,7 @@ Partial Public Class TGFD画
                 errControl = Item216Input
             End If
         Else
-            Item216Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item216Input.Text))
+            Item216Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item216Input.Text))
         End If
         Item221Input.Text = StrConv(Item221Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item221Input.Text) Then
@@ -1252,7 +1252,7 @@ Partial Public Class TGFD画
                 errControl = Item221Input
             End If
         Else
-            Item221Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item221Input.Text))
+            Item221Input.Text = String.Format("{0:###,###,##0}", CDec(Item221Input.Text))
         End If
         Item222Input.Text = StrConv(Item222Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item222Input.Text) Then
@@ -1262,7 +1262,7 @@ Partial Public Class TGFD画
                 errControl = Item222Input
             End If
         Else
-            Item222Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item222Input.Text))
+            Item222Input.Text = String.Format("{0:###,###,##0}", CDec(Item222Input.Text))
         End If
         Item223Input.Text = StrConv(Item223Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item223Input.Text) Then
@@ -1272,7 +1272,7 @@ Partial Public Class TGFD画
                 errControl = Item223Input
             End If
         Else
-            Item223Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item223Input.Text))
+            Item223Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item223Input.Text))
         End If
         Item224Input.Text = StrConv(Item224Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item224Input.Text) Then
@@ -1282,7 +1282,7 @@ Partial Public Class TGFD画
                 errControl = Item224Input
             End If
         Else
-            Item224Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item224Input.Text))
+            Item224Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item224Input.Text))
         End If
         Item226Input.Text = StrConv(Item226Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item226Input.Text) Then
@@ -1292,7 +1292,7 @@ Partial Public Class TGFD画
                 errControl = Item226Input
             End If
         Else
-            Item226Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item226Input.Text))
+            Item226Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item226Input.Text))
         End If
         Item231Input.Text = StrConv(Item231Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item231Input.Text) Then
@@ -1302,7 +1302,7 @@ Partial Public Class TGFD画
                 errControl = Item231Input
             End If
         Else
-            Item231Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item231Input.Text))
+            Item231Input.Text = String.Format("{0:###,###,##0}", CDec(Item231Input.Text))
         End If
         Item232Input.Text = StrConv(Item232Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item232Input.Text) Then
@@ -1312,7 +1312,7 @@ Partial Public Class TGFD画
                 errControl = Item232Input
             End If
         Else
-            Item232Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item232Input.Text))
+            Item232Input.Text = String.Format("{0:###,###,##0}", CDec(Item232Input.Text))
         End If
         Item233Input.Text = StrConv(Item233Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item233Input.Text) Then
@@ -1322,7 +1322,7 @@ Partial Public Class TGFD画
                 errControl = Item233Input
             End If
         Else
-            Item233Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item233Input.Text))
+            Item233Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item233Input.Text))
         End If
         Item234Input.Text = StrConv(Item234Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item234Input.Text) Then
@@ -1332,7 +1332,7 @@ Partial Public Class TGFD画
                 errControl = Item234Input
             End If
         Else
-            Item234Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item234Input.Text))
+            Item234Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item234Input.Text))
         End If
         Item236Input.Text = StrConv(Item236Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item236Input.Text) Then
@@ -1342,7 +1342,7 @@ Partial Public Class TGFD画
                 errControl = Item236Input
             End If
         Else
-            Item236Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item236Input.Text))
+            Item236Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item236Input.Text))
         End If
         Item241Input.Text = StrConv(Item241Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item241Input.Text) Then
@@ -1352,7 +1352,7 @@ Partial Public Class TGFD画
                 errControl = Item241Input
             End If
         Else
-            Item241Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item241Input.Text))
+            Item241Input.Text = String.Format("{0:###,###,##0}", CDec(Item241Input.Text))
         End If
         Item242Input.Text = StrConv(Item242Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item242Input.Text) Then
@@ -1362,7 +1362,7 @@ Partial Public Class TGFD画
                 errControl = Item242Input
             End If
         Else
-            Item242Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item242Input.Text))
+            Item242Input.Text = String.Format("{0:###,###,##0}", CDec(Item242Input.Text))
         End If
         Item243Input.Text = StrConv(Item243Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item243Input.Text) Then
@@ -1372,7 +1372,7 @@ Partial Public Class TGFD画
                 errControl = Item243Input
             End If
         Else
-            Item243Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item243Input.Text))
+            Item243Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item243Input.Text))
         End If
         Item244Input.Text = StrConv(Item244Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item244Input.Text) Then
@@ -1382,7 +1382,7 @@ Partial Public Class TGFD画
                 errControl = Item244Input
             End If
         Else
-            Item244Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item244Input.Text))
+            Item244Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item244Input.Text))
         End If
         Item246Input.Text = StrConv(Item246Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item246Input.Text) Then
@@ -1392,7 +1392,7 @@ Partial Public Class TGFD画
                 errControl = Item246Input
             End If
         Else
-            Item246Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item246Input.Text))
+            Item246Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item246Input.Text))
         End If
         Item251Input.Text = StrConv(Item251Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item251Input.Text) Then
@@ -1402,7 +1402,7 @@ Partial Public Class TGFD画
                 errControl = Item251Input
             End If
         Else
-            Item251Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item251Input.Text))
+            Item251Input.Text = String.Format("{0:###,###,##0}", CDec(Item251Input.Text))
         End If
         Item252Input.Text = StrConv(Item252Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item252Input.Text) Then
@@ -1412,7 +1412,7 @@ Partial Public Class TGFD画
                 errControl = Item252Input
             End If
         Else
-            Item252Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item252Input.Text))
+            Item252Input.Text = String.Format("{0:###,###,##0}", CDec(Item252Input.Text))
         End If
         Item253Input.Text = StrConv(Item253Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item253Input.Text) Then
@@ -1422,7 +1422,7 @@ Partial Public Class TGFD画
                 errControl = Item253Input
             End If
         Else
-            Item253Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item253Input.Text))
+            Item253Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item253Input.Text))
         End If
         Item254Input.Text = StrConv(Item254Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item254Input.Text) Then
@@ -1432,7 +1432,7 @@ Partial Public Class TGFD画
                 errControl = Item254Input
             End If
         Else
-            Item254Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item254Input.Text))
+            Item254Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item254Input.Text))
         End If
         Item256Input.Text = StrConv(Item256Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item256Input.Text) Then
@@ -1442,7 +1442,7 @@ Partial Public Class TGFD画
                 errControl = Item256Input
             End If
         Else
-            Item256Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item256Input.Text))
+            Item256Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item256Input.Text))
         End If
         Item271Input.Text = StrConv(Item271Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item271Input.Text) Then
@@ -1452,7 +1452,7 @@ Partial Public Class TGFD画
                 errControl = Item271Input
             End If
         Else
-            Item271Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item271Input.Text))
+            Item271Input.Text = String.Format("{0:###,###,##0}", CDec(Item271Input.Text))
         End If
         Item272Input.Text = StrConv(Item272Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item272Input.Text) Then
@@ -1462,7 +1462,7 @@ Partial Public Class TGFD画
                 errControl = Item272Input
             End If
         Else
-            Item272Input.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Item272Input.Text))
+            Item272Input.Text = String.Format("{0:###,###,##0}", CDec(Item272Input.Text))
         End If
         Item273Input.Text = StrConv(Item273Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item273Input.Text) Then
@@ -1472,7 +1472,7 @@ Partial Public Class TGFD画
                 errControl = Item273Input
             End If
         Else
-            Item273Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item273Input.Text))
+            Item273Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item273Input.Text))
         End If
         Item274Input.Text = StrConv(Item274Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item274Input.Text) Then
@@ -1482,7 +1482,7 @@ Partial Public Class TGFD画
                 errControl = Item274Input
             End If
         Else
-            Item274Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item274Input.Text))
+            Item274Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item274Input.Text))
         End If
         Item276Input.Text = StrConv(Item276Input.Text, VbStrConv.Narrow)
         If Not IsNumeric(Item276Input.Text) Then
@@ -1492,7 +1492,7 @@ Partial Public Class TGFD画
                 errControl = Item276Input
             End If
         Else
-            Item276Input.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Item276Input.Text))
+            Item276Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item276Input.Text))
         End If
         ' Reached only after every box has been narrowed and then reformatted or reset. The
         ' message therefore always appears over a page whose bad boxes already show 0.
