@@ -39,7 +39,7 @@ Partial Public Class 徴収金画
             ' 1234.6 shows as "1,235", and the totals below parse that rounded text. The leading #
             ' only add grouping and never cap the digit count: 1234567 gives "1,234,567" and 0
             ' gives "0".
-            Cell11.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell11.Text))
+            Cell11.Text = String.Format("{0:###,###,##0}", CDec(Cell11.Text))
         End If
 
         Cell12.Text = StrConv(Cell12.Text, VbStrConv.Narrow)
@@ -53,7 +53,7 @@ Partial Public Class 徴収金画
             ' The grouped text checks and parses again on a later post back. IsNumeric("1,234") is
             ' True and Decimal.Parse accepts group separators, both under the current culture, so
             ' re-running this check leaves an already formatted value unchanged.
-            Cell12.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell12.Text))
+            Cell12.Text = String.Format("{0:###,###,##0}", CDec(Cell12.Text))
         End If
 
         Cell13.Text = StrConv(Cell13.Text, VbStrConv.Narrow)
@@ -67,7 +67,7 @@ Partial Public Class 徴収金画
             ' This wider pattern prints the same text as "###,###,##0" for any value, e.g.
             ' 12345678901 is "12,345,678,901" under both. The count of # neither limits nor pads
             ' the output.
-            Cell13.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell13.Text))
+            Cell13.Text = String.Format("{0:###,###,###,##0}", CDec(Cell13.Text))
         End If
 
         Cell14.Text = StrConv(Cell14.Text, VbStrConv.Narrow)
@@ -80,7 +80,7 @@ Partial Public Class 徴収金画
         Else
             ' A negative entry keeps its sign through formatting, e.g. -5000 becomes "-5,000". The
             ' derived cells below can also come out negative in the same form.
-            Cell14.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell14.Text))
+            Cell14.Text = String.Format("{0:###,###,###,##0}", CDec(Cell14.Text))
         End If
 
         Cell15.Text = StrConv(Cell15.Text, VbStrConv.Narrow)
@@ -91,7 +91,7 @@ Partial Public Class 徴収金画
                 objTB = Cell15
             End If
         Else
-            Cell15.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell15.Text))
+            Cell15.Text = String.Format("{0:###,###,###,##0}", CDec(Cell15.Text))
         End If
 
 
@@ -106,7 +106,7 @@ Partial Public Class 徴収金画
                 objTB = Cell21
             End If
         Else
-            Cell21.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell21.Text))
+            Cell21.Text = String.Format("{0:###,###,##0}", CDec(Cell21.Text))
         End If
 
         Cell22.Text = StrConv(Cell22.Text, VbStrConv.Narrow)
@@ -117,7 +117,7 @@ Partial Public Class 徴収金画
                 objTB = Cell22
             End If
         Else
-            Cell22.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell22.Text))
+            Cell22.Text = String.Format("{0:###,###,##0}", CDec(Cell22.Text))
         End If
 
         Cell23.Text = StrConv(Cell23.Text, VbStrConv.Narrow)
@@ -128,7 +128,7 @@ Partial Public Class 徴収金画
                 objTB = Cell23
             End If
         Else
-            Cell23.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell23.Text))
+            Cell23.Text = String.Format("{0:###,###,###,##0}", CDec(Cell23.Text))
         End If
 
         Cell24.Text = StrConv(Cell24.Text, VbStrConv.Narrow)
@@ -139,7 +139,7 @@ Partial Public Class 徴収金画
                 objTB = Cell24
             End If
         Else
-            Cell24.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell24.Text))
+            Cell24.Text = String.Format("{0:###,###,###,##0}", CDec(Cell24.Text))
         End If
 
         Cell25.Text = StrConv(Cell25.Text, VbStrConv.Narrow)
@@ -150,7 +150,7 @@ Partial Public Class 徴収金画
                 objTB = Cell25
             End If
         Else
-            Cell25.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell25.Text))
+            Cell25.Text = String.Format("{0:###,###,###,##0}", CDec(Cell25.Text))
         End If
 
         '非課税事業：金額
@@ -164,7 +164,7 @@ Partial Public Class 徴収金画
                 objTB = Cell31
             End If
         Else
-            Cell31.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell31.Text))
+            Cell31.Text = String.Format("{0:###,###,##0}", CDec(Cell31.Text))
         End If
 
         Cell32.Text = StrConv(Cell32.Text, VbStrConv.Narrow)
@@ -175,7 +175,7 @@ Partial Public Class 徴収金画
                 objTB = Cell32
             End If
         Else
-            Cell32.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell32.Text))
+            Cell32.Text = String.Format("{0:###,###,##0}", CDec(Cell32.Text))
         End If
 
         Cell33.Text = StrConv(Cell33.Text, VbStrConv.Narrow)
@@ -186,7 +186,7 @@ Partial Public Class 徴収金画
                 objTB = Cell33
             End If
         Else
-            Cell33.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell33.Text))
+            Cell33.Text = String.Format("{0:###,###,###,##0}", CDec(Cell33.Text))
         End If
 
         Cell34.Text = StrConv(Cell34.Text, VbStrConv.Narrow)
@@ -197,7 +197,7 @@ Partial Public Class 徴収金画
                 objTB = Cell34
             End If
         Else
-            Cell34.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell34.Text))
+            Cell34.Text = String.Format("{0:###,###,###,##0}", CDec(Cell34.Text))
         End If
 
         Cell35.Text = StrConv(Cell35.Text, VbStrConv.Narrow)
@@ -208,7 +208,7 @@ Partial Public Class 徴収金画
                 objTB = Cell35
             End If
         Else
-            Cell35.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell35.Text))
+            Cell35.Text = String.Format("{0:###,###,###,##0}", CDec(Cell35.Text))
         End If
 
         '社会福祉その他：金額
@@ -222,7 +222,7 @@ Partial Public Class 徴収金画
                 objTB = Cell41
             End If
         Else
-            Cell41.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell41.Text))
+            Cell41.Text = String.Format("{0:###,###,##0}", CDec(Cell41.Text))
         End If
 
         Cell42.Text = StrConv(Cell42.Text, VbStrConv.Narrow)
@@ -233,7 +233,7 @@ Partial Public Class 徴収金画
                 objTB = Cell42
             End If
         Else
-            Cell42.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell42.Text))
+            Cell42.Text = String.Format("{0:###,###,##0}", CDec(Cell42.Text))
         End If
 
         Cell43.Text = StrConv(Cell43.Text, VbStrConv.Narrow)
@@ -244,7 +244,7 @@ Partial Public Class 徴収金画
                 objTB = Cell43
             End If
         Else
-            Cell43.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell43.Text))
+            Cell43.Text = String.Format("{0:###,###,###,##0}", CDec(Cell43.Text))
         End If
 
         Cell44.Text = StrConv(Cell44.Text, VbStrConv.Narrow)
@@ -255,7 +255,7 @@ Partial Public Class 徴収金画
                 objTB = Cell44
             End If
         Else
-            Cell44.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell44.Text))
+            Cell44.Text = String.Format("{0:###,###,###,##0}", CDec(Cell44.Text))
         End If
 
         Cell45.Text = StrConv(Cell45.Text, VbStrConv.Narrow)
@@ -266,7 +266,7 @@ Partial Public Class 徴収金画
                 objTB = Cell45
             End If
         Else
-            Cell45.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell45.Text))
+            Cell45.Text = String.Format("{0:###,###,###,##0}", CDec(Cell45.Text))
         End If
 
         '社会福祉特養：金額
@@ -281,7 +281,7 @@ Partial Public Class 徴収金画
                 objTB = Cell61
             End If
         Else
-            Cell61.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell61.Text))
+            Cell61.Text = String.Format("{0:###,###,##0}", CDec(Cell61.Text))
         End If
 
         Cell62.Text = StrConv(Cell62.Text, VbStrConv.Narrow)
@@ -292,7 +292,7 @@ Partial Public Class 徴収金画
                 objTB = Cell62
             End If
         Else
-            Cell62.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell62.Text))
+            Cell62.Text = String.Format("{0:###,###,##0}", CDec(Cell62.Text))
         End If
 
         Cell63.Text = StrConv(Cell63.Text, VbStrConv.Narrow)
@@ -303,7 +303,7 @@ Partial Public Class 徴収金画
                 objTB = Cell63
             End If
         Else
-            Cell63.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell63.Text))
+            Cell63.Text = String.Format("{0:###,###,###,##0}", CDec(Cell63.Text))
         End If
 
         Cell64.Text = StrConv(Cell64.Text, VbStrConv.Narrow)
@@ -314,7 +314,7 @@ Partial Public Class 徴収金画
                 objTB = Cell64
             End If
         Else
-            Cell64.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell64.Text))
+            Cell64.Text = String.Format("{0:###,###,###,##0}", CDec(Cell64.Text))
         End If
 
         Cell65.Text = StrConv(Cell65.Text, VbStrConv.Narrow)
@@ -325,7 +325,7 @@ Partial Public Class 徴収金画
                 objTB = Cell65
             End If
         Else
-            Cell65.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell65.Text))
+            Cell65.Text = String.Format("{0:###,###,###,##0}", CDec(Cell65.Text))
         End If
 
         '社会福祉その他（自己負担）：金額
@@ -339,7 +339,7 @@ Partial Public Class 徴収金画
                 objTB = Cell71
             End If
         Else
-            Cell71.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell71.Text))
+            Cell71.Text = String.Format("{0:###,###,##0}", CDec(Cell71.Text))
         End If
 
         Cell72.Text = StrConv(Cell72.Text, VbStrConv.Narrow)
@@ -350,7 +350,7 @@ Partial Public Class 徴収金画
                 objTB = Cell72
             End If
         Else
-            Cell72.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell72.Text))
+            Cell72.Text = String.Format("{0:###,###,##0}", CDec(Cell72.Text))
         End If
 
         Cell73.Text = StrConv(Cell73.Text, VbStrConv.Narrow)
@@ -361,7 +361,7 @@ Partial Public Class 徴収金画
                 objTB = Cell73
             End If
         Else
-            Cell73.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell73.Text))
+            Cell73.Text = String.Format("{0:###,###,###,##0}", CDec(Cell73.Text))
         End If
 
         Cell74.Text = StrConv(Cell74.Text, VbStrConv.Narrow)
@@ -372,7 +372,7 @@ Partial Public Class 徴収金画
                 objTB = Cell74
             End If
         Else
-            Cell74.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell74.Text))
+            Cell74.Text = String.Format("{0:###,###,###,##0}", CDec(Cell74.Text))
         End If
 
         Cell75.Text = StrConv(Cell75.Text, VbStrConv.Narrow)
@@ -383,7 +383,7 @@ Partial Public Class 徴収金画
                 objTB = Cell75
             End If
         Else
-            Cell75.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell75.Text))
+            Cell75.Text = String.Format("{0:###,###,###,##0}", CDec(Cell75.Text))
         End If
 
         '零細保険料（自己負担）：金額
@@ -396,7 +396,7 @@ Partial Public Class 徴収金画
                 objTB = Cell81
             End If
         Else
-            Cell81.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell81.Text))
+            Cell81.Text = String.Format("{0:###,###,##0}", CDec(Cell81.Text))
         End If
 
         Cell82.Text = StrConv(Cell82.Text, VbStrConv.Narrow)
@@ -407,7 +407,7 @@ Partial Public Class 徴収金画
                 objTB = Cell82
             End If
         Else
-            Cell82.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell82.Text))
+            Cell82.Text = String.Format("{0:###,###,##0}", CDec(Cell82.Text))
         End If
 
         Cell83.Text = StrConv(Cell83.Text, VbStrConv.Narrow)
@@ -418,7 +418,7 @@ Partial Public Class 徴収金画
                 objTB = Cell83
             End If
         Else
-            Cell83.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell83.Text))
+            Cell83.Text = String.Format("{0:###,###,###,##0}", CDec(Cell83.Text))
         End If
 
         Cell84.Text = StrConv(Cell84.Text, VbStrConv.Narrow)
@@ -429,7 +429,7 @@ Partial Public Class 徴収金画
                 objTB = Cell84
             End If
         Else
-            Cell84.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell84.Text))
+            Cell84.Text = String.Format("{0:###,###,###,##0}", CDec(Cell84.Text))
         End If
 
         Cell85.Text = StrConv(Cell85.Text, VbStrConv.Narrow)
@@ -440,7 +440,7 @@ Partial Public Class 徴収金画
                 objTB = Cell85
             End If
         Else
-            Cell85.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell85.Text))
+            Cell85.Text = String.Format("{0:###,###,###,##0}", CDec(Cell85.Text))
         End If
 
         '介護保険第２号被保険者に係るもの：金額
@@ -453,7 +453,7 @@ Partial Public Class 徴収金画
                 objTB = Cell91
             End If
         Else
-            Cell91.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell91.Text))
+            Cell91.Text = String.Format("{0:###,###,##0}", CDec(Cell91.Text))
         End If
 
         Cell92.Text = StrConv(Cell92.Text, VbStrConv.Narrow)
@@ -464,7 +464,7 @@ Partial Public Class 徴収金画
                 objTB = Cell92
             End If
         Else
-            Cell92.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell92.Text))
+            Cell92.Text = String.Format("{0:###,###,##0}", CDec(Cell92.Text))
         End If
 
         Cell93.Text = StrConv(Cell93.Text, VbStrConv.Narrow)
@@ -475,7 +475,7 @@ Partial Public Class 徴収金画
                 objTB = Cell93
             End If
         Else
-            Cell93.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell93.Text))
+            Cell93.Text = String.Format("{0:###,###,###,##0}", CDec(Cell93.Text))
         End If
 
         Cell94.Text = StrConv(Cell94.Text, VbStrConv.Narrow)
@@ -486,7 +486,7 @@ Partial Public Class 徴収金画
                 objTB = Cell94
             End If
         Else
-            Cell94.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell94.Text))
+            Cell94.Text = String.Format("{0:###,###,###,##0}", CDec(Cell94.Text))
         End If
 
         Cell95.Text = StrConv(Cell95.Text, VbStrConv.Narrow)
@@ -497,7 +497,7 @@ Partial Public Class 徴収金画
                 objTB = Cell95
             End If
         Else
-            Cell95.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell95.Text))
+            Cell95.Text = String.Format("{0:###,###,###,##0}", CDec(Cell95.Text))
         End If
 
         '船員保険：金額
@@ -510,7 +510,7 @@ Partial Public Class 徴収金画
                 objTB = Cell101
             End If
         Else
-            Cell101.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell101.Text))
+            Cell101.Text = String.Format("{0:###,###,##0}", CDec(Cell101.Text))
         End If
 
         Cell102.Text = StrConv(Cell102.Text, VbStrConv.Narrow)
@@ -521,7 +521,7 @@ Partial Public Class 徴収金画
                 objTB = Cell102
             End If
         Else
-            Cell102.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell102.Text))
+            Cell102.Text = String.Format("{0:###,###,##0}", CDec(Cell102.Text))
         End If
 
         Cell103.Text = StrConv(Cell103.Text, VbStrConv.Narrow)
@@ -532,7 +532,7 @@ Partial Public Class 徴収金画
                 objTB = Cell103
             End If
         Else
-            Cell103.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell103.Text))
+            Cell103.Text = String.Format("{0:###,###,###,##0}", CDec(Cell103.Text))
         End If
 
         Cell104.Text = StrConv(Cell104.Text, VbStrConv.Narrow)
@@ -543,7 +543,7 @@ Partial Public Class 徴収金画
                 objTB = Cell104
             End If
         Else
-            Cell104.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell104.Text))
+            Cell104.Text = String.Format("{0:###,###,###,##0}", CDec(Cell104.Text))
         End If
 
         Cell105.Text = StrConv(Cell105.Text, VbStrConv.Narrow)
@@ -554,7 +554,7 @@ Partial Public Class 徴収金画
                 objTB = Cell105
             End If
         Else
-            Cell105.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell105.Text))
+            Cell105.Text = String.Format("{0:###,###,###,##0}", CDec(Cell105.Text))
         End If
 
         '換地給付金：金額
@@ -567,7 +567,7 @@ Partial Public Class 徴収金画
                 objTB = Cell111
             End If
         Else
-            Cell111.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell111.Text))
+            Cell111.Text = String.Format("{0:###,###,##0}", CDec(Cell111.Text))
         End If
 
         Cell112.Text = StrConv(Cell112.Text, VbStrConv.Narrow)
@@ -578,7 +578,7 @@ Partial Public Class 徴収金画
                 objTB = Cell112
             End If
         Else
-            Cell112.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell112.Text))
+            Cell112.Text = String.Format("{0:###,###,##0}", CDec(Cell112.Text))
         End If
 
         Cell113.Text = StrConv(Cell113.Text, VbStrConv.Narrow)
@@ -589,7 +589,7 @@ Partial Public Class 徴収金画
                 objTB = Cell113
             End If
         Else
-            Cell113.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell113.Text))
+            Cell113.Text = String.Format("{0:###,###,###,##0}", CDec(Cell113.Text))
         End If
 
         Cell114.Text = StrConv(Cell114.Text, VbStrConv.Narrow)
@@ -600,7 +600,7 @@ Partial Public Class 徴収金画
                 objTB = Cell114
             End If
         Else
-            Cell114.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell114.Text))
+            Cell114.Text = String.Format("{0:###,###,###,##0}", CDec(Cell114.Text))
         End If
 
         Cell115.Text = StrConv(Cell115.Text, VbStrConv.Narrow)
@@ -611,7 +611,7 @@ Partial Public Class 徴収金画
                 objTB = Cell115
             End If
         Else
-            Cell115.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell115.Text))
+            Cell115.Text = String.Format("{0:###,###,###,##0}", CDec(Cell115.Text))
         End If
 
         '換地清算金(20%)：金額
@@ -624,7 +624,7 @@ Partial Public Class 徴収金画
                 objTB = Cell121
             End If
         Else
-            Cell121.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell121.Text))
+            Cell121.Text = String.Format("{0:###,###,##0}", CDec(Cell121.Text))
         End If
 
         Cell122.Text = StrConv(Cell122.Text, VbStrConv.Narrow)
@@ -635,7 +635,7 @@ Partial Public Class 徴収金画
                 objTB = Cell122
             End If
         Else
-            Cell122.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell122.Text))
+            Cell122.Text = String.Format("{0:###,###,##0}", CDec(Cell122.Text))
         End If
 
         Cell123.Text = StrConv(Cell123.Text, VbStrConv.Narrow)
@@ -646,7 +646,7 @@ Partial Public Class 徴収金画
                 objTB = Cell123
             End If
         Else
-            Cell123.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell123.Text))
+            Cell123.Text = String.Format("{0:###,###,###,##0}", CDec(Cell123.Text))
         End If
 
         Cell124.Text = StrConv(Cell124.Text, VbStrConv.Narrow)
@@ -657,7 +657,7 @@ Partial Public Class 徴収金画
                 objTB = Cell124
             End If
         Else
-            Cell124.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell124.Text))
+            Cell124.Text = String.Format("{0:###,###,###,##0}", CDec(Cell124.Text))
         End If
 
         Cell125.Text = StrConv(Cell125.Text, VbStrConv.Narrow)
@@ -668,7 +668,7 @@ Partial Public Class 徴収金画
                 objTB = Cell125
             End If
         Else
-            Cell125.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell125.Text))
+            Cell125.Text = String.Format("{0:###,###,###,##0}", CDec(Cell125.Text))
         End If
 
         'その他：金額
@@ -681,7 +681,7 @@ Partial Public Class 徴収金画
                 objTB = Cell131
             End If
         Else
-            Cell131.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell131.Text))
+            Cell131.Text = String.Format("{0:###,###,##0}", CDec(Cell131.Text))
         End If
 
         Cell132.Text = StrConv(Cell132.Text, VbStrConv.Narrow)
@@ -692,7 +692,7 @@ Partial Public Class 徴収金画
                 objTB = Cell132
             End If
         Else
-            Cell132.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell132.Text))
+            Cell132.Text = String.Format("{0:###,###,##0}", CDec(Cell132.Text))
         End If
 
         Cell133.Text = StrConv(Cell133.Text, VbStrConv.Narrow)
@@ -703,7 +703,7 @@ Partial Public Class 徴収金画
                 objTB = Cell133
             End If
         Else
-            Cell133.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell133.Text))
+            Cell133.Text = String.Format("{0:###,###,###,##0}", CDec(Cell133.Text))
         End If
 
         Cell134.Text = StrConv(Cell134.Text, VbStrConv.Narrow)
@@ -714,7 +714,7 @@ Partial Public Class 徴収金画
                 objTB = Cell134
             End If
         Else
-            Cell134.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell134.Text))
+            Cell134.Text = String.Format("{0:###,###,###,##0}", CDec(Cell134.Text))
         End If
 
         Cell135.Text = StrConv(Cell135.Text, VbStrConv.Narrow)
@@ -725,7 +725,7 @@ Partial Public Class 徴収金画
                 objTB = Cell135
             End If
         Else
-            Cell135.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell135.Text))
+            Cell135.Text = String.Format("{0:###,###,###,##0}", CDec(Cell135.Text))
         End If
 
         'その他：金額
@@ -738,7 +738,7 @@ Partial Public Class 徴収金画
                 objTB = Cell141
             End If
         Else
-            Cell141.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell141.Text))
+            Cell141.Text = String.Format("{0:###,###,##0}", CDec(Cell141.Text))
         End If
 
         Cell142.Text = StrConv(Cell142.Text, VbStrConv.Narrow)
@@ -749,7 +749,7 @@ Partial Public Class 徴収金画
                 objTB = Cell142
             End If
         Else
-            Cell142.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell142.Text))
+            Cell142.Text = String.Format("{0:###,###,##0}", CDec(Cell142.Text))
         End If
 
         Cell143.Text = StrConv(Cell143.Text, VbStrConv.Narrow)
@@ -760,7 +760,7 @@ Partial Public Class 徴収金画
                 objTB = Cell143
             End If
         Else
-            Cell143.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell143.Text))
+            Cell143.Text = String.Format("{0:###,###,###,##0}", CDec(Cell143.Text))
         End If
 
         Cell144.Text = StrConv(Cell144.Text, VbStrConv.Narrow)
@@ -771,7 +771,7 @@ Partial Public Class 徴収金画
                 objTB = Cell144
             End If
         Else
-            Cell144.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell144.Text))
+            Cell144.Text = String.Format("{0:###,###,###,##0}", CDec(Cell144.Text))
         End If
 
         Cell145.Text = StrConv(Cell145.Text, VbStrConv.Narrow)
@@ -782,7 +782,7 @@ Partial Public Class 徴収金画
                 objTB = Cell145
             End If
         Else
-            Cell145.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell145.Text))
+            Cell145.Text = String.Format("{0:###,###,###,##0}", CDec(Cell145.Text))
         End If
 
         '（独）都市再生機構：金額
@@ -797,7 +797,7 @@ Partial Public Class 徴収金画
                 objTB = Cell161
             End If
         Else
-            Cell161.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell161.Text))
+            Cell161.Text = String.Format("{0:###,###,##0}", CDec(Cell161.Text))
         End If
 
         Cell162.Text = StrConv(Cell162.Text, VbStrConv.Narrow)
@@ -808,7 +808,7 @@ Partial Public Class 徴収金画
                 objTB = Cell162
             End If
         Else
-            Cell162.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell162.Text))
+            Cell162.Text = String.Format("{0:###,###,##0}", CDec(Cell162.Text))
         End If
 
         Cell163.Text = StrConv(Cell163.Text, VbStrConv.Narrow)
@@ -819,7 +819,7 @@ Partial Public Class 徴収金画
                 objTB = Cell163
             End If
         Else
-            Cell163.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell163.Text))
+            Cell163.Text = String.Format("{0:###,###,###,##0}", CDec(Cell163.Text))
         End If
 
         Cell164.Text = StrConv(Cell164.Text, VbStrConv.Narrow)
@@ -830,7 +830,7 @@ Partial Public Class 徴収金画
                 objTB = Cell164
             End If
         Else
-            Cell164.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell164.Text))
+            Cell164.Text = String.Format("{0:###,###,###,##0}", CDec(Cell164.Text))
         End If
 
         ' Cell166 is an entry box, while Cell165 is derived. Column 6 is entered and column 5
@@ -844,7 +844,7 @@ Partial Public Class 徴収金画
                 objTB = Cell166
             End If
         Else
-            Cell166.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell166.Text))
+            Cell166.Text = String.Format("{0:###,###,###,##0}", CDec(Cell166.Text))
         End If
 
         '（独）都市再生機構(都市再生)：金額
@@ -858,7 +858,7 @@ Partial Public Class 徴収金画
                 objTB = Cell171
             End If
         Else
-            Cell171.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell171.Text))
+            Cell171.Text = String.Format("{0:###,###,##0}", CDec(Cell171.Text))
         End If
 
         Cell172.Text = StrConv(Cell172.Text, VbStrConv.Narrow)
@@ -869,7 +869,7 @@ Partial Public Class 徴収金画
                 objTB = Cell172
             End If
         Else
-            Cell172.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell172.Text))
+            Cell172.Text = String.Format("{0:###,###,##0}", CDec(Cell172.Text))
         End If
 
         Cell173.Text = StrConv(Cell173.Text, VbStrConv.Narrow)
@@ -880,7 +880,7 @@ Partial Public Class 徴収金画
                 objTB = Cell173
             End If
         Else
-            Cell173.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell173.Text))
+            Cell173.Text = String.Format("{0:###,###,###,##0}", CDec(Cell173.Text))
         End If
 
         Cell174.Text = StrConv(Cell174.Text, VbStrConv.Narrow)
@@ -891,7 +891,7 @@ Partial Public Class 徴収金画
                 objTB = Cell174
             End If
         Else
-            Cell174.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell174.Text))
+            Cell174.Text = String.Format("{0:###,###,###,##0}", CDec(Cell174.Text))
         End If
 
         Cell176.Text = StrConv(Cell176.Text, VbStrConv.Narrow)
@@ -902,7 +902,7 @@ Partial Public Class 徴収金画
                 objTB = Cell176
             End If
         Else
-            Cell176.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell176.Text))
+            Cell176.Text = String.Format("{0:###,###,###,##0}", CDec(Cell176.Text))
         End If
 
         '駐留軍等再配分資金貸付金元利金等納付金（年金分）：金額
@@ -915,7 +915,7 @@ Partial Public Class 徴収金画
                 objTB = Cell181
             End If
         Else
-            Cell181.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell181.Text))
+            Cell181.Text = String.Format("{0:###,###,##0}", CDec(Cell181.Text))
         End If
 
         Cell182.Text = StrConv(Cell182.Text, VbStrConv.Narrow)
@@ -926,7 +926,7 @@ Partial Public Class 徴収金画
                 objTB = Cell182
             End If
         Else
-            Cell182.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell182.Text))
+            Cell182.Text = String.Format("{0:###,###,##0}", CDec(Cell182.Text))
         End If
 
         Cell183.Text = StrConv(Cell183.Text, VbStrConv.Narrow)
@@ -937,7 +937,7 @@ Partial Public Class 徴収金画
                 objTB = Cell183
             End If
         Else
-            Cell183.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell183.Text))
+            Cell183.Text = String.Format("{0:###,###,###,##0}", CDec(Cell183.Text))
         End If
 
         Cell184.Text = StrConv(Cell184.Text, VbStrConv.Narrow)
@@ -948,7 +948,7 @@ Partial Public Class 徴収金画
                 objTB = Cell184
             End If
         Else
-            Cell184.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell184.Text))
+            Cell184.Text = String.Format("{0:###,###,###,##0}", CDec(Cell184.Text))
         End If
 
         Cell186.Text = StrConv(Cell186.Text, VbStrConv.Narrow)
@@ -959,7 +959,7 @@ Partial Public Class 徴収金画
                 objTB = Cell186
             End If
         Else
-            Cell186.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell186.Text))
+            Cell186.Text = String.Format("{0:###,###,###,##0}", CDec(Cell186.Text))
         End If
 
         '元利償還金：金額
@@ -972,7 +972,7 @@ Partial Public Class 徴収金画
                 objTB = Cell191
             End If
         Else
-            Cell191.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell191.Text))
+            Cell191.Text = String.Format("{0:###,###,##0}", CDec(Cell191.Text))
         End If
 
         Cell192.Text = StrConv(Cell192.Text, VbStrConv.Narrow)
@@ -983,7 +983,7 @@ Partial Public Class 徴収金画
                 objTB = Cell192
             End If
         Else
-            Cell192.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell192.Text))
+            Cell192.Text = String.Format("{0:###,###,##0}", CDec(Cell192.Text))
         End If
 
         Cell193.Text = StrConv(Cell193.Text, VbStrConv.Narrow)
@@ -994,7 +994,7 @@ Partial Public Class 徴収金画
                 objTB = Cell193
             End If
         Else
-            Cell193.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell193.Text))
+            Cell193.Text = String.Format("{0:###,###,###,##0}", CDec(Cell193.Text))
         End If
 
         Cell194.Text = StrConv(Cell194.Text, VbStrConv.Narrow)
@@ -1005,7 +1005,7 @@ Partial Public Class 徴収金画
                 objTB = Cell194
             End If
         Else
-            Cell194.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell194.Text))
+            Cell194.Text = String.Format("{0:###,###,###,##0}", CDec(Cell194.Text))
         End If
 
         Cell196.Text = StrConv(Cell196.Text, VbStrConv.Narrow)
@@ -1016,7 +1016,7 @@ Partial Public Class 徴収金画
                 objTB = Cell196
             End If
         Else
-            Cell196.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell196.Text))
+            Cell196.Text = String.Format("{0:###,###,###,##0}", CDec(Cell196.Text))
         End If
 
         '児童手当拠出金：金額
@@ -1029,7 +1029,7 @@ Partial Public Class 徴収金画
                 objTB = Cell201
             End If
         Else
-            Cell201.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell201.Text))
+            Cell201.Text = String.Format("{0:###,###,##0}", CDec(Cell201.Text))
         End If
 
         Cell202.Text = StrConv(Cell202.Text, VbStrConv.Narrow)
@@ -1040,7 +1040,7 @@ Partial Public Class 徴収金画
                 objTB = Cell202
             End If
         Else
-            Cell202.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell202.Text))
+            Cell202.Text = String.Format("{0:###,###,##0}", CDec(Cell202.Text))
         End If
 
         Cell203.Text = StrConv(Cell203.Text, VbStrConv.Narrow)
@@ -1051,7 +1051,7 @@ Partial Public Class 徴収金画
                 objTB = Cell203
             End If
         Else
-            Cell203.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell203.Text))
+            Cell203.Text = String.Format("{0:###,###,###,##0}", CDec(Cell203.Text))
         End If
 
         Cell204.Text = StrConv(Cell204.Text, VbStrConv.Narrow)
@@ -1062,7 +1062,7 @@ Partial Public Class 徴収金画
                 objTB = Cell204
             End If
         Else
-            Cell204.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell204.Text))
+            Cell204.Text = String.Format("{0:###,###,###,##0}", CDec(Cell204.Text))
         End If
 
         Cell206.Text = StrConv(Cell206.Text, VbStrConv.Narrow)
@@ -1073,7 +1073,7 @@ Partial Public Class 徴収金画
                 objTB = Cell206
             End If
         Else
-            Cell206.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell206.Text))
+            Cell206.Text = String.Format("{0:###,###,###,##0}", CDec(Cell206.Text))
         End If
 
         'その他（自己負担）：金額
@@ -1086,7 +1086,7 @@ Partial Public Class 徴収金画
                 objTB = Cell211
             End If
         Else
-            Cell211.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell211.Text))
+            Cell211.Text = String.Format("{0:###,###,##0}", CDec(Cell211.Text))
         End If
 
         Cell212.Text = StrConv(Cell212.Text, VbStrConv.Narrow)
@@ -1097,7 +1097,7 @@ Partial Public Class 徴収金画
                 objTB = Cell212
             End If
         Else
-            Cell212.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell212.Text))
+            Cell212.Text = String.Format("{0:###,###,##0}", CDec(Cell212.Text))
         End If
 
         Cell213.Text = StrConv(Cell213.Text, VbStrConv.Narrow)
@@ -1108,7 +1108,7 @@ Partial Public Class 徴収金画
                 objTB = Cell213
             End If
         Else
-            Cell213.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell213.Text))
+            Cell213.Text = String.Format("{0:###,###,###,##0}", CDec(Cell213.Text))
         End If
 
         Cell214.Text = StrConv(Cell214.Text, VbStrConv.Narrow)
@@ -1119,7 +1119,7 @@ Partial Public Class 徴収金画
                 objTB = Cell214
             End If
         Else
-            Cell214.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell214.Text))
+            Cell214.Text = String.Format("{0:###,###,###,##0}", CDec(Cell214.Text))
         End If
 
         Cell216.Text = StrConv(Cell216.Text, VbStrConv.Narrow)
@@ -1130,7 +1130,7 @@ Partial Public Class 徴収金画
                 objTB = Cell216
             End If
         Else
-            Cell216.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell216.Text))
+            Cell216.Text = String.Format("{0:###,###,###,##0}", CDec(Cell216.Text))
         End If
 
         '産業廃棄物処理基金（徴収金）(中小機構)：金額
@@ -1143,7 +1143,7 @@ Partial Public Class 徴収金画
                 objTB = Cell221
             End If
         Else
-            Cell221.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell221.Text))
+            Cell221.Text = String.Format("{0:###,###,##0}", CDec(Cell221.Text))
         End If
 
         Cell222.Text = StrConv(Cell222.Text, VbStrConv.Narrow)
@@ -1154,7 +1154,7 @@ Partial Public Class 徴収金画
                 objTB = Cell222
             End If
         Else
-            Cell222.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell222.Text))
+            Cell222.Text = String.Format("{0:###,###,##0}", CDec(Cell222.Text))
         End If
 
         Cell223.Text = StrConv(Cell223.Text, VbStrConv.Narrow)
@@ -1165,7 +1165,7 @@ Partial Public Class 徴収金画
                 objTB = Cell223
             End If
         Else
-            Cell223.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell223.Text))
+            Cell223.Text = String.Format("{0:###,###,###,##0}", CDec(Cell223.Text))
         End If
 
         Cell224.Text = StrConv(Cell224.Text, VbStrConv.Narrow)
@@ -1176,7 +1176,7 @@ Partial Public Class 徴収金画
                 objTB = Cell224
             End If
         Else
-            Cell224.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell224.Text))
+            Cell224.Text = String.Format("{0:###,###,###,##0}", CDec(Cell224.Text))
         End If
 
         Cell226.Text = StrConv(Cell226.Text, VbStrConv.Narrow)
@@ -1187,7 +1187,7 @@ Partial Public Class 徴収金画
                 objTB = Cell226
             End If
         Else
-            Cell226.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell226.Text))
+            Cell226.Text = String.Format("{0:###,###,###,##0}", CDec(Cell226.Text))
         End If
 
         '産業廃棄物処理基金（事業負担金）(中小機構)：金額
@@ -1200,7 +1200,7 @@ Partial Public Class 徴収金画
                 objTB = Cell231
             End If
         Else
-            Cell231.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell231.Text))
+            Cell231.Text = String.Format("{0:###,###,##0}", CDec(Cell231.Text))
         End If
 
         Cell232.Text = StrConv(Cell232.Text, VbStrConv.Narrow)
@@ -1211,7 +1211,7 @@ Partial Public Class 徴収金画
                 objTB = Cell232
             End If
         Else
-            Cell232.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell232.Text))
+            Cell232.Text = String.Format("{0:###,###,##0}", CDec(Cell232.Text))
         End If
 
         Cell233.Text = StrConv(Cell233.Text, VbStrConv.Narrow)
@@ -1222,7 +1222,7 @@ Partial Public Class 徴収金画
                 objTB = Cell233
             End If
         Else
-            Cell233.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell233.Text))
+            Cell233.Text = String.Format("{0:###,###,###,##0}", CDec(Cell233.Text))
         End If
 
         Cell234.Text = StrConv(Cell234.Text, VbStrConv.Narrow)
@@ -1233,7 +1233,7 @@ Partial Public Class 徴収金画
                 objTB = Cell234
             End If
         Else
-            Cell234.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell234.Text))
+            Cell234.Text = String.Format("{0:###,###,###,##0}", CDec(Cell234.Text))
         End If
 
         Cell236.Text = StrConv(Cell236.Text, VbStrConv.Narrow)
@@ -1244,7 +1244,7 @@ Partial Public Class 徴収金画
                 objTB = Cell236
             End If
         Else
-            Cell236.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell236.Text))
+            Cell236.Text = String.Format("{0:###,###,###,##0}", CDec(Cell236.Text))
         End If
 
         '産業廃棄物処理基金（利子）(中小機構)：金額
@@ -1257,7 +1257,7 @@ Partial Public Class 徴収金画
                 objTB = Cell241
             End If
         Else
-            Cell241.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell241.Text))
+            Cell241.Text = String.Format("{0:###,###,##0}", CDec(Cell241.Text))
         End If
 
         Cell242.Text = StrConv(Cell242.Text, VbStrConv.Narrow)
@@ -1268,7 +1268,7 @@ Partial Public Class 徴収金画
                 objTB = Cell242
             End If
         Else
-            Cell242.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell242.Text))
+            Cell242.Text = String.Format("{0:###,###,##0}", CDec(Cell242.Text))
         End If
 
         Cell243.Text = StrConv(Cell243.Text, VbStrConv.Narrow)
@@ -1279,7 +1279,7 @@ Partial Public Class 徴収金画
                 objTB = Cell243
             End If
         Else
-            Cell243.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell243.Text))
+            Cell243.Text = String.Format("{0:###,###,###,##0}", CDec(Cell243.Text))
         End If
 
         Cell244.Text = StrConv(Cell244.Text, VbStrConv.Narrow)
@@ -1290,7 +1290,7 @@ Partial Public Class 徴収金画
                 objTB = Cell244
             End If
         Else
-            Cell244.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell244.Text))
+            Cell244.Text = String.Format("{0:###,###,###,##0}", CDec(Cell244.Text))
         End If
 
         Cell246.Text = StrConv(Cell246.Text, VbStrConv.Narrow)
@@ -1301,7 +1301,7 @@ Partial Public Class 徴収金画
                 objTB = Cell246
             End If
         Else
-            Cell246.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell246.Text))
+            Cell246.Text = String.Format("{0:###,###,###,##0}", CDec(Cell246.Text))
         End If
 
         '産業廃棄物処理基金（借入金(中小機構)）：金額
@@ -1314,7 +1314,7 @@ Partial Public Class 徴収金画
                 objTB = Cell251
             End If
         Else
-            Cell251.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell251.Text))
+            Cell251.Text = String.Format("{0:###,###,##0}", CDec(Cell251.Text))
         End If
 
         Cell252.Text = StrConv(Cell252.Text, VbStrConv.Narrow)
@@ -1325,7 +1325,7 @@ Partial Public Class 徴収金画
                 objTB = Cell252
             End If
         Else
-            Cell252.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell252.Text))
+            Cell252.Text = String.Format("{0:###,###,##0}", CDec(Cell252.Text))
         End If
 
         Cell253.Text = StrConv(Cell253.Text, VbStrConv.Narrow)
@@ -1336,7 +1336,7 @@ Partial Public Class 徴収金画
                 objTB = Cell253
             End If
         Else
-            Cell253.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell253.Text))
+            Cell253.Text = String.Format("{0:###,###,###,##0}", CDec(Cell253.Text))
         End If
 
         Cell254.Text = StrConv(Cell254.Text, VbStrConv.Narrow)
@@ -1347,7 +1347,7 @@ Partial Public Class 徴収金画
                 objTB = Cell254
             End If
         Else
-            Cell254.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell254.Text))
+            Cell254.Text = String.Format("{0:###,###,###,##0}", CDec(Cell254.Text))
         End If
 
         Cell256.Text = StrConv(Cell256.Text, VbStrConv.Narrow)
@@ -1358,7 +1358,7 @@ Partial Public Class 徴収金画
                 objTB = Cell256
             End If
         Else
-            Cell256.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell256.Text))
+            Cell256.Text = String.Format("{0:###,###,###,##0}", CDec(Cell256.Text))
         End If
 
         '犯罪被害者補償拠出金：金額
@@ -1373,7 +1373,7 @@ Partial Public Class 徴収金画
                 objTB = Cell271
             End If
         Else
-            Cell271.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell271.Text))
+            Cell271.Text = String.Format("{0:###,###,##0}", CDec(Cell271.Text))
         End If
 
         Cell272.Text = StrConv(Cell272.Text, VbStrConv.Narrow)
@@ -1384,7 +1384,7 @@ Partial Public Class 徴収金画
                 objTB = Cell272
             End If
         Else
-            Cell272.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell272.Text))
+            Cell272.Text = String.Format("{0:###,###,##0}", CDec(Cell272.Text))
         End If
 
         Cell273.Text = StrConv(Cell273.Text, VbStrConv.Narrow)
@@ -1395,7 +1395,7 @@ Partial Public Class 徴収金画
                 objTB = Cell273
             End If
         Else
-            Cell273.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell273.Text))
+            Cell273.Text = String.Format("{0:###,###,###,##0}", CDec(Cell273.Text))
         End If
 
         Cell274.Text = StrConv(Cell274.Text, VbStrConv.Narrow)
@@ -1406,7 +1406,7 @@ Partial Public Class 徴収金画
                 objTB = Cell274
             End If
         Else
-            Cell274.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell274.Text))
+            Cell274.Text = String.Format("{0:###,###,###,##0}", CDec(Cell274.Text))
         End If
 
         Cell276.Text = StrConv(Cell276.Text, VbStrConv.Narrow)
@@ -1417,7 +1417,7 @@ Partial Public Class 徴収金画
                 objTB = Cell276
             End If
         Else
-            Cell276.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell276.Text))
+            Cell276.Text = String.Format("{0:###,###,###,##0}", CDec(Cell276.Text))
         End If
 
         '国民年金保険料：金額
@@ -1433,7 +1433,7 @@ Partial Public Class 徴収金画
                 objTB = Cell341
             End If
         Else
-            Cell341.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell341.Text))
+            Cell341.Text = String.Format("{0:###,###,##0}", CDec(Cell341.Text))
         End If
 
         Cell342.Text = StrConv(Cell342.Text, VbStrConv.Narrow)
@@ -1444,7 +1444,7 @@ Partial Public Class 徴収金画
                 objTB = Cell342
             End If
         Else
-            Cell342.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell342.Text))
+            Cell342.Text = String.Format("{0:###,###,##0}", CDec(Cell342.Text))
         End If
 
         Cell343.Text = StrConv(Cell343.Text, VbStrConv.Narrow)
@@ -1455,7 +1455,7 @@ Partial Public Class 徴収金画
                 objTB = Cell343
             End If
         Else
-            Cell343.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell343.Text))
+            Cell343.Text = String.Format("{0:###,###,###,##0}", CDec(Cell343.Text))
         End If
 
         Cell344.Text = StrConv(Cell344.Text, VbStrConv.Narrow)
@@ -1466,7 +1466,7 @@ Partial Public Class 徴収金画
                 objTB = Cell344
             End If
         Else
-            Cell344.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell344.Text))
+            Cell344.Text = String.Format("{0:###,###,###,##0}", CDec(Cell344.Text))
         End If
 
         Cell346.Text = StrConv(Cell346.Text, VbStrConv.Narrow)
@@ -1477,7 +1477,7 @@ Partial Public Class 徴収金画
                 objTB = Cell346
             End If
         Else
-            Cell346.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell346.Text))
+            Cell346.Text = String.Format("{0:###,###,###,##0}", CDec(Cell346.Text))
         End If
 
         '特別徴収遅延金：金額
@@ -1491,7 +1491,7 @@ Partial Public Class 徴収金画
                 objTB = Cell291
             End If
         Else
-            Cell291.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell291.Text))
+            Cell291.Text = String.Format("{0:###,###,##0}", CDec(Cell291.Text))
         End If
 
         Cell292.Text = StrConv(Cell292.Text, VbStrConv.Narrow)
@@ -1502,7 +1502,7 @@ Partial Public Class 徴収金画
                 objTB = Cell292
             End If
         Else
-            Cell292.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell292.Text))
+            Cell292.Text = String.Format("{0:###,###,##0}", CDec(Cell292.Text))
         End If
 
         Cell293.Text = StrConv(Cell293.Text, VbStrConv.Narrow)
@@ -1513,7 +1513,7 @@ Partial Public Class 徴収金画
                 objTB = Cell293
             End If
         Else
-            Cell293.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell293.Text))
+            Cell293.Text = String.Format("{0:###,###,###,##0}", CDec(Cell293.Text))
         End If
 
         Cell294.Text = StrConv(Cell294.Text, VbStrConv.Narrow)
@@ -1524,7 +1524,7 @@ Partial Public Class 徴収金画
                 objTB = Cell294
             End If
         Else
-            Cell294.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell294.Text))
+            Cell294.Text = String.Format("{0:###,###,###,##0}", CDec(Cell294.Text))
         End If
 
         Cell296.Text = StrConv(Cell296.Text, VbStrConv.Narrow)
@@ -1535,7 +1535,7 @@ Partial Public Class 徴収金画
                 objTB = Cell296
             End If
         Else
-            Cell296.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell296.Text))
+            Cell296.Text = String.Format("{0:###,###,###,##0}", CDec(Cell296.Text))
         End If
 
         '特別徴収金再差押に係る延滞金：金額
@@ -1548,7 +1548,7 @@ Partial Public Class 徴収金画
                 objTB = Cell301
             End If
         Else
-            Cell301.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell301.Text))
+            Cell301.Text = String.Format("{0:###,###,##0}", CDec(Cell301.Text))
         End If
 
         Cell302.Text = StrConv(Cell302.Text, VbStrConv.Narrow)
@@ -1559,7 +1559,7 @@ Partial Public Class 徴収金画
                 objTB = Cell302
             End If
         Else
-            Cell302.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell302.Text))
+            Cell302.Text = String.Format("{0:###,###,##0}", CDec(Cell302.Text))
         End If
 
         Cell303.Text = StrConv(Cell303.Text, VbStrConv.Narrow)
@@ -1570,7 +1570,7 @@ Partial Public Class 徴収金画
                 objTB = Cell303
             End If
         Else
-            Cell303.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell303.Text))
+            Cell303.Text = String.Format("{0:###,###,###,##0}", CDec(Cell303.Text))
         End If
 
         Cell304.Text = StrConv(Cell304.Text, VbStrConv.Narrow)
@@ -1581,7 +1581,7 @@ Partial Public Class 徴収金画
                 objTB = Cell304
             End If
         Else
-            Cell304.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell304.Text))
+            Cell304.Text = String.Format("{0:###,###,###,##0}", CDec(Cell304.Text))
         End If
 
         Cell306.Text = StrConv(Cell306.Text, VbStrConv.Narrow)
@@ -1592,7 +1592,7 @@ Partial Public Class 徴収金画
                 objTB = Cell306
             End If
         Else
-            Cell306.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell306.Text))
+            Cell306.Text = String.Format("{0:###,###,###,##0}", CDec(Cell306.Text))
         End If
 
         '加算金：金額
@@ -1605,7 +1605,7 @@ Partial Public Class 徴収金画
                 objTB = Cell311
             End If
         Else
-            Cell311.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell311.Text))
+            Cell311.Text = String.Format("{0:###,###,##0}", CDec(Cell311.Text))
         End If
 
         Cell312.Text = StrConv(Cell312.Text, VbStrConv.Narrow)
@@ -1616,7 +1616,7 @@ Partial Public Class 徴収金画
                 objTB = Cell312
             End If
         Else
-            Cell312.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell312.Text))
+            Cell312.Text = String.Format("{0:###,###,##0}", CDec(Cell312.Text))
         End If
 
         Cell313.Text = StrConv(Cell313.Text, VbStrConv.Narrow)
@@ -1627,7 +1627,7 @@ Partial Public Class 徴収金画
                 objTB = Cell313
             End If
         Else
-            Cell313.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell313.Text))
+            Cell313.Text = String.Format("{0:###,###,###,##0}", CDec(Cell313.Text))
         End If
 
         Cell314.Text = StrConv(Cell314.Text, VbStrConv.Narrow)
@@ -1638,7 +1638,7 @@ Partial Public Class 徴収金画
                 objTB = Cell314
             End If
         Else
-            Cell314.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell314.Text))
+            Cell314.Text = String.Format("{0:###,###,###,##0}", CDec(Cell314.Text))
         End If
 
         Cell316.Text = StrConv(Cell316.Text, VbStrConv.Narrow)
@@ -1649,7 +1649,7 @@ Partial Public Class 徴収金画
                 objTB = Cell316
             End If
         Else
-            Cell316.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell316.Text))
+            Cell316.Text = String.Format("{0:###,###,###,##0}", CDec(Cell316.Text))
         End If
 
         'EDIT AREA
