@@ -38,7 +38,7 @@ Partial Public Class 療養費画
             ' be parsed again by the later steps and by the UPDATE builder. The format has no
             ' decimal places, so a fraction is rounded off in the shown text, and zero shows as
             ' "0".
-            RK71.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(RK71.Text))
+            RK71.Text = String.Format("{0:###,###,###,##0}", CDec(RK71.Text))
         End If
 
         ' 振療　合計    
@@ -50,7 +50,7 @@ Partial Public Class 療養費画
                 objErr = RK72
             End If
         Else
-            RK72.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(RK72.Text))
+            RK72.Text = String.Format("{0:###,###,###,##0}", CDec(RK72.Text))
         End If
 
         ' 現金給付　合計
@@ -62,7 +62,7 @@ Partial Public Class 療養費画
                 objErr = RK73
             End If
         Else
-            RK73.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(RK73.Text))
+            RK73.Text = String.Format("{0:###,###,###,##0}", CDec(RK73.Text))
         End If
 
         ' 差引額　合計  
@@ -74,7 +74,7 @@ Partial Public Class 療養費画
                 objErr = RK74
             End If
         Else
-            RK74.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(RK74.Text))
+            RK74.Text = String.Format("{0:###,###,###,##0}", CDec(RK74.Text))
         End If
 
         ' ②施術件数
@@ -89,7 +89,7 @@ Partial Public Class 療養費画
                 objErr = Input171
             End If
         Else
-            Input171.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Input171.Text))
+            Input171.Text = String.Format("{0:###,###,###,##0}", CDec(Input171.Text))
         End If
 
         ' 救護額　合計
@@ -101,7 +101,7 @@ Partial Public Class 療養費画
                 objErr = Input172
             End If
         Else
-            Input172.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Input172.Text))
+            Input172.Text = String.Format("{0:###,###,###,##0}", CDec(Input172.Text))
         End If
 
         ' 振療　合計    
@@ -113,7 +113,7 @@ Partial Public Class 療養費画
                 objErr = Input173
             End If
         Else
-            Input173.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Input173.Text))
+            Input173.Text = String.Format("{0:###,###,###,##0}", CDec(Input173.Text))
         End If
 
         ' 現金給付　合計
@@ -125,7 +125,7 @@ Partial Public Class 療養費画
                 objErr = Input174
             End If
         Else
-            Input174.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Input174.Text))
+            Input174.Text = String.Format("{0:###,###,###,##0}", CDec(Input174.Text))
         End If
 
         ' 合計行----------------------------------------------------
