@@ -374,7 +374,7 @@ Public Class 移送費画
         Else
             ' Redisplays the value with thousands separators, e.g. 1234567 becomes "1,234,567".
             ' The format has no decimals, so only the whole-number text reaches the update.
-            IK11.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK11.Text))
+            IK11.Text = String.Format("{0:###,###,###,##0}", CDec(IK11.Text))
         End If
         IK12.Text = StrConv(IK12.Text, vbNarrow)            '全角を半角に変換
         If IsNumeric(IK12.Text) = False Then
@@ -384,7 +384,7 @@ Public Class 移送費画
                 errpos = IK12
             End If
         Else
-            IK12.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK12.Text))
+            IK12.Text = String.Format("{0:###,###,###,##0}", CDec(IK12.Text))
         End If
         IK13.Text = StrConv(IK13.Text, vbNarrow)            '全角を半角に変換
         If IsNumeric(IK13.Text) = False Then
@@ -394,7 +394,7 @@ Public Class 移送費画
                 errpos = IK13
             End If
         Else
-            IK13.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK13.Text))
+            IK13.Text = String.Format("{0:###,###,###,##0}", CDec(IK13.Text))
         End If
         IK14.Text = StrConv(IK14.Text, vbNarrow)            '全角を半角に変換
         If IsNumeric(IK14.Text) = False Then
@@ -404,7 +404,7 @@ Public Class 移送費画
                 errpos = IK14
             End If
         Else
-            IK14.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK14.Text))
+            IK14.Text = String.Format("{0:###,###,###,##0}", CDec(IK14.Text))
         End If
         IK21.Text = StrConv(IK21.Text, vbNarrow)            '全角を半角に変換
         If IsNumeric(IK21.Text) = False Then
@@ -414,7 +414,7 @@ Public Class 移送費画
                 errpos = IK21
             End If
         Else
-            IK21.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK21.Text))
+            IK21.Text = String.Format("{0:###,###,###,##0}", CDec(IK21.Text))
         End If
         IK22.Text = StrConv(IK22.Text, vbNarrow)            '全角を半角に変換
         If IsNumeric(IK22.Text) = False Then
@@ -424,7 +424,7 @@ Public Class 移送費画
                 errpos = IK22
             End If
         Else
-            IK22.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK22.Text))
+            IK22.Text = String.Format("{0:###,###,###,##0}", CDec(IK22.Text))
         End If
         IK23.Text = StrConv(IK23.Text, vbNarrow)            '全角を半角に変換
         If IsNumeric(IK23.Text) = False Then
@@ -434,7 +434,7 @@ Public Class 移送費画
                 errpos = IK23
             End If
         Else
-            IK23.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK23.Text))
+            IK23.Text = String.Format("{0:###,###,###,##0}", CDec(IK23.Text))
         End If
         IK24.Text = StrConv(IK24.Text, vbNarrow)            '全角を半角に変換
         If IsNumeric(IK24.Text) = False Then
@@ -444,7 +444,7 @@ Public Class 移送費画
                 errpos = IK24
             End If
         Else
-            IK24.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK24.Text))
+            IK24.Text = String.Format("{0:###,###,###,##0}", CDec(IK24.Text))
         End If
 
         ' For the whole-population division, IK13 is read-only and takes its value from IK41. The
@@ -458,7 +458,7 @@ Public Class 移送費画
                     errpos = IK41
                 End If
             End If
-            IK13.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(IK41.Text))
+            IK13.Text = String.Format("{0:###,###,###,##0}", CDec(IK41.Text))
         End If
         ' The totals are derived in this order because IK35 reads the IK15 and IK25 text just set.
         ' For example, IK12 1,000, IK13 200 and IK14 50 give IK15 = 750. If IK22 900, IK23 100 and
@@ -510,7 +510,7 @@ Public Class 移送費画
         jSql &= ",IK33 =  " & Decimal.Parse(IK33.Text).ToString
         jSql &= ",IK34 =  " & Decimal.Parse(IK34.Text).ToString
         jSql &= ",IK35 =  " & Decimal.Parse(IK35.Text).ToString
-        jSql &= ",IK41 =  " & Decimal.Parse(IK41.Text).ToString
+        jSql &= ",IK41 =  " & CDec(IK41.Text).ToString
 
         ' Writes the new token and matches only the row still carrying the old one. This is the
         ' check against concurrent edits.
