@@ -40,7 +40,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:00}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:00}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("事業名" + i.ToString("00")), TextBox)
@@ -57,7 +57,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#,###,##0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#,###,##0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("給付割合1" + i.ToString("00")), TextBox)
@@ -69,7 +69,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#0.0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#0.0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("地単被保険者数2" + i.ToString("00")), TextBox)
@@ -81,7 +81,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#,###,##0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#,###,##0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("給付割合2" + i.ToString("00")), TextBox)
@@ -93,7 +93,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#0.0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#0.0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("地単被保険者数3" + i.ToString("00")), TextBox)
@@ -105,7 +105,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#,###,##0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#,###,##0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("給付割合3" + i.ToString("00")), TextBox)
@@ -117,7 +117,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#0.0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#0.0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("地単被保険者数4" + i.ToString("00")), TextBox)
@@ -129,7 +129,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#,###,##0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#,###,##0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("給付割合4" + i.ToString("00")), TextBox)
@@ -141,7 +141,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#0.0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#0.0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("地単被保険者数5" + i.ToString("00")), TextBox)
@@ -153,7 +153,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#,###,##0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#,###,##0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("給付割合5" + i.ToString("00")), TextBox)
@@ -165,7 +165,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:#0.0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:#0.0}", CDec(obj.Text))
             End If
 
             obj = CType(FindControl("現物償還区分" + i.ToString("00")), TextBox)
@@ -177,7 +177,7 @@ Partial Public Class 基本設定
                     err_obj = obj
                 End If
             Else
-                obj.Text = String.Format("{0:0}", Decimal.Parse(obj.Text))
+                obj.Text = String.Format("{0:0}", CDec(obj.Text))
             End If
 
         Next
