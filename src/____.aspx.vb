@@ -464,7 +464,7 @@ Public Class 事業登録
             Else
                 ' The code is padded to at least two digits: "7" becomes "07" and "123" stays
                 ' "123". A fractional entry is rounded by the format, so "3.6" becomes "04".
-                BusinessCode01.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode01.Text))
+                BusinessCode01.Text = String.Format("{0:00}", CDec(BusinessCode01.Text))
             End If
         End If
 
@@ -479,7 +479,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode02
                 End If
             Else
-                BusinessCode02.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode02.Text))
+                BusinessCode02.Text = String.Format("{0:00}", CDec(BusinessCode02.Text))
             End If
         End If
 
@@ -494,7 +494,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode03
                 End If
             Else
-                BusinessCode03.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode03.Text))
+                BusinessCode03.Text = String.Format("{0:00}", CDec(BusinessCode03.Text))
             End If
         End If
 
@@ -509,7 +509,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode04
                 End If
             Else
-                BusinessCode04.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode04.Text))
+                BusinessCode04.Text = String.Format("{0:00}", CDec(BusinessCode04.Text))
             End If
         End If
 
@@ -524,7 +524,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode05
                 End If
             Else
-                BusinessCode05.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode05.Text))
+                BusinessCode05.Text = String.Format("{0:00}", CDec(BusinessCode05.Text))
             End If
         End If
 
@@ -539,7 +539,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode06
                 End If
             Else
-                BusinessCode06.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode06.Text))
+                BusinessCode06.Text = String.Format("{0:00}", CDec(BusinessCode06.Text))
             End If
         End If
 
@@ -554,7 +554,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode07
                 End If
             Else
-                BusinessCode07.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode07.Text))
+                BusinessCode07.Text = String.Format("{0:00}", CDec(BusinessCode07.Text))
             End If
         End If
 
@@ -569,7 +569,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode08
                 End If
             Else
-                BusinessCode08.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode08.Text))
+                BusinessCode08.Text = String.Format("{0:00}", CDec(BusinessCode08.Text))
             End If
         End If
 
@@ -584,7 +584,7 @@ Public Class 事業登録
                     focusctrl = BusinessCode09
                 End If
             Else
-                BusinessCode09.Text = String.Format("{0:00}", Decimal.Parse(BusinessCode09.Text))
+                BusinessCode09.Text = String.Format("{0:00}", CDec(BusinessCode09.Text))
             End If
         End If
 
