@@ -44,7 +44,7 @@ Partial Public Class 高介合算画
             ' so a fraction does not survive in the text. Every later step re-reads this text, so
             ' the fraction is gone from all totals as well. Decimal.Parse accepts the group
             ' separators under the same culture, which lets the sums below read these boxes back.
-            Block2Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block2Input2.Text))
+            Block2Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block2Input2.Text))
         End If
 
         'Block2Input4(合算 課税_給与の給与所得)
@@ -61,7 +61,7 @@ Partial Public Class 高介合算画
                 fCtl = Block2Input4
             End If
         Else
-            Block2Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block2Input4.Text))
+            Block2Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block2Input4.Text))
         End If
 
         'Block2Input5(合算 課税_給与の社会保険料等)
@@ -75,7 +75,7 @@ Partial Public Class 高介合算画
                 fCtl = Block2Input5
             End If
         Else
-            Block2Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block2Input5.Text))
+            Block2Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block2Input5.Text))
         End If
 
         'Block2Input3(合算 課税_給与の専従者給与（控除額）)
@@ -89,7 +89,7 @@ Partial Public Class 高介合算画
                 fCtl = Block2Input3
             End If
         Else
-            Block2Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block2Input3.Text))
+            Block2Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block2Input3.Text))
         End If
 
         'Block2Input6(合算 課税_給与の雑損控除額)
@@ -103,7 +103,7 @@ Partial Public Class 高介合算画
                 fCtl = Block2Input6
             End If
         Else
-            Block2Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block2Input6.Text))
+            Block2Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block2Input6.Text))
         End If
 
         'Block2Input7(合算 課税_給与の生命保険料の控除額)
@@ -117,7 +117,7 @@ Partial Public Class 高介合算画
                 fCtl = Block2Input7
             End If
         Else
-            Block2Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block2Input7.Text))
+            Block2Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block2Input7.Text))
         End If
 
         'Block3Input2(合算 課税_事:収入金額 )
@@ -131,7 +131,7 @@ Partial Public Class 高介合算画
                 fCtl = Block3Input2
             End If
         Else
-            Block3Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block3Input2.Text))
+            Block3Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block3Input2.Text))
         End If
 
         'Block3Input4(合算 課税_事:所得金額)
@@ -145,7 +145,7 @@ Partial Public Class 高介合算画
                 fCtl = Block3Input4
             End If
         Else
-            Block3Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block3Input4.Text))
+            Block3Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block3Input4.Text))
         End If
 
         'Block3Input5(合算 課税_事:社会保険料等)
@@ -159,7 +159,7 @@ Partial Public Class 高介合算画
                 fCtl = Block3Input5
             End If
         Else
-            Block3Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block3Input5.Text))
+            Block3Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block3Input5.Text))
         End If
 
         'Block3Input3(合算 課税_事::専従者給与（控除額))
@@ -173,7 +173,7 @@ Partial Public Class 高介合算画
                 fCtl = Block3Input3
             End If
         Else
-            Block3Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block3Input3.Text))
+            Block3Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block3Input3.Text))
         End If
 
         'Block3Input6(合算 課税_事:雑損控除額)
@@ -187,7 +187,7 @@ Partial Public Class 高介合算画
                 fCtl = Block3Input6
             End If
         Else
-            Block3Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block3Input6.Text))
+            Block3Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block3Input6.Text))
         End If
 
         'Block3Input7(合算 課税_事:生命保険料の控除額)
@@ -201,7 +201,7 @@ Partial Public Class 高介合算画
                 fCtl = Block3Input7
             End If
         Else
-            Block3Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block3Input7.Text))
+            Block3Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block3Input7.Text))
         End If
 
         'Block4Input2(合算 課税_農:収入金額（販売金額）)
@@ -215,7 +215,7 @@ Partial Public Class 高介合算画
                 fCtl = Block4Input2
             End If
         Else
-            Block4Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block4Input2.Text))
+            Block4Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block4Input2.Text))
         End If
 
         'Block4Input4(合算 課税_農:所得金額)
@@ -229,7 +229,7 @@ Partial Public Class 高介合算画
                 fCtl = Block4Input4
             End If
         Else
-            Block4Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block4Input4.Text))
+            Block4Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block4Input4.Text))
         End If
 
         'Block4Input5(合算 課税_農:社会保険料等)
@@ -243,7 +243,7 @@ Partial Public Class 高介合算画
                 fCtl = Block4Input5
             End If
         Else
-            Block4Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block4Input5.Text))
+            Block4Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block4Input5.Text))
         End If
 
         'Block4Input3(合算 課税_農:専従者給与（控除額）)
@@ -257,7 +257,7 @@ Partial Public Class 高介合算画
                 fCtl = Block4Input3
             End If
         Else
-            Block4Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block4Input3.Text))
+            Block4Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block4Input3.Text))
         End If
 
         'Block4Input6(合算 課税_農:雑損控除額)
@@ -271,7 +271,7 @@ Partial Public Class 高介合算画
                 fCtl = Block4Input6
             End If
         Else
-            Block4Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block4Input6.Text))
+            Block4Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block4Input6.Text))
         End If
 
         'Block4Input7(合算 課税_農:生命保険料の控除額)
@@ -285,7 +285,7 @@ Partial Public Class 高介合算画
                 fCtl = Block4Input7
             End If
         Else
-            Block4Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block4Input7.Text))
+            Block4Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block4Input7.Text))
         End If
 
         'Block5Input2(合算 課税_不:収入金額（販売金額))
@@ -299,7 +299,7 @@ Partial Public Class 高介合算画
                 fCtl = Block5Input2
             End If
         Else
-            Block5Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block5Input2.Text))
+            Block5Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block5Input2.Text))
         End If
 
         'Block5Input4(合算 課税_不:所得金額)
@@ -313,7 +313,7 @@ Partial Public Class 高介合算画
                 fCtl = Block5Input4
             End If
         Else
-            Block5Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block5Input4.Text))
+            Block5Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block5Input4.Text))
         End If
 
         'Block5Input5(合算 課税_不:社会保険料等)
@@ -327,7 +327,7 @@ Partial Public Class 高介合算画
                 fCtl = Block5Input5
             End If
         Else
-            Block5Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block5Input5.Text))
+            Block5Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block5Input5.Text))
         End If
 
         'Block5Input3(合算 課税_不:専従者年金（控除額）)
@@ -341,7 +341,7 @@ Partial Public Class 高介合算画
                 fCtl = Block5Input3
             End If
         Else
-            Block5Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block5Input3.Text))
+            Block5Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block5Input3.Text))
         End If
 
         'Block5Input6(合算 課税_不:雑損控除額)
@@ -355,7 +355,7 @@ Partial Public Class 高介合算画
                 fCtl = Block5Input6
             End If
         Else
-            Block5Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block5Input6.Text))
+            Block5Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block5Input6.Text))
         End If
 
         'Block5Input7(合算 課税_不:生命保険料の控除額)
@@ -369,7 +369,7 @@ Partial Public Class 高介合算画
                 fCtl = Block5Input7
             End If
         Else
-            Block5Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block5Input7.Text))
+            Block5Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block5Input7.Text))
         End If
 
         'Block6Input2(合算 課税_雑:収入金額)
@@ -383,7 +383,7 @@ Partial Public Class 高介合算画
                 fCtl = Block6Input2
             End If
         Else
-            Block6Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block6Input2.Text))
+            Block6Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block6Input2.Text))
         End If
 
         'Block6Input4(合算 課税_雑:所得金額)
@@ -397,7 +397,7 @@ Partial Public Class 高介合算画
                 fCtl = Block6Input4
             End If
         Else
-            Block6Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block6Input4.Text))
+            Block6Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block6Input4.Text))
         End If
 
         'Block6Input5(合算 課税_雑:社会保険料等)
@@ -411,7 +411,7 @@ Partial Public Class 高介合算画
                 fCtl = Block6Input5
             End If
         Else
-            Block6Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block6Input5.Text))
+            Block6Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block6Input5.Text))
         End If
 
         'Block6Input3(合算 課税_雑:専従者給与（控除額）)
@@ -425,7 +425,7 @@ Partial Public Class 高介合算画
                 fCtl = Block6Input3
             End If
         Else
-            Block6Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block6Input3.Text))
+            Block6Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block6Input3.Text))
         End If
 
         'Block6Input6(合算 課税_雑:雑損控除額)
@@ -439,7 +439,7 @@ Partial Public Class 高介合算画
                 fCtl = Block6Input6
             End If
         Else
-            Block6Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block6Input6.Text))
+            Block6Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block6Input6.Text))
         End If
 
         'Block6Input7(合算 課税_雑:生命保険料の控除額)
@@ -453,7 +453,7 @@ Partial Public Class 高介合算画
                 fCtl = Block6Input7
             End If
         Else
-            Block6Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block6Input7.Text))
+            Block6Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block6Input7.Text))
         End If
 
         'Block7Input2(合算 課税_営:収入金額（売上金額）)
@@ -467,7 +467,7 @@ Partial Public Class 高介合算画
                 fCtl = Block7Input2
             End If
         Else
-            Block7Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block7Input2.Text))
+            Block7Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block7Input2.Text))
         End If
 
         'Block7Input4(合算 課税_営:所得金額)
@@ -481,7 +481,7 @@ Partial Public Class 高介合算画
                 fCtl = Block7Input4
             End If
         Else
-            Block7Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block7Input4.Text))
+            Block7Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block7Input4.Text))
         End If
 
         'Block7Input5(合算 課税_営:社会保険料等)
@@ -495,7 +495,7 @@ Partial Public Class 高介合算画
                 fCtl = Block7Input5
             End If
         Else
-            Block7Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block7Input5.Text))
+            Block7Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block7Input5.Text))
         End If
 
         'Block7Input3(合算 課税_営:専従者給与)
@@ -509,7 +509,7 @@ Partial Public Class 高介合算画
                 fCtl = Block7Input3
             End If
         Else
-            Block7Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block7Input3.Text))
+            Block7Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block7Input3.Text))
         End If
 
         'Block7Input6(合算 課税_営:雑損控除額)
@@ -523,7 +523,7 @@ Partial Public Class 高介合算画
                 fCtl = Block7Input6
             End If
         Else
-            Block7Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block7Input6.Text))
+            Block7Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block7Input6.Text))
         End If
 
         'Block7Input7(合算 課税_営:生命保険料の控除額)
@@ -537,7 +537,7 @@ Partial Public Class 高介合算画
                 fCtl = Block7Input7
             End If
         Else
-            Block7Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block7Input7.Text))
+            Block7Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block7Input7.Text))
         End If
 
         'Block8Input2(合算 課税_山:収入金額（売上金額）)
@@ -551,7 +551,7 @@ Partial Public Class 高介合算画
                 fCtl = Block8Input2
             End If
         Else
-            Block8Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block8Input2.Text))
+            Block8Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block8Input2.Text))
         End If
 
         'Block8Input4(合算 課税_山:所得金額)
@@ -565,7 +565,7 @@ Partial Public Class 高介合算画
                 fCtl = Block8Input4
             End If
         Else
-            Block8Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block8Input4.Text))
+            Block8Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block8Input4.Text))
         End If
 
         'Block8Input5(合算 課税_山:社会保険料等)
@@ -579,7 +579,7 @@ Partial Public Class 高介合算画
                 fCtl = Block8Input5
             End If
         Else
-            Block8Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block8Input5.Text))
+            Block8Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block8Input5.Text))
         End If
 
         'Block8Input3(合算 課税_山:専従者給与（控除額）)
@@ -593,7 +593,7 @@ Partial Public Class 高介合算画
                 fCtl = Block8Input3
             End If
         Else
-            Block8Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block8Input3.Text))
+            Block8Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block8Input3.Text))
         End If
 
         'Block8Input6(合算 課税_山:雑損控除額)
@@ -607,7 +607,7 @@ Partial Public Class 高介合算画
                 fCtl = Block8Input6
             End If
         Else
-            Block8Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block8Input6.Text))
+            Block8Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block8Input6.Text))
         End If
 
         'Block8Input7(合算 課税_山:生命保険料の控除額)
@@ -621,7 +621,7 @@ Partial Public Class 高介合算画
                 fCtl = Block8Input7
             End If
         Else
-            Block8Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block8Input7.Text))
+            Block8Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block8Input7.Text))
         End If
 
         'Block9Input2(合算 課税_給他:収入金額（売上金額）)
@@ -635,7 +635,7 @@ Partial Public Class 高介合算画
                 fCtl = Block9Input2
             End If
         Else
-            Block9Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block9Input2.Text))
+            Block9Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block9Input2.Text))
         End If
 
         'Block9Input4(合算 課税_給他:所得金額)
@@ -649,7 +649,7 @@ Partial Public Class 高介合算画
                 fCtl = Block9Input4
             End If
         Else
-            Block9Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block9Input4.Text))
+            Block9Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block9Input4.Text))
         End If
 
         'Block9Input5(合算 課税_給他:社会保険料等)
@@ -663,7 +663,7 @@ Partial Public Class 高介合算画
                 fCtl = Block9Input5
             End If
         Else
-            Block9Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block9Input5.Text))
+            Block9Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block9Input5.Text))
         End If
 
         'Block9Input3(合算 課税_給他:専従者給与（控除額）)
@@ -677,7 +677,7 @@ Partial Public Class 高介合算画
                 fCtl = Block9Input3
             End If
         Else
-            Block9Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block9Input3.Text))
+            Block9Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block9Input3.Text))
         End If
 
         'Block9Input6(合算 課税_給他:雑損控除額)
@@ -691,7 +691,7 @@ Partial Public Class 高介合算画
                 fCtl = Block9Input6
             End If
         Else
-            Block9Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block9Input6.Text))
+            Block9Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block9Input6.Text))
         End If
 
         'Block9Input7(合算 課税_給他:生命保険料の控除額)
@@ -705,7 +705,7 @@ Partial Public Class 高介合算画
                 fCtl = Block9Input7
             End If
         Else
-            Block9Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block9Input7.Text))
+            Block9Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block9Input7.Text))
         End If
         'Block10Input2(合算 課税_他:収入金額（売上金額）)
         Block10Input2.Text = StrConv(Block10Input2.Text, vbNarrow)
@@ -718,7 +718,7 @@ Partial Public Class 高介合算画
                 fCtl = Block10Input2
             End If
         Else
-            Block10Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block10Input2.Text))
+            Block10Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block10Input2.Text))
         End If
 
         'Block10Input4(合算 課税_他:所得金額)
@@ -732,7 +732,7 @@ Partial Public Class 高介合算画
                 fCtl = Block10Input4
             End If
         Else
-            Block10Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block10Input4.Text))
+            Block10Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block10Input4.Text))
         End If
 
         'Block10Input5(合算 課税_他:社会保険料等)
@@ -746,7 +746,7 @@ Partial Public Class 高介合算画
                 fCtl = Block10Input5
             End If
         Else
-            Block10Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block10Input5.Text))
+            Block10Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block10Input5.Text))
         End If
 
         'Block10Input3(合算 課税_他:専従者給与（控除額）)
@@ -760,7 +760,7 @@ Partial Public Class 高介合算画
                 fCtl = Block10Input3
             End If
         Else
-            Block10Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block10Input3.Text))
+            Block10Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block10Input3.Text))
         End If
 
         'Block10Input6(合算 課税_他:雑損控除額)
@@ -774,7 +774,7 @@ Partial Public Class 高介合算画
                 fCtl = Block10Input6
             End If
         Else
-            Block10Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block10Input6.Text))
+            Block10Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block10Input6.Text))
         End If
 
         'Block10Input7(合算 課税_他:生命保険料の控除額)
@@ -788,7 +788,7 @@ Partial Public Class 高介合算画
                 fCtl = Block10Input7
             End If
         Else
-            Block10Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block10Input7.Text))
+            Block10Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block10Input7.Text))
         End If
 
         'Block12Input2(合算 課税_先:収入金額)
@@ -804,7 +804,7 @@ Partial Public Class 高介合算画
                 fCtl = Block12Input2
             End If
         Else
-            Block12Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block12Input2.Text))
+            Block12Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block12Input2.Text))
         End If
 
         'Block12Input4(合算 課税_先:所得金額)
@@ -818,7 +818,7 @@ Partial Public Class 高介合算画
                 fCtl = Block12Input4
             End If
         Else
-            Block12Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block12Input4.Text))
+            Block12Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block12Input4.Text))
         End If
 
         'Block12Input5(合算 課税_先:社会保険料等)
@@ -832,7 +832,7 @@ Partial Public Class 高介合算画
                 fCtl = Block12Input5
             End If
         Else
-            Block12Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block12Input5.Text))
+            Block12Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block12Input5.Text))
         End If
 
         'Block12Input3(合算 課税_先:専従者給与（控除額）)
@@ -846,7 +846,7 @@ Partial Public Class 高介合算画
                 fCtl = Block12Input3
             End If
         Else
-            Block12Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block12Input3.Text))
+            Block12Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block12Input3.Text))
         End If
 
         'Block12Input6(合算 課税_先:雑損控除額)
@@ -860,7 +860,7 @@ Partial Public Class 高介合算画
                 fCtl = Block12Input6
             End If
         Else
-            Block12Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block12Input6.Text))
+            Block12Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block12Input6.Text))
         End If
 
         'Block12Input7(合算 課税_先:生命保険料の控除額)
@@ -874,7 +874,7 @@ Partial Public Class 高介合算画
                 fCtl = Block12Input7
             End If
         Else
-            Block12Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block12Input7.Text))
+            Block12Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block12Input7.Text))
         End If
 
         'Block13Input2(合算 課税_営車:収入金額)
@@ -888,7 +888,7 @@ Partial Public Class 高介合算画
                 fCtl = Block13Input2
             End If
         Else
-            Block13Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block13Input2.Text))
+            Block13Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block13Input2.Text))
         End If
 
         'Block13Input4(合算 課税_営車:所得金額)
@@ -902,7 +902,7 @@ Partial Public Class 高介合算画
                 fCtl = Block13Input4
             End If
         Else
-            Block13Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block13Input4.Text))
+            Block13Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block13Input4.Text))
         End If
 
         'Block13Input5(合算 課税_営車:社会保険料等)
@@ -916,7 +916,7 @@ Partial Public Class 高介合算画
                 fCtl = Block13Input5
             End If
         Else
-            Block13Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block13Input5.Text))
+            Block13Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block13Input5.Text))
         End If
 
         'Block13Input3(合算 課税_営車:専従者給与（控除額）)
@@ -930,7 +930,7 @@ Partial Public Class 高介合算画
                 fCtl = Block13Input3
             End If
         Else
-            Block13Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block13Input3.Text))
+            Block13Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block13Input3.Text))
         End If
 
         'Block13Input6(合算 課税_営車:雑損控除額)
@@ -944,7 +944,7 @@ Partial Public Class 高介合算画
                 fCtl = Block13Input6
             End If
         Else
-            Block13Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block13Input6.Text))
+            Block13Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block13Input6.Text))
         End If
 
         'Block13Input7(合算 課税_営車:生命保険料の控除額)
@@ -958,7 +958,7 @@ Partial Public Class 高介合算画
                 fCtl = Block13Input7
             End If
         Else
-            Block13Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block13Input7.Text))
+            Block13Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block13Input7.Text))
         End If
 
         'Block14Input2(合算 課税_株:収入金額)
@@ -972,7 +972,7 @@ Partial Public Class 高介合算画
                 fCtl = Block14Input2
             End If
         Else
-            Block14Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block14Input2.Text))
+            Block14Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block14Input2.Text))
         End If
 
         'Block14Input4(合算 課税_株:所得金額)
@@ -986,7 +986,7 @@ Partial Public Class 高介合算画
                 fCtl = Block14Input4
             End If
         Else
-            Block14Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block14Input4.Text))
+            Block14Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block14Input4.Text))
         End If
 
         'Block14Input5(合算 課税_株:社会保険料等)
@@ -1000,7 +1000,7 @@ Partial Public Class 高介合算画
                 fCtl = Block14Input5
             End If
         Else
-            Block14Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block14Input5.Text))
+            Block14Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block14Input5.Text))
         End If
 
         'Block14Input3(合算 課税_株:専従者給与（控除額）)
@@ -1014,7 +1014,7 @@ Partial Public Class 高介合算画
                 fCtl = Block14Input3
             End If
         Else
-            Block14Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block14Input3.Text))
+            Block14Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block14Input3.Text))
         End If
 
         'Block14Input6(合算 課税_株:雑損控除額)
@@ -1028,7 +1028,7 @@ Partial Public Class 高介合算画
                 fCtl = Block14Input6
             End If
         Else
-            Block14Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block14Input6.Text))
+            Block14Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block14Input6.Text))
         End If
 
         'Block14Input7(合算 課税_株:生命保険料の控除額)
@@ -1042,7 +1042,7 @@ Partial Public Class 高介合算画
                 fCtl = Block14Input7
             End If
         Else
-            Block14Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block14Input7.Text))
+            Block14Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block14Input7.Text))
         End If
 
         'Block15Input2(合算 所得:給与)
@@ -1060,7 +1060,7 @@ Partial Public Class 高介合算画
                 fCtl = Block15Input2
             End If
         Else
-            Block15Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block15Input2.Text))
+            Block15Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Block15Input2.Text))
         End If
 
         'Block15Input4(合算 所得:社会保険料)
@@ -1074,7 +1074,7 @@ Partial Public Class 高介合算画
                 fCtl = Block15Input4
             End If
         Else
-            Block15Input4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block15Input4.Text))
+            Block15Input4.Text = String.Format("{0:###,###,###,##0}", CDec(Block15Input4.Text))
         End If
 
         'Block15Input5(合算 所得:雑損控除額)
@@ -1088,7 +1088,7 @@ Partial Public Class 高介合算画
                 fCtl = Block15Input5
             End If
         Else
-            Block15Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block15Input5.Text))
+            Block15Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Block15Input5.Text))
         End If
 
         'Block15Input3(合算 所得:生命保険料の控除額)
@@ -1102,7 +1102,7 @@ Partial Public Class 高介合算画
                 fCtl = Block15Input3
             End If
         Else
-            Block15Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block15Input3.Text))
+            Block15Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Block15Input3.Text))
         End If
 
         'Block15Input6(合算 所得:給与)
@@ -1116,7 +1116,7 @@ Partial Public Class 高介合算画
                 fCtl = Block15Input6
             End If
         Else
-            Block15Input6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block15Input6.Text))
+            Block15Input6.Text = String.Format("{0:###,###,###,##0}", CDec(Block15Input6.Text))
         End If
 
         'Block15Input7(合算 所得:所得金額)
@@ -1130,7 +1130,7 @@ Partial Public Class 高介合算画
                 fCtl = Block15Input7
             End If
         Else
-            Block15Input7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Block15Input7.Text))
+            Block15Input7.Text = String.Format("{0:###,###,###,##0}", CDec(Block15Input7.Text))
         End If
 
         '***給与*********************************************************************
