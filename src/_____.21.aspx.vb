@@ -36,7 +36,7 @@ Partial Public Class 高額療養画
             ' rounded away here and every total below works in whole units. For example, 12.5 is
             ' stored as "13". String.Format and Decimal.Parse both use the current culture, so the
             ' group separator written here is the one accepted when the text is read back.
-            Group2Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Value2.Text))
+            Group2Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value2.Text))
         End If
         ' Each block repeats the same three steps for one box: narrow, test, then zero or
         ' reformat. A new input box needs its own block before the calculations, or its raw text
@@ -46,35 +46,35 @@ Partial Public Class 高額療養画
             Group2Value4.Text = 0
             If fs = False Then fs = True : ff = Group2Value4
         Else
-            Group2Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Value4.Text))
+            Group2Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value4.Text))
         End If
         Group2Value5.Text = StrConv(Group2Value5.Text, vbNarrow)
         If IsNumeric(Group2Value5.Text) = False Then
             Group2Value5.Text = 0
             If fs = False Then fs = True : ff = Group2Value5
         Else
-            Group2Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Value5.Text))
+            Group2Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value5.Text))
         End If
         Group2Value3.Text = StrConv(Group2Value3.Text, vbNarrow)
         If IsNumeric(Group2Value3.Text) = False Then
             Group2Value3.Text = 0
             If fs = False Then fs = True : ff = Group2Value3
         Else
-            Group2Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Value3.Text))
+            Group2Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value3.Text))
         End If
         Group2Value6.Text = StrConv(Group2Value6.Text, vbNarrow)
         If IsNumeric(Group2Value6.Text) = False Then
             Group2Value6.Text = 0
             If fs = False Then fs = True : ff = Group2Value6
         Else
-            Group2Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Value6.Text))
+            Group2Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value6.Text))
         End If
         Group2Value7.Text = StrConv(Group2Value7.Text, vbNarrow)
         If IsNumeric(Group2Value7.Text) = False Then
             Group2Value7.Text = 0
             If fs = False Then fs = True : ff = Group2Value7
         Else
-            Group2Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Value7.Text))
+            Group2Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value7.Text))
         End If
 
         ' The Group2 to Group8 rows, AmountBox92 to 97 and AmountBox102 to 107 are the nine rows
@@ -85,42 +85,42 @@ Partial Public Class 高額療養画
             Group3Value2.Text = 0
             If fs = False Then fs = True : ff = Group3Value2
         Else
-            Group3Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Value2.Text))
+            Group3Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value2.Text))
         End If
         Group3Value4.Text = StrConv(Group3Value4.Text, vbNarrow)
         If IsNumeric(Group3Value4.Text) = False Then
             Group3Value4.Text = 0
             If fs = False Then fs = True : ff = Group3Value4
         Else
-            Group3Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Value4.Text))
+            Group3Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value4.Text))
         End If
         Group3Value5.Text = StrConv(Group3Value5.Text, vbNarrow)
         If IsNumeric(Group3Value5.Text) = False Then
             Group3Value5.Text = 0
             If fs = False Then fs = True : ff = Group3Value5
         Else
-            Group3Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Value5.Text))
+            Group3Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value5.Text))
         End If
         Group3Value3.Text = StrConv(Group3Value3.Text, vbNarrow)
         If IsNumeric(Group3Value3.Text) = False Then
             Group3Value3.Text = 0
             If fs = False Then fs = True : ff = Group3Value3
         Else
-            Group3Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Value3.Text))
+            Group3Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value3.Text))
         End If
         Group3Value6.Text = StrConv(Group3Value6.Text, vbNarrow)
         If IsNumeric(Group3Value6.Text) = False Then
             Group3Value6.Text = 0
             If fs = False Then fs = True : ff = Group3Value6
         Else
-            Group3Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Value6.Text))
+            Group3Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value6.Text))
         End If
         Group3Value7.Text = StrConv(Group3Value7.Text, vbNarrow)
         If IsNumeric(Group3Value7.Text) = False Then
             Group3Value7.Text = 0
             If fs = False Then fs = True : ff = Group3Value7
         Else
-            Group3Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Value7.Text))
+            Group3Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value7.Text))
         End If
 
         Group4Value2.Text = StrConv(Group4Value2.Text, vbNarrow)
@@ -128,42 +128,42 @@ Partial Public Class 高額療養画
             Group4Value2.Text = 0
             If fs = False Then fs = True : ff = Group4Value2
         Else
-            Group4Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group4Value2.Text))
+            Group4Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value2.Text))
         End If
         Group4Value4.Text = StrConv(Group4Value4.Text, vbNarrow)
         If IsNumeric(Group4Value4.Text) = False Then
             Group4Value4.Text = 0
             If fs = False Then fs = True : ff = Group4Value4
         Else
-            Group4Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group4Value4.Text))
+            Group4Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value4.Text))
         End If
         Group4Value5.Text = StrConv(Group4Value5.Text, vbNarrow)
         If IsNumeric(Group4Value5.Text) = False Then
             Group4Value5.Text = 0
             If fs = False Then fs = True : ff = Group4Value5
         Else
-            Group4Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group4Value5.Text))
+            Group4Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value5.Text))
         End If
         Group4Value3.Text = StrConv(Group4Value3.Text, vbNarrow)
         If IsNumeric(Group4Value3.Text) = False Then
             Group4Value3.Text = 0
             If fs = False Then fs = True : ff = Group4Value3
         Else
-            Group4Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group4Value3.Text))
+            Group4Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value3.Text))
         End If
         Group4Value6.Text = StrConv(Group4Value6.Text, vbNarrow)
         If IsNumeric(Group4Value6.Text) = False Then
             Group4Value6.Text = 0
             If fs = False Then fs = True : ff = Group4Value6
         Else
-            Group4Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group4Value6.Text))
+            Group4Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value6.Text))
         End If
         Group4Value7.Text = StrConv(Group4Value7.Text, vbNarrow)
         If IsNumeric(Group4Value7.Text) = False Then
             Group4Value7.Text = 0
             If fs = False Then fs = True : ff = Group4Value7
         Else
-            Group4Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group4Value7.Text))
+            Group4Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value7.Text))
         End If
 
         Group5Value2.Text = StrConv(Group5Value2.Text, vbNarrow)
@@ -171,42 +171,42 @@ Partial Public Class 高額療養画
             Group5Value2.Text = 0
             If fs = False Then fs = True : ff = Group5Value2
         Else
-            Group5Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Value2.Text))
+            Group5Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value2.Text))
         End If
         Group5Value4.Text = StrConv(Group5Value4.Text, vbNarrow)
         If IsNumeric(Group5Value4.Text) = False Then
             Group5Value4.Text = 0
             If fs = False Then fs = True : ff = Group5Value4
         Else
-            Group5Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Value4.Text))
+            Group5Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value4.Text))
         End If
         Group5Value5.Text = StrConv(Group5Value5.Text, vbNarrow)
         If IsNumeric(Group5Value5.Text) = False Then
             Group5Value5.Text = 0
             If fs = False Then fs = True : ff = Group5Value5
         Else
-            Group5Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Value5.Text))
+            Group5Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value5.Text))
         End If
         Group5Value3.Text = StrConv(Group5Value3.Text, vbNarrow)
         If IsNumeric(Group5Value3.Text) = False Then
             Group5Value3.Text = 0
             If fs = False Then fs = True : ff = Group5Value3
         Else
-            Group5Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Value3.Text))
+            Group5Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value3.Text))
         End If
         Group5Value6.Text = StrConv(Group5Value6.Text, vbNarrow)
         If IsNumeric(Group5Value6.Text) = False Then
             Group5Value6.Text = 0
             If fs = False Then fs = True : ff = Group5Value6
         Else
-            Group5Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Value6.Text))
+            Group5Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value6.Text))
         End If
         Group5Value7.Text = StrConv(Group5Value7.Text, vbNarrow)
         If IsNumeric(Group5Value7.Text) = False Then
             Group5Value7.Text = 0
             If fs = False Then fs = True : ff = Group5Value7
         Else
-            Group5Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Value7.Text))
+            Group5Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value7.Text))
         End If
 
         Group6Value2.Text = StrConv(Group6Value2.Text, vbNarrow)
@@ -214,42 +214,42 @@ Partial Public Class 高額療養画
             Group6Value2.Text = 0
             If fs = False Then fs = True : ff = Group6Value2
         Else
-            Group6Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group6Value2.Text))
+            Group6Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value2.Text))
         End If
         Group6Value4.Text = StrConv(Group6Value4.Text, vbNarrow)
         If IsNumeric(Group6Value4.Text) = False Then
             Group6Value4.Text = 0
             If fs = False Then fs = True : ff = Group6Value4
         Else
-            Group6Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group6Value4.Text))
+            Group6Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value4.Text))
         End If
         Group6Value5.Text = StrConv(Group6Value5.Text, vbNarrow)
         If IsNumeric(Group6Value5.Text) = False Then
             Group6Value5.Text = 0
             If fs = False Then fs = True : ff = Group6Value5
         Else
-            Group6Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group6Value5.Text))
+            Group6Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value5.Text))
         End If
         Group6Value3.Text = StrConv(Group6Value3.Text, vbNarrow)
         If IsNumeric(Group6Value3.Text) = False Then
             Group6Value3.Text = 0
             If fs = False Then fs = True : ff = Group6Value3
         Else
-            Group6Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group6Value3.Text))
+            Group6Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value3.Text))
         End If
         Group6Value6.Text = StrConv(Group6Value6.Text, vbNarrow)
         If IsNumeric(Group6Value6.Text) = False Then
             Group6Value6.Text = 0
             If fs = False Then fs = True : ff = Group6Value6
         Else
-            Group6Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group6Value6.Text))
+            Group6Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value6.Text))
         End If
         Group6Value7.Text = StrConv(Group6Value7.Text, vbNarrow)
         If IsNumeric(Group6Value7.Text) = False Then
             Group6Value7.Text = 0
             If fs = False Then fs = True : ff = Group6Value7
         Else
-            Group6Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group6Value7.Text))
+            Group6Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value7.Text))
         End If
 
         Group7Value2.Text = StrConv(Group7Value2.Text, vbNarrow)
@@ -257,42 +257,42 @@ Partial Public Class 高額療養画
             Group7Value2.Text = 0
             If fs = False Then fs = True : ff = Group7Value2
         Else
-            Group7Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group7Value2.Text))
+            Group7Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value2.Text))
         End If
         Group7Value4.Text = StrConv(Group7Value4.Text, vbNarrow)
         If IsNumeric(Group7Value4.Text) = False Then
             Group7Value4.Text = 0
             If fs = False Then fs = True : ff = Group7Value4
         Else
-            Group7Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group7Value4.Text))
+            Group7Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value4.Text))
         End If
         Group7Value5.Text = StrConv(Group7Value5.Text, vbNarrow)
         If IsNumeric(Group7Value5.Text) = False Then
             Group7Value5.Text = 0
             If fs = False Then fs = True : ff = Group7Value5
         Else
-            Group7Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group7Value5.Text))
+            Group7Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value5.Text))
         End If
         Group7Value3.Text = StrConv(Group7Value3.Text, vbNarrow)
         If IsNumeric(Group7Value3.Text) = False Then
             Group7Value3.Text = 0
             If fs = False Then fs = True : ff = Group7Value3
         Else
-            Group7Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group7Value3.Text))
+            Group7Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value3.Text))
         End If
         Group7Value6.Text = StrConv(Group7Value6.Text, vbNarrow)
         If IsNumeric(Group7Value6.Text) = False Then
             Group7Value6.Text = 0
             If fs = False Then fs = True : ff = Group7Value6
         Else
-            Group7Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group7Value6.Text))
+            Group7Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value6.Text))
         End If
         Group7Value7.Text = StrConv(Group7Value7.Text, vbNarrow)
         If IsNumeric(Group7Value7.Text) = False Then
             Group7Value7.Text = 0
             If fs = False Then fs = True : ff = Group7Value7
         Else
-            Group7Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group7Value7.Text))
+            Group7Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value7.Text))
         End If
 
         Group8Value2.Text = StrConv(Group8Value2.Text, vbNarrow)
@@ -300,42 +300,42 @@ Partial Public Class 高額療養画
             Group8Value2.Text = 0
             If fs = False Then fs = True : ff = Group8Value2
         Else
-            Group8Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group8Value2.Text))
+            Group8Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value2.Text))
         End If
         Group8Value4.Text = StrConv(Group8Value4.Text, vbNarrow)
         If IsNumeric(Group8Value4.Text) = False Then
             Group8Value4.Text = 0
             If fs = False Then fs = True : ff = Group8Value4
         Else
-            Group8Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group8Value4.Text))
+            Group8Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value4.Text))
         End If
         Group8Value5.Text = StrConv(Group8Value5.Text, vbNarrow)
         If IsNumeric(Group8Value5.Text) = False Then
             Group8Value5.Text = 0
             If fs = False Then fs = True : ff = Group8Value5
         Else
-            Group8Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group8Value5.Text))
+            Group8Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value5.Text))
         End If
         Group8Value3.Text = StrConv(Group8Value3.Text, vbNarrow)
         If IsNumeric(Group8Value3.Text) = False Then
             Group8Value3.Text = 0
             If fs = False Then fs = True : ff = Group8Value3
         Else
-            Group8Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group8Value3.Text))
+            Group8Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value3.Text))
         End If
         Group8Value6.Text = StrConv(Group8Value6.Text, vbNarrow)
         If IsNumeric(Group8Value6.Text) = False Then
             Group8Value6.Text = 0
             If fs = False Then fs = True : ff = Group8Value6
         Else
-            Group8Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group8Value6.Text))
+            Group8Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value6.Text))
         End If
         Group8Value7.Text = StrConv(Group8Value7.Text, vbNarrow)
         If IsNumeric(Group8Value7.Text) = False Then
             Group8Value7.Text = 0
             If fs = False Then fs = True : ff = Group8Value7
         Else
-            Group8Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group8Value7.Text))
+            Group8Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value7.Text))
         End If
 
         ' AmountBox9x and AmountBox10x follow the same column numbering as the Group rows. The
@@ -345,42 +345,42 @@ Partial Public Class 高額療養画
             AmountBox92.Text = 0
             If fs = False Then fs = True : ff = AmountBox92
         Else
-            AmountBox92.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox92.Text))
+            AmountBox92.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox92.Text))
         End If
         AmountBox94.Text = StrConv(AmountBox94.Text, vbNarrow)
         If IsNumeric(AmountBox94.Text) = False Then
             AmountBox94.Text = 0
             If fs = False Then fs = True : ff = AmountBox94
         Else
-            AmountBox94.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox94.Text))
+            AmountBox94.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox94.Text))
         End If
         AmountBox95.Text = StrConv(AmountBox95.Text, vbNarrow)
         If IsNumeric(AmountBox95.Text) = False Then
             AmountBox95.Text = 0
             If fs = False Then fs = True : ff = AmountBox95
         Else
-            AmountBox95.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox95.Text))
+            AmountBox95.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox95.Text))
         End If
         AmountBox93.Text = StrConv(AmountBox93.Text, vbNarrow)
         If IsNumeric(AmountBox93.Text) = False Then
             AmountBox93.Text = 0
             If fs = False Then fs = True : ff = AmountBox93
         Else
-            AmountBox93.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox93.Text))
+            AmountBox93.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox93.Text))
         End If
         AmountBox96.Text = StrConv(AmountBox96.Text, vbNarrow)
         If IsNumeric(AmountBox96.Text) = False Then
             AmountBox96.Text = 0
             If fs = False Then fs = True : ff = AmountBox96
         Else
-            AmountBox96.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox96.Text))
+            AmountBox96.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox96.Text))
         End If
         AmountBox97.Text = StrConv(AmountBox97.Text, vbNarrow)
         If IsNumeric(AmountBox97.Text) = False Then
             AmountBox97.Text = 0
             If fs = False Then fs = True : ff = AmountBox97
         Else
-            AmountBox97.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox97.Text))
+            AmountBox97.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox97.Text))
         End If
 
         AmountBox102.Text = StrConv(AmountBox102.Text, vbNarrow)
@@ -388,42 +388,42 @@ Partial Public Class 高額療養画
             AmountBox102.Text = 0
             If fs = False Then fs = True : ff = AmountBox102
         Else
-            AmountBox102.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox102.Text))
+            AmountBox102.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox102.Text))
         End If
         AmountBox104.Text = StrConv(AmountBox104.Text, vbNarrow)
         If IsNumeric(AmountBox104.Text) = False Then
             AmountBox104.Text = 0
             If fs = False Then fs = True : ff = AmountBox104
         Else
-            AmountBox104.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox104.Text))
+            AmountBox104.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox104.Text))
         End If
         AmountBox105.Text = StrConv(AmountBox105.Text, vbNarrow)
         If IsNumeric(AmountBox105.Text) = False Then
             AmountBox105.Text = 0
             If fs = False Then fs = True : ff = AmountBox105
         Else
-            AmountBox105.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox105.Text))
+            AmountBox105.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox105.Text))
         End If
         AmountBox103.Text = StrConv(AmountBox103.Text, vbNarrow)
         If IsNumeric(AmountBox103.Text) = False Then
             AmountBox103.Text = 0
             If fs = False Then fs = True : ff = AmountBox103
         Else
-            AmountBox103.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox103.Text))
+            AmountBox103.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox103.Text))
         End If
         AmountBox106.Text = StrConv(AmountBox106.Text, vbNarrow)
         If IsNumeric(AmountBox106.Text) = False Then
             AmountBox106.Text = 0
             If fs = False Then fs = True : ff = AmountBox106
         Else
-            AmountBox106.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox106.Text))
+            AmountBox106.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox106.Text))
         End If
         AmountBox107.Text = StrConv(AmountBox107.Text, vbNarrow)
         If IsNumeric(AmountBox107.Text) = False Then
             AmountBox107.Text = 0
             If fs = False Then fs = True : ff = AmountBox107
         Else
-            AmountBox107.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox107.Text))
+            AmountBox107.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox107.Text))
         End If
 
         '現物給付外来-訪問看護療養費入力
@@ -434,42 +434,42 @@ Partial Public Class 高額療養画
             AmountBox122.Text = 0
             If fs = False Then fs = True : ff = AmountBox122
         Else
-            AmountBox122.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox122.Text))
+            AmountBox122.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox122.Text))
         End If
         AmountBox124.Text = StrConv(AmountBox124.Text, vbNarrow)
         If IsNumeric(AmountBox124.Text) = False Then
             AmountBox124.Text = 0
             If fs = False Then fs = True : ff = AmountBox124
         Else
-            AmountBox124.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox124.Text))
+            AmountBox124.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox124.Text))
         End If
         AmountBox125.Text = StrConv(AmountBox125.Text, vbNarrow)
         If IsNumeric(AmountBox125.Text) = False Then
             AmountBox125.Text = 0
             If fs = False Then fs = True : ff = AmountBox125
         Else
-            AmountBox125.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox125.Text))
+            AmountBox125.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox125.Text))
         End If
         AmountBox123.Text = StrConv(AmountBox123.Text, vbNarrow)
         If IsNumeric(AmountBox123.Text) = False Then
             AmountBox123.Text = 0
             If fs = False Then fs = True : ff = AmountBox123
         Else
-            AmountBox123.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox123.Text))
+            AmountBox123.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox123.Text))
         End If
         AmountBox126.Text = StrConv(AmountBox126.Text, vbNarrow)
         If IsNumeric(AmountBox126.Text) = False Then
             AmountBox126.Text = 0
             If fs = False Then fs = True : ff = AmountBox126
         Else
-            AmountBox126.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox126.Text))
+            AmountBox126.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox126.Text))
         End If
         AmountBox127.Text = StrConv(AmountBox127.Text, vbNarrow)
         If IsNumeric(AmountBox127.Text) = False Then
             AmountBox127.Text = 0
             If fs = False Then fs = True : ff = AmountBox127
         Else
-            AmountBox127.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(AmountBox127.Text))
+            AmountBox127.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox127.Text))
         End If
 
         Group13Value2.Text = StrConv(Group13Value2.Text, vbNarrow)
@@ -477,42 +477,42 @@ Partial Public Class 高額療養画
             Group13Value2.Text = 0
             If fs = False Then fs = True : ff = Group13Value2
         Else
-            Group13Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group13Value2.Text))
+            Group13Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value2.Text))
         End If
         Group13Value4.Text = StrConv(Group13Value4.Text, vbNarrow)
         If IsNumeric(Group13Value4.Text) = False Then
             Group13Value4.Text = 0
             If fs = False Then fs = True : ff = Group13Value4
         Else
-            Group13Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group13Value4.Text))
+            Group13Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value4.Text))
         End If
         Group13Value5.Text = StrConv(Group13Value5.Text, vbNarrow)
         If IsNumeric(Group13Value5.Text) = False Then
             Group13Value5.Text = 0
             If fs = False Then fs = True : ff = Group13Value5
         Else
-            Group13Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group13Value5.Text))
+            Group13Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value5.Text))
         End If
         Group13Value3.Text = StrConv(Group13Value3.Text, vbNarrow)
         If IsNumeric(Group13Value3.Text) = False Then
             Group13Value3.Text = 0
             If fs = False Then fs = True : ff = Group13Value3
         Else
-            Group13Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group13Value3.Text))
+            Group13Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value3.Text))
         End If
         Group13Value6.Text = StrConv(Group13Value6.Text, vbNarrow)
         If IsNumeric(Group13Value6.Text) = False Then
             Group13Value6.Text = 0
             If fs = False Then fs = True : ff = Group13Value6
         Else
-            Group13Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group13Value6.Text))
+            Group13Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value6.Text))
         End If
         Group13Value7.Text = StrConv(Group13Value7.Text, vbNarrow)
         If IsNumeric(Group13Value7.Text) = False Then
             Group13Value7.Text = 0
             If fs = False Then fs = True : ff = Group13Value7
         Else
-            Group13Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group13Value7.Text))
+            Group13Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value7.Text))
         End If
 
         Group14Value2.Text = StrConv(Group14Value2.Text, vbNarrow)
@@ -520,42 +520,42 @@ Partial Public Class 高額療養画
             Group14Value2.Text = 0
             If fs = False Then fs = True : ff = Group14Value2
         Else
-            Group14Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group14Value2.Text))
+            Group14Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value2.Text))
         End If
         Group14Value4.Text = StrConv(Group14Value4.Text, vbNarrow)
         If IsNumeric(Group14Value4.Text) = False Then
             Group14Value4.Text = 0
             If fs = False Then fs = True : ff = Group14Value4
         Else
-            Group14Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group14Value4.Text))
+            Group14Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value4.Text))
         End If
         Group14Value5.Text = StrConv(Group14Value5.Text, vbNarrow)
         If IsNumeric(Group14Value5.Text) = False Then
             Group14Value5.Text = 0
             If fs = False Then fs = True : ff = Group14Value5
         Else
-            Group14Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group14Value5.Text))
+            Group14Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value5.Text))
         End If
         Group14Value3.Text = StrConv(Group14Value3.Text, vbNarrow)
         If IsNumeric(Group14Value3.Text) = False Then
             Group14Value3.Text = 0
             If fs = False Then fs = True : ff = Group14Value3
         Else
-            Group14Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group14Value3.Text))
+            Group14Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value3.Text))
         End If
         Group14Value6.Text = StrConv(Group14Value6.Text, vbNarrow)
         If IsNumeric(Group14Value6.Text) = False Then
             Group14Value6.Text = 0
             If fs = False Then fs = True : ff = Group14Value6
         Else
-            Group14Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group14Value6.Text))
+            Group14Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value6.Text))
         End If
         Group14Value7.Text = StrConv(Group14Value7.Text, vbNarrow)
         If IsNumeric(Group14Value7.Text) = False Then
             Group14Value7.Text = 0
             If fs = False Then fs = True : ff = Group14Value7
         Else
-            Group14Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group14Value7.Text))
+            Group14Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value7.Text))
         End If
 
         '高額療養費支給額
@@ -567,42 +567,42 @@ Partial Public Class 高額療養画
             Group15Value2.Text = 0
             If fs = False Then fs = True : ff = Group15Value2
         Else
-            Group15Value2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group15Value2.Text))
+            Group15Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value2.Text))
         End If
         Group15Value4.Text = StrConv(Group15Value4.Text, vbNarrow)
         If IsNumeric(Group15Value4.Text) = False Then
             Group15Value4.Text = 0
             If fs = False Then fs = True : ff = Group15Value4
         Else
-            Group15Value4.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group15Value4.Text))
+            Group15Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value4.Text))
         End If
         Group15Value5.Text = StrConv(Group15Value5.Text, vbNarrow)
         If IsNumeric(Group15Value5.Text) = False Then
             Group15Value5.Text = 0
             If fs = False Then fs = True : ff = Group15Value5
         Else
-            Group15Value5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group15Value5.Text))
+            Group15Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value5.Text))
         End If
         Group15Value3.Text = StrConv(Group15Value3.Text, vbNarrow)
         If IsNumeric(Group15Value3.Text) = False Then
             Group15Value3.Text = 0
             If fs = False Then fs = True : ff = Group15Value3
         Else
-            Group15Value3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group15Value3.Text))
+            Group15Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value3.Text))
         End If
         Group15Value6.Text = StrConv(Group15Value6.Text, vbNarrow)
         If IsNumeric(Group15Value6.Text) = False Then
             Group15Value6.Text = 0
             If fs = False Then fs = True : ff = Group15Value6
         Else
-            Group15Value6.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group15Value6.Text))
+            Group15Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value6.Text))
         End If
         Group15Value7.Text = StrConv(Group15Value7.Text, vbNarrow)
         If IsNumeric(Group15Value7.Text) = False Then
             Group15Value7.Text = 0
             If fs = False Then fs = True : ff = Group15Value7
         Else
-            Group15Value7.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group15Value7.Text))
+            Group15Value7.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value7.Text))
         End If
 
         '限度額適用認定証提示により支給額を計算する額
