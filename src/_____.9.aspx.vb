@@ -54,7 +54,7 @@ Partial Public Class 退職振替画
             ' wider than the pattern still show all their digits, and zero shows as "0" because of
             ' the final 0 placeholder. Every calculation further down parses this rounded text,
             ' not what was typed, so balances and totals are built from whole numbers only.
-            Row1Input1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Row1Input1.Text))
+            Row1Input1.Text = String.Format("{0:###,###,###,##0}", CDec(Row1Input1.Text))
         End If
 
         Row1Input2.Text = StrConv(Row1Input2.Text, VbStrConv.Narrow)
@@ -65,7 +65,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Row1Input2
             End If
         Else
-            Row1Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Row1Input2.Text))
+            Row1Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Row1Input2.Text))
         End If
 
         Row1Input3.Text = StrConv(Row1Input3.Text, VbStrConv.Narrow)
@@ -76,7 +76,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Row1Input3
             End If
         Else
-            Row1Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Row1Input3.Text))
+            Row1Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Row1Input3.Text))
         End If
 
         ' Column 4 of each row is not checked here because it is derived and overwritten below.
@@ -92,7 +92,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Row1Input5
             End If
         Else
-            Row1Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Row1Input5.Text))
+            Row1Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Row1Input5.Text))
         End If
 
 
@@ -104,7 +104,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyInput1
             End If
         Else
-            ElderlyInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput1.Text))
+            ElderlyInput1.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput1.Text))
         End If
 
         ElderlyInput2.Text = StrConv(ElderlyInput2.Text, VbStrConv.Narrow)
@@ -115,7 +115,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyInput2
             End If
         Else
-            ElderlyInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput2.Text))
+            ElderlyInput2.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput2.Text))
         End If
 
         ElderlyInput3.Text = StrConv(ElderlyInput3.Text, VbStrConv.Narrow)
@@ -126,7 +126,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyInput3
             End If
         Else
-            ElderlyInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput3.Text))
+            ElderlyInput3.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput3.Text))
         End If
 
         ElderlyInput5.Text = StrConv(ElderlyInput5.Text, VbStrConv.Narrow)
@@ -137,7 +137,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyInput5
             End If
         Else
-            ElderlyInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyInput5.Text))
+            ElderlyInput5.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput5.Text))
         End If
 
 
@@ -149,7 +149,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section3Field1
             End If
         Else
-            Section3Field1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section3Field1.Text))
+            Section3Field1.Text = String.Format("{0:###,###,###,##0}", CDec(Section3Field1.Text))
         End If
 
         Section3Field2.Text = StrConv(Section3Field2.Text, VbStrConv.Narrow)
@@ -160,7 +160,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section3Field2
             End If
         Else
-            Section3Field2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section3Field2.Text))
+            Section3Field2.Text = String.Format("{0:###,###,###,##0}", CDec(Section3Field2.Text))
         End If
 
         Section3Field3.Text = StrConv(Section3Field3.Text, VbStrConv.Narrow)
@@ -171,7 +171,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section3Field3
             End If
         Else
-            Section3Field3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section3Field3.Text))
+            Section3Field3.Text = String.Format("{0:###,###,###,##0}", CDec(Section3Field3.Text))
         End If
 
         Section3Field5.Text = StrConv(Section3Field5.Text, VbStrConv.Narrow)
@@ -182,7 +182,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section3Field5
             End If
         Else
-            Section3Field5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section3Field5.Text))
+            Section3Field5.Text = String.Format("{0:###,###,###,##0}", CDec(Section3Field5.Text))
         End If
 
 
@@ -198,7 +198,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput12
             End If
         Else
-            InfantInput12.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput12.Text))
+            InfantInput12.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput12.Text))
         End If
 
         InfantInput22.Text = StrConv(InfantInput22.Text, VbStrConv.Narrow)
@@ -209,7 +209,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput22
             End If
         Else
-            InfantInput22.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput22.Text))
+            InfantInput22.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput22.Text))
         End If
 
         InfantInput32.Text = StrConv(InfantInput32.Text, VbStrConv.Narrow)
@@ -220,7 +220,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput32
             End If
         Else
-            InfantInput32.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput32.Text))
+            InfantInput32.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput32.Text))
         End If
 
         InfantInput52.Text = StrConv(InfantInput52.Text, VbStrConv.Narrow)
@@ -231,7 +231,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput52
             End If
         Else
-            InfantInput52.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput52.Text))
+            InfantInput52.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput52.Text))
         End If
 
 
@@ -243,7 +243,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherInput1
             End If
         Else
-            MotherInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherInput1.Text))
+            MotherInput1.Text = String.Format("{0:###,###,###,##0}", CDec(MotherInput1.Text))
         End If
 
         MotherInput2.Text = StrConv(MotherInput2.Text, VbStrConv.Narrow)
@@ -254,7 +254,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherInput2
             End If
         Else
-            MotherInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherInput2.Text))
+            MotherInput2.Text = String.Format("{0:###,###,###,##0}", CDec(MotherInput2.Text))
         End If
 
         MotherInput3.Text = StrConv(MotherInput3.Text, VbStrConv.Narrow)
@@ -265,7 +265,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherInput3
             End If
         Else
-            MotherInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherInput3.Text))
+            MotherInput3.Text = String.Format("{0:###,###,###,##0}", CDec(MotherInput3.Text))
         End If
 
         MotherInput5.Text = StrConv(MotherInput5.Text, VbStrConv.Narrow)
@@ -276,7 +276,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherInput5
             End If
         Else
-            MotherInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherInput5.Text))
+            MotherInput5.Text = String.Format("{0:###,###,###,##0}", CDec(MotherInput5.Text))
         End If
 
 
@@ -288,7 +288,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section6Field1
             End If
         Else
-            Section6Field1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section6Field1.Text))
+            Section6Field1.Text = String.Format("{0:###,###,###,##0}", CDec(Section6Field1.Text))
         End If
 
         Section6Field2.Text = StrConv(Section6Field2.Text, VbStrConv.Narrow)
@@ -299,7 +299,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section6Field2
             End If
         Else
-            Section6Field2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section6Field2.Text))
+            Section6Field2.Text = String.Format("{0:###,###,###,##0}", CDec(Section6Field2.Text))
         End If
 
         Section6Field3.Text = StrConv(Section6Field3.Text, VbStrConv.Narrow)
@@ -310,7 +310,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section6Field3
             End If
         Else
-            Section6Field3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section6Field3.Text))
+            Section6Field3.Text = String.Format("{0:###,###,###,##0}", CDec(Section6Field3.Text))
         End If
 
         Section6Field5.Text = StrConv(Section6Field5.Text, VbStrConv.Narrow)
@@ -321,7 +321,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section6Field5
             End If
         Else
-            Section6Field5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section6Field5.Text))
+            Section6Field5.Text = String.Format("{0:###,###,###,##0}", CDec(Section6Field5.Text))
         End If
 
 
@@ -333,7 +333,7 @@ Partial Public Class 退職振替画
                 obj_Focus = OtherInput1
             End If
         Else
-            OtherInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(OtherInput1.Text))
+            OtherInput1.Text = String.Format("{0:###,###,###,##0}", CDec(OtherInput1.Text))
         End If
 
         OtherInput2.Text = StrConv(OtherInput2.Text, VbStrConv.Narrow)
@@ -344,7 +344,7 @@ Partial Public Class 退職振替画
                 obj_Focus = OtherInput2
             End If
         Else
-            OtherInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(OtherInput2.Text))
+            OtherInput2.Text = String.Format("{0:###,###,###,##0}", CDec(OtherInput2.Text))
         End If
 
         OtherInput3.Text = StrConv(OtherInput3.Text, VbStrConv.Narrow)
@@ -355,7 +355,7 @@ Partial Public Class 退職振替画
                 obj_Focus = OtherInput3
             End If
         Else
-            OtherInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(OtherInput3.Text))
+            OtherInput3.Text = String.Format("{0:###,###,###,##0}", CDec(OtherInput3.Text))
         End If
 
         OtherInput5.Text = StrConv(OtherInput5.Text, VbStrConv.Narrow)
@@ -366,7 +366,7 @@ Partial Public Class 退職振替画
                 obj_Focus = OtherInput5
             End If
         Else
-            OtherInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(OtherInput5.Text))
+            OtherInput5.Text = String.Format("{0:###,###,###,##0}", CDec(OtherInput5.Text))
         End If
 
 
@@ -378,7 +378,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other1Input1
             End If
         Else
-            Other1Input1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other1Input1.Text))
+            Other1Input1.Text = String.Format("{0:###,###,###,##0}", CDec(Other1Input1.Text))
         End If
 
         Other1Input2.Text = StrConv(Other1Input2.Text, VbStrConv.Narrow)
@@ -389,7 +389,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other1Input2
             End If
         Else
-            Other1Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other1Input2.Text))
+            Other1Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Other1Input2.Text))
         End If
 
         Other1Input3.Text = StrConv(Other1Input3.Text, VbStrConv.Narrow)
@@ -400,7 +400,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other1Input3
             End If
         Else
-            Other1Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other1Input3.Text))
+            Other1Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Other1Input3.Text))
         End If
 
         Other1Input5.Text = StrConv(Other1Input5.Text, VbStrConv.Narrow)
@@ -411,7 +411,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other1Input5
             End If
         Else
-            Other1Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other1Input5.Text))
+            Other1Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Other1Input5.Text))
         End If
 
 
@@ -423,7 +423,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other2Input1
             End If
         Else
-            Other2Input1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other2Input1.Text))
+            Other2Input1.Text = String.Format("{0:###,###,###,##0}", CDec(Other2Input1.Text))
         End If
 
         Other2Input2.Text = StrConv(Other2Input2.Text, VbStrConv.Narrow)
@@ -434,7 +434,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other2Input2
             End If
         Else
-            Other2Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other2Input2.Text))
+            Other2Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Other2Input2.Text))
         End If
 
         Other2Input3.Text = StrConv(Other2Input3.Text, VbStrConv.Narrow)
@@ -445,7 +445,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other2Input3
             End If
         Else
-            Other2Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other2Input3.Text))
+            Other2Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Other2Input3.Text))
         End If
 
         Other2Input5.Text = StrConv(Other2Input5.Text, VbStrConv.Narrow)
@@ -456,7 +456,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Other2Input5
             End If
         Else
-            Other2Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Other2Input5.Text))
+            Other2Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Other2Input5.Text))
         End If
 
 
@@ -470,7 +470,7 @@ Partial Public Class 退職振替画
                 obj_Focus = GeneralInput1
             End If
         Else
-            GeneralInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(GeneralInput1.Text))
+            GeneralInput1.Text = String.Format("{0:###,###,###,##0}", CDec(GeneralInput1.Text))
         End If
 
         GeneralInput2.Text = StrConv(GeneralInput2.Text, VbStrConv.Narrow)
@@ -481,7 +481,7 @@ Partial Public Class 退職振替画
                 obj_Focus = GeneralInput2
             End If
         Else
-            GeneralInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(GeneralInput2.Text))
+            GeneralInput2.Text = String.Format("{0:###,###,###,##0}", CDec(GeneralInput2.Text))
         End If
 
         GeneralInput3.Text = StrConv(GeneralInput3.Text, VbStrConv.Narrow)
@@ -492,7 +492,7 @@ Partial Public Class 退職振替画
                 obj_Focus = GeneralInput3
             End If
         Else
-            GeneralInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(GeneralInput3.Text))
+            GeneralInput3.Text = String.Format("{0:###,###,###,##0}", CDec(GeneralInput3.Text))
         End If
 
         GeneralInput5.Text = StrConv(GeneralInput5.Text, VbStrConv.Narrow)
@@ -503,7 +503,7 @@ Partial Public Class 退職振替画
                 obj_Focus = GeneralInput5
             End If
         Else
-            GeneralInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(GeneralInput5.Text))
+            GeneralInput5.Text = String.Format("{0:###,###,###,##0}", CDec(GeneralInput5.Text))
         End If
 
 
@@ -517,7 +517,7 @@ Partial Public Class 退職振替画
                 obj_Focus = LastInput1
             End If
         Else
-            LastInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(LastInput1.Text))
+            LastInput1.Text = String.Format("{0:###,###,###,##0}", CDec(LastInput1.Text))
         End If
 
         LastInput2.Text = StrConv(LastInput2.Text, VbStrConv.Narrow)
@@ -528,7 +528,7 @@ Partial Public Class 退職振替画
                 obj_Focus = LastInput2
             End If
         Else
-            LastInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(LastInput2.Text))
+            LastInput2.Text = String.Format("{0:###,###,###,##0}", CDec(LastInput2.Text))
         End If
 
         LastInput3.Text = StrConv(LastInput3.Text, VbStrConv.Narrow)
@@ -539,7 +539,7 @@ Partial Public Class 退職振替画
                 obj_Focus = LastInput3
             End If
         Else
-            LastInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(LastInput3.Text))
+            LastInput3.Text = String.Format("{0:###,###,###,##0}", CDec(LastInput3.Text))
         End If
 
         LastInput5.Text = StrConv(LastInput5.Text, VbStrConv.Narrow)
@@ -550,7 +550,7 @@ Partial Public Class 退職振替画
                 obj_Focus = LastInput5
             End If
         Else
-            LastInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(LastInput5.Text))
+            LastInput5.Text = String.Format("{0:###,###,###,##0}", CDec(LastInput5.Text))
         End If
 
 
@@ -562,7 +562,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyDisabilityInput1
             End If
         Else
-            ElderlyDisabilityInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyDisabilityInput1.Text))
+            ElderlyDisabilityInput1.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyDisabilityInput1.Text))
         End If
 
         ElderlyDisabilityInput2.Text = StrConv(ElderlyDisabilityInput2.Text, VbStrConv.Narrow)
@@ -573,7 +573,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyDisabilityInput2
             End If
         Else
-            ElderlyDisabilityInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyDisabilityInput2.Text))
+            ElderlyDisabilityInput2.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyDisabilityInput2.Text))
         End If
 
         ElderlyDisabilityInput3.Text = StrConv(ElderlyDisabilityInput3.Text, VbStrConv.Narrow)
@@ -584,7 +584,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyDisabilityInput3
             End If
         Else
-            ElderlyDisabilityInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyDisabilityInput3.Text))
+            ElderlyDisabilityInput3.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyDisabilityInput3.Text))
         End If
 
         ElderlyDisabilityInput5.Text = StrConv(ElderlyDisabilityInput5.Text, VbStrConv.Narrow)
@@ -595,7 +595,7 @@ Partial Public Class 退職振替画
                 obj_Focus = ElderlyDisabilityInput5
             End If
         Else
-            ElderlyDisabilityInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(ElderlyDisabilityInput5.Text))
+            ElderlyDisabilityInput5.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyDisabilityInput5.Text))
         End If
 
 
@@ -607,7 +607,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section14Field1
             End If
         Else
-            Section14Field1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section14Field1.Text))
+            Section14Field1.Text = String.Format("{0:###,###,###,##0}", CDec(Section14Field1.Text))
         End If
 
         Section14Field2.Text = StrConv(Section14Field2.Text, VbStrConv.Narrow)
@@ -618,7 +618,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section14Field2
             End If
         Else
-            Section14Field2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section14Field2.Text))
+            Section14Field2.Text = String.Format("{0:###,###,###,##0}", CDec(Section14Field2.Text))
         End If
 
         Section14Field3.Text = StrConv(Section14Field3.Text, VbStrConv.Narrow)
@@ -629,7 +629,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section14Field3
             End If
         Else
-            Section14Field3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section14Field3.Text))
+            Section14Field3.Text = String.Format("{0:###,###,###,##0}", CDec(Section14Field3.Text))
         End If
 
         Section14Field5.Text = StrConv(Section14Field5.Text, VbStrConv.Narrow)
@@ -640,7 +640,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section14Field5
             End If
         Else
-            Section14Field5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section14Field5.Text))
+            Section14Field5.Text = String.Format("{0:###,###,###,##0}", CDec(Section14Field5.Text))
         End If
 
 
@@ -654,7 +654,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput1
             End If
         Else
-            InfantInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput1.Text))
+            InfantInput1.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput1.Text))
         End If
 
         InfantInput2.Text = StrConv(InfantInput2.Text, VbStrConv.Narrow)
@@ -665,7 +665,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput2
             End If
         Else
-            InfantInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput2.Text))
+            InfantInput2.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput2.Text))
         End If
 
         InfantInput3.Text = StrConv(InfantInput3.Text, VbStrConv.Narrow)
@@ -676,7 +676,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput3
             End If
         Else
-            InfantInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput3.Text))
+            InfantInput3.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput3.Text))
         End If
 
         InfantInput5.Text = StrConv(InfantInput5.Text, VbStrConv.Narrow)
@@ -687,7 +687,7 @@ Partial Public Class 退職振替画
                 obj_Focus = InfantInput5
             End If
         Else
-            InfantInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(InfantInput5.Text))
+            InfantInput5.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput5.Text))
         End If
 
 
@@ -699,7 +699,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherHouseholdInput1
             End If
         Else
-            MotherHouseholdInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherHouseholdInput1.Text))
+            MotherHouseholdInput1.Text = String.Format("{0:###,###,###,##0}", CDec(MotherHouseholdInput1.Text))
         End If
 
         MotherHouseholdInput2.Text = StrConv(MotherHouseholdInput2.Text, VbStrConv.Narrow)
@@ -710,7 +710,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherHouseholdInput2
             End If
         Else
-            MotherHouseholdInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherHouseholdInput2.Text))
+            MotherHouseholdInput2.Text = String.Format("{0:###,###,###,##0}", CDec(MotherHouseholdInput2.Text))
         End If
 
         MotherHouseholdInput3.Text = StrConv(MotherHouseholdInput3.Text, VbStrConv.Narrow)
@@ -721,7 +721,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherHouseholdInput3
             End If
         Else
-            MotherHouseholdInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherHouseholdInput3.Text))
+            MotherHouseholdInput3.Text = String.Format("{0:###,###,###,##0}", CDec(MotherHouseholdInput3.Text))
         End If
 
         MotherHouseholdInput5.Text = StrConv(MotherHouseholdInput5.Text, VbStrConv.Narrow)
@@ -732,7 +732,7 @@ Partial Public Class 退職振替画
                 obj_Focus = MotherHouseholdInput5
             End If
         Else
-            MotherHouseholdInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(MotherHouseholdInput5.Text))
+            MotherHouseholdInput5.Text = String.Format("{0:###,###,###,##0}", CDec(MotherHouseholdInput5.Text))
         End If
 
 
@@ -744,7 +744,7 @@ Partial Public Class 退職振替画
                 obj_Focus = FatherHouseholdInput1
             End If
         Else
-            FatherHouseholdInput1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherHouseholdInput1.Text))
+            FatherHouseholdInput1.Text = String.Format("{0:###,###,###,##0}", CDec(FatherHouseholdInput1.Text))
         End If
 
         FatherHouseholdInput2.Text = StrConv(FatherHouseholdInput2.Text, VbStrConv.Narrow)
@@ -755,7 +755,7 @@ Partial Public Class 退職振替画
                 obj_Focus = FatherHouseholdInput2
             End If
         Else
-            FatherHouseholdInput2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherHouseholdInput2.Text))
+            FatherHouseholdInput2.Text = String.Format("{0:###,###,###,##0}", CDec(FatherHouseholdInput2.Text))
         End If
 
         FatherHouseholdInput3.Text = StrConv(FatherHouseholdInput3.Text, VbStrConv.Narrow)
@@ -766,7 +766,7 @@ Partial Public Class 退職振替画
                 obj_Focus = FatherHouseholdInput3
             End If
         Else
-            FatherHouseholdInput3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherHouseholdInput3.Text))
+            FatherHouseholdInput3.Text = String.Format("{0:###,###,###,##0}", CDec(FatherHouseholdInput3.Text))
         End If
 
         FatherHouseholdInput5.Text = StrConv(FatherHouseholdInput5.Text, VbStrConv.Narrow)
@@ -777,7 +777,7 @@ Partial Public Class 退職振替画
                 obj_Focus = FatherHouseholdInput5
             End If
         Else
-            FatherHouseholdInput5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FatherHouseholdInput5.Text))
+            FatherHouseholdInput5.Text = String.Format("{0:###,###,###,##0}", CDec(FatherHouseholdInput5.Text))
         End If
 
 
@@ -789,7 +789,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section18Field1
             End If
         Else
-            Section18Field1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section18Field1.Text))
+            Section18Field1.Text = String.Format("{0:###,###,###,##0}", CDec(Section18Field1.Text))
         End If
 
         Section18Field2.Text = StrConv(Section18Field2.Text, VbStrConv.Narrow)
@@ -800,7 +800,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section18Field2
             End If
         Else
-            Section18Field2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section18Field2.Text))
+            Section18Field2.Text = String.Format("{0:###,###,###,##0}", CDec(Section18Field2.Text))
         End If
 
         Section18Field3.Text = StrConv(Section18Field3.Text, VbStrConv.Narrow)
@@ -811,7 +811,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section18Field3
             End If
         Else
-            Section18Field3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section18Field3.Text))
+            Section18Field3.Text = String.Format("{0:###,###,###,##0}", CDec(Section18Field3.Text))
         End If
 
         Section18Field5.Text = StrConv(Section18Field5.Text, VbStrConv.Narrow)
@@ -822,7 +822,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section18Field5
             End If
         Else
-            Section18Field5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section18Field5.Text))
+            Section18Field5.Text = String.Format("{0:###,###,###,##0}", CDec(Section18Field5.Text))
         End If
 
 
@@ -834,7 +834,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group1Input1
             End If
         Else
-            Group1Input1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group1Input1.Text))
+            Group1Input1.Text = String.Format("{0:###,###,###,##0}", CDec(Group1Input1.Text))
         End If
 
         Group1Input2.Text = StrConv(Group1Input2.Text, VbStrConv.Narrow)
@@ -845,7 +845,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group1Input2
             End If
         Else
-            Group1Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group1Input2.Text))
+            Group1Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Group1Input2.Text))
         End If
 
         Group1Input3.Text = StrConv(Group1Input3.Text, VbStrConv.Narrow)
@@ -856,7 +856,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group1Input3
             End If
         Else
-            Group1Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group1Input3.Text))
+            Group1Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Group1Input3.Text))
         End If
 
         Group1Input5.Text = StrConv(Group1Input5.Text, VbStrConv.Narrow)
@@ -867,7 +867,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group1Input5
             End If
         Else
-            Group1Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group1Input5.Text))
+            Group1Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Group1Input5.Text))
         End If
 
 
@@ -879,7 +879,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group2Input1
             End If
         Else
-            Group2Input1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Input1.Text))
+            Group2Input1.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Input1.Text))
         End If
 
         Group2Input2.Text = StrConv(Group2Input2.Text, VbStrConv.Narrow)
@@ -890,7 +890,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group2Input2
             End If
         Else
-            Group2Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Input2.Text))
+            Group2Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Input2.Text))
         End If
 
         Group2Input3.Text = StrConv(Group2Input3.Text, VbStrConv.Narrow)
@@ -901,7 +901,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group2Input3
             End If
         Else
-            Group2Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Input3.Text))
+            Group2Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Input3.Text))
         End If
 
         Group2Input5.Text = StrConv(Group2Input5.Text, VbStrConv.Narrow)
@@ -912,7 +912,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group2Input5
             End If
         Else
-            Group2Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group2Input5.Text))
+            Group2Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Input5.Text))
         End If
 
 
@@ -925,7 +925,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group3Input1
             End If
         Else
-            Group3Input1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Input1.Text))
+            Group3Input1.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Input1.Text))
         End If
 
         Group3Input2.Text = StrConv(Group3Input2.Text, VbStrConv.Narrow)
@@ -936,7 +936,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group3Input2
             End If
         Else
-            Group3Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Input2.Text))
+            Group3Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Input2.Text))
         End If
 
         Group3Input3.Text = StrConv(Group3Input3.Text, VbStrConv.Narrow)
@@ -947,7 +947,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group3Input3
             End If
         Else
-            Group3Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Input3.Text))
+            Group3Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Input3.Text))
         End If
 
         Group3Input5.Text = StrConv(Group3Input5.Text, VbStrConv.Narrow)
@@ -958,7 +958,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group3Input5
             End If
         Else
-            Group3Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group3Input5.Text))
+            Group3Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Input5.Text))
         End If
 
 
@@ -972,7 +972,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group5Input1
             End If
         Else
-            Group5Input1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Input1.Text))
+            Group5Input1.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Input1.Text))
         End If
 
         Group5Input2.Text = StrConv(Group5Input2.Text, VbStrConv.Narrow)
@@ -983,7 +983,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group5Input2
             End If
         Else
-            Group5Input2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Input2.Text))
+            Group5Input2.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Input2.Text))
         End If
 
         Group5Input3.Text = StrConv(Group5Input3.Text, VbStrConv.Narrow)
@@ -994,7 +994,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group5Input3
             End If
         Else
-            Group5Input3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Input3.Text))
+            Group5Input3.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Input3.Text))
         End If
 
         Group5Input5.Text = StrConv(Group5Input5.Text, VbStrConv.Narrow)
@@ -1005,7 +1005,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Group5Input5
             End If
         Else
-            Group5Input5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Group5Input5.Text))
+            Group5Input5.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Input5.Text))
         End If
 
 
@@ -1019,7 +1019,7 @@ Partial Public Class 退職振替画
                 obj_Focus = FooterInput
             End If
         Else
-            FooterInput.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(FooterInput.Text))
+            FooterInput.Text = String.Format("{0:###,###,###,##0}", CDec(FooterInput.Text))
         End If
 
         Section25Field2.Text = StrConv(Section25Field2.Text, VbStrConv.Narrow)
@@ -1030,7 +1030,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section25Field2
             End If
         Else
-            Section25Field2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section25Field2.Text))
+            Section25Field2.Text = String.Format("{0:###,###,###,##0}", CDec(Section25Field2.Text))
         End If
 
         Section25Field3.Text = StrConv(Section25Field3.Text, VbStrConv.Narrow)
@@ -1041,7 +1041,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section25Field3
             End If
         Else
-            Section25Field3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section25Field3.Text))
+            Section25Field3.Text = String.Format("{0:###,###,###,##0}", CDec(Section25Field3.Text))
         End If
 
         Section25Field5.Text = StrConv(Section25Field5.Text, VbStrConv.Narrow)
@@ -1052,7 +1052,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section25Field5
             End If
         Else
-            Section25Field5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section25Field5.Text))
+            Section25Field5.Text = String.Format("{0:###,###,###,##0}", CDec(Section25Field5.Text))
         End If
 
 
@@ -1066,7 +1066,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section26Field1
             End If
         Else
-            Section26Field1.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section26Field1.Text))
+            Section26Field1.Text = String.Format("{0:###,###,###,##0}", CDec(Section26Field1.Text))
         End If
 
         Section26Field2.Text = StrConv(Section26Field2.Text, VbStrConv.Narrow)
@@ -1077,7 +1077,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section26Field2
             End If
         Else
-            Section26Field2.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section26Field2.Text))
+            Section26Field2.Text = String.Format("{0:###,###,###,##0}", CDec(Section26Field2.Text))
         End If
 
         Section26Field3.Text = StrConv(Section26Field3.Text, VbStrConv.Narrow)
@@ -1088,7 +1088,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section26Field3
             End If
         Else
-            Section26Field3.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section26Field3.Text))
+            Section26Field3.Text = String.Format("{0:###,###,###,##0}", CDec(Section26Field3.Text))
         End If
 
         Section26Field5.Text = StrConv(Section26Field5.Text, VbStrConv.Narrow)
@@ -1099,7 +1099,7 @@ Partial Public Class 退職振替画
                 obj_Focus = Section26Field5
             End If
         Else
-            Section26Field5.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Section26Field5.Text))
+            Section26Field5.Text = String.Format("{0:###,###,###,##0}", CDec(Section26Field5.Text))
         End If
 
 
