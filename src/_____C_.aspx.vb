@@ -215,7 +215,7 @@ Partial Public Class ﾁｪｯｸ表C画
         Else
             ' For example, 1234567 becomes "1,234,567". Any fraction is rounded away, so only
             ' whole amounts are saved.
-            N902.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(N902.Text))
+            N902.Text = String.Format("{0:###,###,###,##0}", CDec(N902.Text))
         End If
         N903.Text = StrConv(N903.Text, VbStrConv.Narrow)
         If Not IsNumeric(N903.Text) Then
@@ -225,7 +225,7 @@ Partial Public Class ﾁｪｯｸ表C画
                 errTxtBox = N903
             End If
         Else
-            N903.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(N903.Text))
+            N903.Text = String.Format("{0:###,###,###,##0}", CDec(N903.Text))
         End If
         N908.Text = StrConv(N908.Text, VbStrConv.Narrow)
         If Not IsNumeric(N908.Text) Then
@@ -235,7 +235,7 @@ Partial Public Class ﾁｪｯｸ表C画
                 errTxtBox = N908
             End If
         Else
-            N908.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(N908.Text))
+            N908.Text = String.Format("{0:###,###,###,##0}", CDec(N908.Text))
         End If
         N909.Text = StrConv(N909.Text, VbStrConv.Narrow)
         If Not IsNumeric(N909.Text) Then
@@ -245,7 +245,7 @@ Partial Public Class ﾁｪｯｸ表C画
                 errTxtBox = N909
             End If
         Else
-            N909.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(N909.Text))
+            N909.Text = String.Format("{0:###,###,###,##0}", CDec(N909.Text))
         End If
 
         '②＋③　≠　①
