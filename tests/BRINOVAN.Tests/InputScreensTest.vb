@@ -304,6 +304,27 @@ Public Class InputScreensTest
     End Sub
 
     <Fact>
+    Public Sub 円記号の付いた額は数字として登録する()
+        ' 画面の分類ボタン、ページ、入力欄、表、列、区分
+        Dim cases As String()() = {
+            New String() {"徴収01", "徴収金画.aspx", "Cell11", "徴収金", "T11", "1"},
+            New String() {"食事01", "食事差額画.aspx", "T11", "食事差額", "T11", "1"},
+            New String() {"療養02", "療養費画.aspx", "RK72", "秋田療養費", "RK72", "2"},
+            New String() {"移送02", "移送費画.aspx", "IK12", "秋田移送費", "IK12", "2"},
+            New String() {"高額01", "高額療養画.aspx", "Group2Value2", "高額療養", "T22", "1"},
+            New String() {"介護01", "高介合算画.aspx", "Block2Input2", "高介合算", "T22", "1"}}
+        Using New Keep(cases.Select(Function(c) c(3)).ToArray())
+            For Each c As String() In cases
+                Dim web As WebSession = OpenScreen(c(0), c(1))
+                Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{c(2), "￥1,200"}})
+                Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
+                Assert.Equal("1,200", Box(html, c(2)))
+                Assert.Equal(1200D, CDec(Row(c(3), CInt(c(5)))(c(4))))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub セッションが無いとサインイン画面へ戻す()
         For Each page As String In {"徴収金画", "保険給付画", "療養費画", "移送費画", "食事差額画", "高額療養画", "高介合算画"}
             Dim web As New WebSession
