@@ -1035,8 +1035,7 @@ Public Class 更新MENU
         Dim con As OdbcDatabase = New OdbcDatabase : Dim rs As OdbcDataReader = Nothing : Dim sql As String = ""
 
         ' Returns True only when the query ran. No caller reads the result. After a failure the
-        ' three target fields keep whatever they held, which is the Date default on a fresh
-        ' request.
+        ' three target years fall back to the session fiscal year, as when KLNENDO has no rows.
         Nendo_Get = False
 
         Try
@@ -1052,10 +1051,10 @@ Public Class 更新MENU
             sql += ";"
 
             rs = con.ExecuteSql2(sql, -1)
-            If rs.HasRows Then
+            If rs.Read() Then
                 ' Each column is read as a year and becomes January 1 of that year. For example,
                 ' KLHEN "2019" gives 2019/01/01. A value that is not a year makes CType throw,
-                ' which the empty Catch swallows.
+                ' and the Catch logs it.
                 g対象年度H = CType(rs("KLHEN") & "/01/01", Date)
                 g対象年度J = CType(rs("KLJIS") & "/01/01", Date)
                 g対象年度K = CType(rs("CHHEN") & "/01/01", Date)
@@ -1069,7 +1068,10 @@ Public Class 更新MENU
             Nendo_Get = True
 
         Catch ex As Exception
-
+            cm.LogWrite(ex.Source & ":" & ex.Message)
+            g対象年度H = gﾈﾝﾄﾞ
+            g対象年度J = gﾈﾝﾄﾞ
+            g対象年度K = gﾈﾝﾄﾞ
         Finally
             If rs IsNot Nothing Then rs.Dispose()
             ' The reader is disposed first, then the connection.
