@@ -399,7 +399,7 @@ Public Class 算出MENU
             Mysql = Mysql & ";"
 
             Myread = MyOdbc.ExecuteSql2(Mysql, -1)
-            If Myread.HasRows = True Then
+            If Myread.Read() = True Then
                 ' Each column holds a year, and appending "/01/01" makes January 1 of it. For
                 ' example, "2023" becomes 2023/01/01.
                 g対象年度H = Myread.Item("KLHEN") & "/01/01"
@@ -412,12 +412,17 @@ Public Class 算出MENU
                 g対象年度J = gﾈﾝﾄﾞ
                 g対象年度K = gﾈﾝﾄﾞ
             End If
-            ' Errors are swallowed and the method returns False. Page_Load does not check the
-            ' result.
+            ' On an error the method returns False. Page_Load does not check the result.
             Nendo_Get = True
         Catch ex As Exception
+            cm.LogWrite(ex.Source & ":" & ex.Message)
+            g対象年度H = gﾈﾝﾄﾞ
+            g対象年度J = gﾈﾝﾄﾞ
+            g対象年度K = gﾈﾝﾄﾞ
         Finally
-            Myread.Dispose()
+            If Myread IsNot Nothing Then
+                Myread.Dispose()
+            End If
             MyOdbc.Dispose()
             MyOdbc.Disconnect()
         End Try
