@@ -114,6 +114,8 @@ Partial Public Class CheckTableReportPage
         Catch ex As Exception
             ' Any other failure is shown to the user as a browser alert.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            OdbcDb.Disconnect()
         End Try
 
     End Sub
