@@ -132,7 +132,6 @@ Public Class GC0印61
 
 
             '*** 終了処理 ***
-            oDbDef.Disconnect()
             oDs.Dispose()
             data1 = Nothing
 
@@ -142,6 +141,8 @@ Public Class GC0印61
             ' Any other failure, in connecting, querying, loading the report or rendering, is
             ' reported as an alert instead of a PDF.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            oDbDef.Disconnect()
         End Try
 
     End Sub
