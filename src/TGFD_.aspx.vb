@@ -124,8 +124,6 @@ Public Class TGFD印
             ' Catch has to stay ahead of the general Exception Catch, or every successful render
             ' would also show an error alert.
             Response.End()
-            'DataBase切断処理
-            odb.Disconnect()
             dsReportData.Dispose()              '破棄
             datasource = Nothing
         Catch ex2 As System.Threading.ThreadAbortException
@@ -133,6 +131,9 @@ Public Class TGFD印
         Catch ex As Exception
             '例外が発生した時の処理
             Call JMsgBox("Page_Load", ex.Message)
+        Finally
+            'DataBase切断処理
+            odb.Disconnect()
         End Try
 
     End Sub
@@ -441,7 +442,7 @@ Public Class TGFD印
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim Msg As String
         Msg = "<script language=javascript>"
-        Msg = Msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        Msg = Msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         Msg = Msg & "<" & "/script>"
         Response.Write(Msg)
     End Sub
