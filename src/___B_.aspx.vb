@@ -123,6 +123,8 @@ Partial Public Class 算出表B印
             'Do Nothing
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            objDB.Disconnect()
         End Try
     End Sub
 
@@ -398,7 +400,7 @@ Partial Public Class 算出表B印
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim W_Msg As String
         W_Msg = "<script language=javascript>"
-        W_Msg = W_Msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        W_Msg = W_Msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         W_Msg = W_Msg & "</script>"
         Response.Write(W_Msg)
     End Sub
