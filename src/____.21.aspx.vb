@@ -116,7 +116,6 @@ Public Class 徴収金印
             ' error.
             Response.End()
 
-            db_processing.Disconnect()
 
             ds.Dispose()
             rds = Nothing
@@ -127,6 +126,8 @@ Public Class 徴収金印
             ' The failing method name and the exception message are shown to the user as a browser
             ' alert.
             JMsgBox("Page_Load", ex.Message)      ' エラーメッセージ
+        Finally
+            db_processing.Disconnect()
         End Try
 
     End Sub
@@ -435,7 +436,7 @@ Public Class 徴収金印
         Dim strMSG As String
 
         strMSG = "<script language=javascript>"
-        strMSG += "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        strMSG += "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         strMSG += "</script>"
         Response.Write(strMSG)
     End Sub
