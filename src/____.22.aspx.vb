@@ -86,8 +86,6 @@ Public Class 療養費印
             ' Response.End stops the request by raising ThreadAbortException. The empty Catch
             ' below absorbs it so a successful render is not reported as an error.
             Response.End()                              '追加 18/02/14
-            ''==============切断処理===========
-            MyDb.Disconnect()
             ds.Dispose()
             rds = Nothing
 
@@ -97,6 +95,9 @@ Public Class 療養費印
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
             Exit Sub
+        Finally
+            ''==============切断処理===========
+            MyDb.Disconnect()
         End Try
     End Sub
     ''' <summary>
@@ -283,7 +284,7 @@ Public Class 療養費印
     '   JavaScript のアラートを呼び出し
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim strScript As String = "<script language=javascript>"
-        strScript = strScript + "alert('" + pMsg1 + "\n" + pMsg2 + "');"
+        strScript = strScript + "alert('" + HttpUtility.JavaScriptStringEncode(pMsg1) + "\n" + HttpUtility.JavaScriptStringEncode(pMsg2) + "');"
         strScript += "<" & "/script>"
         Response.Write(strScript)
     End Sub
