@@ -96,7 +96,6 @@ Public Class 移送費印0
             Response.End()
 
             'ウィンドウ遷移時
-            wDBA.Disconnect()
             wDs.Dispose()
             rds = Nothing
 
@@ -104,6 +103,8 @@ Public Class 移送費印0
         Catch ex As Exception
             ' Any other error becomes an alert written into the response.
             Call JMsgBox("Page_Load", ex.Message)
+        Finally
+            wDBA.Disconnect()
         End Try
 
     End Sub
