@@ -95,7 +95,6 @@ Public Class 療養費印0
             ' PDF is written, nothing after this line in the block runs.
             Response.End()
 
-            cn.Disconnect()                                                             'コネクション解放
             ds1.Dispose()
             rd = Nothing
         Catch th As System.Threading.ThreadAbortException
@@ -105,6 +104,8 @@ Public Class 療養費印0
         Catch ex As Exception
             ' The message is placed inside a single-quoted alert string in the page script.
             Call JMsgBox("Page_Load", ex.Message)
+        Finally
+            cn.Disconnect()                                                             'コネクション解放
         End Try
     End Sub
     '
@@ -289,7 +290,7 @@ Public Class 療養費印0
         Dim sMsg As String
 
         sMsg = "<script language=javascript>"
-        sMsg = sMsg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        sMsg = sMsg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         sMsg = sMsg & "</script>"
         Response.Write(sMsg)
     End Sub
