@@ -105,14 +105,15 @@ Partial Public Class 移送費印1
             ' below swallows so it is not shown as an error alert.
             Response.End()
 
-            'データベース切断
-            dbCls.Disconnect()
             ds.Dispose()
             rds = Nothing
 
         Catch ex As Threading.ThreadAbortException
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            'データベース切断
+            dbCls.Disconnect()
         End Try
     End Sub
     '**************************************
@@ -211,7 +212,7 @@ Partial Public Class 移送費印1
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim msg As String
         msg = "<script language=javascript>"
-        msg = msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msg = msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         msg = msg & "</script>"
         Response.Write(msg)
     End Sub
