@@ -128,7 +128,6 @@ Public Class 療養費印1
             Response.End()
 
 
-            dbif.Disconnect()
             ds.Dispose()
             rds = Nothing
 
@@ -139,6 +138,8 @@ Public Class 療養費印1
             ' method name on the first line.
             JMsgBox("Page_Load", ex.Message)
 
+        Finally
+            dbif.Disconnect()
         End Try
 
     End Sub
@@ -334,7 +335,7 @@ Public Class 療養費印1
         Dim vbMsg As String
 
         vbMsg = "<script language=javascript>"
-        vbMsg = vbMsg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        vbMsg = vbMsg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         vbMsg = vbMsg & "</script>"
 
         Response.Write(vbMsg)
