@@ -135,6 +135,8 @@ Partial Public Class 保険給付印
             ' An error raised before Response.End lets the page keep rendering, with this alert
             ' written into it instead of a PDF.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            dbif.Disconnect()
         End Try
 
 
