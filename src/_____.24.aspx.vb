@@ -122,7 +122,6 @@ Public Class 退職振替印
             ' type keeps this normal end from being reported as an error.
             Response.End()
 
-            MyDB.Disconnect()
             Ds.Dispose()
             rd = Nothing
 
@@ -134,6 +133,8 @@ Public Class 退職振替印
             ' sent.
             JMsgBox("Page_Load", ex.Message)
 
+        Finally
+            MyDB.Disconnect()
         End Try
 
     End Sub
@@ -389,7 +390,7 @@ Public Class 退職振替印
         Dim msg As String = "<script language=javascript>"
         ' VB strings have no escapes, so "\n" passes through as two characters, and JavaScript
         ' turns it into a line break in the alert.
-        msg = msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msg = msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         msg += "</script>"
         Response.Write(msg)
 
