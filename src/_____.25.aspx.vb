@@ -107,13 +107,14 @@ Partial Public Class 食事差額印
             ' swallows it so it is not reported through JMsgBox.
             Response.End()
 
-            getCon.Disconnect()
             dataset.Dispose()
             reportdatasource = Nothing
 
         Catch tha As System.Threading.ThreadAbortException
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            getCon.Disconnect()
         End Try
 
 
@@ -287,7 +288,7 @@ Partial Public Class 食事差額印
 
         Dim msg As String
         msg = "<script language=javascript>"
-        msg = msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msg = msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         msg = msg & "</script>"
         Response.Write(msg)
 
