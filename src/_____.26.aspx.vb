@@ -131,8 +131,6 @@ Public Class 高介合算印
             Response.End()
 
             ' ***************************************************************
-            '  データベースの切断
-            db.Disconnect()
             '  データクラスの破棄
             ds.Dispose()
             s_ds = Nothing
@@ -142,6 +140,9 @@ Public Class 高介合算印
             ' The exception message is shown to the user as a browser alert, and no PDF is sent.
             Call JMsgBox("Page_Load", ex.Message)
             Exit Sub
+        Finally
+            '  データベースの切断
+            db.Disconnect()
         End Try
     End Sub
 
