@@ -118,7 +118,6 @@ Partial Public Class 高額療養印
             ' swallows it so a normal finish is not shown to the user as an error.
             Response.End()
 
-            db.Disconnect()
             ds.Dispose()
             rds = Nothing
         Catch ex As System.Threading.ThreadAbortException
@@ -126,6 +125,8 @@ Partial Public Class 高額療養印
         Catch ex As Exception
             ' Any other failure is shown as a browser alert instead of an error page.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            db.Disconnect()
         End Try
 
     End Sub
