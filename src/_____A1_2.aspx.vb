@@ -107,8 +107,6 @@ Public Class ﾁｪｯｸ表A1印2
             Response.End()
 
 
-            '切断
-            oDb.Disconnect()
             oDs.Dispose()
 
             oRdts = Nothing
@@ -117,6 +115,9 @@ Public Class ﾁｪｯｸ表A1印2
         Catch ex As Exception
             'キャッチした例外の処理
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            '切断
+            oDb.Disconnect()
         End Try
 
     End Sub
@@ -254,7 +255,7 @@ Public Class ﾁｪｯｸ表A1印2
         msg = "<script language=javascript>"
         ' VB passes "\n" through as two characters, and the JavaScript alert turns them into a
         ' line break.
-        msg = msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msg = msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         msg = msg & "<" & "/script>"
         Response.Write(msg)
     End Sub
