@@ -112,7 +112,6 @@ Partial Public Class ﾁｪｯｸ表A2印4
             ' below.
             Response.End()
 
-            db.Disconnect()
             ds.Dispose()
             rptDataSource = Nothing
 
@@ -121,6 +120,8 @@ Partial Public Class ﾁｪｯｸ表A2印4
         Catch ex As Exception
             ' The error goes back as an HTML script alert instead of a PDF.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            db.Disconnect()
         End Try
 
     End Sub
@@ -286,7 +287,7 @@ Partial Public Class ﾁｪｯｸ表A2印4
         Dim buf As String
 
         buf = "<script language=javascript>"
-        buf += "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        buf += "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         buf += "</script>"
 
         Response.Write(buf)
