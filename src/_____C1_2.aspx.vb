@@ -97,7 +97,6 @@ Public Class ﾁｪｯｸ表C1印2
             ' below swallows it, so a finished PDF is not reported as an error.
             Response.End()
 
-            CLogic.Disconnect()
             PDataSet.Dispose()
             DataSource1 = Nothing
 
@@ -107,6 +106,8 @@ Public Class ﾁｪｯｸ表C1印2
         Catch ex As System.Exception
             ' Any other error is shown as a browser alert in place of the PDF.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            CLogic.Disconnect()
         End Try
     End Sub
 
@@ -239,7 +240,7 @@ Public Class ﾁｪｯｸ表C1印2
     '-------------------------------------------------------------------------------
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim strScript As String = "<script language=javascript>"
-        strScript += "alert('" + pMsg1 + "\n" + pMsg2 + "');"
+        strScript += "alert('" + HttpUtility.JavaScriptStringEncode(pMsg1) + "\n" + HttpUtility.JavaScriptStringEncode(pMsg2) + "');"
         strScript += "</script>"
         Response.Write(strScript)
     End Sub
