@@ -124,7 +124,6 @@ Public Class ﾁｪｯｸ表C3印
             ' finished PDF is not reported as an error.
             Response.End()
 
-            db.Disconnect()
 
             ds.Dispose()
             datasource = Nothing
@@ -133,6 +132,8 @@ Public Class ﾁｪｯｸ表C3印
         Catch ex As Exception
             ' Any other failure is shown as a browser alert with this method name.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            db.Disconnect()
         End Try
 
     End Sub
@@ -253,7 +254,7 @@ Public Class ﾁｪｯｸ表C3印
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim msg As String
         msg = "<script language=javascript>"
-        msg = msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msg = msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         msg = msg & "</script>"
         Response.Write(msg)
     End Sub
