@@ -113,6 +113,8 @@ Public Class 療養費月印納
             ' Any other failure reaches the browser as an alert with the exception text instead of
             ' a PDF.
             JMsgBox("Page_Load", ee.Message)
+        Finally
+            gODBC.Disconnect()
         End Try
 
     End Sub
@@ -196,7 +198,7 @@ Public Class 療養費月印納
 
         ' Method name and message appear on two lines of one alert.
         Dim jscript As String = "<script language=javascript>" +
-        "alert('" + pMsg1 + "\n" + pMsg2 + "');" +
+        "alert('" + HttpUtility.JavaScriptStringEncode(pMsg1) + "\n" + HttpUtility.JavaScriptStringEncode(pMsg2) + "');" +
         "</script>"
         Response.Write(jscript)
 
