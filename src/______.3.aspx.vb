@@ -112,6 +112,8 @@ Public Class 移送費月印納
         Catch ex As Exception
             ' On failure the page receives an alert script instead of a PDF.
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            odbc_.Disconnect()
         End Try
 
     End Sub
@@ -189,7 +191,7 @@ Public Class 移送費月印納
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim msg As String
         msg = "<script language=javascript>"
-        msg = msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msg = msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         msg = msg & "<" & "/script>"
         Response.Write(msg)
     End Sub
