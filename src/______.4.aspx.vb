@@ -124,7 +124,6 @@ Public Class 電算集計表印
             ' Response.End raises ThreadAbortException. The first Catch below takes it without
             ' showing a message, so a finished PDF never triggers the error alert.
             Response.End()
-            dbsql.Disconnect()
 
             ds.Dispose()
             rds = Nothing
@@ -135,6 +134,8 @@ Public Class 電算集計表印
             ' Any other failure is reported to the browser as an alert instead of a PDF.
             Call JMsgBox("Page_Load", ex.Message)
 
+        Finally
+            dbsql.Disconnect()
         End Try
     End Sub
 
