@@ -117,6 +117,8 @@ Public Class 高介合算月印
         Catch ex As Exception
             '   例外が発生
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            db_BRINOVAN.Disconnect()
         End Try
 
     End Sub
