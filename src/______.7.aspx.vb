@@ -111,8 +111,6 @@ Public Class 高額療養月印
 
 
 
-            '切断
-            oDb.Disconnect()
             oDs.Dispose()
 
             oRdts = Nothing
@@ -121,6 +119,9 @@ Public Class 高額療養月印
         Catch ex As Exception
             'キャッチした例外の処理
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            '切断
+            oDb.Disconnect()
         End Try
 
     End Sub
@@ -195,7 +196,7 @@ Public Class 高額療養月印
         msg = "<script language=javascript>"
         ' VB strings have no escapes, so "\n" reaches JavaScript as a backslash and n, which the
         ' alert shows as a line break.
-        msg = msg & "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msg = msg & "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         msg = msg & "<" & "/script>"
         Response.Write(msg)
     End Sub
