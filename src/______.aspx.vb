@@ -104,7 +104,6 @@ Public Class 保険給付月印
             Response.BinaryWrite(bytedata)
             Response.End()
 
-            odb.Disconnect()
 
             '後始末
             ds1.Dispose()
@@ -114,6 +113,8 @@ Public Class 保険給付月印
             'PDF出力時のエラー回避
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            odb.Disconnect()
         End Try
 
     End Sub
@@ -190,7 +191,7 @@ Public Class 保険給付月印
     '   --------------------------------------------------------------
     Private Sub JMsgBox(ByVal pMsg1 As String, ByVal pMsg2 As String)
         Dim s As String = "<script language=javascript>"
-        s += "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        s += "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
         s += "</script>"
         Response.Write(s)
     End Sub
