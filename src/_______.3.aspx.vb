@@ -137,6 +137,8 @@ Public Class 食事差額月印減
         Catch exp As Exception
             ' Any other failure gives an alert page instead of a PDF.
             JMsgBox("Page_Load", exp.Message)
+        Finally
+            objDbIf.Disconnect()
         End Try
 
 
@@ -209,7 +211,7 @@ Public Class 食事差額月印減
         msgstr = "<script language=javascript>"
 
         'alert出力
-        msgstr &= "alert('" & pMsg1 & "\n" & pMsg2 & "');"
+        msgstr &= "alert('" & HttpUtility.JavaScriptStringEncode(pMsg1) & "\n" & HttpUtility.JavaScriptStringEncode(pMsg2) & "');"
 
         msgstr &= "</script>"
 
