@@ -124,7 +124,6 @@ Public Class 移送費月印 : Inherits System.Web.UI.Page
             ' ThreadAbortException is caught below.
             Response.End()                                      'この行は必須
 
-            dbif.Disconnect()           ' DB切断
             ds.Dispose()
             rds = Nothing
 
@@ -134,6 +133,8 @@ Public Class 移送費月印 : Inherits System.Web.UI.Page
             Exit Try
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            dbif.Disconnect()           ' DB切断
         End Try
 
     End Sub
