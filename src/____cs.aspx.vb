@@ -131,7 +131,6 @@ Public Class 移送費印 : Inherits System.Web.UI.Page
             ' raises ThreadAbortException, which is caught below.
             Response.End()                                      'この行は必須
 
-            dbif.Disconnect()           ' DB切断
             ds.Dispose()
             rds = Nothing
 
@@ -142,6 +141,8 @@ Public Class 移送費印 : Inherits System.Web.UI.Page
             Exit Try
         Catch ex As Exception
             JMsgBox("Page_Load", ex.Message)
+        Finally
+            dbif.Disconnect()           ' DB切断
         End Try
 
     End Sub
