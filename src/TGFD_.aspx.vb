@@ -391,15 +391,15 @@ Public Class TGFD印
 
         ' Program names use the same NO mapping as the codes above. Keep the two lists in step so
         ' each name stays beside its code.
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=1 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_高齢身障名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=2 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_重度身障名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=3 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_乳幼児名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=4 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_母子家庭名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=5 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_父子家庭名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=6 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_単独名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=7 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_その他名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=8 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_その他１名"
-        strSQL &= ",'" & cm.Refer("地単事業設定", "事業名", "NO=9 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", "") & "' as tb1_その他２名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=1 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_高齢身障名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=2 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_重度身障名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=3 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_乳幼児名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=4 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_母子家庭名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=5 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_父子家庭名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=6 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_単独名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=7 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_その他名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=8 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_その他１名"
+        strSQL &= ",'" & Replace(cm.Refer("地単事業設定", "事業名", "NO=9 and TCD=" & CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ) & " and HCD=" & CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ) & " and NENDO='" & CStr(gﾈﾝﾄﾞ) & "'", ""), "'", "''") & "' as tb1_その他２名"
 
         'FROM 部
         strSQL &= " from TFPDDATA as tb1"
