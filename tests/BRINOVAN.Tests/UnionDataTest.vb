@@ -145,6 +145,22 @@ Public Class UnionDataTest
     End Sub
 
     <Fact>
+    Public Sub 事業名にアポストロフィのある保険者もTPRINTとTGFD印で事業名を印刷する()
+        WebSession.Execute("INSERT INTO 地単事業設定 (TCD, HCD, NENDO, NO, CD, 事業名) VALUES (5, 3, date_trunc('year', current_date - interval '5 months')::date, 1, 1, 'Kid''s医療')")
+        Try
+            Dim web As WebSession = OpenTG00()
+            web.SelectRadio("処理", "処理2")
+            web.PostBack("一般")
+            Assert.Contains("Kid's医療", PrintText(web, "TPRINT.aspx?P=TR"))
+            Dim win As WebSession = web.OpenWindow("TGFD印.aspx")
+            Assert.Equal("application/pdf", win.ContentType.ToLower)
+            Assert.Contains("Kid's医療", win.PdfText())
+        Finally
+            WebSession.Execute("DELETE FROM 地単事業設定 WHERE TCD = 5 AND HCD = 3")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 印刷処理で区分を選ぶと一括処理が選択処理になり印のない一括処理は全区分を印刷する()
         Dim web As WebSession = OpenTG00()
         web.SelectRadio("処理", "処理2")
