@@ -19,19 +19,21 @@ Partial Public Class ExistenceMenuPage
             ' response, so nothing after it in this handler runs.
             _monthlyUpdater.Open()
 
-            ' Every property is set before the 前 step. _division is passed both through gdiv and
-            ' as the argument.
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.高介合算前(_division)
+            Try
+                ' Every property is set before the 前 step. _division is passed both through gdiv and
+                ' as the argument.
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.高介合算前(_division)
 
-            ' 全体 calls 高介合算全更, while the 一般 handler calls 高介合算一更 after the same 前 step.
-            _monthlyUpdater.高介合算全更()
-
-            _monthlyUpdater.Close()
+                ' 全体 calls 高介合算全更, while the 一般 handler calls 高介合算一更 after the same 前 step.
+                _monthlyUpdater.高介合算全更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             ' The edit page URL carries no query string.
             Response.Redirect("高介合算画.aspx")
         End If
@@ -77,15 +79,17 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            ' 徴収金 runs only the 前 step; there is no 一更 call before the edit screen.
-            _monthlyUpdater.徴収金前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                ' 徴収金 runs only the 前 step; there is no 一更 call before the edit screen.
+                _monthlyUpdater.徴収金前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("徴収金画.aspx")
         End If
 
@@ -112,16 +116,18 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.保険給付前(_division)
-            _monthlyUpdater.保険給付作1(_division)
-            _monthlyUpdater.保険給付作2(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.保険給付前(_division)
+                _monthlyUpdater.保険給付作1(_division)
+                _monthlyUpdater.保険給付作2(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("保険給付画.aspx")
         End If
 
@@ -159,14 +165,16 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.食事差額前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.食事差額前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("食事差額画.aspx")
         End If
 
@@ -193,16 +201,18 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.療養費前(_division)
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.療養費前(_division)
 
-            _monthlyUpdater.療養費一更()
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.療養費一更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("療養費画.aspx")
         End If
 
@@ -236,14 +246,17 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.移送費前(_division)
-            _monthlyUpdater.移送費一更()
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.移送費前(_division)
+                _monthlyUpdater.移送費一更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("移送費画.aspx")
         End If
 
@@ -275,16 +288,18 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.高額療養前(_division)
-            _monthlyUpdater.高額療養一更()
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.高額療養前(_division)
+                _monthlyUpdater.高額療養一更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("高額療養画.aspx")
         End If
 
@@ -320,16 +335,18 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.高介合算前(_division)
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.高介合算前(_division)
 
-            _monthlyUpdater.高介合算一更()
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.高介合算一更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("高介合算画.aspx")
         End If
 
@@ -366,14 +383,16 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.徴収金前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.徴収金前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("徴収金画.aspx")
         End If
 
@@ -399,16 +418,18 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.保険給付前(_division)
-            _monthlyUpdater.保険給付作1(_division)
-            _monthlyUpdater.保険給付作2(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.保険給付前(_division)
+                _monthlyUpdater.保険給付作1(_division)
+                _monthlyUpdater.保険給付作2(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("保険給付画.aspx")
         End If
 
@@ -441,14 +462,16 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.食事差額前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.食事差額前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("食事差額画.aspx")
         End If
 
@@ -470,14 +493,16 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.療養費前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.療養費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("療養費画.aspx")
         End If
 
@@ -499,14 +524,16 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.移送費前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.移送費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("移送費画.aspx")
         End If
 
@@ -534,15 +561,17 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.高額療養前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.高額療養前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("高額療養画.aspx")
         End If
 
@@ -569,14 +598,16 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.高介合算前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.高介合算前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("高介合算画.aspx")
         End If
 
@@ -605,14 +636,16 @@ Partial Public Class ExistenceMenuPage
 
             _monthlyUpdater.Open()
 
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.徴収金前(_division)
-
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.徴収金前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("徴収金画.aspx")
         End If
 
