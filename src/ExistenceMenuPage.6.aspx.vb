@@ -15,19 +15,21 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             'Ｃ表データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            ' These three calls run in this order on the same open updater. The edit screen is
-            ' reached only after all three return.
-            _monthlyUpdater.保険給付前(_division)
-            _monthlyUpdater.保険給付作1(_division)
-            _monthlyUpdater.保険給付作2(_division)
-
-            _monthlyUpdater.Close()
+                ' These three calls run in this order on the same open updater. The edit screen is
+                ' reached only after all three return.
+                _monthlyUpdater.保険給付前(_division)
+                _monthlyUpdater.保険給付作1(_division)
+                _monthlyUpdater.保険給付作2(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("保険給付画.aspx")
 
         End If
@@ -85,15 +87,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '食事差額（70一）データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.食事差額前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.食事差額前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("食事差額画.aspx")
         End If
@@ -125,15 +129,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             'EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.療養費前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.療養費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("療養費画.aspx")
         End If
@@ -164,15 +170,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             'EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.移送費前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.移送費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("移送費画.aspx")
         End If
@@ -201,15 +209,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             'EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.高額療養前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.高額療養前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("高額療養画.aspx")
         End If
@@ -239,15 +249,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             'EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.高介合算前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.高介合算前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("高介合算画.aspx")
         End If
@@ -282,15 +294,17 @@ Partial Public Class ExistenceMenuPage
             '徴収金データセット処理
             'EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.徴収金前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.徴収金前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("徴収金画.aspx")
 
@@ -323,17 +337,19 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             'Ｃ表データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.保険給付前(_division)
-            _monthlyUpdater.保険給付作1(_division)
-            _monthlyUpdater.保険給付作2(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.保険給付前(_division)
+                _monthlyUpdater.保険給付作1(_division)
+                _monthlyUpdater.保険給付作2(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("保険給付画.aspx")
 
@@ -377,15 +393,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '食事差額データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.食事差額前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.食事差額前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("食事差額画.aspx")
         End If
@@ -415,15 +433,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '療養費データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.療養費前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.療養費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("療養費画.aspx")
         End If
@@ -453,15 +473,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '移送費データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.移送費前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.移送費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("移送費画.aspx")
         End If
@@ -492,15 +514,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '高額療養費データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.高額療養前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.高額療養前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("高額療養画.aspx")
         End If
@@ -531,15 +555,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '高額合算療養費データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.高介合算前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.高介合算前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("高介合算画.aspx")
         End If
@@ -569,15 +595,17 @@ Partial Public Class ExistenceMenuPage
             '徴収金データセット処理
             'EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.徴収金前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.徴収金前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("徴収金画.aspx")
 
@@ -610,17 +638,19 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             'Ｃ表データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.保険給付前(_division)
-            _monthlyUpdater.保険給付作1(_division)
-            _monthlyUpdater.保険給付作2(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.保険給付前(_division)
+                _monthlyUpdater.保険給付作1(_division)
+                _monthlyUpdater.保険給付作2(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("保険給付画.aspx")
 
@@ -666,15 +696,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '食事差額データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.食事差額前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.食事差額前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("食事差額画.aspx")
         End If
@@ -703,15 +735,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '療養費データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.療養費前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.療養費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("療養費画.aspx")
         End If
@@ -742,15 +776,17 @@ Partial Public Class ExistenceMenuPage
         If 処理1.Checked = True Then
             '移送費データ更新処理 EDIT
             _monthlyUpdater.Open()
-            _monthlyUpdater.FiscalYear = fiscalYear
-            _monthlyUpdater.YearMonth = yearMonth
-            _monthlyUpdater.PrefectureCode = prefectureCode
-            _monthlyUpdater.InsurerNumber = insurerCode
-            _monthlyUpdater.gdiv = _division
+            Try
+                _monthlyUpdater.FiscalYear = fiscalYear
+                _monthlyUpdater.YearMonth = yearMonth
+                _monthlyUpdater.PrefectureCode = prefectureCode
+                _monthlyUpdater.InsurerNumber = insurerCode
+                _monthlyUpdater.gdiv = _division
 
-            _monthlyUpdater.移送費前(_division)
-
-            _monthlyUpdater.Close()
+                _monthlyUpdater.移送費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
 
             Response.Redirect("移送費画.aspx")
         End If
