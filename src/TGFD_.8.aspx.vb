@@ -26,6 +26,8 @@ Partial Public Class TGFD画
             Data_Set = True
         Catch ex As Exception
             ShowMessageBox("Data_Set", ex.Message)
+            If rs IsNot Nothing Then rs.Dispose()
+            g.Disconnect()
         End Try
     End Function
 
@@ -52,6 +54,7 @@ Partial Public Class TGFD画
             Dim wUserHostAddress As String = System.Web.HttpContext.Current.Request.UserHostAddress
             Dim wUserAgent As String = Request.Browser.Browser + Request.Browser.Version
             _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, wUserHostAddress, wUserAgent, guserid, "TGFD画", mMethodName, ex.Source, ex.Message))
+            If rs IsNot Nothing Then rs.Dispose()
             Throw ex
         End Try
     End Function
