@@ -439,6 +439,8 @@ Partial Public Class 療養費画
             Data_Set = True
         Catch ex As Exception
             JMsgBox("Data_Set", ex.Message)
+            If dbReader IsNot Nothing Then dbReader.Dispose()
+            dbcls.Disconnect()
         End Try
     End Function
     ' ***********************************************
@@ -478,6 +480,7 @@ Partial Public Class 療養費画
             Dim userHostAddress As String = HttpContext.Current.Request.UserHostAddress
             Dim userAgent As String = Request.Browser.Browser & Request.Browser.Version
             Common.LogWrite(String.Format(Common.ErrorLogMessageFormat, userHostAddress, userAgent, guserid, "療養費画", strMsgCode, ex.Source, ex.Message))
+            If dbReader IsNot Nothing Then dbReader.Dispose()
             Throw ex
         End Try
 
