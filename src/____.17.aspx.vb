@@ -198,6 +198,8 @@ Public Class 移送費画
             Data_Set = True
         Catch ex As Exception
             JMsgBox("Data_Set", ex.Message)
+            If Rs IsNot Nothing Then Rs.Dispose()
+            db_process.Disconnect()
         End Try
     End Function
 
@@ -228,6 +230,7 @@ Public Class 移送費画
             Dim HOSTNAME As String = System.Web.HttpContext.Current.Request.UserHostAddress
             Dim browser As String = Request.Browser.Browser & Request.Browser.Version
             cm.LogWrite(String.Format(cm.ErrorLogMessageFormat, HOSTNAME, browser, guserid, "移送費画", strMsg, ex.Source, ex.Message))
+            If Rs IsNot Nothing Then Rs.Dispose()
             Throw ex
         End Try
     End Function
