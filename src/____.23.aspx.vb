@@ -30,6 +30,8 @@ Partial Public Class 徴収金画
             Data_Set = True
         Catch ex As Exception
             JMsgBox("Data_Set", ex.Message)
+            If rs IsNot Nothing Then rs.Dispose()
+            dbcIf.Disconnect()
         End Try
     End Function
 
@@ -57,6 +59,7 @@ Partial Public Class 徴収金画
             Dim sIpAddress As String = System.Web.HttpContext.Current.Request.UserHostAddress
             Dim sBrowser As String = Request.Browser.Browser + Request.Browser.Version
             _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, sIpAddress, sBrowser, guserid, "徴収金画", sFncName, ex.Source, ex.Message))
+            If rs IsNot Nothing Then rs.Dispose()
             Throw ex
         End Try
     End Function
