@@ -38,6 +38,8 @@ Partial Public Class 基本設定
                 ' Errors are shown in a message box and reported as False rather than thrown,
                 ' unlike the overload that takes a db.
                 Call JMsgBox("Data_Set", ex.Message)
+                If rddata IsNot Nothing Then rddata.Dispose()
+                db1.Disconnect()
             End Try
         End With
 
@@ -75,6 +77,7 @@ Partial Public Class 基本設定
                 _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, strIP, strBS, guserid, "基本設定", strMethodName, ex.Source, ex.Message))
                 ' Logs and rethrows so the caller sees the failure. This overload leaves
                 ' connecting and disconnecting to the caller.
+                If rddata IsNot Nothing Then rddata.Dispose()
                 Throw (ex)
             End Try
         End With
