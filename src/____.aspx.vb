@@ -218,6 +218,8 @@ Public Class 事業登録
 
             JMsgBox("Data_Set", ex.Message)
 
+            If Rd IsNot Nothing Then Rd.Dispose()
+            db.Disconnect()
         End Try
     End Function
 
@@ -269,6 +271,7 @@ Public Class 事業登録
 
             ' The error is logged here and then passed on. The caller's catch decides what the
             ' user sees.
+            If Rd IsNot Nothing Then Rd.Dispose()
             Throw ex
 
         End Try
