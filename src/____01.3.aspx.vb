@@ -620,6 +620,8 @@ Partial Public Class 変更設定01
             Return True
         Catch ex As Exception
             Call JMsgBox("Data_Set", ex.Message)
+            If dbREADER IsNot Nothing Then dbREADER.Dispose()
+            DBA.Disconnect()
         End Try
 
     End Function
