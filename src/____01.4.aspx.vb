@@ -29,6 +29,7 @@ Partial Public Class 変更設定01
             Dim Uaddr As String = System.Web.HttpContext.Current.Request.UserHostAddress
             Dim ubura As String = Request.Browser.Browser + Request.Browser.Version
             _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, Uaddr, ubura, guserid, "変更設定01", Fn, ex0.Source, ex0.Message))
+            If RdDr IsNot Nothing Then RdDr.Dispose()
             Throw ex0
         End Try
 
