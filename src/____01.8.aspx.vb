@@ -584,6 +584,8 @@ Partial Public Class 実績設定01
             sFlg = True
         Catch ex As Exception
             JMsgBox("Data_Set", ex.Message)
+            If dbReader IsNot Nothing Then dbReader.Dispose()
+            odbcDB.Disconnect()
         End Try
 
         Return sFlg
