@@ -44,6 +44,7 @@ Partial Public Class 実績設定01
             Dim ClientInfo As String = Request.Browser.Browser + Request.Browser.Version
             _commonUtilities.LogWrite(String.Format(_commonUtilities.ErrorLogMessageFormat, ClientIp, ClientInfo, guserid, "実績設定01", ThisMethod, ex.Source, ex.Message))
 
+            If Rd IsNot Nothing Then Rd.Dispose()
             Throw ex
 
         End Try
