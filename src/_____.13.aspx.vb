@@ -49,6 +49,8 @@ Partial Public Class 高介合算画
             ' Errors here are shown to the user and not rethrown. The caller learns of the failure
             ' only from the False result.
             ShowMessageBox("Data_Set", ex.Message)
+            If dr IsNot Nothing Then dr.Dispose()
+            cn.Disconnect()
         End Try
 
     End Function
@@ -95,6 +97,7 @@ Partial Public Class 高介合算画
             Dim Browser As String = Me.Request.Browser.Browser & Me.Request.Browser.Version
             _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, UserIP, Browser, guserid, "高介合算画", methodName, ex.Source, ex.Message))
             ' Rethrown after logging so the caller's own error handling still sees the failure.
+            If dr IsNot Nothing Then dr.Dispose()
             Throw ex
 
         End Try
