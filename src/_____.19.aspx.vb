@@ -43,6 +43,8 @@ Partial Public Class 高額療養画
             Data_Set = True
         Catch ex As Exception
             ShowMessageBox("Data_Set", ex.Message)
+            If dbReader IsNot Nothing Then dbReader.Dispose()
+            db.Disconnect()
         End Try
     End Function
 
@@ -81,6 +83,7 @@ Partial Public Class 高額療養画
             ' name, method name, exception source and message. The format string in ClsCommon must
             ' expect these seven values in this order.
             _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, IP, BRW, guserid, "高額療養画", processName, ex.Source, ex.Message))
+            If dbReader IsNot Nothing Then dbReader.Dispose()
             Throw ex
         End Try
     End Function
