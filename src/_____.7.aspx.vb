@@ -68,6 +68,8 @@ Partial Public Class 退職振替画
             ' The method name is passed as literal text here, while the overloads read it by
             ' reflection.
             JMsgBox("Data_Set", ex.Message)
+            If dr IsNot Nothing Then dr.Dispose()
+            ODBC.Disconnect()
         End Try
         Return rtn
     End Function
@@ -107,6 +109,7 @@ Partial Public Class 退職振替画
             _common.LogWrite(String.Format(_common.ErrorLogMessageFormat, remoteip, browser, guserid, "退職振替画", methodName, ex.Source, ex.Message))
             ' Throw ex starts the stack trace again at this method. The log line above is the
             ' record of the original source and message.
+            If dr IsNot Nothing Then dr.Dispose()
             Throw ex
         End Try
         Return rtn
