@@ -126,8 +126,7 @@ Partial Public Class ﾁｪｯｸ表C画
         Dim Rd As Odbc.OdbcDataReader = Nothing
         Dim strSQL As String = ""
         Dim db As New OdbcDatabase
-        ' On failure this shows an alert and returns False. The connection is not closed on that
-        ' path.
+        ' On failure this shows an alert, closes the connection and returns False.
         Data_Set = False
         strSQL = Sql_Select_Set()
 
@@ -143,6 +142,8 @@ Partial Public Class ﾁｪｯｸ表C画
             Data_Set = True
         Catch ex As Exception
             JMsgBox("Data_Set", ex.Message)
+            If Rd IsNot Nothing Then Rd.Dispose()
+            db.Disconnect()
         End Try
 
         Return Data_Set
@@ -170,6 +171,7 @@ Partial Public Class ﾁｪｯｸ表C画
             Dim sHostIp As String = System.Web.HttpContext.Current.Request.UserHostAddress
             Dim Browser As String = Request.Browser.Browser & Request.Browser.Version
             cm.LogWrite(String.Format(cm.ErrorLogMessageFormat, sHostIp, Browser, guserid, "ﾁｪｯｸ表C画", mName, ex.Source, ex.Message))
+            If Rd IsNot Nothing Then Rd.Dispose()
             Throw (ex)
         End Try
         Return Data_Set
