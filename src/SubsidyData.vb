@@ -157,7 +157,7 @@ Public Class SubsidyData
             Throw New Exception("事業登録前 " + ex.Message, ex)
         Finally
             '最後に必ず行う処理
-            myRecordset.Dispose()
+            If myRecordset IsNot Nothing Then myRecordset.Dispose()
         End Try
 
     End Function
@@ -294,7 +294,7 @@ Public Class SubsidyData
             Throw New Exception("基本設定前 " + ex.Message, ex)
         Finally
             '最後に必ず行う処理
-            myRecordset.Dispose()
+            If myRecordset IsNot Nothing Then myRecordset.Dispose()
         End Try
 
     End Function
@@ -453,7 +453,7 @@ Public Class SubsidyData
 
         Finally
             '最後に必ず行う処理
-            myRecordset.Dispose()
+            If myRecordset IsNot Nothing Then myRecordset.Dispose()
         End Try
 
     End Function
@@ -612,7 +612,7 @@ Public Class SubsidyData
 
         Finally
             '最後に必ず行う処理
-            myRecordset.Dispose()
+            If myRecordset IsNot Nothing Then myRecordset.Dispose()
         End Try
 
     End Function
@@ -763,7 +763,7 @@ Public Class SubsidyData
 
         Finally
             '最後に必ず行う処理
-            myRecordset.Dispose()
+            If myRecordset IsNot Nothing Then myRecordset.Dispose()
         End Try
 
     End Function
