@@ -310,7 +310,7 @@ Partial Public Class TanClass
         Catch ex As Exception
             Throw New Exception("GetWareki" + ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return retWareki
