@@ -318,7 +318,7 @@ Partial Public Class ClsKousinH
             ' the inner exception.
             Throw New Exception("H10更 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
     End Function
 
