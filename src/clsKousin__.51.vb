@@ -103,7 +103,7 @@ Partial Public Class ClsKousin集計
             ' inner exception.
             Throw New Exception("保険給付分17 " & e.Message, e)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return flg
@@ -189,7 +189,7 @@ Partial Public Class ClsKousin集計
         Catch e As Exception
             Throw New Exception("保険給付分18 " & e.Message, e)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return flg
@@ -275,7 +275,7 @@ Partial Public Class ClsKousin集計
         Catch e As Exception
             Throw New Exception("保険給付分19 " & e.Message, e)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return flg
