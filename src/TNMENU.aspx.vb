@@ -731,7 +731,7 @@ Public Class MenuPage
             ' here instead.
             If dbc_f = True Then
                 dbo.Disconnect()
-                wDr.Dispose()
+                If wDr IsNot Nothing Then wDr.Dispose()
             End If
 
             dbo.Dispose()
