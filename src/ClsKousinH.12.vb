@@ -183,7 +183,7 @@ Partial Public Class ClsKousinH
 
                     SQL += ",DIV =  " & dr("tb1_DIV")
 
-                    SQL += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    SQL += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' Base amounts and rates are written back unchanged, and so are the key
                     ' columns above.
