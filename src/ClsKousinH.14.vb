@@ -241,7 +241,7 @@ Partial Public Class ClsKousinH
                     updateSql += ",TCD =  " & dataReader("tb1_TCD")
                     updateSql += ",HCD =  " & dataReader("tb1_HCD")
                     updateSql += ",DIV =  " & dataReader("tb1_DIV")
-                    updateSql += ",CHKKEY =  '" & dataReader("tb1_CHKKEY") & "'"
+                    updateSql += ",CHKKEY =  '" & dataReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     updateSql += ",H1021 =  " & H0011来年度
                     ' This is the H0011 share: 1 minus the H0031 share minus the nine category
                     ' ratios. It is 0 when H0011 is zero.
