@@ -316,7 +316,7 @@ Partial Public Class ClsKousinH
                     strSQL += ",HCD =  " & dr("tb1_HCD")
 
                     strSQL += ",DIV =  " & dr("tb1_DIV")
-                    strSQL += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    strSQL += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' Decimals are turned into text with the current culture, so this SQL expects
                     ' '.' as the decimal separator.
