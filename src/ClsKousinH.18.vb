@@ -213,7 +213,7 @@ Partial Public Class ClsKousinH
                     u += ",TCD =  " & myDr.Item("tb1_TCD")
                     u += ",HCD =  " & myDr.Item("tb1_HCD")
                     u += ",DIV =  " & myDr.Item("tb1_DIV")
-                    u += ",CHKKEY =  '" & myDr.Item("tb1_CHKKEY") & "'"
+                    u += ",CHKKEY =  '" & myDr.Item("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     u += ",H3021 =  " & hkei
                     ' The share for hkei is what remains of 1 after the hkei2 share and the seven
                     ' shares, so the three parts together sum to 1.
