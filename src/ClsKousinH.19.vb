@@ -257,7 +257,7 @@ Partial Public Class ClsKousinH
                     strUpdate += ",TCD =  " & ddr!tb1_TCD
                     strUpdate += ",HCD =  " & ddr!tb1_HCD
                     strUpdate += ",DIV =  " & ddr!tb1_DIV
-                    strUpdate += ",CHKKEY =  '" & ddr!tb1_CHKKEY & "'"
+                    strUpdate += ",CHKKEY =  '" & ddr!tb1_CHKKEY.ToString.Replace("'", "''") & "'"
 
                     strUpdate += ",H4021 =  " & H0011_0014__0071_0074__0171_0174
                     ' Share for the first source total, taken as what remains after the second
