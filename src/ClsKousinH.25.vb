@@ -215,7 +215,7 @@ Partial Public Class ClsKousinH
                     'DIV
                     sql += ",DIV = " & " " & dataReader("tb1_DIV")
                     'CHKKEY
-                    sql += ",CHKKEY = " & " '" & dataReader("tb1_CHKKEY") & "'"
+                    sql += ",CHKKEY = " & " '" & dataReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     'H204101
                     sql += ",H204101 = " & " " & H204101G
                     'H204102
