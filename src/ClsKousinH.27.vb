@@ -252,7 +252,7 @@ Partial Public Class ClsKousinH
                     x += ",TCD =  " & rs("tb1_TCD")
                     x += ",HCD =  " & rs("tb1_HCD")
                     x += ",DIV =  " & rs("tb1_DIV")
-                    x += ",CHKKEY =  " & "'" & rs("tb1_CHKKEY") & "'"
+                    x += ",CHKKEY =  " & "'" & rs("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     x += ",H1021 =  " & H0011_0014_計_ウチ介護_計
                     ' Three-way split of 1: H1022 = 1 − H1032 − the nine shares. It is written as
                     ' 0 when the H0011 sum is 0.
