@@ -271,7 +271,7 @@ Partial Public Class ClsKousinH
                     strSQL += ",TCD =  " & dbReader("tb1_TCD")
                     strSQL += ",HCD =  " & dbReader("tb1_HCD")
                     strSQL += ",DIV =  " & dbReader("tb1_DIV")
-                    strSQL += ",CHKKEY =  '" & dbReader("tb1_CHKKEY") & "'"
+                    strSQL += ",CHKKEY =  '" & dbReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     strSQL = strSQL & ",H2021 =  " & wkHP
                     ' This is the ratio counterpart of H2023. The HP share is 1 minus the HQ
                     ' share, this row's 4201 to 4209 ratios and the HENY08021A ratios, so all of
