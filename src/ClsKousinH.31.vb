@@ -207,7 +207,7 @@ Partial Public Class ClsKousinH
                     SQLupd += ",TCD =  " & dr("tb1_TCD")
                     SQLupd += ",HCD =  " & dr("tb1_HCD")
                     SQLupd += ",DIV =  " & dr("tb1_DIV")
-                    SQLupd += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    SQLupd += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     SQLupd += ",H3021 =  " & byH0011_0014         '-----------------------------------------------
                     ' The 健保 share is what remains of 1 after the 厚年 and category shares. It is 0
                     ' when there is no 健保 total.
