@@ -321,7 +321,7 @@ Partial Public Class ClsKousinH
                     StrSQL += ",TCD =  " & dr("tb1_TCD")
                     StrSQL += ",HCD =  " & dr("tb1_HCD")
                     StrSQL += ",DIV =  " & dr("tb1_DIV")
-                    StrSQL += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    StrSQL += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     StrSQL += ",H4021 =  " & ススUP
                     ' H4022 is the share left for スス after 按分率 and the seven 比率, and 0 when ススUP
                     ' is 0. All its inputs are rounded to 4 places, so it has at most 4 decimals.
