@@ -197,7 +197,7 @@ Partial Public Class ClsKousinH
                     sql += ",TCD =  " & dr("tb1_TCD")
                     sql += ",HCD =  " & dr("tb1_HCD")
                     sql += ",DIV =  " & dr("tb1_DIV")
-                    sql += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    sql += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     sql += ",H0012 =  " & dr("tb1_H0012")
                     ' When H0013 is null the column is left out of the SET list and keeps its
                     ' stored value. H0020 below follows the same rule.
