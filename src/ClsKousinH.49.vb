@@ -218,7 +218,7 @@ Partial Public Class ClsKousinH
                     SWK_Sqlフッター += ",TCD =  " & myReader("tb1_TCD")
                     SWK_Sqlフッター += ",HCD =  " & myReader("tb1_HCD")
                     SWK_Sqlフッター += ",DIV =  " & myReader("tb1_DIV")
-                    SWK_Sqlフッター += ",CHKKEY =  '" & myReader("tb1_CHKKEY") & "'"
+                    SWK_Sqlフッター += ",CHKKEY =  '" & myReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     SWK_Sqlフッター += ",H2021 =  " & H2021.ToString
                     SWK_Sqlフッター += ",H2023 =  " & H2023.ToString
                     SWK_Sqlフッター += ",H2031 =  " & H2031.ToString
