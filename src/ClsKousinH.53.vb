@@ -159,7 +159,7 @@ Partial Public Class ClsKousinH
                     sSql = sSql & ",TCD =  " & rs("tb1_TCD")
                     sSql = sSql & ",HCD =  " & rs("tb1_HCD")
                     sSql = sSql & ",DIV =  " & rs("tb1_DIV")
-                    sSql = sSql & ",CHKKEY =  '" & rs("tb1_CHKKEY") & "'"
+                    sSql = sSql & ",CHKKEY =  '" & rs("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     sSql = sSql & ",H3021 =  " & tH3021.ToString
                     sSql = sSql & ",H3023 =  " & tH3023.ToString
                     sSql = sSql & ",H3031 =  " & tH3031.ToString
