@@ -241,7 +241,7 @@ Partial Public Class ClsKousinH
                     strSql += "," & "TCD =  " & dataReader("tb1_TCD")
                     strSql += "," & "HCD =  " & dataReader("tb1_HCD")
                     strSql += "," & "DIV =  " & dataReader("tb1_DIV")
-                    strSql += "," & "CHKKEY =  " & "'" & dataReader("tb1_CHKKEY") & "'"
+                    strSql += "," & "CHKKEY =  " & "'" & dataReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' These four values come from the two source tables, so any value already
                     ' stored in HENY08032 for them is overwritten.
                     strSql += "," & "H4021 =  " & 被保険者数
