@@ -425,7 +425,7 @@ Partial Public Class ClsKousinH
                     SQLU += ",TCD =  " & dr("tb1_TCD")
                     SQLU += ",HCD =  " & dr("tb1_HCD")
                     SQLU += ",DIV =  " & dr("tb1_DIV")
-                    SQLU += ",CHKKEY =  " & "'" & dr("tb1_CHKKEY") & "'"
+                    SQLU += ",CHKKEY =  " & "'" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     SQLU += ",H0012 =  " & dr("tb1_H0012")
                     ' A NULL H0013 is left out of the SET list, so the column keeps its stored
                     ' value.
