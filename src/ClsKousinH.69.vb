@@ -469,7 +469,7 @@ Partial Public Class ClsKousinH
                     SQL2 += ",TCD =  " & HensyuReader("tb1_TCD") & ""
                     SQL2 += ",HCD =  " & HensyuReader("tb1_HCD") & ""
                     SQL2 += ",DIV =  " & HensyuReader("tb1_DIV") & ""
-                    SQL2 += ",CHKKEY =  '" & HensyuReader("tb1_CHKKEY") & "'"
+                    SQL2 += ",CHKKEY =  '" & HensyuReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     SQL2 += ",H2021 =  " & H0011to0014 & ""
                     ' H2022 is the leftover share, so H2022 + H2032 + the fifteen ratios + the
                     ' fifteen HENY08003A shares add up to exactly 1. Any rounding in the 4-place
