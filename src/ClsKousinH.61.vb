@@ -355,7 +355,7 @@ Partial Public Class ClsKousinH
                     psSQL2 += " DIV =  " & idiv
                     ' CHKKEY is the update key. Rows sharing a CHKKEY all end up with the DIV of
                     ' the last of them read.
-                    psSQL2 += " where CHKKEY ='" & dbread("tb1_CHKKEY") & "';"
+                    psSQL2 += " where CHKKEY ='" & dbread("tb1_CHKKEY").ToString.Replace("'", "''") & "';"
 
                     _database.ExecuteSql(psSQL2) 'update
 
