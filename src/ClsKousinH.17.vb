@@ -60,12 +60,12 @@ Partial Public Class ClsKousinH
                     W_SQL = W_SQL & "," & R("tb1_HCD").ToString
                     W_SQL = W_SQL + ",'" & R("tb1_DIV") & "'"
                     W_SQL = W_SQL + "," & If(R("tb1_DIV") >= 10, R("tb1_DIV") + 6, R("tb1_DIV"))
-                    W_SQL = W_SQL & ",'" & R("tb1_CHKKEY") & "'"
-                    W_SQL = W_SQL & ",'" & R("tb1_H0001") & "'"
-                    W_SQL = W_SQL & ",'" & R("tb1_H0002") & "'"
-                    W_SQL = W_SQL & ",'" & R("tb1_H0003") & "'"
-                    W_SQL = W_SQL & ",'" & R("tb1_H0004") & "'"
-                    W_SQL = W_SQL & ",'" & R("tb1_H0010") & "'"
+                    W_SQL = W_SQL & ",'" & R("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL & ",'" & R("tb1_H0001").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL & ",'" & R("tb1_H0002").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL & ",'" & R("tb1_H0003").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL & ",'" & R("tb1_H0004").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL & ",'" & R("tb1_H0010").ToString.Replace("'", "''") & "'"
                     W_SQL = W_SQL & "," & R("tb1_H0011") - R("tb1_H0014") + Refer2("HENY09F31", "H0011-H0014", "NENDO = '" & R("tb1_NENDO") & "'" & " And " & "TCD" & " = " & R("tb1_TCD") & " And " & "HCD" & " = " & R("tb1_HCD") & " And " & "DIV" & " = " & R("tb1_DIV") + 18, "") + 0
                     W_SQL = W_SQL & ",0"
                     W_SQL = W_SQL & ",0"
@@ -212,7 +212,7 @@ Partial Public Class ClsKousinH
                     W_SQL = W_SQL + ",TCD =  " & R("tb1_TCD")
                     W_SQL = W_SQL + ",HCD =  " & R("tb1_HCD")
                     W_SQL = W_SQL + ",DIV =  " & R("tb1_DIV")
-                    W_SQL = W_SQL + ",CHKKEY =  '" & R("tb1_CHKKEY") & "'"
+                    W_SQL = W_SQL + ",CHKKEY =  '" & R("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     W_SQL = W_SQL + ",H3021 =  " & R("tb1_H3021")
                     W_SQL = W_SQL + ",H3022 =  " & R("tb1_H3022")
                     W_SQL = W_SQL + ",H3023 =  " & R("tb1_H3023")
@@ -220,11 +220,11 @@ Partial Public Class ClsKousinH
                     W_SQL = W_SQL + ",H3032 =  " & R("tb1_H3032")
                     W_SQL = W_SQL + ",H3033 =  " & R("tb1_H3033")
                     Dim c As Integer = R("tb2_DIV")
-                    W_SQL = W_SQL + ",H3001" & c.ToString("d2") & "='" & R("tb2_H0001") & "'"
-                    W_SQL = W_SQL + ",H3002" & c.ToString("d2") & "='" & R("tb2_H0002") & "'"
-                    W_SQL = W_SQL + ",H3003" & c.ToString("d2") & "='" & R("tb2_H0003") & "'"
-                    W_SQL = W_SQL + ",H3004" & c.ToString("d2") & "='" & R("tb2_H0004") & "'"
-                    W_SQL = W_SQL + ",H3040" & c.ToString("d2") & "='" & R("tb2_H0040") & "'"
+                    W_SQL = W_SQL + ",H3001" & c.ToString("d2") & "='" & R("tb2_H0001").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL + ",H3002" & c.ToString("d2") & "='" & R("tb2_H0002").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL + ",H3003" & c.ToString("d2") & "='" & R("tb2_H0003").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL + ",H3004" & c.ToString("d2") & "='" & R("tb2_H0004").ToString.Replace("'", "''") & "'"
+                    W_SQL = W_SQL + ",H3040" & c.ToString("d2") & "='" & R("tb2_H0040").ToString.Replace("'", "''") & "'"
                     W_SQL = W_SQL + ",HGYO3" & c.ToString("d2") & "=" & R("tb2_GYO")
                     W_SQL = W_SQL + ",H3041" & c.ToString("d2") & "=" & R("tb2_H0042")
                     W_SQL = W_SQL + ",H3046" & c.ToString("d2") & "=" & R("tb2_H0047")
