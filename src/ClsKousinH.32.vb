@@ -68,12 +68,12 @@ Partial Public Class ClsKousinH
                     strSQL = strSQL & ",'" & dr("tb1_DIV") & "'"
                     'GYO
                     strSQL = strSQL & "," & If(dr("tb1_DIV") >= 10, dr("tb1_DIV") + 6, dr("tb1_DIV"))
-                    strSQL = strSQL & ",'" & dr("tb1_CHKKEY") & "'"
-                    strSQL = strSQL & ",'" & dr("tb1_H0001") & "'"
-                    strSQL = strSQL & ",'" & dr("tb1_H0002") & "'"
-                    strSQL = strSQL & ",'" & dr("tb1_H0003") & "'"
-                    strSQL = strSQL & ",'" & dr("tb1_H0004") & "'"
-                    strSQL = strSQL & ",'" & dr("tb1_H0010") & "'"
+                    strSQL = strSQL & ",'" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",'" & dr("tb1_H0001").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",'" & dr("tb1_H0002").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",'" & dr("tb1_H0003").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",'" & dr("tb1_H0004").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",'" & dr("tb1_H0010").ToString.Replace("'", "''") & "'"
                     'H0042 @元データなし。というよりH0010とH0011-H0014の△分が対象なので、他で連動して使うかもしれないけどここでは不要と判断
                     '2020/03/27 H11-H14はデータ登録の妥協分のための計算でH0017を掛けないので下記修正
                     strSQL = strSQL & "," & (dr("tb1_H0011") - dr("tb1_H0014") + Refer2("HENY101F41", "H0011-H0014", "NENDO = '" & dr("tb1_NENDO") & "' And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV") + 18, "")) + 0
@@ -229,7 +229,7 @@ Partial Public Class ClsKousinH
                     strSQL = strSQL & ",TCD =  " & dr("tb1_TCD")
                     strSQL = strSQL & ",HCD =  " & dr("tb1_HCD")
                     strSQL = strSQL & ",DIV =  " & dr("tb1_DIV")
-                    strSQL = strSQL & ",CHKKEY =  " & "'" & dr("tb1_CHKKEY") & "'"
+                    strSQL = strSQL & ",CHKKEY =  " & "'" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     strSQL = strSQL & ",H4021 =  " & dr("tb1_H4021")
                     strSQL = strSQL & ",H4022 =  " & dr("tb1_H4022")
                     strSQL = strSQL & ",H4023 =  " & dr("tb1_H4023")
@@ -237,11 +237,11 @@ Partial Public Class ClsKousinH
                     strSQL = strSQL & ",H4032 =  " & dr("tb1_H4032")
                     strSQL = strSQL & ",H4033 =  " & dr("tb1_H4033")
                     Dim DivNum As Integer = dr("tb2_DIV")
-                    strSQL = strSQL & ",H4001" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0001") & "'"
-                    strSQL = strSQL & ",H4002" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0002") & "'"
-                    strSQL = strSQL & ",H4003" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0003") & "'"
-                    strSQL = strSQL & ",H4004" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0004") & "'"
-                    strSQL = strSQL & ",H4040" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0040") & "'"
+                    strSQL = strSQL & ",H4001" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0001").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",H4002" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0002").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",H4003" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0003").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",H4004" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0004").ToString.Replace("'", "''") & "'"
+                    strSQL = strSQL & ",H4040" & DivNum.ToString("d2") & "=" & "'" & dr("tb2_H0040").ToString.Replace("'", "''") & "'"
                     strSQL = strSQL & ",HGYO4" & DivNum.ToString("d2") & "=" & dr("tb2_GYO")
                     strSQL = strSQL & ",H4041" & DivNum.ToString("d2") & "=" & dr("tb2_H0042") '申請数
                     strSQL = strSQL & ",H4046" & DivNum.ToString("d2") & "=" & dr("tb2_H0047") '対象者数
