@@ -84,7 +84,7 @@ Partial Public Class ClsKousinH
                     S = "UPDATE HENY09F21 SET "
                     ' Keep this expression identical to the TID one above. H0001 is looked up
                     ' again here, while H0002 to H0004 and H0017 come from TID.
-                    S &= " H0001 =  '" & If(R1("tb1_DIV") >= "01" And R1("tb1_DIV") <= "15",
+                    S &= " H0001 =  '" & Replace(If(R1("tb1_DIV") >= "01" And R1("tb1_DIV") <= "15",
                         Refer("地単コード", "CD1Rd!tb1_DIV-00",
                         "NENDO = '" & R1("tb1_NENDO") & "'" &
                         " And " & "TCD" & " = " & R1("tb1_TCD") &
@@ -115,13 +115,13 @@ Partial Public Class ClsKousinH
                     " And " & "HCD" & " = " & R1("tb1_HCD") &
                     " And " & "HJKBN" & " = " & "1" &
                     " And " & "DIV" & " = " & "2", ""
-                    ), "")))) & "'"
+                    ), "")))), "'", "''") & "'"
 
                     ' The first character is skipped. For example, "abcdefg" gives "bc", "de"
                     ' and "fg". An empty or shorter code gives shorter or empty parts.
-                    S &= ",H0002 =  '" & Mid(TID, 2, 2) & "'"
-                    S &= ",H0003 =  '" & Mid(TID, 4, 2) & "'"
-                    S &= ",H0004 =  '" & Mid(TID, 6, 2) & "'"
+                    S &= ",H0002 =  '" & Replace(Mid(TID, 2, 2), "'", "''") & "'"
+                    S &= ",H0003 =  '" & Replace(Mid(TID, 4, 2), "'", "''") & "'"
+                    S &= ",H0004 =  '" & Replace(Mid(TID, 6, 2), "'", "''") & "'"
                     ' This is the adjustment rate for the same code, rounded to RoundDef places.
                     S &= ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率",
                                                 "NENDO = '" & R1("tb1_NENDO") & "'" &
