@@ -55,7 +55,7 @@ Partial Public Class ClsKousinH
                         ""))))
 
                     strSQL = "UPDATE HENY09F41 SET "
-                    strSQL &= " H0001 =  '" & If(rsA!tb1_DIV >= "01" And rsA!tb1_DIV <= "09",
+                    strSQL &= " H0001 =  '" & Replace(If(rsA!tb1_DIV >= "01" And rsA!tb1_DIV <= "09",
                         Refer("地単コード", "CD1Rd!tb1_DIV-00", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "10" And rsA!tb1_DIV <= "18",
                         Refer("地単コード", "CD2Rd!tb1_DIV-09", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
@@ -63,10 +63,10 @@ Partial Public Class ClsKousinH
                         Refer("地単コード", "CD1Rd!tb1_DIV-18", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "28" And rsA!tb1_DIV <= "36",
                         Refer("地単コード", "CD2Rd!tb1_DIV-27", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
-                        "")))) & "'"
-                    strSQL &= ",H0002 =  '" & Mid(strH0001, 2, 2) & "'"
-                    strSQL &= ",H0003 =  '" & Mid(strH0001, 4, 2) & "'"
-                    strSQL &= ",H0004 =  '" & Mid(strH0001, 6, 2) & "'"
+                        "")))), "'", "''") & "'"
+                    strSQL &= ",H0002 =  '" & Replace(Mid(strH0001, 2, 2), "'", "''") & "'"
+                    strSQL &= ",H0003 =  '" & Replace(Mid(strH0001, 4, 2), "'", "''") & "'"
+                    strSQL &= ",H0004 =  '" & Replace(Mid(strH0001, 6, 2), "'", "''") & "'"
                     strSQL &= ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & strH0001 & "'", ""), 4, 0)
 
                     strSQL &= " where PKSEQ = " & rsA!tb1_PKSEQ & ";"
