@@ -71,17 +71,17 @@ Partial Public Class ClsKousinH
                     Dim wH0021_1 As Decimal = If(w入力フラグ = 0, _commonHelper.Round((wH0020_1 * wH0024_1), 0, 1), Rs1("tb1_H0019"))
                     Dim wH0010_2 As Decimal = If(Rs1("tb1_DIV") >= "31" And Rs1("tb1_DIV") <= "60", wH0021_1, If(Rs1("tb1_DIV") >= "16" And Rs1("tb1_DIV") <= "30", wH0006_1, wH0005_1))
                     sql = "UPDATE HENY092F21 SET "
-                    sql += " H0001 =  '" & wH0001 & "'"
+                    sql += " H0001 =  '" & Replace(wH0001, "'", "''") & "'"
                     If wH0001 = "" Then
                         sql += ",H0002 =  ''"
                         sql += ",H0003 =  ''"
                         sql += ",H0004 =  ''"
                     Else
-                        sql += ",H0002 =  '" & wH0001.Substring(0, 2) & "'"
-                        sql += ",H0003 =  '" & wH0001.Substring(2, 2) & "'"
-                        sql += ",H0004 =  '" & wH0001.Substring(4, 2) & "'"
+                        sql += ",H0002 =  '" & Replace(wH0001.Substring(0, 2), "'", "''") & "'"
+                        sql += ",H0003 =  '" & Replace(wH0001.Substring(2, 2), "'", "''") & "'"
+                        sql += ",H0004 =  '" & Replace(wH0001.Substring(4, 2), "'", "''") & "'"
                     End If
-                    sql += ",H0010 =  '" & Refer("附表事業名", "中名称", "NENDO = '" & wﾈﾝﾄﾞ & "' And 区分 = 1 And CD = '" & wH0001 & "'", "") & "'"
+                    sql += ",H0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & wﾈﾝﾄﾞ & "' And 区分 = 1 And CD = '" & wH0001 & "'", ""), "'", "''") & "'"
                     sql += ",H0013 =  " & (wH0013_1 - wH0020_1 - wH0010_1 - wH0011_1)
                     sql += ",H0017 =  " & _commonHelper.Round(wH0024_1, 4, 0)
                     sql += ",H0018 =  " & _commonHelper.Round(Kei, 0, 1)
