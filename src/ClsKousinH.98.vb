@@ -148,17 +148,17 @@ Partial Public Class ClsKousinH
                     ' flag.
                     SQLcmd += ",H0001 =  " & "'" & wk入力フラグ & "'"
 
-                    SQLcmd += ",H0002 =  " & "'" & If(wk_KAI = 0, Refer("HENY09F21", "H0002", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
-                                                      Refer("HENY092F21", "H0002", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")) & "'"
+                    SQLcmd += ",H0002 =  " & "'" & Replace(If(wk_KAI = 0, Refer("HENY09F21", "H0002", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
+                                                      Refer("HENY092F21", "H0002", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")), "'", "''") & "'"
 
-                    SQLcmd += ",H0003 =  " & "'" & If(wk_KAI = 0, Refer("HENY09F21", "H0003", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
-                                                      Refer("HENY092F21", "H0003", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")) & "'"
+                    SQLcmd += ",H0003 =  " & "'" & Replace(If(wk_KAI = 0, Refer("HENY09F21", "H0003", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
+                                                      Refer("HENY092F21", "H0003", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")), "'", "''") & "'"
 
-                    SQLcmd += ",H0004 =  " & "'" & If(wk_KAI = 0, Refer("HENY09F21", "H0004", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
-                                                      Refer("HENY092F21", "H0004", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")) & "'"
+                    SQLcmd += ",H0004 =  " & "'" & Replace(If(wk_KAI = 0, Refer("HENY09F21", "H0004", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
+                                                      Refer("HENY092F21", "H0004", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")), "'", "''") & "'"
 
-                    SQLcmd += ",H0010 =  " & "'" & If(wk_KAI = 0, Refer("HENY09F21", "H0010", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
-                                                      Refer("HENY092F21", "H0010", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")) & "'"
+                    SQLcmd += ",H0010 =  " & "'" & Replace(If(wk_KAI = 0, Refer("HENY09F21", "H0010", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
+                                                      Refer("HENY092F21", "H0010", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")), "'", "''") & "'"
 
                     'H0013  =  普通収入額
                     SQLcmd += ",H0013 =  " & wk_標準負担額 - wk_一部負担金 - w32特別療養費 - wk_食事療養費
