@@ -118,7 +118,7 @@ Partial Public Class ClsKousin更新
 
                     ' Only Y1000 and Y1100 go through Refer and are quoted as text. The other
                     ' columns are written unquoted from Refer2.
-                    strSQLx &= " Y1000 =  '" & Refer("表Ｙ分解F", "Y300", "SEQ = 8 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), "") & "'"
+                    strSQLx &= " Y1000 =  '" & Replace(Refer("表Ｙ分解F", "Y300", "SEQ = 8 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""), "'", "''") & "'"
                     strSQLx &= ",Y1001 =  " & CStr(Refer2("表Ｙ分解F", "Y301", "SEQ = 8 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
                     strSQLx &= ",Y1002 =  " & CStr(Refer2("表Ｙ分解F", "Y302", "SEQ = 8 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
                     strSQLx &= ",Y1006 =  " & CStr(Refer2("表Ｙ分解F", "Y306", "SEQ = 8 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
@@ -129,7 +129,7 @@ Partial Public Class ClsKousin更新
                     strSQLx &= ",Y1011 =  " & CStr(Refer2("表Ｙ分解F", "Y311", "SEQ = 8 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
                     strSQLx &= ",Y1012 =  " & CStr(Refer2("表Ｙ分解F", "Y312", "SEQ = 8 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
                     ' This block repeats the SEQ 8 block with SEQ 9.
-                    strSQLx &= ",Y1100 =  '" & Refer("表Ｙ分解F", "Y300", "SEQ = 9 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), "") & "'"
+                    strSQLx &= ",Y1100 =  '" & Replace(Refer("表Ｙ分解F", "Y300", "SEQ = 9 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""), "'", "''") & "'"
                     strSQLx &= ",Y1101 =  " & CStr(Refer2("表Ｙ分解F", "Y301", "SEQ = 9 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
                     strSQLx &= ",Y1102 =  " & CStr(Refer2("表Ｙ分解F", "Y302", "SEQ = 9 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
                     strSQLx &= ",Y1106 =  " & CStr(Refer2("表Ｙ分解F", "Y306", "SEQ = 9 And NENDO = '" & dt("tb1_年度") & "' And TCD = " & dt("tb1_都道府県番号") & " And HCD = " & dt("tb1_保険者番号") & " And 更DIV = " & dt("tb1_DIV"), ""))
