@@ -103,13 +103,13 @@ Partial Public Class ClsKousin更新
                         'DIV & SEQ & 大中小CD
                         sSql = sSql & "," & 該当区分
                         sSql = sSql & "," & 99
-                        sSql = sSql & ",'" & myReader("tb1_変更申請_大CD") & "'"
-                        sSql = sSql & ",'" & myReader("tb1_変更申請_中CD") & "'"
+                        sSql = sSql & ",'" & myReader("tb1_変更申請_大CD").ToString.Replace("'", "''") & "'"
+                        sSql = sSql & ",'" & myReader("tb1_変更申請_中CD").ToString.Replace("'", "''") & "'"
                         Select Case 該当区分
-                            Case 1 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD01") <> "", myReader("tb1_変更申請_小CD01"), "") & "'"
-                            Case 2 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD02") <> "", myReader("tb1_変更申請_小CD02"), "") & "'"
-                            Case 3 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD03") <> "", myReader("tb1_変更申請_小CD03"), "") & "'"
-                            Case 4 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD04") <> "", myReader("tb1_変更申請_小CD04"), "") & "'"
+                            Case 1 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD01") <> "", myReader("tb1_変更申請_小CD01").ToString.Replace("'", "''"), "") & "'"
+                            Case 2 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD02") <> "", myReader("tb1_変更申請_小CD02").ToString.Replace("'", "''"), "") & "'"
+                            Case 3 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD03") <> "", myReader("tb1_変更申請_小CD03").ToString.Replace("'", "''"), "") & "'"
+                            Case 4 : sSql = sSql & ",'" & If(myReader("tb1_変更申請_小CD04") <> "", myReader("tb1_変更申請_小CD04").ToString.Replace("'", "''"), "") & "'"
                         End Select
                         sSql = sSql & "," & 0
                         sSql = sSql & "," & 0
