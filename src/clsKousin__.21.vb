@@ -136,19 +136,19 @@ Partial Public Class ClsKousin更新
                         ' DIV holds the tier, and SEQ is always 99.
                         sqlA &= "," & ss
                         sqlA &= "," & 99
-                        sqlA &= ",'" & dr("tb1_実績報告_大CD") & "'"
-                        sqlA &= ",'" & dr("tb1_実績報告_中CD") & "'"
+                        sqlA &= ",'" & dr("tb1_実績報告_大CD").ToString.Replace("'", "''") & "'"
+                        sqlA &= ",'" & dr("tb1_実績報告_中CD").ToString.Replace("'", "''") & "'"
                         ' The small code uses 小CD01-04 by tier number, unlike the count and ratio
                         ' columns.
                         Select Case ss
                             Case 1
-                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD01") <> "", dr("tb1_実績報告_小CD01"), "") & "'"
+                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD01") <> "", dr("tb1_実績報告_小CD01").ToString.Replace("'", "''"), "") & "'"
                             Case 2
-                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD02") <> "", dr("tb1_実績報告_小CD02"), "") & "'"
+                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD02") <> "", dr("tb1_実績報告_小CD02").ToString.Replace("'", "''"), "") & "'"
                             Case 3
-                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD03") <> "", dr("tb1_実績報告_小CD03"), "") & "'"
+                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD03") <> "", dr("tb1_実績報告_小CD03").ToString.Replace("'", "''"), "") & "'"
                             Case 4
-                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD04") <> "", dr("tb1_実績報告_小CD04"), "") & "'"
+                                sqlA &= ",'" & If(dr("tb1_実績報告_小CD04") <> "", dr("tb1_実績報告_小CD04").ToString.Replace("'", "''"), "") & "'"
                         End Select
                         ' Six zeros fill F0001-F0003 and F0005-F0007, in column order.
                         sqlA &= "," & 0
