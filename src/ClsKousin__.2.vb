@@ -44,10 +44,10 @@ Partial Public Class ClsKousin更新
                     Dim suka As String = resul("tb2_大CD") & resul("tb2_中CD") & resul("tb2_小CD")
 
                     sdynamic = "UPDATE HENY09F11 SET "
-                    sdynamic += " H0001 =  '" & resul("tb2_大CD") & resul("tb2_中CD") & resul("tb2_小CD") & "'"  '事業名②(DIV=①の大CDNo)
-                    sdynamic += ",H0002 =  '" & resul("tb2_大CD") & "'"    '事業名②(DIV=①の中CDNo)
-                    sdynamic += ",H0003 =  '" & resul("tb2_中CD") & "'"    '事業名②(DIV=①の小CDNo)
-                    sdynamic += ",H0004 =  '" & resul("tb2_小CD") & "'"    '事業名②(DIV=①の小CDNo)
+                    sdynamic += " H0001 =  '" & Replace(resul("tb2_大CD") & resul("tb2_中CD") & resul("tb2_小CD"), "'", "''") & "'"  '事業名②(DIV=①の大CDNo)
+                    sdynamic += ",H0002 =  '" & Replace(resul("tb2_大CD").ToString(), "'", "''") & "'"    '事業名②(DIV=①の中CDNo)
+                    sdynamic += ",H0003 =  '" & Replace(resul("tb2_中CD").ToString(), "'", "''") & "'"    '事業名②(DIV=①の小CDNo)
+                    sdynamic += ",H0004 =  '" & Replace(resul("tb2_小CD").ToString(), "'", "''") & "'"    '事業名②(DIV=①の小CDNo)
                     sdynamic += ",H0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & 年度yyyy & "' And 区分 = 1 And CD = '" & suka & "'", ""), "'", "''") & "'"    '仮"事業名②(DIV=①の中小名称)
                     sdynamic += ",H0011 =  " & resul("tb2_F0001")   '"前年度　完成金額(DIV=①の対象年度前年度末出来高累計額)
                     sdynamic += ",H0012 =  " & resul("tb2_F0002")   '"当該年度　完成金額(DIV=①の当該年度中完成金額)
