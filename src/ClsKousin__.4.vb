@@ -53,10 +53,10 @@ Partial Public Class ClsKousin更新
                     Dim strCD As String = drHENY09F21("tb2_大CD") & drHENY09F21("tb2_中CD") & drHENY09F21("tb2_小CD")
 
                     MySQL更新 = "UPDATE HENY09F21 SET "
-                    MySQL更新 += " H0001 =  '" & drHENY09F21("tb2_大CD") & drHENY09F21("tb2_中CD") & drHENY09F21("tb2_小CD") & "'"
-                    MySQL更新 += ",H0002 =  '" & drHENY09F21("tb2_大CD") & "'"
-                    MySQL更新 += ",H0003 =  '" & drHENY09F21("tb2_中CD") & "'"
-                    MySQL更新 += ",H0004 =  '" & drHENY09F21("tb2_小CD") & "'"
+                    MySQL更新 += " H0001 =  '" & Replace(drHENY09F21("tb2_大CD") & drHENY09F21("tb2_中CD") & drHENY09F21("tb2_小CD"), "'", "''") & "'"
+                    MySQL更新 += ",H0002 =  '" & Replace(drHENY09F21("tb2_大CD").ToString(), "'", "''") & "'"
+                    MySQL更新 += ",H0003 =  '" & Replace(drHENY09F21("tb2_中CD").ToString(), "'", "''") & "'"
+                    MySQL更新 += ",H0004 =  '" & Replace(drHENY09F21("tb2_小CD").ToString(), "'", "''") & "'"
                     MySQL更新 += ",H0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & dtNENDO & "' And 区分 = 1 And CD = '" & strCD & "'", ""), "'", "''") & "'"
                     MySQL更新 += ",H0011 =  " & drHENY09F21("tb2_F0001")
                     MySQL更新 += ",H0012 =  " & drHENY09F21("tb2_F0002")
