@@ -48,10 +48,10 @@ Partial Public Class ClsKousin更新
                     Dim 大中小CD As String = dr("tb2_大CD") & dr("tb2_中CD") & dr("tb2_小CD")
 
                     sql2 = "UPDATE HENY09F31 SET "
-                    sql2 += " H0001 =  '" & dr("tb2_大CD") & dr("tb2_中CD") & dr("tb2_小CD") & "'"
-                    sql2 += ",H0002 =  '" & dr("tb2_大CD") & "'"
-                    sql2 += ",H0003 =  '" & dr("tb2_中CD") & "'"
-                    sql2 += ",H0004 =  '" & dr("tb2_小CD") & "'"
+                    sql2 += " H0001 =  '" & Replace(dr("tb2_大CD") & dr("tb2_中CD") & dr("tb2_小CD"), "'", "''") & "'"
+                    sql2 += ",H0002 =  '" & Replace(dr("tb2_大CD").ToString(), "'", "''") & "'"
+                    sql2 += ",H0003 =  '" & Replace(dr("tb2_中CD").ToString(), "'", "''") & "'"
+                    sql2 += ",H0004 =  '" & Replace(dr("tb2_小CD").ToString(), "'", "''") & "'"
 
                     sql2 += ",H0010 =  '" & Convert.ToString(Refer("附表事業名", "中名称", "NENDO = '" & 年度 & "' And 区分 = 1 And CD = '" & 大中小CD & "'", "")).Replace("'", "''") & "'"
                     sql2 += ",H0011 =  " & dr("tb2_F0001") 'H0011 = 実施予定箇所数
