@@ -75,10 +75,10 @@ Partial Public Class ClsKousin更新
                     strSql = "UPDATE JISY08F221 SET "
                     '交付内事業コード：
 
-                    strSql += " J0001 =  " & "'" & thisReader("tb2_大CD") & thisReader("tb2_中CD") & thisReader("tb2_小CD") & "'"
-                    strSql += ",J0002 =  " & "'" & thisReader("tb2_大CD") & "'"
-                    strSql += ",J0003 =  " & "'" & thisReader("tb2_中CD") & "'"
-                    strSql += ",J0004 =  " & "'" & thisReader("tb2_小CD") & "'"
+                    strSql += " J0001 =  " & "'" & Replace(thisReader("tb2_大CD") & thisReader("tb2_中CD") & thisReader("tb2_小CD"), "'", "''") & "'"
+                    strSql += ",J0002 =  " & "'" & Replace(thisReader("tb2_大CD").ToString(), "'", "''") & "'"
+                    strSql += ",J0003 =  " & "'" & Replace(thisReader("tb2_中CD").ToString(), "'", "''") & "'"
+                    strSql += ",J0004 =  " & "'" & Replace(thisReader("tb2_小CD").ToString(), "'", "''") & "'"
 
                     '大・中・小CD名 
                     strSql += ",J0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & vNENDO & "' And 区分 = 2 And CD = '" & vCD & "'", ""), "'", "''") & "'"
