@@ -59,10 +59,10 @@ Partial Public Class ClsKousin更新
                     ' This key is both written to J0001 and used for both lookups.
                     Dim sCD As String = rs.Item("tb2_大CD") & rs.Item("tb2_中CD") & rs.Item("tb2_小CD")
                     updSQL73旧 = "UPDATE JISY08F31 SET "
-                    updSQL73旧 += " J0001 =  '" & rs.Item("tb2_大CD") & rs.Item("tb2_中CD") & rs.Item("tb2_小CD") & "'"
-                    updSQL73旧 += ",J0002 =  '" & rs.Item("tb2_大CD") & "'"
-                    updSQL73旧 += ",J0003 =  '" & rs.Item("tb2_中CD") & "'"
-                    updSQL73旧 += ",J0004 =  '" & rs.Item("tb2_小CD") & "'"
+                    updSQL73旧 += " J0001 =  '" & Replace(rs.Item("tb2_大CD") & rs.Item("tb2_中CD") & rs.Item("tb2_小CD"), "'", "''") & "'"
+                    updSQL73旧 += ",J0002 =  '" & Replace(rs.Item("tb2_大CD").ToString(), "'", "''") & "'"
+                    updSQL73旧 += ",J0003 =  '" & Replace(rs.Item("tb2_中CD").ToString(), "'", "''") & "'"
+                    updSQL73旧 += ",J0004 =  '" & Replace(rs.Item("tb2_小CD").ToString(), "'", "''") & "'"
                     ' Single quotes in the name are doubled so the text stays one SQL literal.
                     updSQL73旧 += ",J0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & CStr(sDay) & "' And 区分 = 2 And CD = '" & CStr(sCD) & "'", ""), "'", "''") & "'"
 
