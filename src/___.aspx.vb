@@ -60,21 +60,21 @@ Partial Public Class ClsKousinH
                                           Refer("地単コード", "CD2Rd!tb1_DIV-" & "27", "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
                                      ""))))
                     sqlup = "UPDATE HENY09F31 SET "
-                    sqlup = sqlup + " H0001 =  '" & h0001 & "'"
+                    sqlup = sqlup + " H0001 =  '" & Replace(h0001, "'", "''") & "'"
                     Dim h0002 As String
                     'H0002 -- 方法コード
                     h0002 = h0001.Substring(1, 2)
-                    sqlup = sqlup + ",H0002 =  '" & h0002 & "'"
+                    sqlup = sqlup + ",H0002 =  '" & Replace(h0002, "'", "''") & "'"
 
                     Dim h0003 As String
                     'H0003 -- 口径コード
                     h0003 = h0001.Substring(3, 2)
-                    sqlup = sqlup + ",H0003 =  '" & h0003 & "'"
+                    sqlup = sqlup + ",H0003 =  '" & Replace(h0003, "'", "''") & "'"
 
                     Dim h0004 As String
                     'H0004 -- 附表事業名コード
                     h0004 = h0001.Substring(5, 2)
-                    sqlup = sqlup + ",H0004 =  '" & h0004 & "'"
+                    sqlup = sqlup + ",H0004 =  '" & Replace(h0004, "'", "''") & "'"
 
                     '特別調整率
                     'sql文作成
