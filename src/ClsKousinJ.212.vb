@@ -115,7 +115,7 @@ Partial Public Class ClsKousinJ
             ' exception is kept.
             Throw New Exception("J06011更21 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return bRet
@@ -222,7 +222,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06011Z更21 " & ex.Message, ex)
         Finally
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Dispose()
         End Try
 
         Return bRet
