@@ -256,7 +256,7 @@ Partial Public Class ClsKousinJ
                     sql = sql & ",TCD =  " & dr.Item("tb1_TCD")
                     sql = sql & ",HCD =  " & dr.Item("tb1_HCD")
                     sql = sql & ",DIV =  " & dr.Item("tb1_DIV")
-                    sql = sql & ",CHKKEY =  " & "'" & dr.Item("tb1_CHKKEY") & "'"
+                    sql = sql & ",CHKKEY =  " & "'" & dr.Item("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Text detail columns are blanked with '' and numeric ones are set to 0. Every
                     ' J column here must match the type of its column in JISY07011, or that row's
                     ' UPDATE fails.
