@@ -81,7 +81,7 @@ Partial Public Class ClsKousinJ
                     sql2 += "," + reader("tb1_TCD").ToString
                     sql2 += "," + reader("tb1_HCD").ToString
                     sql2 += ",'" & reader("tb1_DIV") & "'"
-                    sql2 += ",'" & reader("tb1_CHKKEY") & "'"
+                    sql2 += ",'" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     sql2 += ",'" & reader("tb1_J0001").ToString().Replace("'", "''") & "'"
                     sql2 += ",'" & reader("tb1_J0002").ToString().Replace("'", "''") & "'"
                     sql2 += ",'" & reader("tb1_J0003").ToString().Replace("'", "''") & "'"
