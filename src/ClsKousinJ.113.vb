@@ -194,25 +194,25 @@ Partial Public Class ClsKousinJ
                     Dim strUpd事業年度内 As String
 
                     strUpd事業年度内 = "UPDATE JISY08F11B SET "
-                    strUpd事業年度内 = strUpd事業年度内 & " J0001 = " & " '" & strkey & "'"
+                    strUpd事業年度内 = strUpd事業年度内 & " J0001 = " & " '" & strkey.Replace("'", "''") & "'"
                     ' Each of these columns is fetched with its own lookup on the same key used
                     ' for strkey. When no row matches, the default "" is written.
-                    strUpd事業年度内 = strUpd事業年度内 & ",J0002 = " & " '" & Refer("JISY08F121", "J0002", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
+                    strUpd事業年度内 = strUpd事業年度内 & ",J0002 = " & " '" & (Refer("JISY08F121", "J0002", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
                                                                                                            "TCD" & " = " & rs("tb1_TCD") & " And " &
                                                                                                            "HCD" & " = " & rs("tb1_HCD") & " And " &
-                                                                                                           "DIV" & " = " & rs("tb1_DIV"), "") & "'"
-                    strUpd事業年度内 = strUpd事業年度内 & ",J0003 = " & " '" & Refer("JISY08F121", "J0003", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
+                                                                                                           "DIV" & " = " & rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strUpd事業年度内 = strUpd事業年度内 & ",J0003 = " & " '" & (Refer("JISY08F121", "J0003", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
                                                                                                                "TCD" & " = " & rs("tb1_TCD") & " And " &
                                                                                                                "HCD" & " = " & rs("tb1_HCD") & " And " &
-                                                                                                               "DIV" & " = " & rs("tb1_DIV"), "") & "'"
-                    strUpd事業年度内 = strUpd事業年度内 & ",J0004 = " & " '" & Refer("JISY08F121", "J0004", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
+                                                                                                               "DIV" & " = " & rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strUpd事業年度内 = strUpd事業年度内 & ",J0004 = " & " '" & (Refer("JISY08F121", "J0004", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
                                                                                                                "TCD" & " = " & rs("tb1_TCD") & " And " &
                                                                                                                "HCD" & " = " & rs("tb1_HCD") & " And " &
-                                                                                                               "DIV" & " = " & rs("tb1_DIV"), "") & "'"
-                    strUpd事業年度内 = strUpd事業年度内 & ",J0010 = " & " '" & Refer("JISY08F121", "J0010", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
+                                                                                                               "DIV" & " = " & rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strUpd事業年度内 = strUpd事業年度内 & ",J0010 = " & " '" & (Refer("JISY08F121", "J0010", "NENDO = '" & rs("tb1_NENDO") & "'" & " And " &
                                                                                                           "TCD" & " = " & rs("tb1_TCD") & " And " &
                                                                                                           "HCD" & " = " & rs("tb1_HCD") & " And " &
-                                                                                                          "DIV" & " = " & rs("tb1_DIV"), "") & "'"
+                                                                                                          "DIV" & " = " & rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' No lower bound is applied, so J0013 becomes negative when J0012 + J0014 +
                     ' J0015 exceed J0011.
                     strUpd事業年度内 = strUpd事業年度内 & ",J0013 = " & " " & (J0011 - J0012 - J0014 - J0015)
