@@ -90,7 +90,7 @@ Partial Public Class ClsKousinJ
                     Dim Saisei As Decimal = If(tb1ﾃﾞｰﾀ("tb1_DIV") >= 1 And tb1ﾃﾞｰﾀ("tb1_DIV") <= 9, J0022Full,
                         If(tb1ﾃﾞｰﾀ("tb1_DIV") >= 10 And tb1ﾃﾞｰﾀ("tb1_DIV") <= 18, J0020Full, J0022Lt))
                     sql = "UPDATE JISY08F21D SET "
-                    sql = sql + " J0001 = " & " '" & J0001 & "'"
+                    sql = sql + " J0001 = " & " '" & J0001.Replace("'", "''") & "'"
                     If J0001 = "" Then
                         sql = sql + ",J0002 = " & " ''"
                         sql = sql + ",J0003 = " & " ''"
@@ -98,12 +98,12 @@ Partial Public Class ClsKousinJ
                     Else
                         ' A non-empty code must have at least six characters, because Substring
                         ' throws on a shorter one.
-                        sql = sql + ",J0002 = " & " '" & J0001.Substring(0, 2) & "'"
-                        sql = sql + ",J0003 = " & " '" & J0001.Substring(2, 2) & "'"
-                        sql = sql + ",J0004 = " & " '" & J0001.Substring(4, 2) & "'"
+                        sql = sql + ",J0002 = " & " '" & J0001.Substring(0, 2).Replace("'", "''") & "'"
+                        sql = sql + ",J0003 = " & " '" & J0001.Substring(2, 2).Replace("'", "''") & "'"
+                        sql = sql + ",J0004 = " & " '" & J0001.Substring(4, 2).Replace("'", "''") & "'"
                     End If
                     sql = sql + ",J0010 = " & " '" & (Refer("附表事業名", "中名称", "NENDO = '" & 年度 & "' And " _
-                    & "区分" & " = " + "2" & " And " & "CD" & " = '" & J0001 & "'", "") & "").Replace("'", "''") & "'"
+                    & "区分" & " = " + "2" & " And " & "CD" & " = '" & J0001.Replace("'", "''") & "'", "") & "").Replace("'", "''") & "'"
                     sql = sql + ",J0013 =  " & J0011 - J0012 - J0014 - J0015
                     ' The stored columns are one step behind the locals: J0017 receives the
                     ' adjustment rate, J0018 the adjusted amount J0019, and J0019 the chosen
