@@ -85,16 +85,16 @@ Partial Public Class ClsKousinJ
 					sSql1 = "UPDATE JISY08F21A SET "
 					' J0001 to J0010 are copied from the JISY08F21C row with the same NENDO, TCD,
 					' HCD and DIV, and are written as quoted values.
-					sSql1 = sSql1 & " J0001 = " & " '" & Refer("JISY08F21C", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" _
-									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "'"
-					sSql1 = sSql1 & ",J0002 = " & " '" & Refer("JISY08F21C", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" _
-									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "'"
-					sSql1 = sSql1 & ",J0003 = " & " '" & Refer("JISY08F21C", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" _
-									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "'"
-					sSql1 = sSql1 & ",J0004 = " & " '" & Refer("JISY08F21C", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" _
-									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "'"
-					sSql1 = sSql1 & ",J0010 = " & " '" & Refer("JISY08F21C", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" _
-									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "'"
+					sSql1 = sSql1 & " J0001 = " & " '" & (Refer("JISY08F21C", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" _
+									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+					sSql1 = sSql1 & ",J0002 = " & " '" & (Refer("JISY08F21C", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" _
+									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+					sSql1 = sSql1 & ",J0003 = " & " '" & (Refer("JISY08F21C", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" _
+									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+					sSql1 = sSql1 & ",J0004 = " & " '" & (Refer("JISY08F21C", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" _
+									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+					sSql1 = sSql1 & ",J0010 = " & " '" & (Refer("JISY08F21C", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" _
+									& " And TCD = " & dr("tb1_TCD") & " And HCD = " & dr("tb1_HCD") & " And DIV = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 					' The stored J0013 is the total less J0012, J0014 and J0015. The derived
 					' gJ0013 goes to J0018.
 					sSql1 = sSql1 & ",J0013 =  " & gJ0011 - gJ0012 - gJ0014 - gJ0015
