@@ -91,11 +91,11 @@ Partial Public Class ClsKousinJ
                     ' J0008.
                     Dim 保険模の算定 As Decimal = If(dr1("tb1_DIV") >= 1 And dr1("tb1_DIV") <= 9, 賦課限度額超過額, If(dr1("tb1_DIV") >= 10 And dr1("tb1_DIV") <= 18, J0013, J0008))
                     sql = "UPDATE JISY08F21B SET "
-                    sql &= " J0001 =  '" & Refer("JISY08F21C", "J0001", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "'"
-                    sql &= ",J0002 =  '" & Refer("JISY08F21C", "J0002", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "'"
-                    sql &= ",J0003 =  '" & Refer("JISY08F21C", "J0003", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "'"
-                    sql &= ",J0004 =  '" & Refer("JISY08F21C", "J0004", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "'"
-                    sql &= ",J0010 =  '" & Refer("JISY08F21C", "J0010", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "'"
+                    sql &= " J0001 =  '" & (Refer("JISY08F21C", "J0001", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql &= ",J0002 =  '" & (Refer("JISY08F21C", "J0002", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql &= ",J0003 =  '" & (Refer("JISY08F21C", "J0003", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql &= ",J0004 =  '" & (Refer("JISY08F21C", "J0004", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql &= ",J0010 =  '" & (Refer("JISY08F21C", "J0010", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD") & " And " & "DIV" & " = " & dr1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' The J0013 column gets this difference, not the local J0013, which only feeds
                     ' 保険模の算定.
                     sql &= ",J0013 =  " & (国保及び後期高齢 - 合計療養給付費 - 後期高齢者拠出金等 - 他会計繰入額)
