@@ -106,7 +106,7 @@ Partial Public Class ClsKousinJ
                         W回収基準額_控除後単価 = W給付対象額_控除後単価
                     End If
                     SQL = "UPDATE JISY08F31 SET "
-                    SQL += " J0001 =  '" & W事業CD & "'"
+                    SQL += " J0001 =  '" & W事業CD.Replace("'", "''") & "'"
                     ' A non-empty code is split into three 2-character parts, so it must be at
                     ' least 6 characters long or Substring throws and the run stops.
                     If (W事業CD = "") Then
@@ -114,9 +114,9 @@ Partial Public Class ClsKousinJ
                         SQL += ",J0003 =  ''"
                         SQL += ",J0004 =  ''"
                     Else
-                        SQL += ",J0002 =  '" & W事業CD.Substring(0, 2) & "'"
-                        SQL += ",J0003 =  '" & W事業CD.Substring(2, 2) & "'"
-                        SQL += ",J0004 =  '" & W事業CD.Substring(4, 2) & "'"
+                        SQL += ",J0002 =  '" & W事業CD.Substring(0, 2).Replace("'", "''") & "'"
+                        SQL += ",J0003 =  '" & W事業CD.Substring(2, 2).Replace("'", "''") & "'"
+                        SQL += ",J0004 =  '" & W事業CD.Substring(4, 2).Replace("'", "''") & "'"
                     End If
                     SQL += ",J0010 =  '" & (Me.Refer("附表事業名", "中名称",
                               "NENDO = '" & W年度 & "' And 区分 = 2 And CD = '" & W事業CD & "'", "") & "").Replace("'", "''") & "'"
