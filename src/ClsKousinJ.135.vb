@@ -83,11 +83,11 @@ Partial Public Class ClsKousinJ
                     Dim j0018_19 As Decimal = If(dr.Item("tb1_DIV") >= 1 And dr.Item("tb1_DIV") <= 9, w_当月分介護当月内保険料額, If(dr.Item("tb1_DIV") >= 10 And dr.Item("tb1_DIV") <= 18, w_過不足賦課額, w_今期介護分本来徴収額))
 
                     sql = "UPDATE JISY08F31A SET "
-                    sql = sql & " J0001 =  '" & Refer("JISY08F111", "J0001", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "'"
-                    sql = sql & ",J0002 =  '" & Refer("JISY08F111", "J0002", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "'"
-                    sql = sql & ",J0003 =  '" & Refer("JISY08F111", "J0003", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "'"
-                    sql = sql & ",J0004 =  '" & Refer("JISY08F111", "J0004", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "'"
-                    sql = sql & ",J0010 =  '" & Refer("JISY08F111", "J0010", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "'"
+                    sql = sql & " J0001 =  '" & (Refer("JISY08F111", "J0001", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql = sql & ",J0002 =  '" & (Refer("JISY08F111", "J0002", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql = sql & ",J0003 =  '" & (Refer("JISY08F111", "J0003", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql = sql & ",J0004 =  '" & (Refer("JISY08F111", "J0004", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql = sql & ",J0010 =  '" & (Refer("JISY08F111", "J0010", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' J0013 is rebuilt from the values read before this update, not the ones being
                     ' written.
                     sql = sql & ",J0013 =  " & (j0011 - j0012 - j0014 - j0015)
