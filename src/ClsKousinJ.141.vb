@@ -122,26 +122,26 @@ Partial Public Class ClsKousinJ
                     SQL = "UPDATE JISY08F41C SET "
                     ' J0001 to J0004 and J0010 are copied as quoted text from the source row
                     ' with the same key as the current row.
-                    SQL = SQL & " J0001 =  " & "'" & Refer("JISY08F41", "J0001", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
+                    SQL = SQL & " J0001 =  " & "'" & (Refer("JISY08F41", "J0001", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
                                                     "TCD" & " = " & dbReader1("tb1_TCD") & " And " & _
                                                     "HCD" & " = " & dbReader1("tb1_HCD") & " And " & _
-                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "'"
-                    SQL = SQL & ",J0002 =  " & "'" & Refer("JISY08F41", "J0002", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
+                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL = SQL & ",J0002 =  " & "'" & (Refer("JISY08F41", "J0002", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
                                                     "TCD" & " = " & dbReader1("tb1_TCD") & " And " & _
                                                     "HCD" & " = " & dbReader1("tb1_HCD") & " And " & _
-                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "'"
-                    SQL = SQL & ",J0003 =  " & "'" & Refer("JISY08F41", "J0003", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
+                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL = SQL & ",J0003 =  " & "'" & (Refer("JISY08F41", "J0003", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
                                                     "TCD" & " = " & dbReader1("tb1_TCD") & " And " & _
                                                     "HCD" & " = " & dbReader1("tb1_HCD") & " And " & _
-                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "'"
-                    SQL = SQL & ",J0004 =  " & "'" & Refer("JISY08F41", "J0004", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
+                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL = SQL & ",J0004 =  " & "'" & (Refer("JISY08F41", "J0004", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
                                                     "TCD" & " = " & dbReader1("tb1_TCD") & " And " & _
                                                     "HCD" & " = " & dbReader1("tb1_HCD") & " And " & _
-                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "'"
-                    SQL = SQL & ",J0010 =  " & "'" & Refer("JISY08F41", "J0010", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
+                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL = SQL & ",J0010 =  " & "'" & (Refer("JISY08F41", "J0010", "NENDO = " & "'" & dbReader1("tb1_NENDO") & "'" & " And " & _
                                                     "TCD" & " = " & dbReader1("tb1_TCD") & " And " & _
                                                     "HCD" & " = " & dbReader1("tb1_HCD") & " And " & _
-                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "'" '更新日
+                                                    "DIV" & " = " & dbReader1("tb1_DIV"), "") & "").Replace("'", "''") & "'" '更新日
                     ' The insurer share is UPD - I - K - H, for example 1000 - 100 - 200 - 300
                     ' = 400.
                     SQL = SQL & ",J0013 =  " & (UPD - I - K - H)                 '保険者負担額
