@@ -150,15 +150,15 @@ Partial Public Class ClsKousinJ
                     sql = sql & ",TCD =  " & dtaReader("tb1_TCD")
                     sql = sql & ",HCD =  " & dtaReader("tb1_HCD")
                     sql = sql & ",DIV =  " & dtaReader("tb1_DIV")
-                    sql = sql & ",CHKKEY =  '" & dtaReader("tb1_CHKKEY") & "'"
+                    sql = sql & ",CHKKEY =  '" & dtaReader("tb1_CHKKEY").ToString().Replace("'", "''") & "'"
 
 
                     Dim l As Integer = dtaReader("tb2_DIV")
-                    sql = sql & ",J2001" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0001") & "'"
-                    sql = sql & ",J2002" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0002") & "'"
-                    sql = sql & ",J2003" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0003") & "'"
-                    sql = sql & ",J2004" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0004") & "'"
-                    sql = sql & ",J2040" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0040") & "'"
+                    sql = sql & ",J2001" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0001").ToString().Replace("'", "''") & "'"
+                    sql = sql & ",J2002" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0002").ToString().Replace("'", "''") & "'"
+                    sql = sql & ",J2003" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0003").ToString().Replace("'", "''") & "'"
+                    sql = sql & ",J2004" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0004").ToString().Replace("'", "''") & "'"
+                    sql = sql & ",J2040" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0040").ToString().Replace("'", "''") & "'"
                     sql = sql & ",J2041" & l.ToString("d2") & "=" & w1
                     sql = sql & ",J2044" & l.ToString("d2") & "=" & w2
                     sql = sql & ",J2045" & l.ToString("d2") & "=" & _common.Round(w1 * w2, 0, 1)
