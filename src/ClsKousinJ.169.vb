@@ -107,21 +107,21 @@ Partial Public Class ClsKousinJ
                     updsql = "UPDATE JISY08KF721 SET "
                     ' J0001 to J0010 are copied as quoted text from the same JISY08F21F row used
                     ' for k3.
-                    updsql = updsql & " J0001 =  '" & Refer("JISY08F21F", "J0001", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
+                    updsql = updsql & " J0001 =  '" & (Refer("JISY08F21F", "J0001", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
                                 " = " & rdta("tb1_TCD") & " And " & "HCD" & " = " & rdta("tb1_HCD") & " And " & _
-                                "DIV" & " = " & rdta("tb1_DIV"), "") & "'"
-                    updsql = updsql & ",J0002 =  '" & Refer("JISY08F21F", "J0002", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
+                                "DIV" & " = " & rdta("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql = updsql & ",J0002 =  '" & (Refer("JISY08F21F", "J0002", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
                                         " = " & rdta("tb1_TCD") & " And " & "HCD" & " = " & rdta("tb1_HCD") & " And " & _
-                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "'"
-                    updsql = updsql & ",J0003 =  '" & Refer("JISY08F21F", "J0003", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
+                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql = updsql & ",J0003 =  '" & (Refer("JISY08F21F", "J0003", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
                                         " = " & rdta("tb1_TCD") & " And " & "HCD" & " = " & rdta("tb1_HCD") & " And " & _
-                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "'"
-                    updsql = updsql & ",J0004 =  '" & Refer("JISY08F21F", "J0004", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
+                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql = updsql & ",J0004 =  '" & (Refer("JISY08F21F", "J0004", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
                                         " = " & rdta("tb1_TCD") & " And " & "HCD" & " = " & rdta("tb1_HCD") & " And " & _
-                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "'"
-                    updsql = updsql & ",J0010 =  '" & Refer("JISY08F21F", "J0010", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
+                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql = updsql & ",J0010 =  '" & (Refer("JISY08F21F", "J0010", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
                                         " = " & rdta("tb1_TCD") & " And " & "HCD" & " = " & rdta("tb1_HCD") & " And " & _
-                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "'"
+                                        "DIV" & " = " & rdta("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     updsql = updsql & ",J0013 =  " & (d1 - d2 - d3 - k1)
                     updsql = updsql & ",J0017 =  " & k3
                     updsql = updsql & ",J0018 =  " & k4
