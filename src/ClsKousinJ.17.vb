@@ -99,14 +99,14 @@ Partial Public Class ClsKousinJ
                     sqlstr = sqlstr & "," & Reader("tb1_TCD").ToString
                     sqlstr = sqlstr & "," & Reader("tb1_HCD").ToString
                     sqlstr = sqlstr & ",'" & Reader("tb1_DIV") & "'"
-                    sqlstr = sqlstr & ",'" & Reader("tb1_CHKKEY") & "'"
-                    sqlstr = sqlstr & ",'" & Reader("tb1_J0001") & "'"
-                    sqlstr = sqlstr & ",'" & Reader("tb1_J0002") & "'"
-                    sqlstr = sqlstr & ",'" & Reader("tb1_J0003") & "'"
-                    sqlstr = sqlstr & ",'" & Reader("tb1_J0004") & "'"
+                    sqlstr = sqlstr & ",'" & Reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
+                    sqlstr = sqlstr & ",'" & Reader("tb1_J0001").ToString.Replace("'", "''") & "'"
+                    sqlstr = sqlstr & ",'" & Reader("tb1_J0002").ToString.Replace("'", "''") & "'"
+                    sqlstr = sqlstr & ",'" & Reader("tb1_J0003").ToString.Replace("'", "''") & "'"
+                    sqlstr = sqlstr & ",'" & Reader("tb1_J0004").ToString.Replace("'", "''") & "'"
                     ' After J0010, which goes to J0040, comes J0041: the KBN 7314 amounts for this
                     ' DIV plus those for DIV+18.
-                    sqlstr = sqlstr & ",'" & Reader("tb1_J0010") & "'"
+                    sqlstr = sqlstr & ",'" & Reader("tb1_J0010").ToString.Replace("'", "''") & "'"
 
 'add start 20140328
                     '高齢者関連の処理を修正（J31.0117参照時にDIV+18参照が必要）
