@@ -96,11 +96,11 @@ Partial Public Class ClsKousinJ
                     sqlu = "UPDATE JISY08KF721 SET "
                     ' J0001-J0004 and J0010 are copied from the JISY08F21F row with the same keys
                     ' as the F lookup.
-                    sqlu = sqlu & " J0001 = " & " '" & Refer("JISY08F21F", "J0001", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "'"
-                    sqlu = sqlu & ",J0002 = " & " '" & Refer("JISY08F21F", "J0002", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "'"
-                    sqlu = sqlu & ",J0003 = " & " '" & Refer("JISY08F21F", "J0003", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "'"
-                    sqlu = sqlu & ",J0004 = " & " '" & Refer("JISY08F21F", "J0004", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "'"
-                    sqlu = sqlu & ",J0010 = " & " '" & Refer("JISY08F21F", "J0010", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "'"
+                    sqlu = sqlu & " J0001 = " & " '" & (Refer("JISY08F21F", "J0001", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlu = sqlu & ",J0002 = " & " '" & (Refer("JISY08F21F", "J0002", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlu = sqlu & ",J0003 = " & " '" & (Refer("JISY08F21F", "J0003", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlu = sqlu & ",J0004 = " & " '" & (Refer("JISY08F21F", "J0004", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlu = sqlu & ",J0010 = " & " '" & (Refer("JISY08F21F", "J0010", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' A-B-C-D, stored without rounding.
                     sqlu = sqlu & ",J0013 = " & " " & CStr(J0011 - J0012 - J0014 - J0015)
                     sqlu = sqlu & ",J0017 = " & " " & CStr(J0017)
