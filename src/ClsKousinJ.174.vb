@@ -112,7 +112,7 @@ Partial Public Class ClsKousinJ
                     ' J0001 to J0004 and J0010 are copied from the matching JISY08F21C row. The
                     ' computed values go into J0013 and J0017 to J0019.
                     strsql = "UPDATE JISY08KF721 SET "
-                    strsql &= " J0001 =  '" & Refer("JISY08F21C", "J0001", _
+                    strsql &= " J0001 =  '" & (Refer("JISY08F21C", "J0001", _
                                                     "NENDO = '" & dr("tb1_NENDO") & "'" _
                                                      & " And " _
                                                     & "TCD" & " = " & dr("tb1_TCD") _
@@ -120,8 +120,8 @@ Partial Public Class ClsKousinJ
                                                     & "HCD" & " = " & dr("tb1_HCD") _
                                                         & " And " _
                                                     & "DIV" & " = " & dr("tb1_DIV") _
-                                                  , "") & "'"
-                    strsql &= ",J0002 =  '" & Refer("JISY08F21C", "J0002", _
+                                                  , "") & "").Replace("'", "''") & "'"
+                    strsql &= ",J0002 =  '" & (Refer("JISY08F21C", "J0002", _
                                                     "NENDO = '" & dr("tb1_NENDO") & "'" _
                                                      & " And " _
                                                     & "TCD" & " = " & dr("tb1_TCD") _
@@ -129,8 +129,8 @@ Partial Public Class ClsKousinJ
                                                     & "HCD" & " = " & dr("tb1_HCD") _
                                                         & " And " _
                                                     & "DIV" & " = " & dr("tb1_DIV") _
-                                                  , "") & "'"
-                    strsql &= ",J0003 =  '" & Refer("JISY08F21C", "J0003", _
+                                                  , "") & "").Replace("'", "''") & "'"
+                    strsql &= ",J0003 =  '" & (Refer("JISY08F21C", "J0003", _
                                                     "NENDO = '" & dr("tb1_NENDO") & "'" _
                                                      & " And " _
                                                     & "TCD" & " = " & dr("tb1_TCD") _
@@ -138,8 +138,8 @@ Partial Public Class ClsKousinJ
                                                     & "HCD" & " = " & dr("tb1_HCD") _
                                                         & " And " _
                                                     & "DIV" & " = " & dr("tb1_DIV") _
-                                                  , "") & "'"
-                    strsql &= ",J0004 =  '" & Refer("JISY08F21C", "J0004", _
+                                                  , "") & "").Replace("'", "''") & "'"
+                    strsql &= ",J0004 =  '" & (Refer("JISY08F21C", "J0004", _
                                                     "NENDO = '" & dr("tb1_NENDO") & "'" _
                                                      & " And " _
                                                     & "TCD" & " = " & dr("tb1_TCD") _
@@ -147,9 +147,9 @@ Partial Public Class ClsKousinJ
                                                     & "HCD" & " = " & dr("tb1_HCD") _
                                                         & " And " _
                                                     & "DIV" & " = " & dr("tb1_DIV") _
-                                                  , "") & "'"
+                                                  , "") & "").Replace("'", "''") & "'"
 
-                    strsql &= ",J0010 =  '" & Refer("JISY08F21C", "J0010", _
+                    strsql &= ",J0010 =  '" & (Refer("JISY08F21C", "J0010", _
                                                     "NENDO = '" & dr("tb1_NENDO") & "'" _
                                                      & " And " _
                                                     & "TCD" & " = " & dr("tb1_TCD") _
@@ -157,7 +157,7 @@ Partial Public Class ClsKousinJ
                                                     & "HCD" & " = " & dr("tb1_HCD") _
                                                         & " And " _
                                                     & "DIV" & " = " & dr("tb1_DIV") _
-                                                  , "") & "'"
+                                                  , "") & "").Replace("'", "''") & "'"
                     strsql &= ",J0013 =  " & w_当月加入者数 - w_うち特定健康診査対象者数 - w_受診者数_集団 - w_受診者数_個別
                     strsql &= ",J0017 =  " & w_実施割合
                     strsql &= ",J0018 =  " & w_実施率
