@@ -81,11 +81,11 @@ Partial Public Class ClsKousinJ
 
                     'UPDATE発行
                     UPDSql = "UPDATE JISY08KF721 SET "
-                    UPDSql += " J0001 = " & " '" & Refer("JISY08F21C", "J0001", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "'"
-                    UPDSql += ",J0002 = " & " '" & Refer("JISY08F21C", "J0002", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "'"
-                    UPDSql += ",J0003 = " & " '" & Refer("JISY08F21C", "J0003", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "'"
-                    UPDSql += ",J0004 = " & " '" & Refer("JISY08F21C", "J0004", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "'"
-                    UPDSql += ",J0010 = " & " '" & Refer("JISY08F21C", "J0010", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "'"
+                    UPDSql += " J0001 = " & " '" & (Refer("JISY08F21C", "J0001", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    UPDSql += ",J0002 = " & " '" & (Refer("JISY08F21C", "J0002", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    UPDSql += ",J0003 = " & " '" & (Refer("JISY08F21C", "J0003", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    UPDSql += ",J0004 = " & " '" & (Refer("JISY08F21C", "J0004", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    UPDSql += ",J0010 = " & " '" & (Refer("JISY08F21C", "J0010", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' J0013 is recomputed from the stored columns each run.
                     UPDSql += ",J0013 = " & " " & (w介護給付費総額 - w_51 - w_53 - w_54)
                     UPDSql += ",J0017 = " & " " & w_57
