@@ -84,16 +84,16 @@ Partial Public Class ClsKousinJ
                     Dim J0012 As Decimal = If(dbreader("tb1_DIV") >= "01" And dbreader("tb1_DIV") <= "09", J0009_2, If(dbreader("tb1_DIV") >= "10" And dbreader("tb1_DIV") <= "18", J0009, J0010))
 
                     SQL_sub = "UPDATE JISY08KF731 SET "
-                    SQL_sub = SQL_sub & " J0001 = " & " '" & Refer("JISY08F31", "J0001", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
-                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "'"
-                    SQL_sub = SQL_sub & ",J0002 = " & " '" & Refer("JISY08F31", "J0002", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
-                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "'"
-                    SQL_sub = SQL_sub & ",J0003 = " & " '" & Refer("JISY08F31", "J0003", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
-                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "'"
-                    SQL_sub = SQL_sub & ",J0004 = " & " '" & Refer("JISY08F31", "J0004", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
-                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "'"
-                    SQL_sub = SQL_sub & ",J0010 = " & " '" & Refer("JISY08F31", "J0010", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
-                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "'"
+                    SQL_sub = SQL_sub & " J0001 = " & " '" & (Refer("JISY08F31", "J0001", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
+                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL_sub = SQL_sub & ",J0002 = " & " '" & (Refer("JISY08F31", "J0002", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
+                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL_sub = SQL_sub & ",J0003 = " & " '" & (Refer("JISY08F31", "J0003", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
+                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL_sub = SQL_sub & ",J0004 = " & " '" & (Refer("JISY08F31", "J0004", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
+                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    SQL_sub = SQL_sub & ",J0010 = " & " '" & (Refer("JISY08F31", "J0010", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
+                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' This is J0011 - J0012 - J0014 - J0015, taken from the row as it was read.
                     SQL_sub = SQL_sub & ",J0013 =  " & (J0001 - J0002 - J0004 - J0005)
                     SQL_sub = SQL_sub & ",J0017 =  " & (J0007)
