@@ -104,20 +104,20 @@ Partial Public Class ClsKousinJ
                     sql = "UPDATE JISY08KF731 SET "
                     ' J0001–J0004 and J0010 are copied as quoted text from the matching JISY08F31
                     ' row.
-                    sql = sql & " J0001 =  '" & Me.Refer("JISY08F31", "J0001", _
-                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "'"
+                    sql = sql & " J0001 =  '" & (Me.Refer("JISY08F31", "J0001", _
+                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
-                    sql = sql & ",J0002 =  '" & Me.Refer("JISY08F31", "J0002", _
-                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "'"
+                    sql = sql & ",J0002 =  '" & (Me.Refer("JISY08F31", "J0002", _
+                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
-                    sql = sql & ",J0003 =  '" & Me.Refer("JISY08F31", "J0003", _
-                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "'"
+                    sql = sql & ",J0003 =  '" & (Me.Refer("JISY08F31", "J0003", _
+                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
-                    sql = sql & ",J0004 =  '" & Me.Refer("JISY08F31", "J0004", _
-                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "'"
+                    sql = sql & ",J0004 =  '" & (Me.Refer("JISY08F31", "J0004", _
+                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
-                    sql = sql & ",J0010 =  '" & Me.Refer("JISY08F31", "J0010", _
-                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "'"
+                    sql = sql & ",J0010 =  '" & (Me.Refer("JISY08F31", "J0010", _
+                                                         "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
                     ' J0013 uses the values read from this row, not recalculated ones.
                     sql = sql & ",J0013 =  " & (データ保険者名_J0011 - データ保険者名_J0012 - データ保険者名_J0014 - データ保険者名_J0015)
