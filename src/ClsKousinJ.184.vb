@@ -97,11 +97,11 @@ Partial Public Class ClsKousinJ
 
                     'テーブル更新
                     sUPDATE = "UPDATE JISY08KF731 SET "
-                    sUPDATE &= " J0001 = " & " '" & Refer("JISY08F111", "J0001", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "'"
-                    sUPDATE &= ",J0002 = " & " '" & Refer("JISY08F111", "J0002", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "'"
-                    sUPDATE &= ",J0003 = " & " '" & Refer("JISY08F111", "J0003", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "'"
-                    sUPDATE &= ",J0004 = " & " '" & Refer("JISY08F111", "J0004", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "'"
-                    sUPDATE &= ",J0010 = " & " '" & Refer("JISY08F111", "J0010", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "'"
+                    sUPDATE &= " J0001 = " & " '" & (Refer("JISY08F111", "J0001", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sUPDATE &= ",J0002 = " & " '" & (Refer("JISY08F111", "J0002", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sUPDATE &= ",J0003 = " & " '" & (Refer("JISY08F111", "J0003", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sUPDATE &= ",J0004 = " & " '" & (Refer("JISY08F111", "J0004", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sUPDATE &= ",J0010 = " & " '" & (Refer("JISY08F111", "J0010", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' Computed from the values read before this update, not from the columns being
                     ' rewritten.
                     sUPDATE &= ",J0013 = " & " " & CStr(tb1_J0011 - tb1_J0012 - tb1_J0014 - tb1_J0015)
