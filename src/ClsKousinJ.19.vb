@@ -94,12 +94,12 @@ Partial Public Class ClsKousinJ
                     strInsSql &= "," & dr08("tb1_TCD").ToString()
                     strInsSql &= "," & dr08("tb1_HCD").ToString()
                     strInsSql &= ",'" & dr08("tb1_DIV") & "'"
-                    strInsSql &= ",'" & dr08("tb1_CHKKEY") & "'"
-                    strInsSql &= ",'" & dr08("tb1_J0001") & "'"
-                    strInsSql &= ",'" & dr08("tb1_J0002") & "'"
-                    strInsSql &= ",'" & dr08("tb1_J0003") & "'"
-                    strInsSql &= ",'" & dr08("tb1_J0004") & "'"
-                    strInsSql &= ",'" & dr08("tb1_J0010") & "'"
+                    strInsSql &= ",'" & dr08("tb1_CHKKEY").ToString().Replace("'", "''") & "'"
+                    strInsSql &= ",'" & dr08("tb1_J0001").ToString().Replace("'", "''") & "'"
+                    strInsSql &= ",'" & dr08("tb1_J0002").ToString().Replace("'", "''") & "'"
+                    strInsSql &= ",'" & dr08("tb1_J0003").ToString().Replace("'", "''") & "'"
+                    strInsSql &= ",'" & dr08("tb1_J0004").ToString().Replace("'", "''") & "'"
+                    strInsSql &= ",'" & dr08("tb1_J0010").ToString().Replace("'", "''") & "'"
                     ' J0041 adds the J0011-J0014 values from JISY08KF741 with KBN '7414' for this
                     ' DIV and for DIV+18. J0341 and J0641 below repeat this with '7415' and
                     ' '7416'.
