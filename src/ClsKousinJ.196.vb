@@ -77,12 +77,12 @@ Partial Public Class ClsKousinJ
                     Dim WJ0019w As Decimal = If(drJ9.Item("tb1_DIV") >= "01" And drJ9.Item("tb1_DIV") <= "15", WJ0019, If(drJ9.Item("tb1_DIV") >= "16" And drJ9.Item("tb1_DIV") <= "30", WJ0019k, WJ0019t))
 
                     strSQL = "UPDATE JISY09F11 SET "
-                    strSQL = strSQL & " J0001 =  " & "'" & I0003 & "'"
+                    strSQL = strSQL & " J0001 =  " & "'" & I0003.Replace("'", "''") & "'"
                     ' The J0002 to J0010 values come from the same JISY08F121 row as J0001.
-                    strSQL = strSQL & ",J0002 =  " & "'" & Refer("JISY08F121", "J0002", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "'"
-                    strSQL = strSQL & ",J0003 =  " & "'" & Refer("JISY08F121", "J0003", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "'"
-                    strSQL = strSQL & ",J0004 =  " & "'" & Refer("JISY08F121", "J0004", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "'"
-                    strSQL = strSQL & ",J0010 =  " & "'" & Refer("JISY08F121", "J0010", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "'"
+                    strSQL = strSQL & ",J0002 =  " & "'" & (Refer("JISY08F121", "J0002", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strSQL = strSQL & ",J0003 =  " & "'" & (Refer("JISY08F121", "J0003", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strSQL = strSQL & ",J0004 =  " & "'" & (Refer("JISY08F121", "J0004", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strSQL = strSQL & ",J0010 =  " & "'" & (Refer("JISY08F121", "J0010", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     strSQL = strSQL & ",J0013 =  " & J0011 - J0012 - J0014 - J0015
                     strSQL = strSQL & ",J0017 =  " & WJ0017
                     strSQL = strSQL & ",J0018 =  " & WJ0018
