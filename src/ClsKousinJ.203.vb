@@ -103,26 +103,26 @@ Partial Public Class ClsKousinJ
 
 
                     sql = "UPDATE JISY09F31 SET "
-                    sql += " J0001 =  '" & Refer("JISY08F31", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" &
+                    sql += " J0001 =  '" & (Refer("JISY08F31", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" &
                                                 " And " & "TCD" & " = " & dr("tb1_TCD") &
                                                 " And " & "HCD" & " = " & dr("tb1_HCD") &
-                                                " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sql += ",J0002 =  '" & Refer("JISY08F31", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" &
+                                                " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0002 =  '" & (Refer("JISY08F31", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" &
                                             " And " & "TCD" & " = " & dr("tb1_TCD") &
                                             " And " & "HCD" & " = " & dr("tb1_HCD") &
-                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sql += ",J0003 =  '" & Refer("JISY08F31", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" &
+                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0003 =  '" & (Refer("JISY08F31", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" &
                                             " And " & "TCD" & " = " & dr("tb1_TCD") &
                                             " And " & "HCD" & " = " & dr("tb1_HCD") &
-                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sql += ",J0004 =  '" & Refer("JISY08F31", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" &
+                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0004 =  '" & (Refer("JISY08F31", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" &
                                             " And " & "TCD" & " = " & dr("tb1_TCD") &
                                             " And " & "HCD" & " = " & dr("tb1_HCD") &
-                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sql += ",J0010 =  '" & Refer("JISY08F31", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" &
+                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0010 =  '" & (Refer("JISY08F31", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" &
                                             " And " & "TCD" & " = " & dr("tb1_TCD") &
                                             " And " & "HCD" & " = " & dr("tb1_HCD") &
-                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
+                                            " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' Example: 1000 - 100 - 0 - 200 = 700. J0016 is not subtracted here.
                     sql += ",J0013 =  " & auf_J0011 - auf_J0012 - auf_J0014 - auf_J0015 & ""
                     sql += ",J0017 =  " & auf_J0017 & ""
