@@ -88,26 +88,26 @@ Partial Public Class ClsKousinJ
                     sSQL = "UPDATE JISY09F41 SET "
                     ' J0001 to J0010 are copied from the matching JISY08F41 row and written as
                     ' quoted text.
-                    sSQL += " J0001 =  '" & Refer("JISY08F41", "J0001", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
+                    sSQL += " J0001 =  '" & (Refer("JISY08F41", "J0001", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
                                                      & "TCD" & " = " & dataReader.Item("tb1_TCD") & " And " _
                                                      & "HCD" & " = " & dataReader.Item("tb1_HCD") & " And " _
-                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "'"
-                    sSQL += ",J0002 =  '" & Refer("JISY08F41", "J0002", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
+                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sSQL += ",J0002 =  '" & (Refer("JISY08F41", "J0002", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
                                                      & "TCD" & " = " & dataReader.Item("tb1_TCD") & " And " _
                                                      & "HCD" & " = " & dataReader.Item("tb1_HCD") & " And " _
-                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "'"
-                    sSQL += ",J0003 =  '" & Refer("JISY08F41", "J0003", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
+                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sSQL += ",J0003 =  '" & (Refer("JISY08F41", "J0003", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
                                                      & "TCD" & " = " & dataReader.Item("tb1_TCD") & " And " _
                                                      & "HCD" & " = " & dataReader.Item("tb1_HCD") & " And " _
-                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "'"
-                    sSQL += ",J0004 =  '" & Refer("JISY08F41", "J0004", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
+                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sSQL += ",J0004 =  '" & (Refer("JISY08F41", "J0004", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
                                                      & "TCD" & " = " & dataReader.Item("tb1_TCD") & " And " _
                                                      & "HCD" & " = " & dataReader.Item("tb1_HCD") & " And " _
-                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "'"
-                    sSQL += ",J0010 =  '" & Refer("JISY08F41", "J0010", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
+                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sSQL += ",J0010 =  '" & (Refer("JISY08F41", "J0010", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
                                                      & "TCD" & " = " & dataReader.Item("tb1_TCD") & " And " _
                                                      & "HCD" & " = " & dataReader.Item("tb1_HCD") & " And " _
-                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "'"
+                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' J0013 is always recomputed from the other amounts, so its stored value is
                     ' never read.
                     sSQL += ",J0013 =  " & J0011 - J0012 - J0014 - J0015
