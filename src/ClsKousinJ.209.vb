@@ -201,7 +201,7 @@ Partial Public Class ClsKousinJ
                     SqlCmd += ",TCD =  " & Reader("tb1_TCD")
                     SqlCmd += ",HCD =  " & Reader("tb1_HCD")
                     SqlCmd += ",DIV =  " & Reader("tb1_DIV")
-                    SqlCmd += ",CHKKEY =  '" & Reader("tb1_CHKKEY") & "'"
+                    SqlCmd += ",CHKKEY =  '" & Reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' In each group, the nine columns with suffixes 01–09 are handled alike.
                     ' J1001–J1004 and J1040 are blanked to an empty string.
                     SqlCmd += ",J100101 =  ''"
