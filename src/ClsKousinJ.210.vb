@@ -98,12 +98,12 @@ Partial Public Class ClsKousinJ
                     strUpdate &= "," & jisyaMst03("tb1_TCD").ToString
                     strUpdate &= "," & jisyaMst03("tb1_HCD").ToString
                     strUpdate &= ",'" & jisyaMst03("tb1_DIV") & "'"
-                    strUpdate &= ",'" & jisyaMst03("tb1_CHKKEY") & "'"
-                    strUpdate &= ",'" & jisyaMst03("tb1_J0001") & "'"
-                    strUpdate &= ",'" & jisyaMst03("tb1_J0002") & "'"
-                    strUpdate &= ",'" & jisyaMst03("tb1_J0003") & "'"
-                    strUpdate &= ",'" & jisyaMst03("tb1_J0004") & "'"
-                    strUpdate &= ",'" & jisyaMst03("tb1_J0010") & "'"
+                    strUpdate &= ",'" & jisyaMst03("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
+                    strUpdate &= ",'" & jisyaMst03("tb1_J0001").ToString.Replace("'", "''") & "'"
+                    strUpdate &= ",'" & jisyaMst03("tb1_J0002").ToString.Replace("'", "''") & "'"
+                    strUpdate &= ",'" & jisyaMst03("tb1_J0003").ToString.Replace("'", "''") & "'"
+                    strUpdate &= ",'" & jisyaMst03("tb1_J0004").ToString.Replace("'", "''") & "'"
+                    strUpdate &= ",'" & jisyaMst03("tb1_J0010").ToString.Replace("'", "''") & "'"
                     ' J0040 is this row's J0011 minus J0014, plus J0011-J0014 of the partner row
                     ' whose DIV is 30 higher. Because + binds tighter than &, the DIV in the
                     ' criteria is added numerically: DIV 05 looks up DIV = 35. Example: own
@@ -294,7 +294,7 @@ Partial Public Class ClsKousinJ
                     strUpdate &= ",TCD =  " & jisyaMst03("tb1_TCD")
                     strUpdate &= ",HCD =  " & jisyaMst03("tb1_HCD")
                     strUpdate &= ",DIV =  " & jisyaMst03("tb1_DIV")
-                    strUpdate &= ",CHKKEY =  '" & jisyaMst03("tb1_CHKKEY") & "'"
+                    strUpdate &= ",CHKKEY =  '" & jisyaMst03("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     strUpdate &= ",J300101 =  ''"
                     strUpdate &= ",J300102 =  ''"
                     strUpdate &= ",J300103 =  ''"
