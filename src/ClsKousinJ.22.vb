@@ -541,7 +541,7 @@ Partial Public Class ClsKousinJ
                     strSQL += ",TCD =  " & myreader("tb1_TCD")
                     strSQL += ",HCD =  " & myreader("tb1_HCD")
                     strSQL += ",DIV =  " & myreader("tb1_DIV")
-                    strSQL += ",CHKKEY =  '" & myreader("tb1_CHKKEY") & "'"
+                    strSQL += ",CHKKEY =  '" & myreader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     strSQL += ",J3021 =  " & SOUGATI01
                     strSQL += ",J3031 =  " & SOUGATI02
