@@ -307,7 +307,7 @@ Partial Public Class ClsKousinJ
                     sSQL = sSQL & ",TCD =  " & reader("tb1_TCD")
                     sSQL = sSQL & ",HCD =  " & reader("tb1_HCD")
                     sSQL = sSQL & ",DIV =  " & reader("tb1_DIV")
-                    sSQL = sSQL & ",CHKKEY =  " & "'" & reader("tb1_CHKKEY") & "'"
+                    sSQL = sSQL & ",CHKKEY =  " & "'" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Decimals are turned into SQL text in the current culture, so the decimal
                     ' separator there has to be a period.
                     sSQL = sSQL & ",J1021 =  " & wsda
