@@ -233,7 +233,7 @@ Partial Public Class ClsKousinJ '条件：当該年度のデータのみ
                     sqlUp += ",TCD =  " & dr2("tb1_TCD")
                     sqlUp += ",HCD =  " & dr2("tb1_HCD")
                     sqlUp += ",DIV =  " & dr2("tb1_DIV")
-                    sqlUp += ",CHKKEY =  " & "'" & dr2("tb1_CHKKEY") & "'"
+                    sqlUp += ",CHKKEY =  " & "'" & dr2("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     '1月はクリア
                     sqlUp += ",J300101 =  ''"
