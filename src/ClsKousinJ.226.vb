@@ -71,12 +71,12 @@ Partial Public Class ClsKousinJ
                     SQL1 &= "," & myReader("tb1_TCD").ToString
                     SQL1 &= "," & myReader("tb1_HCD").ToString
                     SQL1 &= ",'" & myReader("tb1_DIV") & "'"
-                    SQL1 &= ",'" & myReader("tb1_CHKKEY") & "'"
-                    SQL1 &= ",'" & myReader("tb1_J0001") & "'"
-                    SQL1 &= ",'" & myReader("tb1_J0002") & "'"
-                    SQL1 &= ",'" & myReader("tb1_J0003") & "'"
-                    SQL1 &= ",'" & myReader("tb1_J0004") & "'"
-                    SQL1 &= ",'" & myReader("tb1_J0010") & "'"
+                    SQL1 &= ",'" & myReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
+                    SQL1 &= ",'" & myReader("tb1_J0001").ToString.Replace("'", "''") & "'"
+                    SQL1 &= ",'" & myReader("tb1_J0002").ToString.Replace("'", "''") & "'"
+                    SQL1 &= ",'" & myReader("tb1_J0003").ToString.Replace("'", "''") & "'"
+                    SQL1 &= ",'" & myReader("tb1_J0004").ToString.Replace("'", "''") & "'"
+                    SQL1 &= ",'" & myReader("tb1_J0010").ToString.Replace("'", "''") & "'"
                     '退職者医療交付金
                     SQL1 &= "," & (Refer2("JISY08KF721", "J0011-J0014", "NENDO = '" & myReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader("tb1_TCD") & " And " & "HCD" & " = " & myReader("tb1_HCD") & " And " & "DIV" & " = " & myReader("tb1_DIV") & " And " & "KBN" & " = " & "'7211'", "") + Refer2("JISY08KF721", "J0011-J0014", "NENDO = '" & myReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader("tb1_TCD") & " And " & "HCD" & " = " & myReader("tb1_HCD") & " And " & "DIV" & " = " & myReader("tb1_DIV") + 30 & " And " & "KBN" & " = " & "'7211'", "") + 0)
                     SQL1 &= ",0"
