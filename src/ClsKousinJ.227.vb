@@ -97,14 +97,14 @@ Partial Public Class ClsKousinJ
                     strSQL2 &= "," & "'" & (dr("tb1_DIV") + 30) & "'"
                     ' CHKKEY keeps its first 15 characters and ends with the new DIV. A key
                     ' shorter than 15 characters makes Substring throw, which goes to the Catch.
-                    strSQL2 &= "," & "'" & dr("tb1_CHKKEY").ToString.Substring(0, 15) & (dr("tb1_DIV") + 30) & "'"
+                    strSQL2 &= "," & "'" & dr("tb1_CHKKEY").ToString.Substring(0, 15).Replace("'", "''") & (dr("tb1_DIV") + 30) & "'"
 
-                    strSQL2 &= "," & "'" & dr("tb1_J0001") & "'"
-                    strSQL2 &= "," & "'" & dr("tb1_J0002") & "'"
-                    strSQL2 &= "," & "'" & dr("tb1_J0003") & "'"
-                    strSQL2 &= "," & "'" & dr("tb1_J0004") & "'"
+                    strSQL2 &= "," & "'" & dr("tb1_J0001").ToString.Replace("'", "''") & "'"
+                    strSQL2 &= "," & "'" & dr("tb1_J0002").ToString.Replace("'", "''") & "'"
+                    strSQL2 &= "," & "'" & dr("tb1_J0003").ToString.Replace("'", "''") & "'"
+                    strSQL2 &= "," & "'" & dr("tb1_J0004").ToString.Replace("'", "''") & "'"
 
-                    strSQL2 &= "," & "'" & dr("tb1_J0010") & "'"     '40実日数	WK
+                    strSQL2 &= "," & "'" & dr("tb1_J0010").ToString.Replace("'", "''") & "'"     '40実日数	WK
 
                     ' J0041 adds the J0011-J0014 result of KBN 7211Z for the base DIV and for
                     ' DIV+30.
