@@ -156,7 +156,7 @@ Partial Public Class ClsKousinJ
                     S_upd = S_upd & ",TCD =  " & rd("tb1_TCD")
                     S_upd = S_upd & ",HCD =  " & rd("tb1_HCD")
                     S_upd = S_upd & ",DIV =  " & rd("tb1_DIV")
-                    S_upd = S_upd & ",CHKKEY =  '" & rd("tb1_CHKKEY") & "'"
+                    S_upd = S_upd & ",CHKKEY =  '" & rd("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' The J2001 to J2004 and J2040 groups are blanked with an empty string, not
                     ' zeroed. Changing them to 0 changes what later readers see as "no value".
                     S_upd = S_upd & ",J200101 =  ''"
