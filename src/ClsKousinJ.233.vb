@@ -221,7 +221,7 @@ Partial Public Class ClsKousinJ
                     strSQL += ",TCD = " & " " & dtrTG.Item("tb1_TCD")
                     strSQL += ",HCD = " & " " & dtrTG.Item("tb1_HCD")
                     strSQL += ",DIV = " & " " & dtrTG.Item("tb1_DIV")
-                    strSQL += ",CHKKEY = " & " '" & dtrTG.Item("tb1_CHKKEY") & "'"
+                    strSQL += ",CHKKEY = " & " '" & dtrTG.Item("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' Example: J204101 to J204109 of 3,0,2,0,0,1,0,0,4 give J2201 = 10. Each sum
                     ' goes into the SQL text through CStr.
