@@ -84,12 +84,12 @@ Partial Public Class ClsKousinJ
                     strSql &= "," & dr("tb1_TCD").ToString        '都道府県番号
                     strSql &= "," & dr("tb1_HCD").ToString        '保険者番号
                     strSql &= ",'" & dr("tb1_DIV") & "'"                      '表内番号
-                    strSql &= ",'" & dr("tb1_CHKKEY") & "'"      '照会番号
-                    strSql &= ",'" & dr("tb1_J0001") & "'"      '性別
-                    strSql &= ",'" & dr("tb1_J0002") & "'"      '診療種別
-                    strSql &= ",'" & dr("tb1_J0003") & "'"      '本人家族
-                    strSql &= ",'" & dr("tb1_J0004") & "'"      '年代
-                    strSql &= ",'" & dr("tb1_J0010") & "'"      '分類コード(入院)
+                    strSql &= ",'" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"      '照会番号
+                    strSql &= ",'" & dr("tb1_J0001").ToString.Replace("'", "''") & "'"      '性別
+                    strSql &= ",'" & dr("tb1_J0002").ToString.Replace("'", "''") & "'"      '診療種別
+                    strSql &= ",'" & dr("tb1_J0003").ToString.Replace("'", "''") & "'"      '本人家族
+                    strSql &= ",'" & dr("tb1_J0004").ToString.Replace("'", "''") & "'"      '年代
+                    strSql &= ",'" & dr("tb1_J0010").ToString.Replace("'", "''") & "'"      '分類コード(入院)
                     ' Each total adds the KBN breakdown at DIV and at DIV+18. For example, DIV 3
                     ' reads rows 3 and 21. + binds tighter than &, so DIV + 18 is computed before
                     ' it goes into the filter text.
