@@ -136,7 +136,7 @@ Partial Public Class ClsKousinJ
                     SQL += ",TCD =  " & dc1("tb1_TCD")
                     SQL += ",HCD =  " & dc1("tb1_HCD")
                     SQL += ",DIV =  " & dc1("tb1_DIV")
-                    SQL += ",CHKKEY = " & " '" & dc1("tb1_CHKKEY") & "'" '項目名称
+                    SQL += ",CHKKEY = " & " '" & dc1("tb1_CHKKEY").ToString.Replace("'", "''") & "'" '項目名称
                     SQL += ",J300101 =  ''"
                     SQL += ",J300102 =  ''"
                     SQL += ",J300103 =  ''"
@@ -394,7 +394,7 @@ Partial Public Class ClsKousinJ
                     SQL += ",TCD =  " & dc1("tb1_TCD")
                     SQL += ",HCD =  " & dc1("tb1_HCD")
                     SQL += ",DIV =  " & dc1("tb1_DIV")
-                    SQL += ",CHKKEY = " & " '" & dc1("tb1_CHKKEY") & "'" '項目名称
+                    SQL += ",CHKKEY = " & " '" & dc1("tb1_CHKKEY").ToString.Replace("'", "''") & "'" '項目名称
 
                     ' A DIV of 3 formats as "03", so "J3001" becomes J300103 and "J3345" becomes
                     ' J334503.
