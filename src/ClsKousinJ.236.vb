@@ -74,15 +74,15 @@ Partial Public Class ClsKousinJ
                     SQL = SQL & "," & dr_keihi.Item("tb1_TCD").ToString
                     SQL = SQL & "," & dr_keihi.Item("tb1_HCD").ToString
                     SQL = SQL & "," & "'" & dr_keihi.Item("tb1_DIV") & "'"
-                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_CHKKEY") & "'"
+                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     '情報（all）
-                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0001") & "'"    '保険者種別
-                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0002") & "'"
-                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0003") & "'"
-                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0004") & "'"
+                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0001").ToString.Replace("'", "''") & "'"    '保険者種別
+                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0002").ToString.Replace("'", "''") & "'"
+                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0003").ToString.Replace("'", "''") & "'"
+                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0004").ToString.Replace("'", "''") & "'"
 
-                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0010") & "'"    '医療種別
+                    SQL = SQL & "," & "'" & dr_keihi.Item("tb1_J0010").ToString.Replace("'", "''") & "'"    '医療種別
 
                     'J0040	入院請求件数（入－食）
                     SQL = SQL & "," & (Refer2("JISY08KF741", "J0011-J0014", "NENDO = '" & dr_keihi.Item("tb1_NENDO") & "'" &
