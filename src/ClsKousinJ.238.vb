@@ -674,7 +674,7 @@ Partial Public Class ClsKousinJ
                     upSql += ",TCD =  " & dr("tb1_TCD")
                     upSql += ",HCD =  " & dr("tb1_HCD")
                     upSql += ",DIV =  " & dr("tb1_DIV")
-                    upSql += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    upSql += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Each Decimal is appended in its string form, which becomes the numeric
                     ' literal in the UPDATE.
                     upSql += ",J1021 =  " & wj1021
