@@ -342,7 +342,7 @@ Partial Public Class ClsKousinJ
                     strsql += ",TCD =  " & rs("tb1_TCD")
                     strsql += ",HCD =  " & rs("tb1_HCD")
                     strsql += ",DIV =  " & rs("tb1_DIV")
-                    strsql += ",CHKKEY =  '" & rs("tb1_CHKKEY") & "'"
+                    strsql += ",CHKKEY =  '" & rs("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' The x21 and x31 figures of each group come from the JISY08K7 row with the
                     ' same NENDO, TCD and HCD, selected by a KBN code. The x21 total uses the
