@@ -223,7 +223,7 @@ Partial Public Class ClsKousinJ
                     strSQL1 += ",TCD =  " & OdbcReader("tb1_TCD")
                     strSQL1 += ",HCD =  " & OdbcReader("tb1_HCD")
                     strSQL1 += ",DIV =  " & OdbcReader("tb1_DIV")
-                    strSQL1 += ",CHKKEY =  '" & OdbcReader("tb1_CHKKEY") & "'"
+                    strSQL1 += ",CHKKEY =  '" & OdbcReader("tb1_CHKKEY").ToString().Replace("'", "''") & "'"
                     ' Items J300101 through J304007 are written as quoted empty strings, not as 0
                     ' or NULL.
                     strSQL1 += ",J300101 =  ''"
