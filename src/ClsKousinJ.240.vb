@@ -199,7 +199,7 @@ Partial Public Class ClsKousinJ
                     Sqli += ",TCD =  " & dbReader("tb1_TCD")
                     Sqli += ",HCD =  " & dbReader("tb1_HCD")
                     Sqli += ",DIV =  " & dbReader("tb1_DIV")
-                    Sqli += ",CHKKEY =  '" & dbReader("tb1_CHKKEY") & "'"
+                    Sqli += ",CHKKEY =  '" & dbReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' Text entries are cleared to empty strings rather than NULL.
                     Sqli += ",J100101 =  ''"
