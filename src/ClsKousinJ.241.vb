@@ -168,7 +168,7 @@ Partial Public Class ClsKousinJ
                     Upcmd = Upcmd + ",TCD =  " & MyReader("tb1_TCD")
                     Upcmd = Upcmd + ",HCD =  " & MyReader("tb1_HCD")
                     Upcmd = Upcmd + ",DIV =  " & MyReader("tb1_DIV")
-                    Upcmd = Upcmd + ",CHKKEY =  '" & MyReader("tb1_CHKKEY") & "'"
+                    Upcmd = Upcmd + ",CHKKEY =  '" & MyReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' These groups, together with the 3040xx, 4001xx to 4004xx and 4040xx groups,
                     ' are set to an empty string.
@@ -420,14 +420,14 @@ Partial Public Class ClsKousinJ
                     ' DIV is inserted as a quoted literal and is always in the range 1 to 18.
                     Inscmd = Inscmd + (",'" & MyReader("tb1_DIV") & "'")
 
-                    Inscmd = Inscmd + (",'" & MyReader("tb1_CHKKEY") & "'")
+                    Inscmd = Inscmd + (",'" & MyReader("tb1_CHKKEY").ToString.Replace("'", "''") & "'")
 
-                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0001") & "'")
-                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0002") & "'")
-                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0003") & "'")
-                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0004") & "'")
+                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0001").ToString.Replace("'", "''") & "'")
+                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0002").ToString.Replace("'", "''") & "'")
+                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0003").ToString.Replace("'", "''") & "'")
+                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0004").ToString.Replace("'", "''") & "'")
 
-                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0010") & "'")
+                    Inscmd = Inscmd + (",'" & MyReader("tb1_J0010").ToString.Replace("'", "''") & "'")
 
                     ' J0040 is the row's J0011 − J0014 plus the same difference from the partner
                     ' division. Example: DIV 3 with J0011 50 and J0014 10 gives 40. DIV 21 with
