@@ -228,7 +228,7 @@ Partial Public Class ClsKousinJ
                     insSql = insSql & ",TCD =  " & rc("tb1_TCD")
                     insSql = insSql & ",HCD =  " & rc("tb1_HCD")
                     insSql = insSql & ",DIV =  " & rc("tb1_DIV")
-                    insSql = insSql & ",CHKKEY =  '" & rc("tb1_CHKKEY") & "'"
+                    insSql = insSql & ",CHKKEY =  '" & rc("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     insSql = insSql & ",J300101 =  ''"
                     insSql = insSql & ",J300102 =  ''"
                     insSql = insSql & ",J300103 =  ''"
