@@ -95,13 +95,13 @@ Partial Public Class ClsKousinJ
                     SQLx &= ",TCD =  " & dc("tb1_TCD")
                     SQLx &= ",HCD =  " & dc("tb1_HCD")
                     SQLx &= ",DIV =  " & dc("tb1_DIV")
-                    SQLx &= ",CHKKEY =  '" & dc("tb1_CHKKEY") & "'"
+                    SQLx &= ",CHKKEY =  '" & dc("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     Dim bnDIV As Integer = dc("tb2_DIV")
-                    SQLx &= ",J3001" & bnDIV.ToString("d2") & "='" & dc("tb2_J0001") & "'"
-                    SQLx &= ",J3002" & bnDIV.ToString("d2") & "='" & dc("tb2_J0002") & "'"
-                    SQLx &= ",J3003" & bnDIV.ToString("d2") & "='" & dc("tb2_J0003") & "'"
-                    SQLx &= ",J3004" & bnDIV.ToString("d2") & "='" & dc("tb2_J0004") & "'"
-                    SQLx &= ",J3040" & bnDIV.ToString("d2") & "='" & dc("tb2_J0040") & "'"
+                    SQLx &= ",J3001" & bnDIV.ToString("d2") & "='" & dc("tb2_J0001").ToString.Replace("'", "''") & "'"
+                    SQLx &= ",J3002" & bnDIV.ToString("d2") & "='" & dc("tb2_J0002").ToString.Replace("'", "''") & "'"
+                    SQLx &= ",J3003" & bnDIV.ToString("d2") & "='" & dc("tb2_J0003").ToString.Replace("'", "''") & "'"
+                    SQLx &= ",J3004" & bnDIV.ToString("d2") & "='" & dc("tb2_J0004").ToString.Replace("'", "''") & "'"
+                    SQLx &= ",J3040" & bnDIV.ToString("d2") & "='" & dc("tb2_J0040").ToString.Replace("'", "''") & "'"
                     SQLx &= ",J3041" & bnDIV.ToString("d2") & "=" & J0041
                     SQLx &= ",J3044" & bnDIV.ToString("d2") & "=" & J0044
                     SQLx &= ",J3045" & bnDIV.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, 1)
@@ -254,7 +254,7 @@ Partial Public Class ClsKousinJ
                     SQLx &= ",TCD =  " & dc("tb1_TCD")
                     SQLx &= ",HCD =  " & dc("tb1_HCD")
                     SQLx &= ",DIV =  " & dc("tb1_DIV")
-                    SQLx &= ",CHKKEY =  '" & dc("tb1_CHKKEY") & "'"
+                    SQLx &= ",CHKKEY =  '" & dc("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     SQLx &= ",J2021 =  " & J2021
                     SQLx &= ",J2031 =  " & J2031
                     SQLx &= ",J2201 =  " & J3045KEI
