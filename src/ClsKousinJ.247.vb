@@ -223,7 +223,7 @@ Partial Public Class ClsKousinJ
                     sql += "," & "TCD = " & " " & myExec("tb1_TCD")
                     sql += "," & "HCD = " & " " & myExec("tb1_HCD")
                     sql += "," & "DIV = " & " " & myExec("tb1_DIV")
-                    sql += "," & "CHKKEY = " & " " & "'" & myExec("tb1_CHKKEY") & "'"
+                    sql += "," & "CHKKEY = " & " " & "'" & myExec("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Groups J3001–J3004 and J3040 are cleared to empty strings rather than zero.
                     sql += "," & "J300101 = " & " " & "''"
                     sql += "," & "J300102 = " & " " & "''"
