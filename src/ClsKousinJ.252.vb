@@ -355,7 +355,7 @@ Partial Public Class ClsKousinJ
                     strUPDATE += ",TCD = " & " " & dr("tb1_TCD")
                     strUPDATE += ",HCD = " & " " & dr("tb1_HCD")
                     strUPDATE += ",DIV = " & " " & dr("tb1_DIV")
-                    strUPDATE += ",CHKKEY = " & " '" & dr("tb1_CHKKEY") & "'"
+                    strUPDATE += ",CHKKEY = " & " '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     strUPDATE += ",J2021 = " & " " & J2021
                     strUPDATE += ",J2031 = " & " " & J2031
