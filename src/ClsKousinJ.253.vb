@@ -338,7 +338,7 @@ Partial Public Class ClsKousinJ
                 UpdateSQL += ",TCD =  " & rs30("tb1_TCD")
                 UpdateSQL += ",HCD =  " & rs30("tb1_HCD")
                 UpdateSQL += ",DIV =  " & rs30("tb1_DIV")
-                UpdateSQL += ",CHKKEY =  " & "'" & rs30("tb1_CHKKEY") & "'"
+                UpdateSQL += ",CHKKEY =  " & "'" & rs30("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                 UpdateSQL += ",J3021 =  " & d0021S1
                 UpdateSQL += ",J3031 =  " & d0031S1
