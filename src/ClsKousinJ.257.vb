@@ -105,14 +105,14 @@ Partial Public Class ClsKousinJ
                     'HCD
                     outSql = outSql + "," & reader("tb1_HCD").ToString()
                     outSql = outSql + ",'" & reader("tb1_DIV") & "'"   'DIV
-                    outSql = outSql + ",'" & reader("tb1_CHKKEY") & "'"   'CHKKEY
-                    outSql = outSql + ",'" & reader("tb1_J0001") & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0002") & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0003") & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0004") & "'"
+                    outSql = outSql + ",'" & reader("tb1_CHKKEY").ToString().Replace("'", "''") & "'"   'CHKKEY
+                    outSql = outSql + ",'" & reader("tb1_J0001").ToString().Replace("'", "''") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0002").ToString().Replace("'", "''") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0003").ToString().Replace("'", "''") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0004").ToString().Replace("'", "''") & "'"
                     ' Values are positional against the column list. J0010 goes into J0040, the
                     ' computed amount into J0041, 0 into J0042, J0017 into J0044 and 0 into J0045.
-                    outSql = outSql + ",'" & reader("tb1_J0010") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0010").ToString().Replace("'", "''") & "'"
                     ' J0041 = (J0011 - J0014) of this row plus the J0011-J0014 of the matching
                     ' DIV+30 adjustment row, looked up by Refer2. Example: 5000 - 1200 + (-300) =
                     ' 3500.
@@ -231,12 +231,12 @@ Partial Public Class ClsKousinJ
                     'DIV
                     outSql = outSql + ",'" & reader("tb1_DIV") + 30 & "'"
                     'CHKKEY
-                    outSql = outSql + ",'" + reader("tb1_CHKKEY").ToString().Substring(0, 15) & reader("tb1_DIV") + 30 & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0001") & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0002") & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0003") & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0004") & "'"
-                    outSql = outSql + ",'" & reader("tb1_J0010") & "'"
+                    outSql = outSql + ",'" + reader("tb1_CHKKEY").ToString().Substring(0, 15).Replace("'", "''") & reader("tb1_DIV") + 30 & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0001").ToString().Replace("'", "''") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0002").ToString().Replace("'", "''") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0003").ToString().Replace("'", "''") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0004").ToString().Replace("'", "''") & "'"
+                    outSql = outSql + ",'" & reader("tb1_J0010").ToString().Replace("'", "''") & "'"
                     outSql = outSql + "," & ((reader("tb1_J0011") - reader("tb1_J0014")) + Refer2("JISY09F21B", "J0011-J0014", "NENDO = '" & reader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader("tb1_TCD") & " And " & "HCD" & " = " & reader("tb1_HCD") & " And " & "DIV" & " = " & reader("tb1_DIV") + 30, "") + 0)
                     outSql = outSql & ",0"  '高額印字用
                     '入院外印字用
