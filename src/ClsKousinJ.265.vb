@@ -288,7 +288,7 @@ Partial Public Class ClsKousinJ
                     wStrDate += ",TCD =  " & reader("tb1_TCD")
                     wStrDate += ",HCD =  " & reader("tb1_HCD")
                     wStrDate += ",DIV =  " & reader("tb1_DIV")
-                    wStrDate += ",CHKKEY =  '" & reader("tb1_CHKKEY") & "'"
+                    wStrDate += ",CHKKEY =  '" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     wStrDate += ",J1021 =  " & wJ1021
                     wStrDate += ",J1031 =  " & wJ1031
