@@ -244,7 +244,7 @@ Partial Public Class ClsKousinJ
                     sSQL1 += ",TCD =  " & dr("tb1_TCD")
                     sSQL1 += ",HCD =  " & dr("tb1_HCD")
                     sSQL1 += ",DIV =  " & dr("tb1_DIV")
-                    sSQL1 += ",CHKKEY =  " & "'" & dr("tb1_CHKKEY") & "'"
+                    sSQL1 += ",CHKKEY =  " & "'" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     sSQL1 &= ",J3021 =  " & wJ3021
                     sSQL1 &= ",J3031 =  " & wJ3031
                     sSQL1 &= ",J3201 =  " & wJ30491
