@@ -214,7 +214,7 @@ Partial Public Class ClsKousinJ
                     usql1 += ",TCD =  " & tdr.Item("tb1_TCD")
                     usql1 += ",HCD =  " & tdr.Item("tb1_HCD")
                     usql1 += ",DIV =  " & tdr.Item("tb1_DIV")
-                    usql1 += ",CHKKEY =  '" & tdr.Item("tb1_CHKKEY") & "'"
+                    usql1 += ",CHKKEY =  '" & tdr.Item("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' The women's two-year age bands, the 101 band, the subtotal, the under-86 and
                     ' 86-and-over counts and the J1040xx decade figures are all set to an empty
                     ' string, not to zero.
