@@ -92,13 +92,13 @@ Partial Public Class ClsKousinJ
                     Ssqlstr &= "," & dr("tb1_TCD").ToString()
                     Ssqlstr &= "," & dr("tb1_HCD").ToString()
                     Ssqlstr += ",'" & dr("tb1_DIV") & "'"
-                    Ssqlstr += ",'" & dr("tb1_CHKKEY") & "'"
-                    Ssqlstr += ",'" & dr("tb1_J0001") & "'"
-                    Ssqlstr += ",'" & dr("tb1_J0002") & "'"
-                    Ssqlstr += ",'" & dr("tb1_J0003") & "'"
-                    Ssqlstr += ",'" & dr("tb1_J0004") & "'"
+                    Ssqlstr += ",'" & dr("tb1_CHKKEY").ToString().Replace("'", "''") & "'"
+                    Ssqlstr += ",'" & dr("tb1_J0001").ToString().Replace("'", "''") & "'"
+                    Ssqlstr += ",'" & dr("tb1_J0002").ToString().Replace("'", "''") & "'"
+                    Ssqlstr += ",'" & dr("tb1_J0003").ToString().Replace("'", "''") & "'"
+                    Ssqlstr += ",'" & dr("tb1_J0004").ToString().Replace("'", "''") & "'"
 
-                    Ssqlstr += ",'" & dr("tb1_J0010") & "'"
+                    Ssqlstr += ",'" & dr("tb1_J0010").ToString().Replace("'", "''") & "'"
                     ' J0040 above takes J0010. This J0041 adds the KBN '7324' values for this DIV
                     ' and its partner DIV+18. DIV+18 is computed before concatenation because +
                     ' binds tighter than &, so DIV 5 queries DIV 23.
