@@ -93,13 +93,13 @@ Partial Public Class ClsKousinJ
                     sql &= "," & reader("tb1_TCD").ToString
                     sql &= "," & reader("tb1_HCD").ToString
                     sql &= ",'" & reader("tb1_DIV") & "'"
-                    sql &= ",'" & reader("tb1_CHKKEY") & "'"
+                    sql &= ",'" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Single quotes in names are doubled so they do not end the SQL literal.
                     sql &= ",'" & reader("tb1_J0001").ToString.Replace("'", "''") & "'"
                     sql &= ",'" & reader("tb1_J0002").ToString.Replace("'", "''") & "'"
                     sql &= ",'" & reader("tb1_J0003").ToString.Replace("'", "''") & "'"
                     sql &= ",'" & reader("tb1_J0004").ToString.Replace("'", "''") & "'"
-                    sql &= ",'" & reader("tb1_J0010") & "'"
+                    sql &= ",'" & reader("tb1_J0010").ToString.Replace("'", "''") & "'"
 
                     sql &= ",'" & b & "'"                 '件数
                     ' 短期掛 is always written as 0 here.
@@ -174,7 +174,7 @@ Partial Public Class ClsKousinJ
                     ' The rank overwrites DIV, so the 分類コード is lost from the work table after this
                     ' step.
                     sql &= " DIV =  " & wDIV
-                    sql &= " where CHKKEY ='" & reader("tb1_CHKKEY") & "';"
+                    sql &= " where CHKKEY ='" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "';"
                     _database.ExecuteSql(sql)
                 Loop
             End If
