@@ -139,7 +139,7 @@ Partial Public Class ClsKousinJ
                     updateSql += ",TCD =  " & reader("tb1_TCD")
                     updateSql += ",HCD =  " & reader("tb1_HCD")
                     updateSql += ",DIV =  " & reader("tb1_DIV")
-                    updateSql += ",CHKKEY =  '" & reader("tb1_CHKKEY") & "'"
+                    updateSql += ",CHKKEY =  '" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Each of the nine columns in the J1001 to J1004 and J1040 groups (01–09) is
                     ' set to an empty string, not to NULL.
                     updateSql += ",J100101 =  ''"
