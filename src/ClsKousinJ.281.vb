@@ -182,7 +182,7 @@ Partial Public Class ClsKousinJ
                     insSQL = insSQL & ",TCD =  " & objReader("tb1_TCD")
                     insSQL = insSQL & ",HCD =  " & objReader("tb1_HCD")
                     insSQL = insSQL & ",DIV =  " & objReader("tb1_DIV")
-                    insSQL = insSQL & ",CHKKEY =  '" & objReader("tb1_CHKKEY") & "'"
+                    insSQL = insSQL & ",CHKKEY =  '" & objReader("tb1_CHKKEY").ToString().Replace("'", "''") & "'"
                     insSQL = insSQL & ",J204201 =  " & objReader("tb1_J204201")
                     insSQL = insSQL & ",J204202 =  " & objReader("tb1_J204202")
                     insSQL = insSQL & ",J204203 =  " & objReader("tb1_J204203")
@@ -218,11 +218,11 @@ Partial Public Class ClsKousinJ
                     Dim wdiv As Integer = objReader("tb2_DIV")
                     ' J0001 to J0040 are written as quoted text and J0041 to J0045 as bare
                     ' numbers, so the column types must accept those literals.
-                    insSQL = insSQL & ",J2001" & wdiv.ToString("d2") & "='" & objReader("tb2_J0001") & "'"
-                    insSQL = insSQL & ",J2002" & wdiv.ToString("d2") & "='" & objReader("tb2_J0002") & "'"
-                    insSQL = insSQL & ",J2003" & wdiv.ToString("d2") & "='" & objReader("tb2_J0003") & "'"
-                    insSQL = insSQL & ",J2004" & wdiv.ToString("d2") & "='" & objReader("tb2_J0004") & "'"
-                    insSQL = insSQL & ",J2040" & wdiv.ToString("d2") & "='" & objReader("tb2_J0040") & "'"
+                    insSQL = insSQL & ",J2001" & wdiv.ToString("d2") & "='" & objReader("tb2_J0001").ToString().Replace("'", "''") & "'"
+                    insSQL = insSQL & ",J2002" & wdiv.ToString("d2") & "='" & objReader("tb2_J0002").ToString().Replace("'", "''") & "'"
+                    insSQL = insSQL & ",J2003" & wdiv.ToString("d2") & "='" & objReader("tb2_J0003").ToString().Replace("'", "''") & "'"
+                    insSQL = insSQL & ",J2004" & wdiv.ToString("d2") & "='" & objReader("tb2_J0004").ToString().Replace("'", "''") & "'"
+                    insSQL = insSQL & ",J2040" & wdiv.ToString("d2") & "='" & objReader("tb2_J0040").ToString().Replace("'", "''") & "'"
 
 
                     '----- 2013.04a 修正開始 -----
