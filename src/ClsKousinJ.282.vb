@@ -273,7 +273,7 @@ Partial Public Class ClsKousinJ
                     SQLUpdate &= ",TCD =  " & myReader_TRKTB("tb1_TCD")
                     SQLUpdate &= ",HCD =  " & myReader_TRKTB("tb1_HCD")
                     SQLUpdate &= ",DIV =  " & myReader_TRKTB("tb1_DIV")
-                    SQLUpdate &= ",CHKKEY =  '" & myReader_TRKTB("tb1_CHKKEY") & "'"
+                    SQLUpdate &= ",CHKKEY =  '" & myReader_TRKTB("tb1_CHKKEY").ToString().Replace("'", "''") & "'"
 
                     ' Text items are cleared to an empty string, not to null.
                     SQLUpdate &= ",J100101 =  ''"
