@@ -157,7 +157,7 @@ Partial Public Class ClsKousinJ
                     strUpdate = strUpdate & ",TCD =  " & EmpTbl("tb1_TCD")
                     strUpdate = strUpdate & ",HCD =  " & EmpTbl("tb1_HCD")
                     strUpdate = strUpdate & ",DIV =  " & EmpTbl("tb1_DIV")
-                    strUpdate = strUpdate & ",CHKKEY =  '" & EmpTbl("tb1_CHKKEY") & "'"
+                    strUpdate = strUpdate & ",CHKKEY =  '" & EmpTbl("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' The form fields J2001xx to J2004xx and J2040xx are blanked with an empty
                     ' string instead of 0.
                     strUpdate = strUpdate & ",J200101 =  ''"
