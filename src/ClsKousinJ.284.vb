@@ -171,7 +171,7 @@ Partial Public Class ClsKousinJ
                     strSQL += ",TCD =  " & myreader("tb1_TCD")
                     strSQL += ",HCD =  " & myreader("tb1_HCD")
                     strSQL += ",DIV =  " & myreader("tb1_DIV")
-                    strSQL += ",CHKKEY =  " & "'" & myreader("tb1_CHKKEY") & "'"
+                    strSQL += ",CHKKEY =  " & "'" & myreader("tb1_CHKKEY").ToString().Replace("'", "''") & "'"
                     strSQL += ",J204201 =  " & myreader("tb1_J204201")
                     strSQL += ",J204202 =  " & myreader("tb1_J204202")
                     strSQL += ",J204203 =  " & myreader("tb1_J204203")
@@ -207,12 +207,12 @@ Partial Public Class ClsKousinJ
                     ' written as two digits, so DIV 10 maps to 01 and DIV 18 maps to 09. For
                     ' example, DIV 12 gives j = 3 and fills J200103, J200203, …, J204503. The DIV
                     ' 10–18 filter in the query keeps j within 1..9.
-                    strSQL += ",J2001" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0001") & "'"
-                    strSQL += ",J2002" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0002") & "'"
-                    strSQL += ",J2003" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0003") & "'"
-                    strSQL += ",J2004" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0004") & "'"
+                    strSQL += ",J2001" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0001").ToString().Replace("'", "''") & "'"
+                    strSQL += ",J2002" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0002").ToString().Replace("'", "''") & "'"
+                    strSQL += ",J2003" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0003").ToString().Replace("'", "''") & "'"
+                    strSQL += ",J2004" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0004").ToString().Replace("'", "''") & "'"
 
-                    strSQL += ",J2040" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0040") & "'"
+                    strSQL += ",J2040" & j.ToString("d2") & "=" & "'" & myreader("tb2_J0040").ToString().Replace("'", "''") & "'"
                     strSQL += ",J2041" & j.ToString("d2") & "=" & JJJ0010_J0041
                     '報告書の文字がおかしいために変更
                     strSQL += ",J2044" & j.ToString("d2") & "=" & JJJ0010_J0044
