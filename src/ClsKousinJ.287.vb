@@ -116,7 +116,7 @@ Partial Public Class ClsKousinJ
                     strSQL2 += ",TCD =  " & reader("tb1_TCD")
                     strSQL2 += ",HCD =  " & reader("tb1_HCD")
                     strSQL2 += ",DIV =  " & reader("tb1_DIV")
-                    strSQL2 += ",CHKKEY =  '" & reader("tb1_CHKKEY") & "'"
+                    strSQL2 += ",CHKKEY =  '" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Every J3001xx to J3004xx and J3040xx figure is set to an empty string.
                     strSQL2 += ",J300101 =  ''"
                     strSQL2 += ",J300102 =  ''"
