@@ -161,7 +161,7 @@ Partial Public Class ClsKousinJ
                           & ",TCD =  " & SqlRd("tb1_TCD") _
                           & ",HCD =  " & SqlRd("tb1_HCD") _
                           & ",DIV =  " & SqlRd("tb1_DIV") _
-                          & ",CHKKEY =  '" & SqlRd("tb1_CHKKEY") & "'" _
+                          & ",CHKKEY =  '" & SqlRd("tb1_CHKKEY").ToString().Replace("'", "''") & "'" _
                           & ",J304201 =  " & SqlRd("tb1_J304201") _
                           & ",J304202 =  " & SqlRd("tb1_J304202") _
                           & ",J304203 =  " & SqlRd("tb1_J304203") _
@@ -188,11 +188,11 @@ Partial Public Class ClsKousinJ
                     ' sends J0001 to J300103 and J0044 to J304403.
                     tb1_J30Dtl = SqlRd("tb2_DIV")      '一般 or 島嶼前期 or島嶼後期 or 一般後期 
                     Ft = Ft _
-                          & ",J3001" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0001") & "'" _
-                          & ",J3002" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0002") & "'" _
-                          & ",J3003" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0003") & "'" _
-                          & ",J3004" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0004") & "'" _
-                          & ",J3040" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0040") & "'" _
+                          & ",J3001" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0001").ToString().Replace("'", "''") & "'" _
+                          & ",J3002" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0002").ToString().Replace("'", "''") & "'" _
+                          & ",J3003" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0003").ToString().Replace("'", "''") & "'" _
+                          & ",J3004" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0004").ToString().Replace("'", "''") & "'" _
+                          & ",J3040" & tb1_J30Dtl.ToString("d2") & "='" & SqlRd("tb2_J0040").ToString().Replace("'", "''") & "'" _
                           & ",J3041" & tb1_J30Dtl.ToString("d2") & "=" & 一般 _
                           & ",J3044" & tb1_J30Dtl.ToString("d2") & "=" & 保険料率 _
                           & ",J3045" & tb1_J30Dtl.ToString("d2") & "=" & 介護
