@@ -321,7 +321,7 @@ Partial Public Class ClsKousinJ
 
                     sql += "," & "DIV" & " =  " & dr("tb1_DIV")
 
-                    sql += "," & "CHKKEY" & " =  " & "'" & dr("tb1_CHKKEY") & "'"
+                    sql += "," & "CHKKEY" & " =  " & "'" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' The stored totals are rebuilt from the local values, never from the old
                     ' J22xx to J28xx columns. Changing any sum above therefore changes what is
                     ' stored.
