@@ -142,7 +142,7 @@ Partial Public Class ClsKousinJ
                     sql += ",TCD =  " & R("tb1_TCD")
                     sql += ",HCD =  " & R("tb1_HCD")
                     sql += ",DIV =  " & R("tb1_DIV")
-                    sql += ",CHKKEY =  '" & R("tb1_CHKKEY") & "'"
+                    sql += ",CHKKEY =  '" & R("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Rows J4001 to J4004 and J4040 are set to an empty string rather than zero,
                     ' so their cells show blank.
                     sql += ",J400101 =  ''"
