@@ -433,7 +433,7 @@ Partial Public Class ClsKousinJ
                     s += ",TCD =  " & RdrA("tb1_TCD")
                     s += ",HCD =  " & RdrA("tb1_HCD")
                     s += ",DIV =  " & RdrA("tb1_DIV")
-                    s += ",CHKKEY =  '" & RdrA("tb1_CHKKEY") & "'"
+                    s += ",CHKKEY =  '" & RdrA("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' J0012 and J0021 are selected but not in the SET list, so they keep their
                     ' stored values.
                     s += ",J0011 =  " & RdrA("tb1_J0011")
