@@ -459,7 +459,7 @@ Partial Public Class ClsKousinJ
                     VALUE0 = VALUE0 & ",TCD = " & " " & odr("tb1_TCD")
                     VALUE0 = VALUE0 & ",HCD = " & " " & odr("tb1_HCD")
                     VALUE0 = VALUE0 & ",DIV = " & " " & odr("tb1_DIV")
-                    VALUE0 = VALUE0 & ",CHKKEY = " & " '" & odr("tb1_CHKKEY") & "'"
+                    VALUE0 = VALUE0 & ",CHKKEY = " & " '" & odr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     VALUE0 = VALUE0 & ",J3021 = " & " " & 計3対0仮入居計
                     VALUE0 = VALUE0 & ",J3031 = " & " " & 計3対1仮退所計
                     ' The individual J304201–J304207, J304701–J304707 and J304801–J304807 values
