@@ -213,7 +213,7 @@ Partial Public Class ClsKousinJ
                     sqlstr1b += ",TCD =  " & Rs("tb1_TCD")
                     sqlstr1b += ",HCD =  " & Rs("tb1_HCD")
                     sqlstr1b += ",DIV =  " & Rs("tb1_DIV")
-                    sqlstr1b += ",CHKKEY =  '" & Rs("tb1_CHKKEY") & "'"
+                    sqlstr1b += ",CHKKEY =  '" & Rs("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Text items of groups J3001 to J3004 and J3040 are set to an empty string,
                     ' not to null.
                     sqlstr1b += ",J300101 =  ''"
