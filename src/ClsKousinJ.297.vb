@@ -124,7 +124,7 @@ Partial Public Class ClsKousinJ
                     msg += ",TCD =  " & rJ線09("tb1_TCD")
                     msg += ",HCD =  " & rJ線09("tb1_HCD")
                     msg += ",DIV =  " & rJ線09("tb1_DIV")
-                    msg += ",CHKKEY =  " & "'" & rJ線09("tb1_CHKKEY") & "'"
+                    msg += ",CHKKEY =  " & "'" & rJ線09("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' Groups J2001 to J2004 and J2040 (35 columns) become empty strings.
                     msg += ",J200101 =  " & "''"
                     msg += ",J200102 =  " & "''"
