@@ -401,7 +401,7 @@ Partial Public Class ClsKousinJ
                     strSQL3 = strSQL3 & ",TCD =  " & reader("tb1_TCD")
                     strSQL3 = strSQL3 & ",HCD =  " & reader("tb1_HCD")
                     strSQL3 = strSQL3 & ",DIV =  " & reader("tb1_DIV")
-                    strSQL3 = strSQL3 & ",CHKKEY =  '" & reader("tb1_CHKKEY") & "'"
+                    strSQL3 = strSQL3 & ",CHKKEY =  '" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' J3021 and J3031 store the two 7324 amounts that were also added into J3211
                     ' and J3215. The stored parts therefore add back up to those totals.
