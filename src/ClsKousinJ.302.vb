@@ -248,7 +248,7 @@ Partial Public Class ClsKousinJ
                     sql = sql & "," & "TCD" & " =  " & dr("tb1_" & "TCD")
                     sql = sql & "," & "HCD" & " =  " & dr("tb1_" & "HCD")
                     sql = sql & "," & "DIV" & " =  " & dr("tb1_" & "DIV")
-                    sql = sql & "," & "CHKKEY" & " =  '" & dr("tb1_" & "CHKKEY") & "'"
+                    sql = sql & "," & "CHKKEY" & " =  '" & dr("tb1_" & "CHKKEY").ToString.Replace("'", "''") & "'"
                     sql = sql & "," & "J0011" & " =  " & dr("tb1_" & "J0011")
                     sql = sql & "," & "J0015" & " =  " & dr("tb1_" & "J0015")
                     sql = sql & "," & "J0019" & " =  " & dr("tb1_" & "J0019")
