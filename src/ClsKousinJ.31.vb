@@ -310,7 +310,7 @@ Partial Public Class ClsKousinJ
                     sql2 += ",TCD =  " & dr("tb1_TCD")
                     sql2 += ",HCD =  " & dr("tb1_HCD")
                     sql2 += ",DIV =  " & dr("tb1_DIV")
-                    sql2 += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    sql2 += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
                     ' The J10xx0x and J1040xx groups (J100101 to J100409 and J104001 to J104009)
                     ' are reset to an empty string, not to zero. Keep each column in the same
