@@ -103,11 +103,11 @@ Partial Public Class ClsKousinJ
                     sqlup = "UPDATE JISY08KF721 SET "
                     ' J0001-J0010 are copied from the JISY08F21F row with the same year,
                     ' prefecture, insurer and DIV.
-                    sqlup += " J0001 =  '" & Refer("JISY08F21F", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sqlup += ",J0002 =  '" & Refer("JISY08F21F", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sqlup += ",J0003 =  '" & Refer("JISY08F21F", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sqlup += ",J0004 =  '" & Refer("JISY08F21F", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    sqlup += ",J0010 =  '" & Refer("JISY08F21F", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
+                    sqlup += " J0001 =  '" & (Refer("JISY08F21F", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlup += ",J0002 =  '" & (Refer("JISY08F21F", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlup += ",J0003 =  '" & (Refer("JISY08F21F", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlup += ",J0004 =  '" & (Refer("JISY08F21F", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlup += ",J0010 =  '" & (Refer("JISY08F21F", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' Example: 1000 - 50 - 200 - 30 = 720.
                     sqlup += ",J0013 =  " & w1_J0011 - w1_J0012 - w1_J0014 - w1_J0015
                     sqlup += ",J0017 =  " & w1_J0017
