@@ -112,30 +112,30 @@ Partial Public Class ClsKousinJ
                     ' J0001 to J0004 and J0010 are copied as quoted text from the same JISY08F21C
                     ' row that supplies J0017.
                     updateSql = updateSql & " J0001 = " & " '" & _
-                       Refer("JISY08F21C", "J0001", "NENDO = '" & dataReader("tb1_NENDO") _
+                       (Refer("JISY08F21C", "J0001", "NENDO = '" & dataReader("tb1_NENDO") _
                                & "'" & " And " & "TCD" & " = " & dataReader("tb1_TCD") _
                                & " And " & "HCD" & " = " & dataReader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "'"
+                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     updateSql = updateSql & ",J0002 = " & " '" & _
-                       Refer("JISY08F21C", "J0002", "NENDO = '" & dataReader("tb1_NENDO") _
+                       (Refer("JISY08F21C", "J0002", "NENDO = '" & dataReader("tb1_NENDO") _
                                & "'" & " And " & "TCD" & " = " & dataReader("tb1_TCD") _
                                & " And " & "HCD" & " = " & dataReader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "'"
+                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     updateSql = updateSql & ",J0003 = " & " '" & _
-                       Refer("JISY08F21C", "J0003", "NENDO = '" & dataReader("tb1_NENDO") _
+                       (Refer("JISY08F21C", "J0003", "NENDO = '" & dataReader("tb1_NENDO") _
                                & "'" & " And " & "TCD" & " = " & dataReader("tb1_TCD") _
                                & " And " & "HCD" & " = " & dataReader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "'"
+                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     updateSql = updateSql & ",J0004 = " & " '" & _
-                       Refer("JISY08F21C", "J0004", "NENDO = '" & dataReader("tb1_NENDO") _
+                       (Refer("JISY08F21C", "J0004", "NENDO = '" & dataReader("tb1_NENDO") _
                                & "'" & " And " & "TCD" & " = " & dataReader("tb1_TCD") _
                                & " And " & "HCD" & " = " & dataReader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "'"
+                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     updateSql = updateSql & ",J0010 = " & " '" & _
-                       Refer("JISY08F21C", "J0010", "NENDO = '" & dataReader("tb1_NENDO") _
+                       (Refer("JISY08F21C", "J0010", "NENDO = '" & dataReader("tb1_NENDO") _
                                & "'" & " And " & "TCD" & " = " & dataReader("tb1_TCD") _
                                & " And " & "HCD" & " = " & dataReader("tb1_HCD") _
-                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "'"
+                               & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' Example: J0011 = 1000, J0012 = 100, J0014 = 200 and J0015 = 50 give 650.
                     updateSql = updateSql & ",J0013 = " & " " & N_J0011 - N_J0012 - N_J0014 - N_J0015
                     updateSql = updateSql & ",J0017 = " & " " & N_J0017
