@@ -97,31 +97,31 @@ Partial Public Class ClsKousinJ
                     ' J0001 to J0010 are copied as quoted text from the JISY08F31 row with the
                     ' same key.
                     SQLtext = SQLtext & " J0001 =  '" &
-                        Refer("JISY08F31", "J0001", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
+                        (Refer("JISY08F31", "J0001", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
                                                                                     "TCD" & " = " & myReader1.Item("tb1_TCD") & " And " &
                                                                                     "HCD" & " = " & myReader1.Item("tb1_HCD") & " And " &
-                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "'"
+                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
                     SQLtext = SQLtext & ",J0002 =  '" &
-                        Refer("JISY08F31", "J0002", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
+                        (Refer("JISY08F31", "J0002", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
                                                                                     "TCD" & " = " & myReader1.Item("tb1_TCD") & " And " &
                                                                                     "HCD" & " = " & myReader1.Item("tb1_HCD") & " And " &
-                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "'"
+                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     SQLtext = SQLtext & ",J0003 =  '" &
-                        Refer("JISY08F31", "J0003", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
+                        (Refer("JISY08F31", "J0003", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
                                                                                     "TCD" & " = " & myReader1.Item("tb1_TCD") & " And " &
                                                                                     "HCD" & " = " & myReader1.Item("tb1_HCD") & " And " &
-                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "'"
+                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     SQLtext = SQLtext & ",J0004 =  '" &
-                        Refer("JISY08F31", "J0004", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
+                        (Refer("JISY08F31", "J0004", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
                                                                                     "TCD" & " = " & myReader1.Item("tb1_TCD") & " And " &
                                                                                     "HCD" & " = " & myReader1.Item("tb1_HCD") & " And " &
-                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "'"
+                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     SQLtext = SQLtext & ",J0010 =  '" &
-                        Refer("JISY08F31", "J0010", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
+                        (Refer("JISY08F31", "J0010", "NENDO = '" & myReader1.Item("tb1_NENDO") & "'" & " And " &
                                                                                     "TCD" & " = " & myReader1.Item("tb1_TCD") & " And " &
                                                                                     "HCD" & " = " & myReader1.Item("tb1_HCD") & " And " &
-                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "'"
+                                                                                    "DIV" & " = " & myReader1.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' Recomputed from the values read, for example 1000 - 200 - 100 - 50 = 650.
                     SQLtext = SQLtext & ",J0013 =  " & (J0011 - J0012 - J0014 - J0015)
                     SQLtext = SQLtext & ",J0017 =  " & J0017
