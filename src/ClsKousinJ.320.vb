@@ -86,7 +86,7 @@ Partial Public Class ClsKousinJ
                     Dim sqlstr2 As String = "UPDATE JISY08KF731" & " SET "
                     ' J0001 to J0010 are copied from the JISY08F111 row with the same NENDO, TCD,
                     ' HCD and DIV as this record.
-                    sqlstr2 += " J0001 =  '" & Refer("JISY08F111", _
+                    sqlstr2 += " J0001 =  '" & (Refer("JISY08F111", _
                         "J0001", _
                         "NENDO = '" & OdbcDsj1("tb1_NENDO") & "'" & _
                         " And " & _
@@ -94,8 +94,8 @@ Partial Public Class ClsKousinJ
                         " And " & _
                         "HCD" & " = " & OdbcDsj1("tb1_HCD") & _
                         " And " & _
-                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "'"
-                    sqlstr2 += ",J0002 =  '" & Refer("JISY08F111", _
+                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlstr2 += ",J0002 =  '" & (Refer("JISY08F111", _
                         "J0002", _
                         "NENDO = '" & OdbcDsj1("tb1_NENDO") & "'" & _
                         " And " & _
@@ -103,8 +103,8 @@ Partial Public Class ClsKousinJ
                         " And " & _
                         "HCD" & " = " & OdbcDsj1("tb1_HCD") & _
                         " And " & _
-                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "'"
-                    sqlstr2 += ",J0003 =  '" & Refer("JISY08F111", _
+                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlstr2 += ",J0003 =  '" & (Refer("JISY08F111", _
                         "J0003", _
                         "NENDO = '" & OdbcDsj1("tb1_NENDO") & "'" & _
                         " And " & _
@@ -112,8 +112,8 @@ Partial Public Class ClsKousinJ
                         " And " & _
                         "HCD" & " = " & OdbcDsj1("tb1_HCD") & _
                         " And " & _
-                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "'"
-                    sqlstr2 += ",J0004 =  '" & Refer("JISY08F111", _
+                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlstr2 += ",J0004 =  '" & (Refer("JISY08F111", _
                         "J0004", _
                         "NENDO = '" & OdbcDsj1("tb1_NENDO") & "'" & _
                         " And " & _
@@ -121,8 +121,8 @@ Partial Public Class ClsKousinJ
                         " And " & _
                         "HCD" & " = " & OdbcDsj1("tb1_HCD") & _
                         " And " & _
-                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "'"
-                    sqlstr2 += ",J0010 =  '" & Refer("JISY08F111", _
+                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sqlstr2 += ",J0010 =  '" & (Refer("JISY08F111", _
                         "J0010", _
                         "NENDO = '" & OdbcDsj1("tb1_NENDO") & "'" & _
                         " And " & _
@@ -130,7 +130,7 @@ Partial Public Class ClsKousinJ
                         " And " & _
                         "HCD" & " = " & OdbcDsj1("tb1_HCD") & _
                         " And " & _
-                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "'"
+                        "DIV" & " = " & OdbcDsj1("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' The remainder is written as computed and is not clamped, so it goes negative
                     ' when the subtracted counts exceed 被保険者数.
                     sqlstr2 += ",J0013 =  " & 被保険者数 - 該当者数 - 軽減者数 - 複拠点他
