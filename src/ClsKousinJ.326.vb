@@ -111,11 +111,11 @@ Partial Public Class ClsKousinJ
                 'UPDATE文の編集
                 WhereStr = "UPDATE JISY08KF721 SET "
                 ' The header columns are copied unchanged from the matching JISY08F21F row.
-                WhereStr = WhereStr & " J0001 =  '" & Refer("JISY08F21F", "J0001", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "'"
-                WhereStr = WhereStr & ",J0002 =  '" & Refer("JISY08F21F", "J0002", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "'"
-                WhereStr = WhereStr & ",J0003 =  '" & Refer("JISY08F21F", "J0003", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "'"
-                WhereStr = WhereStr & ",J0004 =  '" & Refer("JISY08F21F", "J0004", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "'"
-                WhereStr = WhereStr & ",J0010 =  '" & Refer("JISY08F21F", "J0010", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "'"
+                WhereStr = WhereStr & " J0001 =  '" & (Refer("JISY08F21F", "J0001", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                WhereStr = WhereStr & ",J0002 =  '" & (Refer("JISY08F21F", "J0002", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                WhereStr = WhereStr & ",J0003 =  '" & (Refer("JISY08F21F", "J0003", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                WhereStr = WhereStr & ",J0004 =  '" & (Refer("JISY08F21F", "J0004", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                WhereStr = WhereStr & ",J0010 =  '" & (Refer("JISY08F21F", "J0010", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD") & " And " & "DIV" & " = " & rs.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                 ' This is the remainder count. Example: 100 - 20 - 10 - 30 = 40.
                 WhereStr = WhereStr & ",J0013 =  " & 資格件数 - 給付件数 - 減免件数 - 支給件数
                 WhereStr = WhereStr & ",J0017 =  " & J0017
