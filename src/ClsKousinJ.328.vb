@@ -89,7 +89,7 @@ Partial Public Class ClsKousinJ
                     Dim strUpd As String = "UPDATE JISY08KF721 SET "
                     ' The identifier columns are copied as text from the JISY08F21C row with the
                     ' same NENDO, TCD, HCD and DIV.
-                    strUpd += " J0001 =  '" & Refer("JISY08F21C", "J0001",
+                    strUpd += " J0001 =  '" & (Refer("JISY08F21C", "J0001",
                                                      "NENDO = '" & rs.Item("tb1_NENDO") & "'" _
                                                      & " And " _
                     & "TCD" & " = " & rs.Item("tb1_TCD") _
@@ -98,8 +98,8 @@ Partial Public Class ClsKousinJ
                     & " And " _
                     & "DIV" & " = " & rs.Item("tb1_DIV"),
                     ""
-                        ) & "'"
-                    strUpd += ",J0002 =  '" & Refer("JISY08F21C", "J0002",
+                        ) & "").Replace("'", "''") & "'"
+                    strUpd += ",J0002 =  '" & (Refer("JISY08F21C", "J0002",
                                                      "NENDO = '" & rs.Item("tb1_NENDO") & "'" _
                                                      & " And " _
                     & "TCD" & " = " & rs.Item("tb1_TCD") _
@@ -108,8 +108,8 @@ Partial Public Class ClsKousinJ
                     & " And " _
                     & "DIV" & " = " & rs.Item("tb1_DIV"),
                     ""
-                        ) & "'"
-                    strUpd += ",J0003 =  '" & Refer("JISY08F21C", "J0003",
+                        ) & "").Replace("'", "''") & "'"
+                    strUpd += ",J0003 =  '" & (Refer("JISY08F21C", "J0003",
                                                      "NENDO = '" & rs.Item("tb1_NENDO") & "'" _
                                                      & " And " _
                     & "TCD" & " = " & rs.Item("tb1_TCD") _
@@ -118,8 +118,8 @@ Partial Public Class ClsKousinJ
                     & " And " _
                     & "DIV" & " = " & rs.Item("tb1_DIV"),
                     ""
-                        ) & "'"
-                    strUpd += ",J0004 =  '" & Refer("JISY08F21C", "J0004",
+                        ) & "").Replace("'", "''") & "'"
+                    strUpd += ",J0004 =  '" & (Refer("JISY08F21C", "J0004",
                                                      "NENDO = '" & rs.Item("tb1_NENDO") & "'" _
                                                      & " And " _
                     & "TCD" & " = " & rs.Item("tb1_TCD") _
@@ -128,8 +128,8 @@ Partial Public Class ClsKousinJ
                     & " And " _
                     & "DIV" & " = " & rs.Item("tb1_DIV"),
                     ""
-                        ) & "'"
-                    strUpd += ",J0010 =  '" & Refer("JISY08F21C", "J0010",
+                        ) & "").Replace("'", "''") & "'"
+                    strUpd += ",J0010 =  '" & (Refer("JISY08F21C", "J0010",
                                                      "NENDO = '" & rs.Item("tb1_NENDO") & "'" _
                                                      & " And " _
                     & "TCD" & " = " & rs.Item("tb1_TCD") _
@@ -138,7 +138,7 @@ Partial Public Class ClsKousinJ
                     & " And " _
                     & "DIV" & " = " & rs.Item("tb1_DIV"),
                     ""
-                        ) & "'"
+                        ) & "").Replace("'", "''") & "'"
                     ' This uses the values as read, before this row's update.
                     strUpd += ",J0013 =  " & (j0011 - j0012 - j0014 - j0015)
                     strUpd += ",J0017 =  " & (j0017)
