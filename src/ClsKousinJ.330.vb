@@ -95,11 +95,11 @@ Partial Public Class ClsKousinJ
 
                     s = "UPDATE JISY08KF731 SET "
                     ' J0001–J0010 are copied as quoted text from the matching JISY08F31 row.
-                    s = s & " J0001 = " & " '" & Refer("JISY08F31", "J0001", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"              '件数
-                    s = s & ",J0002 = " & " '" & Refer("JISY08F31", "J0002", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"              '日数
-                    s = s & ",J0003 = " & " '" & Refer("JISY08F31", "J0003", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"              '人員
-                    s = s & ",J0004 = " & " '" & Refer("JISY08F31", "J0004", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"              '決定額
-                    s = s & ",J0010 = " & " '" & Refer("JISY08F31", "J0010", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"              '決定額
+                    s = s & " J0001 = " & " '" & (Refer("JISY08F31", "J0001", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"              '件数
+                    s = s & ",J0002 = " & " '" & (Refer("JISY08F31", "J0002", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"              '日数
+                    s = s & ",J0003 = " & " '" & (Refer("JISY08F31", "J0003", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"              '人員
+                    s = s & ",J0004 = " & " '" & (Refer("JISY08F31", "J0004", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"              '決定額
+                    s = s & ",J0010 = " & " '" & (Refer("JISY08F31", "J0010", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"              '決定額
                     ' Left unrounded: J0011 − J0012 − J0014 − J0015.
                     s = s & ",J0013 = " & " " & (tougetuLC01 - kairyouLC02 - hoyouritu1 - kokuhiritu)              '自己負担額
                     s = s & ",J0017 = " & " " & wk1              '点数
