@@ -117,31 +117,31 @@ Partial Public Class ClsKousinJ
                     ' These columns are copied from the JISY08F111 row with the same NENDO, TCD,
                     ' HCD and DIV. They are written as quoted text.
                     stUPD = "UPDATE JISY08KF731 SET "
-                    stUPD &= " J0001 =  '" & Refer("JISY08F111", "J0001", "NENDO = '" & _
+                    stUPD &= " J0001 =  '" & (Refer("JISY08F111", "J0001", "NENDO = '" & _
                                   aryDr("tb1_NENDO") & "'" & " And " & _
                                    "TCD" & " = " & aryDr("tb1_TCD") & " And " & _
                                    "HCD" & " = " & aryDr("tb1_HCD") & " And " & _
-                                   "DIV" & " = " & aryDr("tb1_DIV"), "") & "'"
-                    stUPD &= ",J0002 =  '" & Refer("JISY08F111", "J0002", "NENDO = '" & _
+                                   "DIV" & " = " & aryDr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    stUPD &= ",J0002 =  '" & (Refer("JISY08F111", "J0002", "NENDO = '" & _
                                  aryDr("tb1_NENDO") & "'" & " And " & _
                                   "TCD" & " = " & aryDr("tb1_TCD") & " And " & _
                                   "HCD" & " = " & aryDr("tb1_HCD") & " And " & _
-                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "'"
-                    stUPD &= ",J0003 =  '" & Refer("JISY08F111", "J0003", "NENDO = '" & _
+                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    stUPD &= ",J0003 =  '" & (Refer("JISY08F111", "J0003", "NENDO = '" & _
                                  aryDr("tb1_NENDO") & "'" & " And " & _
                                   "TCD" & " = " & aryDr("tb1_TCD") & " And " & _
                                   "HCD" & " = " & aryDr("tb1_HCD") & " And " & _
-                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "'"
-                    stUPD &= ",J0004 =  '" & Refer("JISY08F111", "J0004", "NENDO = '" & _
+                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    stUPD &= ",J0004 =  '" & (Refer("JISY08F111", "J0004", "NENDO = '" & _
                                  aryDr("tb1_NENDO") & "'" & " And " & _
                                   "TCD" & " = " & aryDr("tb1_TCD") & " And " & _
                                   "HCD" & " = " & aryDr("tb1_HCD") & " And " & _
-                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "'"
-                    stUPD &= ",J0010 =  '" & Refer("JISY08F111", "J0010", "NENDO = '" & _
+                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    stUPD &= ",J0010 =  '" & (Refer("JISY08F111", "J0010", "NENDO = '" & _
                                  aryDr("tb1_NENDO") & "'" & " And " & _
                                   "TCD" & " = " & aryDr("tb1_TCD") & " And " & _
                                   "HCD" & " = " & aryDr("tb1_HCD") & " And " & _
-                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "'"
+                                  "DIV" & " = " & aryDr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
                     ' J0011, J0012, J0014, J0015 and J0016 are inputs only; none of them is
                     ' overwritten.
