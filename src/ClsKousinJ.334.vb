@@ -69,11 +69,11 @@ Partial Public Class ClsKousinJ
                     Dim J0001 As Decimal = If(rd.Item("tb1_DIV") >= "01" And rd.Item("tb1_DIV") <= "09", INP0001, If(rd.Item("tb1_DIV") >= "10" And rd.Item("tb1_DIV") <= "18", INP0002, INP0003))
 
                     sql = "UPDATE JISY08KF741 SET "
-                    sql += " J0001 =  " & "'" & Refer("JISY08F41", "J0001", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "'"
-                    sql += ",J0002 =  " & "'" & Refer("JISY08F41", "J0002", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "'"
-                    sql += ",J0003 =  " & "'" & Refer("JISY08F41", "J0003", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "'"
-                    sql += ",J0004 =  " & "'" & Refer("JISY08F41", "J0004", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "'"
-                    sql += ",J0010 =  " & "'" & Refer("JISY08F41", "J0010", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "'"
+                    sql += " J0001 =  " & "'" & (Refer("JISY08F41", "J0001", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0002 =  " & "'" & (Refer("JISY08F41", "J0002", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0003 =  " & "'" & (Refer("JISY08F41", "J0003", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0004 =  " & "'" & (Refer("JISY08F41", "J0004", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    sql += ",J0010 =  " & "'" & (Refer("JISY08F41", "J0010", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' Derived from the values as read, before this update.
                     sql += ",J0013 =  " & wkJ0011 - wkJ0012 - wkJ0014 - wkJ0015
                     sql += ",J0017 =  " & dJ0017
