@@ -111,11 +111,11 @@ Partial Public Class ClsKousinJ
                     '値セット
                     strsql2 = "UPDATE JISY08KF721 SET "
                     ' These reference fields are copied as text from the matching JISY08F221 row.
-                    strsql2 &= " J0001 = " & " '" & Refer("JISY08F221", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    strsql2 &= ",J0002 = " & " '" & Refer("JISY08F221", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    strsql2 &= ",J0003 = " & " '" & Refer("JISY08F221", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    strsql2 &= ",J0004 = " & " '" & Refer("JISY08F221", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
-                    strsql2 &= ",J0010 = " & " '" & Refer("JISY08F221", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "'"
+                    strsql2 &= " J0001 = " & " '" & (Refer("JISY08F221", "J0001", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strsql2 &= ",J0002 = " & " '" & (Refer("JISY08F221", "J0002", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strsql2 &= ",J0003 = " & " '" & (Refer("JISY08F221", "J0003", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strsql2 &= ",J0004 = " & " '" & (Refer("JISY08F221", "J0004", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strsql2 &= ",J0010 = " & " '" & (Refer("JISY08F221", "J0010", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     strsql2 &= ",J0013 = " & " " & j0011 - j0012 - j0014 - j0015
                     strsql2 &= ",J0017 = " & " " & j0017             '補助率
                     strsql2 &= ",J0018 = " & " " & j0013             '負担率
