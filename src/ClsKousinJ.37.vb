@@ -100,11 +100,11 @@ Partial Public Class ClsKousinJ
 
                     ' J0001–J0010 are copied as quoted text from the JISY08F21C row with the same
                     ' NENDO, TCD, HCD and DIV.
-                    updsql += " J0001 =  '" & Refer("JISY08F21C", "J0001", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "'"
-                    updsql += ",J0002 =  '" & Refer("JISY08F21C", "J0002", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "'"
-                    updsql += ",J0003 =  '" & Refer("JISY08F21C", "J0003", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "'"
-                    updsql += ",J0004 =  '" & Refer("JISY08F21C", "J0004", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "'"
-                    updsql += ",J0010 =  '" & Refer("JISY08F21C", "J0010", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "'"
+                    updsql += " J0001 =  '" & (Refer("JISY08F21C", "J0001", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql += ",J0002 =  '" & (Refer("JISY08F21C", "J0002", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql += ",J0003 =  '" & (Refer("JISY08F21C", "J0003", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql += ",J0004 =  '" & (Refer("JISY08F21C", "J0004", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    updsql += ",J0010 =  '" & (Refer("JISY08F21C", "J0010", "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), "") & "").Replace("'", "''") & "'"
                     ' J0013 is J0011 less J0012, J0014 and J0015. Example: 1000 - 100 - 200 - 50 =
                     ' 650.
                     updsql += ",J0013 =  " & w_総数_J0011 - w_強化対象_J0012 - w_強化対象_J0014 - w_強化対象_J0015
