@@ -139,36 +139,36 @@ Partial Public Class ClsKousinJ
 
                     ' J0001 to J0010 are copied from the master row with the same NENDO, TCD, HCD
                     ' and DIV.
-                    SQLstrU += " J0001 =  '" & Refer("JISY08F111", "J0001", _
+                    SQLstrU += " J0001 =  '" & (Refer("JISY08F111", "J0001", _
                                                     "NENDO = '" & Rs("tb1_NENDO") & "'" _
                                                 & " And " & "TCD" & " = " & Rs("tb1_TCD") _
                                                 & " And " & "HCD" & " = " & Rs("tb1_HCD") _
                                                 & " And " & "DIV" & " = " & Rs("tb1_DIV") _
-                                            , "") & "'"
-                    SQLstrU += ",J0002 =  '" & Refer("JISY08F111", "J0002", _
+                                            , "") & "").Replace("'", "''") & "'"
+                    SQLstrU += ",J0002 =  '" & (Refer("JISY08F111", "J0002", _
                                                             "NENDO = '" & Rs("tb1_NENDO") & "'" _
                                                         & " And " & "TCD" & " = " & Rs("tb1_TCD") _
                                                         & " And " & "HCD" & " = " & Rs("tb1_HCD") _
                                                         & " And " & "DIV" & " = " & Rs("tb1_DIV") _
-                                                    , "") & "'"
-                    SQLstrU += ",J0003 =  '" & Refer("JISY08F111", "J0003", _
+                                                    , "") & "").Replace("'", "''") & "'"
+                    SQLstrU += ",J0003 =  '" & (Refer("JISY08F111", "J0003", _
                                                             "NENDO = '" & Rs("tb1_NENDO") & "'" _
                                                         & " And " & "TCD" & " = " & Rs("tb1_TCD") _
                                                         & " And " & "HCD" & " = " & Rs("tb1_HCD") _
                                                         & " And " & "DIV" & " = " & Rs("tb1_DIV") _
-                                                    , "") & "'"
-                    SQLstrU += ",J0004 =  '" & Refer("JISY08F111", "J0004", _
+                                                    , "") & "").Replace("'", "''") & "'"
+                    SQLstrU += ",J0004 =  '" & (Refer("JISY08F111", "J0004", _
                                                             "NENDO = '" & Rs("tb1_NENDO") & "'" _
                                                         & " And " & "TCD" & " = " & Rs("tb1_TCD") _
                                                         & " And " & "HCD" & " = " & Rs("tb1_HCD") _
                                                         & " And " & "DIV" & " = " & Rs("tb1_DIV") _
-                                                    , "") & "'"
-                    SQLstrU += ",J0010 =  '" & Refer("JISY08F111", "J0010", _
+                                                    , "") & "").Replace("'", "''") & "'"
+                    SQLstrU += ",J0010 =  '" & (Refer("JISY08F111", "J0010", _
                                                             "NENDO = '" & Rs("tb1_NENDO") & "'" _
                                                         & " And " & "TCD" & " = " & Rs("tb1_TCD") _
                                                         & " And " & "HCD" & " = " & Rs("tb1_HCD") _
                                                         & " And " & "DIV" & " = " & Rs("tb1_DIV") _
-                                                    , "") & "'"
+                                                    , "") & "").Replace("'", "''") & "'"
                     ' Subtraction binds tighter than &, so the difference is computed before it
                     ' joins the text. For example, 10000 - 1000 - 2000 - 500 gives 6500.
                     SQLstrU += ",J0013 =  " & SV_J0011 - SV_J0012 - SV_J0014 - SV_J0015
