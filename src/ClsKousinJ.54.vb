@@ -69,13 +69,13 @@ Partial Public Class ClsKousinJ
                     Str &= "," & "" & RecData("tb1_TCD").ToString & ""
                     Str &= "," & "" & RecData("tb1_HCD").ToString & ""
                     Str &= "," & "" & RecData("tb1_DIV").ToString & ""
-                    Str += ",'" + RecData("tb1_CHKKEY") + "'" 'ﾁｪｯｸｹｰ
-                    Str += ",'" + RecData("tb1_J0001") + "'" 'ﾃｰﾌﾞﾙ入力被保険者区分
-                    Str += ",'" + RecData("tb1_J0002") + "'" 'ﾃｰﾌﾞﾙ入力保険割合
-                    Str += ",'" + RecData("tb1_J0003") + "'" 'ﾃｰﾌﾞﾙ入力入院区分
-                    Str += ",'" + RecData("tb1_J0004") + "'" 'ﾃｰﾌﾞﾙ入力医科入院外区分
+                    Str += ",'" + RecData("tb1_CHKKEY").ToString.Replace("'", "''") + "'" 'ﾁｪｯｸｹｰ
+                    Str += ",'" + RecData("tb1_J0001").ToString.Replace("'", "''") + "'" 'ﾃｰﾌﾞﾙ入力被保険者区分
+                    Str += ",'" + RecData("tb1_J0002").ToString.Replace("'", "''") + "'" 'ﾃｰﾌﾞﾙ入力保険割合
+                    Str += ",'" + RecData("tb1_J0003").ToString.Replace("'", "''") + "'" 'ﾃｰﾌﾞﾙ入力入院区分
+                    Str += ",'" + RecData("tb1_J0004").ToString.Replace("'", "''") + "'" 'ﾃｰﾌﾞﾙ入力医科入院外区分
 
-                    Str += ",'" + RecData("tb1_J0010") + "'"
+                    Str += ",'" + RecData("tb1_J0010").ToString.Replace("'", "''") + "'"
                     ' Net count is this row's J0011 minus J0014, plus the same difference read
                     ' from the paired row at DIV+18. For example, 5-1 here and 3-0 on the paired
                     ' row give 7. Because + binds tighter than &, DIV+18 is added as a number
