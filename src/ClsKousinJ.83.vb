@@ -119,13 +119,13 @@ Partial Public Class ClsKousinJ
                     strSQL = strSQL & "," & Rs("tb1_HCD").ToString                    '保険者
                     strSQL = strSQL & "," & Rs("tb1_DIV").ToString                    '取得区分
 
-                    strSQL = strSQL + (",'" + Rs("tb1_CHKKEY") + "'")  'チェックキー
-                    strSQL = strSQL + (",'" + Rs("tb1_J0001") + "'")  '経過措置非該当区分
-                    strSQL = strSQL + (",'" + Rs("tb1_J0002") + "'")  '減免区分
-                    strSQL = strSQL + (",'" + Rs("tb1_J0003") + "'")  '国保納付率適用区分
-                    strSQL = strSQL + (",'" + Rs("tb1_J0004") + "'")  '家族合併制度区分
+                    strSQL = strSQL + (",'" + Rs("tb1_CHKKEY").ToString.Replace("'", "''") + "'")  'チェックキー
+                    strSQL = strSQL + (",'" + Rs("tb1_J0001").ToString.Replace("'", "''") + "'")  '経過措置非該当区分
+                    strSQL = strSQL + (",'" + Rs("tb1_J0002").ToString.Replace("'", "''") + "'")  '減免区分
+                    strSQL = strSQL + (",'" + Rs("tb1_J0003").ToString.Replace("'", "''") + "'")  '国保納付率適用区分
+                    strSQL = strSQL + (",'" + Rs("tb1_J0004").ToString.Replace("'", "''") + "'")  '家族合併制度区分
 
-                    strSQL = strSQL + (",'" + Rs("tb1_J0010") + "'")  '保険給付率区分
+                    strSQL = strSQL + (",'" + Rs("tb1_J0010").ToString.Replace("'", "''") + "'")  '保険給付率区分
                     ' J0041 adds this row's J0011 minus J0014 to the same difference taken from
                     ' the paired row at DIV+30. In VB "+" binds tighter than "&", so DIV+30 is
                     ' added as a number before it is joined into the condition. For example, with
