@@ -229,7 +229,7 @@ Partial Public Class ClsKousinJ
                     strSQLup += ",TCD =  " & dr("tb1_TCD")
                     strSQLup += ",HCD =  " & dr("tb1_HCD")
                     strSQLup += ",DIV =  " & dr("tb1_DIV")
-                    strSQLup += ",CHKKEY =  '" & dr("tb1_CHKKEY") & "'"
+                    strSQLup += ",CHKKEY =  '" & dr("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
 
 
                     With dr
@@ -237,12 +237,12 @@ Partial Public Class ClsKousinJ
                         ' one runs its own UPDATE on the same PKSEQ and fills only the columns for
                         ' its DIV, e.g. DIV 3 writes J100103 through J164503.
                         Dim intDiv As Integer = CInt(.Item("tb2_DIV"))
-                        strSQLup += ",J1001" & intDiv.ToString("d2") & "='" & .Item("tb2_J0001") & "'"
-                        strSQLup += ",J1002" & intDiv.ToString("d2") & "='" & .Item("tb2_J0002") & "'"
-                        strSQLup += ",J1003" & intDiv.ToString("d2") & "='" & .Item("tb2_J0003") & "'"
-                        strSQLup += ",J1004" & intDiv.ToString("d2") & "='" & .Item("tb2_J0004") & "'"
+                        strSQLup += ",J1001" & intDiv.ToString("d2") & "='" & .Item("tb2_J0001").ToString.Replace("'", "''") & "'"
+                        strSQLup += ",J1002" & intDiv.ToString("d2") & "='" & .Item("tb2_J0002").ToString.Replace("'", "''") & "'"
+                        strSQLup += ",J1003" & intDiv.ToString("d2") & "='" & .Item("tb2_J0003").ToString.Replace("'", "''") & "'"
+                        strSQLup += ",J1004" & intDiv.ToString("d2") & "='" & .Item("tb2_J0004").ToString.Replace("'", "''") & "'"
 
-                        strSQLup += ",J1040" & intDiv.ToString("d2") & "='" & .Item("tb2_J0040") & "'"
+                        strSQLup += ",J1040" & intDiv.ToString("d2") & "='" & .Item("tb2_J0040").ToString.Replace("'", "''") & "'"
 
                         ' Each amount below is count times rounded price, passed through
                         ' _common.Round. For example, count 12 at price 1500 gives J1045 = 18000
