@@ -116,15 +116,15 @@ Partial Public Class ClsKousinJ
                     Dim strUpdate As String = "UPDATE JISY08KF721 SET "
 
 
-                    strUpdate = strUpdate & " J0001 = " & " " & "'" & Refer("JISY08F21C", "J0001", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "'"
-                    strUpdate = strUpdate & ",J0002 = " & " " & "'" & Refer("JISY08F21C", "J0002", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "'"
-                    strUpdate = strUpdate & ",J0003 = " & " " & "'" & Refer("JISY08F21C", "J0003", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "'"
+                    strUpdate = strUpdate & " J0001 = " & " " & "'" & (Refer("JISY08F21C", "J0001", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strUpdate = strUpdate & ",J0002 = " & " " & "'" & (Refer("JISY08F21C", "J0002", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
+                    strUpdate = strUpdate & ",J0003 = " & " " & "'" & (Refer("JISY08F21C", "J0003", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
 
-                    strUpdate = strUpdate & ",J0004 = " & " " & "'" & Refer("JISY08F21C", "J0004", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "'"
+                    strUpdate = strUpdate & ",J0004 = " & " " & "'" & (Refer("JISY08F21C", "J0004", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
 
-                    strUpdate = strUpdate & ",J0010 = " & " " & "'" & Refer("JISY08F21C", "J0010", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "'"
+                    strUpdate = strUpdate & ",J0010 = " & " " & "'" & (Refer("JISY08F21C", "J0010", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), "") & "").Replace("'", "''") & "'"
 
                     ' This is the monthly total less the bonus and both intractable-disease
                     ' amounts.
