@@ -172,7 +172,7 @@ Partial Public Class ClsKousinJ
                     wUpsql = wUpsql & ",TCD =  " & dbLastRead.Item("tb1_TCD")
                     wUpsql = wUpsql & ",HCD =  " & dbLastRead.Item("tb1_HCD")
                     wUpsql = wUpsql & ",DIV =  " & dbLastRead.Item("tb1_DIV")
-                    wUpsql = wUpsql & ",CHKKEY =  " & "'" & dbLastRead.Item("tb1_CHKKEY") & "'"
+                    wUpsql = wUpsql & ",CHKKEY =  " & "'" & dbLastRead.Item("tb1_CHKKEY").ToString.Replace("'", "''") & "'"
                     ' J1042xx, J1047xx and J1048xx are written back with the values just read, so
                     ' they stay as they were. Only the eight columns with the DIV suffix take new
                     ' data.
@@ -210,11 +210,11 @@ Partial Public Class ClsKousinJ
                     index = dbLastRead.Item("tb2_DIV")
                     ' J0001 to J0040 are written inside quotes as text; J0041, J0044 and J0045
                     ' below are written without quotes as numbers.
-                    wUpsql = wUpsql & ",J1001" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0001") & "'"
-                    wUpsql = wUpsql & ",J1002" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0002") & "'"
-                    wUpsql = wUpsql & ",J1003" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0003") & "'"
-                    wUpsql = wUpsql & ",J1004" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0004") & "'"
-                    wUpsql = wUpsql & ",J1040" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0040") & "'"
+                    wUpsql = wUpsql & ",J1001" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0001").ToString.Replace("'", "''") & "'"
+                    wUpsql = wUpsql & ",J1002" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0002").ToString.Replace("'", "''") & "'"
+                    wUpsql = wUpsql & ",J1003" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0003").ToString.Replace("'", "''") & "'"
+                    wUpsql = wUpsql & ",J1004" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0004").ToString.Replace("'", "''") & "'"
+                    wUpsql = wUpsql & ",J1040" & index.ToString("d2") & "=" & "'" & dbLastRead.Item("tb2_J0040").ToString.Replace("'", "''") & "'"
 
                     wUpsql = wUpsql & ",J1041" & index.ToString("d2") & "=" & Tb2_J0041
                     wUpsql = wUpsql & ",J1044" & index.ToString("d2") & "=" & Tb2_J0044
