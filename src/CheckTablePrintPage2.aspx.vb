@@ -84,10 +84,8 @@ Public Class CheckTablePrintPage2
         ReportSource = New Microsoft.Reporting.WebForms.ReportDataSource
 
         strSQL = Sql_Select_Set()
-        Dim connected As Boolean = False
         Try
             odbc_db.Connect("kokuho", "kokuho", "kokuho", -1)
-            connected = True
             ds = odbc_db.ExecuteSql3(strSQL, -1)
 
             ' Reset clears any earlier report definition and data sources, so the single source
@@ -121,9 +119,7 @@ Public Class CheckTablePrintPage2
             JMsgBox("Page_Load", ex.Message)
 
         Finally
-            If connected Then
-                odbc_db.Disconnect()
-            End If
+            odbc_db.Disconnect()
         End Try
 
 

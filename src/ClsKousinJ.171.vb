@@ -121,45 +121,45 @@ Partial Public Class ClsKousinJ
 
                     ' The header fields J0001-J0004 and J0010 are copied as quoted text from the
                     ' same JISY08F221 row as the rate.
-                    sql2 += " J0001 =  " & "'" & QuoteJ070213Text(Refer("JISY08F221" _
+                    sql2 += " J0001 =  " & "'" & Replace(Refer("JISY08F221" _
                                                           , "J0001" _
                                                           , "NENDO = '" & dr("tb1_NENDO") & "'" & " And " _
                                                           & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                           & "HCD" & " = " & dr("tb1_HCD") & " And " _
                                                           & "DIV" & " = " & dr("tb1_DIV") _
-                                                          , "")) & "'"
+                                                          , ""), "'", "''") & "'"
 
-                    sql2 += ",J0002 =  " & "'" & QuoteJ070213Text(Refer("JISY08F221" _
+                    sql2 += ",J0002 =  " & "'" & Replace(Refer("JISY08F221" _
                                                           , "J0002" _
                                                           , "NENDO = '" & dr("tb1_NENDO") & "'" & " And " _
                                                           & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                           & "HCD" & " = " & dr("tb1_HCD") & " And " _
                                                           & "DIV" & " = " & dr("tb1_DIV") _
-                                                          , "")) & "'"
+                                                          , ""), "'", "''") & "'"
 
-                    sql2 += ",J0003 =  " & "'" & QuoteJ070213Text(Refer("JISY08F221" _
+                    sql2 += ",J0003 =  " & "'" & Replace(Refer("JISY08F221" _
                                                           , "J0003" _
                                                           , "NENDO = '" & dr("tb1_NENDO") & "'" & " And " _
                                                           & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                           & "HCD" & " = " & dr("tb1_HCD") & " And " _
                                                           & "DIV" & " = " & dr("tb1_DIV") _
-                                                          , "")) & "'"
+                                                          , ""), "'", "''") & "'"
 
-                    sql2 += ",J0004 =  " & "'" & QuoteJ070213Text(Refer("JISY08F221" _
+                    sql2 += ",J0004 =  " & "'" & Replace(Refer("JISY08F221" _
                                                           , "J0004" _
                                                           , "NENDO = '" & dr("tb1_NENDO") & "'" & " And " _
                                                           & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                           & "HCD" & " = " & dr("tb1_HCD") & " And " _
                                                           & "DIV" & " = " & dr("tb1_DIV") _
-                                                          , "")) & "'"
+                                                          , ""), "'", "''") & "'"
 
-                    sql2 += ",J0010 =  " & "'" & QuoteJ070213Text(Refer("JISY08F221" _
+                    sql2 += ",J0010 =  " & "'" & Replace(Refer("JISY08F221" _
                                                           , "J0010" _
                                                           , "NENDO = '" & dr("tb1_NENDO") & "'" & " And " _
                                                           & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                           & "HCD" & " = " & dr("tb1_HCD") & " And " _
                                                           & "DIV" & " = " & dr("tb1_DIV") _
-                                                          , "")) & "'"
+                                                          , ""), "'", "''") & "'"
 
                     ' Arithmetic binds tighter than &, so the difference is computed before it is
                     ' appended. For example, 1000 - 300 - 200 - 50 appends 450.
@@ -196,10 +196,6 @@ Partial Public Class ClsKousinJ
             End If
         End Try
 
-    End Function
-
-    Private Function QuoteJ070213Text(ByVal value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
     End Function
 #End Region
 

@@ -98,7 +98,6 @@ Public Class GC0印53_AK
             ' keeps that from reaching JMsgBox and showing as an error alert.
             Response.End()
 
-            cnDb.Disconnect()
             ds.Dispose()
             dsrep = Nothing
 
