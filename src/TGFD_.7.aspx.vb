@@ -225,7 +225,6 @@ Partial Public Class TGFD画
             g.Connect("kokuho", "kokuho", "kokuho", -1)  'DB接続
             g.BeginTransaction()                                            'トランザクション開始
             Data_Update(g)                                                'TFPDDATA更新
-            戻るボタン.OnClientClick = ""
             Dim s As New ClsKousin月年(g)
             s.FiscalYear = Me.fiscalYear
             s.YearMonth = Me.fiscalMonth
@@ -236,6 +235,7 @@ Partial Public Class TGFD画
 
             Data_Set(g)                                                   '画面再表示
             g.CommitTransaction()                                           'コミット
+            戻るボタン.OnClientClick = ""
 
             ShowMessageBox("データ登録", "入力したデータを登録しました。")
             戻るボタン.Focus()
@@ -295,9 +295,12 @@ Partial Public Class TGFD画
             wsql = "Delete From TFPDDATA Where TUKI ='" & fiscalMonth & "' And TCD = " & prefectureCode & " And HCD = " & insurerCode & " And DIV = " & _division & ";"
             If _common.Refer2("地単有無表", wID, "TUKI ='" & fiscalMonth & "' And TCD = " & prefectureCode & " And HCD = " & insurerCode & " And DIV = 0", "") = 0 Then
                 cn.Connect("kokuho", "kokuho", "kokuho", -1)
-                cn.ExecuteSql5(wsql, -1)
-                cn.Disconnect()
-                cn.Dispose()
+                Try
+                    cn.ExecuteSql5(wsql, -1)
+                Finally
+                    cn.Disconnect()
+                    cn.Dispose()
+                End Try
             End If
             Call _common.Log_Put(guserid, fiscalYear, fiscalMonth, HNM.Text, "地単連合会", wPrgId & "（キャンセル）", "")
         End If
