@@ -457,16 +457,19 @@ Partial Public Class ExistenceMenuPage
             ' the pre-step runs. Close must come before Redirect, because Redirect ends the
             ' request and any code after it does not run.
             _monthlyUpdater.Open()
-            _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
-            _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
-            _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
-            _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
-            _monthlyUpdater.gdiv = _division
-            ' _division is passed both as gdiv and as the argument, and both come from the 0 given
-            ' to Prs_ParamSet.
-            _monthlyUpdater.徴収金前(_division)
-            _monthlyUpdater.徴収金全更()
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
+                _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
+                _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
+                _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
+                _monthlyUpdater.gdiv = _division
+                ' _division is passed both as gdiv and as the argument, and both come from the 0 given
+                ' to Prs_ParamSet.
+                _monthlyUpdater.徴収金前(_division)
+                _monthlyUpdater.徴収金全更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             ' Redirect ends the request, so in update mode the bulk and print branches below are
             ' never reached.
             Response.Redirect("徴収金画.aspx")
