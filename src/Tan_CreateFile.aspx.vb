@@ -405,6 +405,7 @@ Partial Public Class TanClass
             ' occurred, and ex is kept as the inner exception so its details survive.
             Throw New Exception("TG更新 " & ex.Message, ex)
         Finally
+            If dbReader IsNot Nothing Then dbReader.Dispose()
             _database.Disconnect()
             _database.Dispose()
 
