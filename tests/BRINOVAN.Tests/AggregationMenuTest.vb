@@ -79,6 +79,15 @@ Public Class AggregationMenuTest
     End Sub
 
     <Fact>
+    Public Sub 任意の範囲で正しくない月のまま上下ボタンを押すと日付エラーを示す()
+        Dim web As WebSession = OpenMenu(2)
+        web.SelectRadio("集計範囲", "集計範囲3")
+        web.PostBack("上B1", New Dictionary(Of String, String) From {{"開始月", "2024/13"}})
+        Assert.Equal(200, web.Status)
+        Assert.Equal("日付エラー\n正しい開始年月を入力して下さい。", WebSession.Alerts(web.Html))
+    End Sub
+
+    <Fact>
     Public Sub ヘルプはHELP_PELNENIA04を開き終了はTMENUへ戻す()
         Dim web As WebSession = OpenMenu(2)
         web.PostBack("ヘルプ")
