@@ -218,9 +218,9 @@ Partial Class 削除MENU
             sYMD = ""
             SYM.Focus()
         End If
-        ' This compares text, not dates, so it orders correctly only while both values have the
-        ' same zero-padded width.
-        If eYMD < sYMD Then
+        ' This compares dates, not text, so months with or without a leading zero order
+        ' correctly.
+        If sYMD <> "" AndAlso eYMD <> "" AndAlso CDate(eYMD) < CDate(sYMD) Then
             eYMD = ""
             EYM.Focus()
         End If

@@ -125,6 +125,13 @@ Public Class DeleteMenuTest
     End Sub
 
     <Fact>
+    Public Sub 前ゼロの無い月でも正しい範囲なら削除する()
+        Dim html As String = OpenMenu().PostBack("地単月報データ削除処理の実行", New Dictionary(Of String, String) From {
+            {"CHK_01", "on"}, {"SYM", "2001/9"}, {"EYM", "2001/10"}})
+        Assert.Equal("削除完了\n選択された様式を削除しました。", WebSession.Alerts(html))
+    End Sub
+
+    <Fact>
     Public Sub 終了はTMENUへ戻す()
         Dim web As WebSession = OpenMenu()
         web.PostBack("終了")
