@@ -63,17 +63,17 @@ Partial Public Class ClsKousinH
                     sqlup = sqlup + " H0001 =  '" & Replace(h0001, "'", "''") & "'"
                     Dim h0002 As String
                     'H0002 -- 方法コード
-                    h0002 = h0001.Substring(1, 2)
+                    h0002 = Mid(h0001, 2, 2)
                     sqlup = sqlup + ",H0002 =  '" & Replace(h0002, "'", "''") & "'"
 
                     Dim h0003 As String
                     'H0003 -- 口径コード
-                    h0003 = h0001.Substring(3, 2)
+                    h0003 = Mid(h0001, 4, 2)
                     sqlup = sqlup + ",H0003 =  '" & Replace(h0003, "'", "''") & "'"
 
                     Dim h0004 As String
                     'H0004 -- 附表事業名コード
-                    h0004 = h0001.Substring(5, 2)
+                    h0004 = Mid(h0001, 6, 2)
                     sqlup = sqlup + ",H0004 =  '" & Replace(h0004, "'", "''") & "'"
 
                     '特別調整率
