@@ -214,6 +214,7 @@ Partial Public Class 高額療養画
     Protected Sub 登録ボタン_Click(sender As Object, e As EventArgs) Handles 登録ボタン.Click
         Dim dbif As New OdbcDatabase
         Dim Save_gupdchk(8) As String
+        Dim Save_OnClientClick As String = 戻るボタン.OnClientClick
         ' Used as the method name in the error log and as the alert title when the save fails.
         Dim MethodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name '現在のメソッド名を取得する
 
@@ -248,6 +249,7 @@ Partial Public Class 高額療養画
             戻るボタン.Focus()
 
         Catch ex As Exception
+            戻るボタン.OnClientClick = Save_OnClientClick
 
             ' Restores the tokens held before the attempt, then empties slot 0, the value that
             ' would have been written into UPDCHK. The restored array is stored under
