@@ -629,6 +629,7 @@ Public Class 事業登録
         For i = 1 To 9
 
             tNO = CType(FindControl("BusinessNo" & i.ToString("00")), TextBox).Text
+            If tNO = "" Then Continue For
             tCD = CType(FindControl("BusinessCode" & i.ToString("00")), TextBox).Text
             t事業名 = CType(FindControl("事業名" & i.ToString("00")), TextBox).Text
 
@@ -654,8 +655,8 @@ Public Class 事業登録
 
 
 
-        ' The result is nine statements separated by semicolons, one per screen row, including
-        ' rows with an empty code.
+        ' The result is statements separated by semicolons, one per screen row with a stored
+        ' NO, including rows with an empty code.
         Sql_Update_Set_01 = Sql
 
     End Function

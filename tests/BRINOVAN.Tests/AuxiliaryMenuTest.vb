@@ -93,6 +93,22 @@ Public Class AuxiliaryMenuTest
     End Sub
 
     <Fact>
+    Public Sub 事業登録は九行揃わない保険者でも事業名を登録する()
+        ' CSV の取り込み（AMST040IN）は CSV にある NO の行しか作らない
+        WebSession.Execute("delete from 地単事業名 where TCD = 5 and HCD = 2 and NO = 9")
+        Try
+            Dim web As WebSession = 補助MENU(2)
+            web.PostBack("地単事業名")
+            Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"事業名03", "子ども医療"}})
+            Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
+            Assert.Equal("子ども医療", WebSession.Scalar("select 事業名 from 地単事業名 where TCD = 5 and HCD = 2 and NO = 3"))
+        Finally
+            WebSession.Execute("update 地単事業名 set 事業名 = '乳幼児医療' where TCD = 5 and HCD = 2 and NO = 3")
+            WebSession.Execute("insert into 地単事業名 (TCD, HCD, NO, CD, 事業名) values (5, 2, 9, 0, '')")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 基本設定は被保険者数を登録して給付割合を算出し数値でない数は断る()
         Dim web As WebSession = 補助MENU(2)
         Try
