@@ -238,6 +238,7 @@ Partial Public Class 保険給付画
         ' Keeps the lock array as it was before the save, so a failed attempt can put it back.
         ' _updateCheck must hold at least 9 entries, or Array.Copy throws.
         Array.Copy(_updateCheck, wkupdchk, 9)
+        Dim wkclick As String = 戻るボタン.OnClientClick
 
         Try
             db1.Connect("kokuho", "kokuho", "kokuho", -1)
@@ -265,6 +266,7 @@ Partial Public Class 保険給付画
             Array.Copy(wkupdchk, _updateCheck, 9)
             _updateCheck(0) = String.Empty
             Session("UpdChk") = _updateCheck
+            戻るボタン.OnClientClick = wkclick
             ' Rolls back before logging, so the log write cannot hold the transaction open.
             db1.RollbackTransaction()
             ' Client details for the error log.
