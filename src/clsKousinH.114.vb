@@ -209,9 +209,12 @@ Partial Public Class ClsKousinH
                     res = ""
                 End If
             End If
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
         Return res
     End Function
@@ -247,9 +250,12 @@ Partial Public Class ClsKousinH
                     res = myReader(0)
                 End If
             End If
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
         Return res
     End Function
@@ -281,11 +287,16 @@ Partial Public Class ClsKousinH
             myReader = _database.ExecuteSql2(cmdSelect)
             If myReader.HasRows Then
                 myReader.Read()
-                res = myReader(0)
+                If Not IsDBNull(myReader(0)) Then
+                    res = myReader(0)
+                End If
             End If
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
         Return res
     End Function
@@ -314,14 +325,18 @@ Partial Public Class ClsKousinH
 
             If myReader.HasRows Then
                 myReader.Read()
-                res = myReader(0)
+                If Not IsDBNull(myReader(0)) Then
+                    res = myReader(0)
+                End If
             End If
-
-            db.Disconnect()
-            myReader.Dispose()
 
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
+            db.Disconnect()
         End Try
         Return res
     End Function
@@ -466,10 +481,12 @@ Partial Public Class ClsKousinH
                 res = wGengo & " " & wNen.ToString
 
             End If
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("GetWareki " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
         Return res
     End Function
@@ -498,10 +515,12 @@ Partial Public Class ClsKousinH
                 res = wSeireki.ToString & pDate.Substring(2)
 
             End If
-            myReader.Dispose()
         Catch ex As Exception
             Throw New Exception("GetSeireki " & ex.Message, ex)
         Finally
+            If myReader IsNot Nothing Then
+                myReader.Dispose()
+            End If
         End Try
         Return res
     End Function
