@@ -157,10 +157,13 @@ Partial Public Class ClsKousin月年
                 End If
             End If
 
-            reader.Dispose()
         Catch ex As Exception
             Throw New Exception("Refer " & ex.Message, ex)
 
+        Finally
+            If reader IsNot Nothing Then
+                reader.Dispose()
+            End If
         End Try
 
         Refer = strRefer
@@ -204,11 +207,14 @@ Partial Public Class ClsKousin月年
                 End If
             End If
 
-            reader.Dispose()
 
         Catch ex As Exception
             Throw New Exception("Refer2 " & ex.Message, ex)
 
+        Finally
+            If reader IsNot Nothing Then
+                reader.Dispose()
+            End If
         End Try
 
         Refer2 = decRefer
@@ -248,11 +254,15 @@ Partial Public Class ClsKousin月年
                     decRefer = 0
                 End If
             End If
-            reader.Dispose()
 
         Catch ex As Exception
             Throw New Exception("Refer3 " & ex.Message, ex)
 
+        Finally
+            If reader IsNot Nothing Then
+                reader.Dispose()
+            End If
+            db.Disconnect()
         End Try
 
         Refer3 = decRefer
@@ -295,12 +305,15 @@ Partial Public Class ClsKousin月年
                 End If
             End If
 
-            db.Disconnect()
-            reader.Dispose()
 
         Catch ex As Exception
             Throw New Exception("Last " & ex.Message, ex)
 
+        Finally
+            db.Disconnect()
+            If reader IsNot Nothing Then
+                reader.Dispose()
+            End If
         End Try
 
         Last = decRefer
@@ -472,12 +485,13 @@ Partial Public Class ClsKousin月年
                 strYear = Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(strYear) + 1
                 GetWareki = strGengo & " " & strYear.ToString
             End If
-            reader.Dispose()
 
         Catch ex As Exception
             Throw New Exception("GetWareki " & ex.Message, ex)
         Finally
-
+            If reader IsNot Nothing Then
+                reader.Dispose()
+            End If
         End Try
 
     End Function
@@ -507,12 +521,13 @@ Partial Public Class ClsKousin月年
                 strYear = Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(strYear)
                 GetSeireki = strYear.ToString & pDate.Substring(2)
             End If
-            reader.Dispose()
 
         Catch ex As Exception
             Throw New Exception("GetSeireki " & ex.Message, ex)
         Finally
-
+            If reader IsNot Nothing Then
+                reader.Dispose()
+            End If
         End Try
 
     End Function
