@@ -44,6 +44,7 @@ Partial Public Class PelneniaTransferCsvExporter
                     If I >= 5 And I <= 21 And SqlCSV(I) = "" Then
                         SqlCSV(I) = "0"
                     End If
+                    If I >= 2 And I <= 21 Then SqlCSV(I) = ToSqlNumber(SqlCSV(I))
                 Next I
                 CSVCNT = CSVCNT + 1
                 SQL = ""
@@ -65,7 +66,7 @@ Partial Public Class PelneniaTransferCsvExporter
                 SQL += ",IK35 = " & SqlCSV(19).TrimEnd().Replace("""", "")
                 SQL += ",IK41 = " & SqlCSV(20).TrimEnd().Replace("""", "")
                 SQL += ",SEL  = " & SqlCSV(21).TrimEnd().Replace("""", "")
-                SqlCSV(22).TrimEnd().Replace("""", "")
+                SqlCSV(22) = SqlCSV(22).TrimEnd().Replace("""", "")
                 If SqlCSV(22).Equals("") Then
                     SQL += ",CDATE = NULL"
                 Else
