@@ -233,10 +233,11 @@ Partial Public Class PelneniaTransferCsvExporter
                 wSQL += ",CHK30 = '" & (cbuf(139).TrimEnd).Replace("""", "") & "'"
                 ' SEL has already been through ToSqlNumber, so it is a plain number here.
                 wSQL += ",SEL = " & (cbuf(140).TrimEnd).Replace("""", "")
-                cbuf(141).TrimEnd.Replace("""", "")
+                cbuf(141) = (cbuf(141).TrimEnd).Replace("""", "")
                 ' CDATE must be empty or at least 8 characters in yyyyMMdd form, and it is written
                 ' as 'yyyy/MM/dd'. Characters after the eighth are ignored, and a shorter value
-                ' makes Substring throw. Only an exactly empty field gives NULL.
+                ' makes Substring throw. Only a field empty after TrimEnd and quote removal gives
+                ' NULL.
                 If cbuf(141).Equals("") Then
                     wSQL += ",CDATE = NULL"
                 Else
