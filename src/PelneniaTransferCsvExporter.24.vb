@@ -233,7 +233,7 @@ Partial Public Class PelneniaTransferCsvExporter
 
                 ' SEL is numeric and was defaulted to 0 when empty, so it is written unquoted.
                 sql = sql & ",SEL = " & clm(140).TrimEnd.Replace("""", "")
-                clm(141).TrimEnd.Replace("""", "")
+                clm(141) = clm(141).TrimEnd.Replace("""", "")
 
                 If clm(141).Equals("") Then
                     sql = sql & ",CDATE = NULL"
