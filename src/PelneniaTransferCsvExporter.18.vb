@@ -307,7 +307,7 @@ Partial Public Class PelneniaTransferCsvExporter
                 ' SEL takes field 205, the last field covered by the zero default and the numeric
                 ' check.
                 strSQL = strSQL & ",SEL = " & currentField(205).TrimEnd.Replace("""", "")
-                currentField(206).TrimEnd.Replace("""", "")
+                currentField(206) = currentField(206).TrimEnd.Replace("""", "")
 
                 ' An empty field 206 writes NULL into CDATE.
                 If currentField(206).Equals("") Then
