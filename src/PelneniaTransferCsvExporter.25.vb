@@ -109,6 +109,7 @@ Partial Public Class PelneniaTransferCsvExporter
                         WORK_CSV(ii) = ""
                     End If
                 Next
+                If WORK_CSV(5).TrimEnd.Replace("""", "").Equals("") = True Then WORK_CSV(5) = "0"
                 'データ加算
                 i = i + 1
                 SQL = ""                            'SQL文初期化
