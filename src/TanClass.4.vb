@@ -213,7 +213,7 @@ Partial Public Class TanClass
         Try
             If pDate = "" Then
                 ' 日にちが空白なら空白を返す
-                Return CDate(ymd)
+                Return Nothing
             End If
 
             If Len(pDate) = 8 Then
