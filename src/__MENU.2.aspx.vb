@@ -47,7 +47,7 @@ Public Class 更新MENU
     Private g対象年度K As Date
 
     ''' <summary>
-    ''' Both are set only by Msg_Set.
+    ''' Both are set by Msg_Set and again by 実績報告の附表へ更新_Click.
     ''' </summary>
     Private gJC_OK As Integer
     Private gJB_OK As Integer
@@ -331,6 +331,12 @@ Public Class 更新MENU
         If gﾈﾝﾄﾞ <= g対象年度H Then
             g対象年度H = gﾈﾝﾄﾞ
         End If
+        If gﾈﾝﾄﾞ <= g対象年度J Then
+            g対象年度J = gﾈﾝﾄﾞ
+        End If
+        If gﾈﾝﾄﾞ <= g対象年度K Then
+            g対象年度K = gﾈﾝﾄﾞ
+        End If
 
         ' This guard filters on year and insurer only, not prefecture. Zero rows stops the update
         ' before any data is deleted.
@@ -552,6 +558,12 @@ Public Class 更新MENU
         If gﾈﾝﾄﾞ <= g対象年度J Then
             g対象年度J = gﾈﾝﾄﾞ
         End If
+        If gﾈﾝﾄﾞ <= g対象年度H Then
+            g対象年度H = gﾈﾝﾄﾞ
+        End If
+        If gﾈﾝﾄﾞ <= g対象年度K Then
+            g対象年度K = gﾈﾝﾄﾞ
+        End If
 
         ' As in the change application, zero rows for year and insurer stops the update before any
         ' deletion.
@@ -562,6 +574,16 @@ Public Class 更新MENU
 
         ' gﾈﾝﾄﾞ becomes the effective target year, and JIS前 below receives it.
         gﾈﾝﾄﾞ = g対象年度J
+
+        gJC_OK = 0
+        If cm.Refer2("実績有無表", "FLG04", "NENDO='" & g対象年度J & "' And  TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " And  HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ, "") = 0 Then
+            gJC_OK = 1
+        End If
+        gJB_OK = 0
+        Dim wTUKI As Date = CType(DateAdd("yyyy", 1, g対象年度J).ToString("yyyy") & "/05/01", Date)
+        If CType(cm.Refer("月年有無表", "FLG07", "TUKI= '" & wTUKI & "' And TCD = " & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " And HCD = " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " And DIV = 1", ""), Double) = 0 Then
+            gJB_OK = 1
+        End If
 
         ku2.FiscalYear = gﾈﾝﾄﾞ
         ku2.PrefectureCode = gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ
@@ -761,6 +783,12 @@ Public Class 更新MENU
         '対象年度K以降　処理（クリック時） 
         If gﾈﾝﾄﾞ <= g対象年度K Then
             g対象年度K = gﾈﾝﾄﾞ
+        End If
+        If gﾈﾝﾄﾞ <= g対象年度H Then
+            g対象年度H = gﾈﾝﾄﾞ
+        End If
+        If gﾈﾝﾄﾞ <= g対象年度J Then
+            g対象年度J = gﾈﾝﾄﾞ
         End If
 
         '中間サーバー管理 status Fが'N”になっているかチェック
