@@ -508,14 +508,17 @@ Partial Public Class ExistenceMenuPage
         Call Prs_ParamSet(0)
         If 処理1.Checked Then
             _monthlyUpdater.Open()
-            _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
-            _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
-            _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
-            _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.保険給付前(_division)
-            _monthlyUpdater.保険給付全更()
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
+                _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
+                _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
+                _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.保険給付前(_division)
+                _monthlyUpdater.保険給付全更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("保険給付画.aspx")
         End If
 
@@ -546,14 +549,17 @@ Partial Public Class ExistenceMenuPage
         Call Prs_ParamSet(0)
         If 処理1.Checked Then
             _monthlyUpdater.Open()
-            _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
-            _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
-            _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
-            _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.食事差額前(_division)
-            _monthlyUpdater.食事差額全更()
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
+                _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
+                _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
+                _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.食事差額前(_division)
+                _monthlyUpdater.食事差額全更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("食事差額画.aspx")
         End If
 
@@ -585,15 +591,18 @@ Partial Public Class ExistenceMenuPage
         Call Prs_ParamSet(0)
         If 処理1.Checked Then
             _monthlyUpdater.Open()
-            _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
-            _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
-            _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
-            _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
-            _monthlyUpdater.gdiv = _division
-            ' Only the pre-step runs before the redirect here; there is no 全更 call as in the 徴収,
-            ' Ｃ表, 食事 and 高額 handlers.
-            _monthlyUpdater.療養費前(_division)
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
+                _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
+                _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
+                _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
+                _monthlyUpdater.gdiv = _division
+                ' Only the pre-step runs before the redirect here; there is no 全更 call as in the 徴収,
+                ' Ｃ表, 食事 and 高額 handlers.
+                _monthlyUpdater.療養費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("療養費画.aspx")
         End If
 
@@ -616,13 +625,16 @@ Partial Public Class ExistenceMenuPage
         Call Prs_ParamSet(0)
         If 処理1.Checked Then
             _monthlyUpdater.Open()
-            _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
-            _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
-            _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
-            _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.移送費前(_division)
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
+                _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
+                _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
+                _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.移送費前(_division)
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("移送費画.aspx")
         End If
 
@@ -644,14 +656,17 @@ Partial Public Class ExistenceMenuPage
         Call Prs_ParamSet(0)
         If 処理1.Checked Then
             _monthlyUpdater.Open()
-            _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
-            _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
-            _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
-            _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
-            _monthlyUpdater.gdiv = _division
-            _monthlyUpdater.高額療養前(_division)
-            _monthlyUpdater.高額療養全更()
-            _monthlyUpdater.Close()
+            Try
+                _monthlyUpdater.gﾈﾝﾄﾞ = fiscalYear
+                _monthlyUpdater.gﾈﾝｹﾞﾂ = yearMonth
+                _monthlyUpdater.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = prefectureCode
+                _monthlyUpdater.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = insurerCode
+                _monthlyUpdater.gdiv = _division
+                _monthlyUpdater.高額療養前(_division)
+                _monthlyUpdater.高額療養全更()
+            Finally
+                _monthlyUpdater.Close()
+            End Try
             Response.Redirect("高額療養画.aspx")
         End If
 
