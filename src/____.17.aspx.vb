@@ -542,6 +542,7 @@ Public Class 移送費画
 
         ' The token pair is kept so that a failed save can put it back.
         Array.Copy(gupdchk, bk_gupdchk, 9)
+        Dim bk_OnClientClick As String = 戻るボタン.OnClientClick
 
         Try
             db_process.Connect("kokuho", "kokuho", "kokuho", -1)           'ODBCデータベースをオープン
@@ -566,6 +567,7 @@ Public Class 移送費画
             Array.Copy(bk_gupdchk, gupdchk, 9)
             gupdchk(0) = String.Empty
             Session("UpdChk") = gupdchk
+            戻るボタン.OnClientClick = bk_OnClientClick
 
             db_process.RollbackTransaction()
             Dim HOSTNAME As String = System.Web.HttpContext.Current.Request.UserHostAddress
