@@ -418,6 +418,7 @@ Partial Public Class 療養費画
             '                 処理開始
             '******************************
             Array.Copy(_updateCheckFlags, udpchk, 9)
+            Dim udpclick As String = 戻るボタン.OnClientClick
             ' Any exception from connecting through commit lands in the Catch, which rolls back
             ' and logs.
             Try
@@ -452,6 +453,7 @@ Partial Public Class 療養費画
                 ' slot 0 is cleared. The resulting array goes back to Session("UpdChk").
                 _updateCheckFlags(0) = String.Empty
                 Session("UpdChk") = _updateCheckFlags
+                戻るボタン.OnClientClick = udpclick
 
                 ' Rollback undoes whatever Data_Update and Data_Set wrote in this transaction.
                 DB.RollbackTransaction()
