@@ -255,6 +255,7 @@ Partial Public Class 高介合算画
         ' Snapshot of the markers taken before the transaction, so the Catch block can put them
         ' back as they were before this attempt.
         Array.Copy(_updateCheckFlags, updchk, 9)      '更新チェック
+        Dim updclick As String = 戻るボタン.OnClientClick
 
         Try
 
@@ -286,6 +287,7 @@ Partial Public Class 高介合算画
             Array.Copy(updchk, _updateCheckFlags, 9)      '更新チェック
             _updateCheckFlags(0) = String.Empty
             Session("UpdChk") = _updateCheckFlags
+            戻るボタン.OnClientClick = updclick
 
             ' Undoes any statement already run in this transaction.
             Call odbc.RollbackTransaction()
@@ -335,7 +337,7 @@ Partial Public Class 高介合算画
                 hyoji = "FLG0257"
         End Select
 
-        ' An empty OnClientClick means a save in this page succeeded far enough to clear it. Any
+        ' An empty OnClientClick means a save in this page was committed. Any
         ' other value means the user is leaving without saving.
         If Me.戻るボタン.OnClientClick = "" Then
 
