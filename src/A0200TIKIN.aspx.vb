@@ -281,9 +281,10 @@ Partial Public Class 徴収金画
         ' Keep the check values as they were before saving, so they can be put back if any step in
         ' the Try fails.
         Array.Copy(_updateCheckValues, sErrUpdChk, 9)
+        Dim sErrClick As String = 戻るボタン.OnClientClick
         ' Update, redisplay and commit run in one transaction, so a failure in the redisplay also
         ' rolls back the update. Clearing the back button's OnClientClick is what marks the data
-        ' as saved for the back button, and it is done before the commit.
+        ' as saved for the back button. It is done before the commit, and the Catch puts it back.
         Try
             '接続
             MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
@@ -312,6 +313,7 @@ Partial Public Class 徴収金画
             ' in Session("UpdChk").
             _updateCheckValues(0) = String.Empty
             Session("UpdChk") = _updateCheckValues
+            戻るボタン.OnClientClick = sErrClick
 
             'ロールバック
             MyDb.RollbackTransaction()
