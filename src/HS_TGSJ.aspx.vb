@@ -426,6 +426,7 @@ Public Class 食事差額画
             Dim strIP As String = System.Web.HttpContext.Current.Request.UserHostAddress
             Dim sBrowser As String = Me.Request.Browser.Browser & Me.Request.Browser.Version
             Call cm.LogWrite(String.Format(cm.ErrorLogMessageFormat, strIP, sBrowser, guserid, "食事差額画", strFun, ex.Source, ex.Message))
+            If rs IsNot Nothing Then rs.Dispose()
             Throw ex
         End Try
     End Function
@@ -1329,6 +1330,7 @@ Public Class 食事差額画
             ' All nine slots are copied before the update, so a failed save can put back the
             ' stamps the page held before Data_Update changed slots 0 and 1.
             Array.Copy(gupdchk, gupdtmp, 9)
+            Dim clicktmp As String = 戻るボタン.OnClientClick
             Try
                 db.Connect("kokuho", "kokuho", "kokuho", -1)
                 ' The update and the reload run in one transaction on one connection, so a failure
@@ -1349,6 +1351,7 @@ Public Class 食事差額画
                 Array.Copy(gupdtmp, gupdchk, 9)
                 gupdchk(0) = String.Empty
                 Session("UpdChk") = gupdchk
+                戻るボタン.OnClientClick = clicktmp
                 db.RollbackTransaction()
                 Dim strIP As String = System.Web.HttpContext.Current.Request.UserHostAddress
                 Dim sBrowser As String = Me.Request.Browser.Browser & Me.Request.Browser.Version
