@@ -171,6 +171,7 @@ Partial Public Class 退職振替画
         If Gamen_Check() = True Then
             ' Snapshot of the check values, so a failed save can restore them.
             Array.Copy(_updateCheckFlags, wupdchk, 9)
+            Dim wclick As String = 戻るボタン.OnClientClick
             Try
                 OdbcDb.Connect("kokuho", "kokuho", "kokuho", -1)
                 OdbcDb.BeginTransaction()
@@ -213,6 +214,7 @@ Partial Public Class 退職振替画
 
                 ' Stored in the session so the next postback sees the restored values.
                 Session("UpdChk") = Me._updateCheckFlags
+                戻るボタン.OnClientClick = wclick
 
                 OdbcDb.RollbackTransaction()
 
