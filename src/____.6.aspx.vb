@@ -25,7 +25,7 @@ Partial Public Class 基本設定
                 err_obj = 一般被保険者数
             End If
         Else
-            一般被保険者数.Text = String.Format("{0:##,###,##0}", Decimal.Parse(一般被保険者数.Text))
+            一般被保険者数.Text = String.Format("{0:##,###,##0}", CDec(一般被保険者数.Text))
         End If
 
         ' Every field of all nine rows is converted to half-width and reformatted, even after an
