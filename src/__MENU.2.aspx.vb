@@ -47,7 +47,7 @@ Public Class 更新MENU
     Private g対象年度K As Date
 
     ''' <summary>
-    ''' Both are set by Msg_Set and again by 実績報告の附表へ更新_Click.
+    ''' Both are set only by Msg_Set, which 実績報告の附表へ更新_Click also calls before its transfers.
     ''' </summary>
     Private gJC_OK As Integer
     Private gJB_OK As Integer
@@ -575,15 +575,8 @@ Public Class 更新MENU
         ' gﾈﾝﾄﾞ becomes the effective target year, and JIS前 below receives it.
         gﾈﾝﾄﾞ = g対象年度J
 
-        gJC_OK = 0
-        If cm.Refer2("実績有無表", "FLG04", "NENDO='" & g対象年度J & "' And  TCD=" & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " And  HCD=" & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ, "") = 0 Then
-            gJC_OK = 1
-        End If
-        gJB_OK = 0
-        Dim wTUKI As Date = CType(DateAdd("yyyy", 1, g対象年度J).ToString("yyyy") & "/05/01", Date)
-        If CType(cm.Refer("月年有無表", "FLG07", "TUKI= '" & wTUKI & "' And TCD = " & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " And HCD = " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " And DIV = 1", ""), Double) = 0 Then
-            gJB_OK = 1
-        End If
+        ' Msg_Set sets gJC_OK and gJB_OK for this request.
+        Msg_Set()
 
         ku2.FiscalYear = gﾈﾝﾄﾞ
         ku2.PrefectureCode = gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ

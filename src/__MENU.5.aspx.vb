@@ -182,41 +182,27 @@ Public Class 集計MENU
         Window_Open("PDF/HELP_PELNENIA04.pdf", "ヘルプ")
         Exit Sub
     End Sub
-    Protected Sub 上B1_Click(sender As Object, e As EventArgs) Handles 上B1.Click
-        開始月.Text = StrConv(開始月.Text, vbNarrow)
-        If IsDate(開始月.Text & "/01") = False Then
-            JMsgBox("日付エラー", "正しい開始年月を入力して下さい。")
-            開始月.Focus()
+    ' 開始月・終了月を増減の月数だけずらす。正しい年月でなければ日付エラーを示す。
+    Private Sub 月送り(ByVal 月 As TextBox, ByVal 増減 As Integer, ByVal 名 As String)
+        月.Text = StrConv(月.Text, vbNarrow)
+        If IsDate(月.Text & "/01") = False Then
+            JMsgBox("日付エラー", "正しい" & 名 & "年月を入力して下さい。")
+            月.Focus()
             Exit Sub
         End If
-        開始月.Text = DateAdd("m", 1, 開始月.Text & "/01").ToString("yyyy/MM")
+        月.Text = DateAdd("m", 増減, 月.Text & "/01").ToString("yyyy/MM")
+    End Sub
+    Protected Sub 上B1_Click(sender As Object, e As EventArgs) Handles 上B1.Click
+        月送り(開始月, 1, "開始")
     End Sub
     Protected Sub 上B2_Click(sender As Object, e As EventArgs) Handles 上B2.Click
-        終了月.Text = StrConv(終了月.Text, vbNarrow)
-        If IsDate(終了月.Text & "/01") = False Then
-            JMsgBox("日付エラー", "正しい終了年月を入力して下さい。")
-            終了月.Focus()
-            Exit Sub
-        End If
-        終了月.Text = DateAdd("m", 1, 終了月.Text & "/01").ToString("yyyy/MM")
+        月送り(終了月, 1, "終了")
     End Sub
     Protected Sub 下B1_Click(sender As Object, e As EventArgs) Handles 下B1.Click
-        開始月.Text = StrConv(開始月.Text, vbNarrow)
-        If IsDate(開始月.Text & "/01") = False Then
-            JMsgBox("日付エラー", "正しい開始年月を入力して下さい。")
-            開始月.Focus()
-            Exit Sub
-        End If
-        開始月.Text = DateAdd("m", -1, 開始月.Text & "/01").ToString("yyyy/MM")
+        月送り(開始月, -1, "開始")
     End Sub
     Protected Sub 下B2_Click(sender As Object, e As EventArgs) Handles 下B2.Click
-        終了月.Text = StrConv(終了月.Text, vbNarrow)
-        If IsDate(終了月.Text & "/01") = False Then
-            JMsgBox("日付エラー", "正しい終了年月を入力して下さい。")
-            終了月.Focus()
-            Exit Sub
-        End If
-        終了月.Text = DateAdd("m", -1, 終了月.Text & "/01").ToString("yyyy/MM")
+        月送り(終了月, -1, "終了")
     End Sub
 
 
