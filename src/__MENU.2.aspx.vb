@@ -64,21 +64,21 @@ Public Class 更新MENU
         End If
 
         guserid = pm.guserid
-        gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = CType(pm.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ, Integer)
-        gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = CType(pm.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ, Integer)
-        gﾈﾝｹﾞﾂ = CType(pm.gﾈﾝｹﾞﾂ, Date)
-        gﾈﾝﾄﾞ = CType(pm.gﾈﾝﾄﾞ, Date)
-        gdiv = CType(pm.gdiv, Integer)           '//1：給付、2：入力
+        gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ = pm.gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ
+        gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ = pm.gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ
+        gﾈﾝｹﾞﾂ = pm.gﾈﾝｹﾞﾂ
+        gﾈﾝﾄﾞ = pm.gﾈﾝﾄﾞ
+        gdiv = pm.gdiv           '//1：給付、2：入力
         'メニューから渡される情報
 
-        gmenu = CType(pm.gmenu, String)         '//メニュー名称
-        gikbn1 = CType(pm.gikbn1, Integer)          '//区分１
-        gikbn2 = CType(pm.gikbn2, Integer)          '//区分２
-        gikbn3 = CType(pm.gikbn3, Integer)          '//区分３
+        gmenu = pm.gmenu         '//メニュー名称
+        gikbn1 = pm.gikbn1          '//区分１
+        gikbn2 = pm.gikbn2          '//区分２
+        gikbn3 = pm.gikbn3          '//区分３
 
-        gskbn1 = CType(pm.gskbn1, String)          '//選択区分１
-        gskbn2 = CType(pm.gskbn2, String)          '//選択区分２
-        gskbn3 = CType(pm.gskbn3, String)          '//選択区分３
+        gskbn1 = pm.gskbn1          '//選択区分１
+        gskbn2 = pm.gskbn2          '//選択区分２
+        gskbn3 = pm.gskbn3          '//選択区分３
 
         ' Builds the key as year of gﾈﾝﾄﾞ, year-month of gﾈﾝｹﾞﾂ, prefecture padded to 2 digits,
         ' insurer padded to 3 digits and gdiv padded to 2 digits. For example, 2019, 201905, 13, 7
