@@ -381,8 +381,8 @@ Partial Public Class 療養費画
 
         ' 条件設定
         StrSQL += "  where TUKI =  '" + CStr(gﾈﾝｹﾞﾂ) + "' " & _
-                 " and  TCD =  " + CStr(gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ.ToString) & _
-                 " and  HCD =  " + CStr(gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ.ToString) & _
+                 " and  TCD =  " + gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ.ToString & _
+                 " and  HCD =  " + gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ.ToString & _
                  " and  DIV =  " + CStr(gdiv)
 
         ' 更新チェックフラグの条件
