@@ -234,7 +234,7 @@ Partial Public Class 基本設定
 
         被保数合計.Text = String.Format("{0:#,###,##0}", 被保険者数(0) + 被保険者数(2) + 被保険者数(3) + 被保険者数(4))
 
-        地単給付割合.Text = If(Val(一般被保険者数.Text) = 0, "0.000", String.Format("{0:##0.000}", _common.Round(Decimal.Parse(被保数合計.Text) / Decimal.Parse(一般被保険者数.Text) * 100, 3, 1)))
+        地単給付割合.Text = If(Val(一般被保険者数.Text) = 0, "0.000", String.Format("{0:##0.000}", _common.Round(Decimal.Parse(被保数合計.Text) / Decimal.Parse(一般被保険者数.Text) * 100, 3, enmRoundType.ROUND_DOWN)))
 
         For i As Integer = 1 To 9
             Dim gubun As Integer = Val((CType(FindControl("現物償還区分" + i.ToString("00")), TextBox)).Text)
