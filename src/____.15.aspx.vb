@@ -407,7 +407,7 @@ Partial Public Class 療養費画
         Dim DB As New OdbcDatabase
         ' An upper bound of 8 gives nine slots, matching the count of 9 used by both Array.Copy
         ' calls, so _updateCheckFlags needs at least nine elements.
-        Dim udpchk(8) As String
+        Dim updchk(8) As String
 
         'メソッド名取得用変数
         Dim mName As String = System.Reflection.MethodBase.GetCurrentMethod.Name
@@ -417,8 +417,8 @@ Partial Public Class 療養費画
         If Gamen_Check() Then
             '                 処理開始
             '******************************
-            Array.Copy(_updateCheckFlags, udpchk, 9)
-            Dim udpclick As String = 戻るボタン.OnClientClick
+            Array.Copy(_updateCheckFlags, updchk, 9)
+            Dim updclick As String = 戻るボタン.OnClientClick
             ' Any exception from connecting through commit lands in the Catch, which rolls back
             ' and logs.
             Try
@@ -448,12 +448,12 @@ Partial Public Class 療養費画
 
             Catch ex As Exception
                 'エラー発生時更新フラグを元に戻す
-                Array.Copy(udpchk, _updateCheckFlags, 9)              '変更前にもどす
+                Array.Copy(updchk, _updateCheckFlags, 9)              '変更前にもどす
                 ' The flags are first restored from the copy taken before the transaction, then
                 ' slot 0 is cleared. The resulting array goes back to Session("UpdChk").
                 _updateCheckFlags(0) = String.Empty
                 Session("UpdChk") = _updateCheckFlags
-                戻るボタン.OnClientClick = udpclick
+                戻るボタン.OnClientClick = updclick
 
                 ' Rollback undoes whatever Data_Update and Data_Set wrote in this transaction.
                 DB.RollbackTransaction()
