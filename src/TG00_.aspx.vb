@@ -177,14 +177,14 @@ Public Class TG00画
         Catch ex As System.Threading.ThreadAbortException
         Catch ex As Exception
             Dim ipadd As String = System.Web.HttpContext.Current.Request.UserHostAddress
-            Dim broze As String = Request.Browser.Browser & Request.Browser.Version
+            Dim browser As String = Request.Browser.Browser & Request.Browser.Version
             Dim usr As String = guserid
             If usr = "" Then
                 If Session("USERID") IsNot Nothing Then
                     usr = CStr(Session("USERID"))
                 End If
             End If
-            cm.LogWrite("USERIP=" & ipadd & " BROWSER=" & broze & " USER=" & usr & " " & "TG00画_Page_Load" & "  " & ex.Source & ":" & ex.Message)
+            cm.LogWrite("USERIP=" & ipadd & " BROWSER=" & browser & " USER=" & usr & " " & "TG00画_Page_Load" & "  " & ex.Source & ":" & ex.Message)
             JMsgBox("TG00画_Page_Load", ex.Message)
         End Try
 
@@ -785,14 +785,14 @@ Public Class TG00画
             ' force.
             gﾈﾝｹﾞﾂ = ﾊﾞｯｸｱｯﾌﾟ年月
             Dim ipadd As String = System.Web.HttpContext.Current.Request.UserHostAddress
-            Dim broze As String = Request.Browser.Browser & Request.Browser.Version
+            Dim browser As String = Request.Browser.Browser & Request.Browser.Version
             Dim usr As String = guserid
             If usr = "" Then
                 If Session("USERID") IsNot Nothing Then
                     usr = CStr(Session("USERID"))
                 End If
             End If
-            Dim log As String = String.Format("USERIP={0} BROWSER={1} SSID={2} USER={3} {4}  {5}:{6}:{7}", ipadd, broze, Session.SessionID, usr, MethodBase.GetCurrentMethod().Name, ex.Source, ex.TargetSite.ToString, ex.Message)
+            Dim log As String = String.Format("USERIP={0} BROWSER={1} SSID={2} USER={3} {4}  {5}:{6}:{7}", ipadd, browser, Session.SessionID, usr, MethodBase.GetCurrentMethod().Name, ex.Source, ex.TargetSite.ToString, ex.Message)
             cm.LogWrite(log)
         End Try
         SetNengetsuFromNengetsuList = SetNengetsuFromNengetsuList
