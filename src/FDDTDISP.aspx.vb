@@ -253,9 +253,7 @@ Public Class FDDTDISP
     End Function
 
     Private Function Sql_Back_Set() As String
-        Dim strSQL As String = ""
-
-        Sql_Back_Set = strSQL
+        Sql_Back_Set = ""
     End Function
 
     Private Function BackKey_Set() As Boolean
