@@ -475,7 +475,7 @@ Partial Public Class 実績設定01
             ' Only the page's children and their children are searched, so a text box nested
             ' deeper is never chosen. The type test compares the exact type name, so subclasses of
             ' TextBox are skipped.
-            For Each obj As Object In CType(Page.Controls, System.Web.UI.ControlCollection)
+            For Each obj As Object In Page.Controls
                 For Each obj2 As Object In obj.Controls
                     If obj2.GetType().ToString() = "System.Web.UI.WebControls.TextBox" Then
                         ' Visible and ReadOnly are read late-bound on Object, and And evaluates
