@@ -476,16 +476,16 @@ Partial Public Class ExistenceMenuPage
         End If
 
         If 処理2.Checked Then
-            Dim mspw As String
-            mspw = ""
+            Dim url As String
+            url = ""
             ' The code after the comma picks the item on the bulk screen, giving
             ' "TKOUSHIN.aspx?P=TG,01" here. The other handlers use 02 for Ｃ表, 03 for 食事 and 06 for
             ' 高額.
-            mspw += "TKOUSHIN.aspx?P=TG"
-            mspw += ",01"
+            url += "TKOUSHIN.aspx?P=TG"
+            url += ",01"
             ' The log entry is written before the redirect because nothing after Redirect runs.
             _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerNameBox.Text, "地単月次", "更新処理　徴収金（全体）", "")
-            Response.Redirect(mspw)
+            Response.Redirect(url)
         End If
 
         If 処理3.Checked Then
@@ -523,12 +523,12 @@ Partial Public Class ExistenceMenuPage
         End If
 
         If 処理2.Checked Then
-            Dim mspw As String
-            mspw = ""
-            mspw += "TKOUSHIN.aspx?P=TG"
-            mspw += ",02"
+            Dim url As String
+            url = ""
+            url += "TKOUSHIN.aspx?P=TG"
+            url += ",02"
             _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerNameBox.Text, "地単月次", "更新処理　Ｃ保険（全体）", "")
-            Response.Redirect(mspw)
+            Response.Redirect(url)
         End If
 
         If 処理3.Checked Then
@@ -564,12 +564,12 @@ Partial Public Class ExistenceMenuPage
         End If
 
         If 処理2.Checked Then
-            Dim mspw As String
-            mspw = ""
-            mspw += "TKOUSHIN.aspx?P=TG"
-            mspw += ",03"
+            Dim url As String
+            url = ""
+            url += "TKOUSHIN.aspx?P=TG"
+            url += ",03"
             _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerNameBox.Text, "地単月次", "更新処理　食事差額（全体）", "")
-            Response.Redirect(mspw)
+            Response.Redirect(url)
         End If
 
         If 処理3.Checked Then
@@ -671,12 +671,12 @@ Partial Public Class ExistenceMenuPage
         End If
 
         If 処理2.Checked Then
-            Dim mspw As String
-            mspw = ""
-            mspw += "TKOUSHIN.aspx?P=TG"
-            mspw += ",06"
+            Dim url As String
+            url = ""
+            url += "TKOUSHIN.aspx?P=TG"
+            url += ",06"
             _common.Log_Put(guserid, fiscalYear, yearMonth, InsurerNameBox.Text, "地単月次", "更新処理　高額療養（全体）", "")
-            Response.Redirect(mspw)
+            Response.Redirect(url)
         End If
 
         If 処理3.Checked Then
