@@ -88,9 +88,9 @@ Public Class TKOUSHIN
             ' Later ticks run on new page instances and find the result file only through the
             ' session.
             Session.Add("ResultFile", resultFile)
-            Dim DataSorce As String = "kokuho"
+            Dim DataSource As String = "kokuho"
             If Session.Item("DSN") IsNot Nothing Then
-                DataSorce = CType(Session.Item("DSN"), String)
+                DataSource = CType(Session.Item("DSN"), String)
             End If
             Dim param As String = Me.Page.Request.QueryString.Get("P")
             ' Err_Rtn redirects, which ends the response, so Split is never reached with an empty
@@ -107,9 +107,9 @@ Public Class TKOUSHIN
             ' Check01 and Check02 read index 1 as the sub-kind, 2 as the DSN and 3 as the result
             ' file, so they rely on the four-element layout built here.
             If pFields.Length >= 2 Then
-                para = New String() {pFields(0), pFields(1), DataSorce, resultFile}
+                para = New String() {pFields(0), pFields(1), DataSource, resultFile}
             Else
-                para = New String() {pFields(0), DataSorce, resultFile}
+                para = New String() {pFields(0), DataSource, resultFile}
             End If
             ' voidタスク開始
             Task.Run(Sub() Task_Run(para))
@@ -432,8 +432,8 @@ Public Class TKOUSHIN
         Dim Tyokubo As OdbcDataReader = Nothing           'DataReader
         Dim Sql As String = ""                      'SQL文
         Dim OdbcDB As New OdbcDatabase2
-        Dim DataSorce As String
-        DataSorce = pPara(2)          'データソース
+        Dim DataSource As String
+        DataSource = pPara(2)          'データソース
         'SQL文生成
         Sql = " SELECT * FROM 地単状況F as t1"
 
@@ -445,7 +445,7 @@ Public Class TKOUSHIN
         Try
 
             '統計情報ファイルのデータを取得
-            OdbcDB.Connect(DataSorce, "kokuho", "kokuho", -1)         ''DB接続
+            OdbcDB.Connect(DataSource, "kokuho", "kokuho", -1)         ''DB接続
             Tyokubo = OdbcDB.ExecuteSql2(Sql, -1)              ''SQL発行
 
             ' With no matching row nothing is written. This method only updates and never inserts.
@@ -491,8 +491,8 @@ Public Class TKOUSHIN
         Dim Tyokubo As OdbcDataReader = Nothing           'DataReader
         Dim Sql As String = ""                      'SQL文
         Dim OdbcDB As New OdbcDatabase2
-        Dim DataSorce As String
-        DataSorce = pPara(2)          'データソース
+        Dim DataSource As String
+        DataSource = pPara(2)          'データソース
         'SQL文生成
         Sql = " SELECT * FROM 地単状況F as t1"
 
@@ -502,7 +502,7 @@ Public Class TKOUSHIN
         Try
 
             '統計情報ファイルのデータを取得
-            OdbcDB.Connect(DataSorce, "kokuho", "kokuho", -1)         ''DB接続
+            OdbcDB.Connect(DataSource, "kokuho", "kokuho", -1)         ''DB接続
             Tyokubo = OdbcDB.ExecuteSql2(Sql, -1)              ''SQL発行
 
             If Tyokubo.HasRows = True Then
@@ -541,8 +541,8 @@ Public Class TKOUSHIN
         Dim Tyokubo As OdbcDataReader = Nothing           'DataReader
         Dim Sql As String = ""                      'SQL文
         Dim OdbcDB As New OdbcDatabase2
-        Dim DataSorce As String
-        DataSorce = pPara(2)          'データソース
+        Dim DataSource As String
+        DataSource = pPara(2)          'データソース
         'SQL文生成
         Sql = " SELECT * FROM 地単状況F as t1"
 
@@ -552,7 +552,7 @@ Public Class TKOUSHIN
         Try
 
             '統計情報ファイルのデータを取得
-            OdbcDB.Connect(DataSorce, "kokuho", "kokuho", -1)         ''DB接続
+            OdbcDB.Connect(DataSource, "kokuho", "kokuho", -1)         ''DB接続
             Tyokubo = OdbcDB.ExecuteSql2(Sql, -1)              ''SQL発行
 
             If Tyokubo.HasRows = True Then
