@@ -67,7 +67,7 @@ Public Class CheckTablePrintPage2
         gchkkey = gﾈﾝﾄﾞ.ToString("yyyy") & gﾈﾝｹﾞﾂ.ToString("yyyyMM") & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ.ToString("d2") & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ.ToString("d3") & gdiv.ToString("d2")
 
 
-        Dim srvapPass As String
+        Dim appPath As String
 
 
         Dim strSQL As String
@@ -77,7 +77,7 @@ Public Class CheckTablePrintPage2
 
         ' Physical folder of the application root. The trailing slash lets the report file name be
         ' appended directly.
-        srvapPass = HttpContext.Current.Server.MapPath(Request.ApplicationPath & "/")
+        appPath = HttpContext.Current.Server.MapPath(Request.ApplicationPath & "/")
 
         Dim odbc_db As New OdbcDatabase
         ds = New DataSet("DataSet1")
@@ -91,7 +91,7 @@ Public Class CheckTablePrintPage2
             ' Reset clears any earlier report definition and data sources, so the single source
             ' added below is the only one.
             ReportViewer1.Reset()
-            ReportViewer1.LocalReport.ReportPath = srvapPass & "ﾁｪｯｸ表C2印2.rdlc"
+            ReportViewer1.LocalReport.ReportPath = appPath & "ﾁｪｯｸ表C2印2.rdlc"
 
             'データソース名();　ReportViewer上のデータセット名と、プロパティの名前を必ず同じにする。
 
