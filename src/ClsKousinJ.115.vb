@@ -87,14 +87,14 @@ Partial Public Class ClsKousinJ
                     ' HCD 1 to 299 takes the code 09 rate, and HCD 300 to 887 takes the code 13
                     ' rate. Any other HCD leaves R010 at 0.
                     If DR2 >= 1 And DR2 <= 299 Then
-                        h交付率1 = Refer2("基礎率", "率", "年度 = '" & CDate(DR1) & "'" & " And " & "区分コード = 09", "")
+                        h交付率1 = Refer2("基礎率", "率", "年度 = '" & DR1 & "'" & " And " & "区分コード = 09", "")
                     ElseIf DR2 >= 300 And DR2 <= 887 Then
                         '（H24.10.17）
-                        k交付率1 = Refer2("基礎率", "率", "年度 = '" & CDate(DR1) & "'" & " And " & "区分コード = 13", "")
+                        k交付率1 = Refer2("基礎率", "率", "年度 = '" & DR1 & "'" & " And " & "区分コード = 13", "")
                     End If
                     Dim R010 As Decimal = h交付率1 + k交付率1
                     '保険者行政費
-                    Dim K010 As Decimal = Refer2("附表事業名", "調整率", "NENDO = '" & CDate(DR1) & "'" & " And " & "区分 = 2" & " And " & "CD = " & "'" & SqlText(D000) & "'", "")
+                    Dim K010 As Decimal = Refer2("附表事業名", "調整率", "NENDO = '" & DR1 & "'" & " And " & "区分 = 2" & " And " & "CD = " & "'" & SqlText(D000) & "'", "")
                     Dim R011 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((D012 - D015) * K010, 0, 1)))
                     Dim 行政費8割 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((R011 * 8 / 10), 0, 1)))
                     Dim 行政費交付率 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((R011 * R010), 0, 1)))
@@ -126,7 +126,7 @@ Partial Public Class ClsKousinJ
                         strSQL = strSQL & ",J0003 = " & " '" & SqlText(D000.Substring(2, 2)) & "'"
                         strSQL = strSQL & ",J0004 = " & " '" & SqlText(D000.Substring(4, 2)) & "'"
                     End If
-                    strSQL = strSQL & ",J0010 = " & " '" & SqlText(Refer("附表事業名", "中名称", "NENDO = '" & CDate(DR1) & "'" & " And " & "区分 = 2" & " And " & "CD = " & "'" & SqlText(D000) & "'", "")) & "'"
+                    strSQL = strSQL & ",J0010 = " & " '" & SqlText(Refer("附表事業名", "中名称", "NENDO = '" & DR1 & "'" & " And " & "区分 = 2" & " And " & "CD = " & "'" & SqlText(D000) & "'", "")) & "'"
                     strSQL = strSQL & ",J0013 = " & " " & (D012 - D013 - D015 - D016) & ""
                     strSQL = strSQL & ",J0017 = " & " " & K010 & ""
                     strSQL = strSQL & ",J0018 = " & " " & R011 & ""

@@ -262,7 +262,7 @@ Partial Public Class ClsKousinJ
 
                     Dim 率 As Decimal
 
-                    率 = Refer2("基礎率", "率", "年度 = '" & (CDate(NENDO)) & "' And 区分コード = 09", "")
+                    率 = Refer2("基礎率", "率", "年度 = '" & NENDO & "' And 区分コード = 09", "")
                     Dim J0011_J0013 As Decimal
                     Dim J0012_J0019 As Decimal
                     J0011_J0013 = J0011 - J0015

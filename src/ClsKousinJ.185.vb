@@ -403,14 +403,14 @@ Partial Public Class ClsKousinJ
                     ' Every value is inlined into the statement as text. Each column is recomputed
                     ' from the values read at the top of the loop, not from values written by
                     ' earlier statements.
-                    updStr = updStr & " J0001 =  " & CDec(Dec_wk)
+                    updStr = updStr & " J0001 =  " & Dec_wk
                     ' J0011 − J0012 − J0015 − J0016. There is no lower bound, so the result is
                     ' negative when the subtracted counts exceed J0011. The J0033, J0053, J0073,
                     ' J0093, J0113, J0133, J0143, J0163 and J0173 assignments follow the same
                     ' four-term pattern for their groups.
-                    updStr = updStr & ",J0013 =  " & CDec(Dec0011 - Dec0012 - Dec0015 - Dec0016)     '当年度-前期高齢-後期高齢-過年度-前期高齢-団体解散組合員数
-                    updStr = updStr & ",J0018 =  " & CDec(Dec7)
-                    updStr = updStr & ",J0019 =  " & CDec(Dec8)
+                    updStr = updStr & ",J0013 =  " & (Dec0011 - Dec0012 - Dec0015 - Dec0016)     '当年度-前期高齢-後期高齢-過年度-前期高齢-団体解散組合員数
+                    updStr = updStr & ",J0018 =  " & Dec7
+                    updStr = updStr & ",J0019 =  " & Dec8
                     ' J0021–J0027 come straight from J1501–J1506. Each column issues its own
                     ' lookup, so every row makes one JISY08KF732 query per column in addition to
                     ' the eight read earlier.
@@ -420,71 +420,71 @@ Partial Public Class ClsKousinJ
                     updStr = updStr & ",J0025 =  " & CDec(Refer2("JISY08KF732", "J1504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0026 =  " & CDec(Refer2("JISY08KF732", "J1505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0027 =  " & CDec(Refer2("JISY08KF732", "J1506", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0028 =  " & CDec(Dec1508)
-                    updStr = updStr & ",J0029 =  " & CDec(Dec1509)
-                    updStr = updStr & ",J0033 =  " & CDec(Dec0031 - Dec0032 - Dec0035 - Dec0036)
-                    updStr = updStr & ",J0038 =  " & CDec(DecJ0038)
-                    updStr = updStr & ",J0039 =  " & CDec(DecJ0039)
+                    updStr = updStr & ",J0028 =  " & Dec1508
+                    updStr = updStr & ",J0029 =  " & Dec1509
+                    updStr = updStr & ",J0033 =  " & (Dec0031 - Dec0032 - Dec0035 - Dec0036)
+                    updStr = updStr & ",J0038 =  " & DecJ0038
+                    updStr = updStr & ",J0039 =  " & DecJ0039
                     updStr = updStr & ",J0041 =  " & CDec(Refer2("JISY08KF732", "J2501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0042 =  " & CDec(Refer2("JISY08KF732", "J2502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0043 =  " & CDec(Refer2("JISY08KF732", "J2503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0045 =  " & CDec(Refer2("JISY08KF732", "J2504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0046 =  " & CDec(Refer2("JISY08KF732", "J2505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0047 =  " & CDec(Refer2("JISY08KF732", "J2506", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0048 =  " & CDec(Dec2508)
-                    updStr = updStr & ",J0049 =  " & CDec(Dec2509)
-                    updStr = updStr & ",J0053 =  " & CDec(Dec0051 - Dec0052 - Dec0055 - Dec0056)
-                    updStr = updStr & ",J0058 =  " & CDec(DecJ0058)
-                    updStr = updStr & ",J0059 =  " & CDec(DecJ0059)
-                    updStr = updStr & ",J0061 =  " & CDec(DecJ0061)
-                    updStr = updStr & ",J0062 =  " & CDec(DecJ0062)
+                    updStr = updStr & ",J0048 =  " & Dec2508
+                    updStr = updStr & ",J0049 =  " & Dec2509
+                    updStr = updStr & ",J0053 =  " & (Dec0051 - Dec0052 - Dec0055 - Dec0056)
+                    updStr = updStr & ",J0058 =  " & DecJ0058
+                    updStr = updStr & ",J0059 =  " & DecJ0059
+                    updStr = updStr & ",J0061 =  " & DecJ0061
+                    updStr = updStr & ",J0062 =  " & DecJ0062
                     ' J0063 is always reset to 0, whatever it held before.
                     updStr = updStr & ",J0063 =  " & 0
-                    updStr = updStr & ",J0073 =  " & CDec(Dec0071 - Dec0072 - Dec0075 - Dec0076)
-                    updStr = updStr & ",J0078 =  " & CDec(DecJ0078)
-                    updStr = updStr & ",J0079 =  " & CDec(DecJ0079)
+                    updStr = updStr & ",J0073 =  " & (Dec0071 - Dec0072 - Dec0075 - Dec0076)
+                    updStr = updStr & ",J0078 =  " & DecJ0078
+                    updStr = updStr & ",J0079 =  " & DecJ0079
                     updStr = updStr & ",J0081 =  " & CDec(Refer2("JISY08KF732", "J3501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0082 =  " & CDec(Refer2("JISY08KF732", "J3502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0083 =  " & CDec(Refer2("JISY08KF732", "J3503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0085 =  " & CDec(Refer2("JISY08KF732", "J3504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0086 =  " & CDec(Refer2("JISY08KF732", "J3505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0088 =  " & CDec(Dec3508)
-                    updStr = updStr & ",J0089 =  " & CDec(Dec3509)
-                    updStr = updStr & ",J0093 =  " & CDec(Dec0091 - Dec0092 - Dec0095 - Dec0096)
-                    updStr = updStr & ",J0098 =  " & CDec(DecJ0098)
-                    updStr = updStr & ",J0099 =  " & CDec(DecJ0099)
+                    updStr = updStr & ",J0088 =  " & Dec3508
+                    updStr = updStr & ",J0089 =  " & Dec3509
+                    updStr = updStr & ",J0093 =  " & (Dec0091 - Dec0092 - Dec0095 - Dec0096)
+                    updStr = updStr & ",J0098 =  " & DecJ0098
+                    updStr = updStr & ",J0099 =  " & DecJ0099
                     updStr = updStr & ",J0101 =  " & CDec(Refer2("JISY08KF732", "J4501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0102 =  " & CDec(Refer2("JISY08KF732", "J4502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0103 =  " & CDec(Refer2("JISY08KF732", "J4503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0105 =  " & CDec(Refer2("JISY08KF732", "J4504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
                     updStr = updStr & ",J0106 =  " & CDec(Refer2("JISY08KF732", "J4505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0108 =  " & CDec(Dec4508)
-                    updStr = updStr & ",J0109 =  " & CDec(Dec4509)
-                    updStr = updStr & ",J0113 =  " & CDec(Dec0111 - Dec0112 - Dec0115 - Dec0116)
-                    updStr = updStr & ",J0118 =  " & CDec(DecJ0118)
-                    updStr = updStr & ",J0119 =  " & CDec(DecJ0119)
-                    updStr = updStr & ",J0121 =  " & CDec(DecJ0121)
-                    updStr = updStr & ",J0122 =  " & CDec(DecJ0122)
+                    updStr = updStr & ",J0108 =  " & Dec4508
+                    updStr = updStr & ",J0109 =  " & Dec4509
+                    updStr = updStr & ",J0113 =  " & (Dec0111 - Dec0112 - Dec0115 - Dec0116)
+                    updStr = updStr & ",J0118 =  " & DecJ0118
+                    updStr = updStr & ",J0119 =  " & DecJ0119
+                    updStr = updStr & ",J0121 =  " & DecJ0121
+                    updStr = updStr & ",J0122 =  " & DecJ0122
                     ' J0123 is always reset to 0, whatever it held before.
                     updStr = updStr & ",J0123 =  " & 0
-                    updStr = updStr & ",J0133 =  " & CDec(Dec0131 - Dec0132 - Dec0135 - Dec0136)
-                    updStr = updStr & ",J0138 =  " & CDec(DecJ0138)
-                    updStr = updStr & ",J0139 =  " & CDec(DecJ0139)
-                    updStr = updStr & ",J0143 =  " & CDec(Dec0141 - Dec0142 - Dec0145 - Dec0146)
-                    updStr = updStr & ",J0148 =  " & CDec(DecJ0148)
-                    updStr = updStr & ",J0149 =  " & CDec(DecJ0149)
-                    updStr = updStr & ",J0151 =  " & CDec(DecJ0151)
-                    updStr = updStr & ",J0152 =  " & CDec(DecJ0152)
-                    updStr = updStr & ",J0163 =  " & CDec(Dec0161 - Dec0162 - Dec0165 - Dec0166)
-                    updStr = updStr & ",J0168 =  " & CDec(DecJ0168)
-                    updStr = updStr & ",J0169 =  " & CDec(DecJ0169)
-                    updStr = updStr & ",J0173 =  " & CDec(Dec0171 - Dec0172 - Dec0175 - Dec0176)
-                    updStr = updStr & ",J0178 =  " & CDec(DecJ0178)
-                    updStr = updStr & ",J0179 =  " & CDec(DecJ0179)
-                    updStr = updStr & ",J0181 =  " & CDec(DecJ0181)
-                    updStr = updStr & ",J0182 =  " & CDec(DecJ0182)
-                    updStr = updStr & ",J0191 =  " & CDec(DecJ0191)
-                    updStr = updStr & ",J0192 =  " & CDec(DecJ0192)
+                    updStr = updStr & ",J0133 =  " & (Dec0131 - Dec0132 - Dec0135 - Dec0136)
+                    updStr = updStr & ",J0138 =  " & DecJ0138
+                    updStr = updStr & ",J0139 =  " & DecJ0139
+                    updStr = updStr & ",J0143 =  " & (Dec0141 - Dec0142 - Dec0145 - Dec0146)
+                    updStr = updStr & ",J0148 =  " & DecJ0148
+                    updStr = updStr & ",J0149 =  " & DecJ0149
+                    updStr = updStr & ",J0151 =  " & DecJ0151
+                    updStr = updStr & ",J0152 =  " & DecJ0152
+                    updStr = updStr & ",J0163 =  " & (Dec0161 - Dec0162 - Dec0165 - Dec0166)
+                    updStr = updStr & ",J0168 =  " & DecJ0168
+                    updStr = updStr & ",J0169 =  " & DecJ0169
+                    updStr = updStr & ",J0173 =  " & (Dec0171 - Dec0172 - Dec0175 - Dec0176)
+                    updStr = updStr & ",J0178 =  " & DecJ0178
+                    updStr = updStr & ",J0179 =  " & DecJ0179
+                    updStr = updStr & ",J0181 =  " & DecJ0181
+                    updStr = updStr & ",J0182 =  " & DecJ0182
+                    updStr = updStr & ",J0191 =  " & DecJ0191
+                    updStr = updStr & ",J0192 =  " & DecJ0192
                     ' Ratio of the two grand totals, guarded so that a zero J0191 stores 0 instead
                     ' of dividing. Example: 1,500 / 1,200 = 1.25.
                     updStr = updStr & ",J0193 =  " & If(DecJ0191 = 0, 0, _common.Round(DecJ0192 / DecJ0191, 8, 0))

@@ -320,10 +320,10 @@ Partial Public Class ClsKousinJ
 
                     updSql = "UPDATE JISY0912A SET "
 
-                    updSql = updSql & " " & "J0001" & " =  " & CDec(x7)
+                    updSql = updSql & " " & "J0001" & " =  " & x7
                     ' In every group the balance column is the first read column less the second,
                     ' fifth and sixth. Here J0013 = J0011 - J0012 - J0015 - J0016.
-                    updSql = updSql & "," & "J0013" & " =  " & CDec(t_Z0001 - t_Z0002 - t_Z0003 - t_Z0004)
+                    updSql = updSql & "," & "J0013" & " =  " & (t_Z0001 - t_Z0002 - t_Z0003 - t_Z0004)
                     updSql = updSql & "," & "J0018" & " =  " & temp15B
                     updSql = updSql & "," & "J0019" & " =  " & temp16B
 
@@ -340,7 +340,7 @@ Partial Public Class ClsKousinJ
                     ' for J0048/J0049, J0088/J0089 and J0108/J0109.
                     updSql = updSql & "," & "J0028" & " =  " & t_Z0006
                     updSql = updSql & "," & "J0029" & " =  " & t_Z0007
-                    updSql = updSql & "," & "J0033" & " =  " & CDec(t_Z0031 - t_Z0032 - t_Z0033 - t_Z0034)
+                    updSql = updSql & "," & "J0033" & " =  " & (t_Z0031 - t_Z0032 - t_Z0033 - t_Z0034)
 
                     updSql = updSql & "," & "J0038" & " =  " & temp15E
                     updSql = updSql & "," & "J0039" & " =  " & temp16E
@@ -350,16 +350,16 @@ Partial Public Class ClsKousinJ
                     updSql = updSql & "," & "J0045" & " =  " & Refer2("JISY09F22A", "J2504", "NENDO = '" & rs1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD"), "")
                     updSql = updSql & "," & "J0046" & " =  " & Refer2("JISY09F22A", "J2505", "NENDO = '" & rs1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD"), "")
                     updSql = updSql & "," & "J0047" & " =  " & Refer2("JISY09F22A", "J2506", "NENDO = '" & rs1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD"), "")
-                    updSql = updSql & "," & "J0048" & " =  " & CDec(t_Z0036)
-                    updSql = updSql & "," & "J0049" & " =  " & CDec(t_Z0037)
-                    updSql = updSql & "," & "J0053" & " =  " & CDec(t_Z0051 - t_Z0052 - t_Z0053 - t_Z0054)
+                    updSql = updSql & "," & "J0048" & " =  " & t_Z0036
+                    updSql = updSql & "," & "J0049" & " =  " & t_Z0037
+                    updSql = updSql & "," & "J0053" & " =  " & (t_Z0051 - t_Z0052 - t_Z0053 - t_Z0054)
 
                     updSql = updSql & "," & "J0058" & " =  " & temp15G
                     updSql = updSql & "," & "J0059" & " =  " & temp16G
                     updSql = updSql & "," & "J0061" & " =  " & temp15H
                     updSql = updSql & "," & "J0062" & " =  " & temp16H
 
-                    updSql = updSql & "," & "J0073" & " =  " & CDec(t_Z0056 - t_Z0057 - t_Z0058 - t_Z0059)
+                    updSql = updSql & "," & "J0073" & " =  " & (t_Z0056 - t_Z0057 - t_Z0058 - t_Z0059)
                     updSql = updSql & "," & "J0078" & " =  " & temp15I
                     updSql = updSql & "," & "J0079" & " =  " & temp16I
                     updSql = updSql & "," & "J0081" & " =  " & Refer2("JISY09F22A", "J3501", "NENDO = '" & rs1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD"), "")
@@ -369,7 +369,7 @@ Partial Public Class ClsKousinJ
                     updSql = updSql & "," & "J0086" & " =  " & Refer2("JISY09F22A", "J3505", "NENDO = '" & rs1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD"), "")
                     updSql = updSql & "," & "J0088" & " =  " & t_Z0060
                     updSql = updSql & "," & "J0089" & " =  " & t_Z0061
-                    updSql = updSql & "," & "J0093" & " =  " & CDec(t_Z0091 - t_Z0092 - t_Z0093 - t_Z0094)
+                    updSql = updSql & "," & "J0093" & " =  " & (t_Z0091 - t_Z0092 - t_Z0093 - t_Z0094)
                     updSql = updSql & "," & "J0098" & " =  " & temp15K
                     updSql = updSql & "," & "J0099" & " =  " & temp16K
                     updSql = updSql & "," & "J0101" & " =  " & Refer2("JISY09F22A", "J4501", "NENDO = '" & rs1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD"), "")
@@ -379,23 +379,23 @@ Partial Public Class ClsKousinJ
                     updSql = updSql & "," & "J0106" & " =  " & Refer2("JISY09F22A", "J4505", "NENDO = '" & rs1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs1("tb1_TCD") & " And " & "HCD" & " = " & rs1("tb1_HCD"), "")
                     updSql = updSql & "," & "J0108" & " =  " & t_Z0095
                     updSql = updSql & "," & "J0109" & " =  " & t_Z0096
-                    updSql = updSql & "," & "J0113" & " =  " & CDec(t_Z0111 - t_Z0112 - t_Z0113 - t_Z0114)
+                    updSql = updSql & "," & "J0113" & " =  " & (t_Z0111 - t_Z0112 - t_Z0113 - t_Z0114)
                     updSql = updSql & "," & "J0118" & " =  " & temp15Q
                     updSql = updSql & "," & "J0119" & " =  " & temp16Q
                     updSql = updSql & "," & "J0121" & " =  " & temp15N
                     updSql = updSql & "," & "J0122" & " =  " & temp16N
-                    updSql = updSql & "," & "J0133" & " =  " & CDec(t_Z0131 - t_Z0132 - t_Z0133 - t_Z0134)
+                    updSql = updSql & "," & "J0133" & " =  " & (t_Z0131 - t_Z0132 - t_Z0133 - t_Z0134)
                     updSql = updSql & "," & "J0138" & " =  " & temp15O
                     updSql = updSql & "," & "J0139" & " =  " & temp16O
-                    updSql = updSql & "," & "J0143" & " =  " & CDec(t_Z0141 - t_Z0142 - t_Z0143 - t_Z0144)
+                    updSql = updSql & "," & "J0143" & " =  " & (t_Z0141 - t_Z0142 - t_Z0143 - t_Z0144)
                     updSql = updSql & "," & "J0148" & " =  " & temp15P
                     updSql = updSql & "," & "J0149" & " =  " & temp16P
                     updSql = updSql & "," & "J0151" & " =  " & temp15R
                     updSql = updSql & "," & "J0152" & " =  " & temp16R
-                    updSql = updSql & "," & "J0163" & " =  " & CDec(t_Z0161 - t_Z0162 - t_Z0163 - t_Z0164)
+                    updSql = updSql & "," & "J0163" & " =  " & (t_Z0161 - t_Z0162 - t_Z0163 - t_Z0164)
                     updSql = updSql & "," & "J0168" & " =  " & temp15T
                     updSql = updSql & "," & "J0169" & " =  " & temp16T
-                    updSql = updSql & "," & "J0173" & " =  " & CDec(t_Z0171 - t_Z0172 - t_Z0173 - t_Z0174)
+                    updSql = updSql & "," & "J0173" & " =  " & (t_Z0171 - t_Z0172 - t_Z0173 - t_Z0174)
                     updSql = updSql & "," & "J0178" & " =  " & temp15U
                     updSql = updSql & "," & "J0179" & " =  " & temp16U
                     updSql = updSql & "," & "J0181" & " =  " & temp15V

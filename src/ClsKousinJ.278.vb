@@ -119,11 +119,11 @@ Partial Public Class ClsKousinJ
                     sql += ",'" & SqlText(dr("tb1_J0003")) & "'"
                     sql += ",'" & SqlText(dr("tb1_J0004")) & "'"
                     sql += ",'" & SqlText(dr("tb1_J0010")) & "'"                                                    ' 計算日付
-                    sql += ",'" & CDec(wtargetMonkingaku) & "'"                                                     ' 申請書類基本金額
+                    sql += ",'" & wtargetMonkingaku & "'"                                                     ' 申請書類基本金額
                     ' Zero is always written here.
                     sql += ",0"                                                                                     ' 内訳金額(既発生)
                     sql += ",'" & CDec(dr("tb1_J0017") + 0) & "'"                                                   ' 負担割合
-                    sql += ",'" & CDec(wKingaku) & "'"                                                              ' 請求金額(既発生)
+                    sql += ",'" & wKingaku & "'"                                                              ' 請求金額(既発生)
                     sql += ");"
 
                     _database.ExecuteSql(sql)
@@ -249,10 +249,10 @@ Partial Public Class ClsKousinJ
                     sql += ",'" & SqlText(dr("tb1_J0003")) & "'"
                     sql += ",'" & SqlText(dr("tb1_J0004")) & "'"
                     sql += ",'" & SqlText(dr("tb1_J0010")) & "'"                                                    ' 計算日付
-                    sql += ",'" & CDec(wtargetMonkingaku) & "'"                                                     ' 申請書類基本金額
+                    sql += ",'" & wtargetMonkingaku & "'"                                                     ' 申請書類基本金額
                     sql += ",0"                                                                                     ' 内訳金額(既発生)
                     sql += ",'" & CDec(dr("tb1_J0017") + 0) & "'"                                                   ' 負担割合
-                    sql += ",'" & CDec(wKingaku) & "'"                                                              ' 請求金額(既発生)
+                    sql += ",'" & wKingaku & "'"                                                              ' 請求金額(既発生)
                     sql += ");"
 
                     _database.ExecuteSql(sql)

@@ -302,17 +302,17 @@ Partial Public Class ClsKousinJ
 
                     'Ｊ0018 （釧路 : 13)入力フラグ01 が 0 の時
                     Dim j0018 As Decimal = If(R_Reader("tb1_入力フラグ01") = 0,
-                                              CDec(j0011 - j0015),
+                                              j0011 - j0015,
                                               R_Reader("tb1_J0018"))
 
                     'Ｊ0019 （釧路 : 13)入力フラグ01 が 0 の時
                     Dim j0019 As Decimal = If(R_Reader("tb1_入力フラグ01") = 0,
-                                              CDec(j0012 + j0017),
+                                              j0012 + j0017,
                                               R_Reader("tb1_J0019"))
 
                     'Ｊ0038 （釧路 : 13)入力フラグ02 が 0 の時
                     Dim j0038 As Decimal = If(R_Reader("tb1_入力フラグ02") = 0,
-                                              CDec(j0031 - j0035),
+                                              j0031 - j0035,
                                               R_Reader("tb1_J0038"))
 
                     'Ｊ0039 （釧路 : 13)入力フラグ02 が 0 の時
@@ -322,7 +322,7 @@ Partial Public Class ClsKousinJ
 
                     'J0058 （釧路 : 13) 入力フラグ03 が 0 の時
                     Dim j0058 As Decimal = If(R_Reader("tb1_入力フラグ03") = 0,
-                                              CDec(j0051 - j0055),
+                                              j0051 - j0055,
                                               R_Reader("tb1_J0058"))
 
                     'Ｊ0059 （釧路 : 13)入力フラグ03 が 0 の時
@@ -333,17 +333,17 @@ Partial Public Class ClsKousinJ
                     ' J0061 must be summed after the flag-dependent values above, so that kept
                     ' stored figures flow into it. It adds J0018, J1508, J0038, J2508 and J0058;
                     ' for example, 100 + 20 + 50 + 10 + 30 = 210.
-                    Dim j0061 As Decimal = CDec(j0018 + j1508 + j0038 + j2508 + j0058)
+                    Dim j0061 As Decimal = j0018 + j1508 + j0038 + j2508 + j0058
 
                     ' J0062 is built the same way from the second column of each pair. J0039 and
                     ' J0059 are taken at 7/10 before their adjustments, while J1509 and J2509 are
                     ' added as read.
-                    Dim j0062 As Decimal = CDec(j0019 + j1509 + j0039 + j2509 + j0059)
+                    Dim j0062 As Decimal = j0019 + j1509 + j0039 + j2509 + j0059
 
                     ' Flag 04 governs both J0078 and J0079. When it is 0, J0079 copies J0072 with
                     ' no 7/10 rate, unlike the first section.
                     Dim j0078 As Decimal = If(R_Reader("tb1_入力フラグ04") = 0,
-                                              CDec(j0071 - j0075),
+                                              j0071 - j0075,
                                               R_Reader("tb1_J0078"))
 
                     Dim j0079 As Decimal = If(R_Reader("tb1_入力フラグ04") = 0,
@@ -352,7 +352,7 @@ Partial Public Class ClsKousinJ
 
                     ' Flag 05 governs J0098 and J0099, following the same rule as flag 04.
                     Dim j0098 As Decimal = If(R_Reader("tb1_入力フラグ05") = 0,
-                                              CDec(j0091 - j0095),
+                                              j0091 - j0095,
                                               R_Reader("tb1_J0098"))
 
                     'Ｊ0099 （釧路 : 13)入力フラグ05 が 0 の時
@@ -362,7 +362,7 @@ Partial Public Class ClsKousinJ
 
                     'J0118 （釧路 : 13)入力フラグ06 が 0 の時
                     Dim j0118 As Decimal = If(R_Reader("tb1_入力フラグ06") = 0,
-                                              CDec(j0111 - j0115),
+                                              j0111 - j0115,
                                               R_Reader("tb1_J0118"))
 
                     'Ｊ0119 （釧路 : 13)入力フラグ06 が 0 の時
@@ -372,14 +372,14 @@ Partial Public Class ClsKousinJ
 
                     ' The second section's total is J0078 + J3508 + J0098 + J4508 + J0118; for
                     ' example, 40 + 5 + 60 + 15 + 80 = 200.
-                    Dim j0121 As Decimal = CDec(j0078 + j3508 + j0098 + j4508 + j0118)
+                    Dim j0121 As Decimal = j0078 + j3508 + j0098 + j4508 + j0118
 
                     ' J0122 mirrors J0121, using the second figure of each pair.
-                    Dim j0122 As Decimal = CDec(j0079 + j3509 + j0099 + j4509 + j0119)
+                    Dim j0122 As Decimal = j0079 + j3509 + j0099 + j4509 + j0119
 
                     'Ｊ0138 （釧路 : 13)入力フラグ07 が 0 の時
                     Dim j0138 As Decimal = If(R_Reader("tb1_入力フラグ07") = 0,
-                                              CDec(j0131 - j0135),
+                                              j0131 - j0135,
                                               R_Reader("tb1_J0138"))
 
                     ' J0139 rounds its two parts separately: Round(J0138 * 7 / 10) - J0134 +
@@ -393,7 +393,7 @@ Partial Public Class ClsKousinJ
                     ' Flag 08 governs J0148 and J0149. When it is 0, J0149 is J0142 plus J0147,
                     ' with no rate applied.
                     Dim j0148 As Decimal = If(R_Reader("tb1_入力フラグ08") = 0,
-                                              CDec(j0141 - j0145),
+                                              j0141 - j0145,
                                               R_Reader("tb1_J0148"))
 
                     'Ｊ0149 （釧路 : 13)入力フラグ08 が 0 の時
@@ -403,15 +403,15 @@ Partial Public Class ClsKousinJ
 
                     ' The third section has no JISY08KF712 figures; it only adds the flag 07 and
                     ' flag 08 results.
-                    Dim j0151 As Decimal = CDec(j0138 + j0148)
-                    Dim j0152 As Decimal = CDec(j0139 + j0149)
+                    Dim j0151 As Decimal = j0138 + j0148
+                    Dim j0152 As Decimal = j0139 + j0149
 
                     ' Flag 09 governs J0168 and J0169. J0169 applies 0.7 plus the base rate in a
                     ' single rounding: J0168 = 1000 and J0001 = 0.15 give 850. The 0.7 literal is
                     ' a Double, so this product is worked out as Double and then converted by CDec
                     ' before rounding. J0139 instead stays in Decimal throughout.
                     Dim j0168 As Decimal = If(R_Reader("tb1_入力フラグ09") = 0,
-                                              CDec(j0161 - j0165),
+                                              j0161 - j0165,
                                               R_Reader("tb1_J0168"))
 
                     'Ｊ0169 （釧路 : 13)入力フラグ09 が 0 の時
@@ -421,7 +421,7 @@ Partial Public Class ClsKousinJ
 
                     ' Flag 10 governs J0178 and J0179, following the same rule as flag 08.
                     Dim j0178 As Decimal = If(R_Reader("tb1_入力フラグ10") = 0,
-                                              CDec(j0171 - j0175),
+                                              j0171 - j0175,
                                               R_Reader("tb1_J0178"))
 
                     Dim j0179 As Decimal = If(R_Reader("tb1_入力フラグ10") = 0,
@@ -429,16 +429,16 @@ Partial Public Class ClsKousinJ
                                               R_Reader("tb1_J0179"))
 
                     ' The fourth section's totals add the flag 09 and flag 10 results.
-                    Dim j0181 As Decimal = CDec(j0168 + j0178)
+                    Dim j0181 As Decimal = j0168 + j0178
 
-                    Dim j0182 As Decimal = CDec(j0169 + j0179)
+                    Dim j0182 As Decimal = j0169 + j0179
 
                     ' The grand total adds the four section totals; for example, 210 + 200 + 400 +
                     ' 90 = 900.
-                    Dim j0191 As Decimal = CDec(j0061 + j0121 + j0151 + j0181)
+                    Dim j0191 As Decimal = j0061 + j0121 + j0151 + j0181
 
                     ' J0192 adds the four second-column totals and is the numerator of J0193.
-                    Dim j0192 As Decimal = CDec(j0062 + j0122 + j0152 + j0182)
+                    Dim j0192 As Decimal = j0062 + j0122 + j0152 + j0182
 
 
                     ' The same Sql variable is reused for this row's UPDATE; the select text is no

@@ -363,7 +363,7 @@ Partial Public Class ClsKousinJ
                     ' operator evaluates only the branch it picks, so when J0191 is 0 no division
                     ' happens and 0 is written. Example: 2,500 / 3,000 gives 0.83333333.
                     SqlTxt += ",J0193 =  " & If((J0191 = 0), 0, _
-                             String.Format("{0:###########0.00000000}", _common.Round(CDec(J0192) / CDec(J0191), 8, MidpointRounding.ToEven)))
+                             String.Format("{0:###########0.00000000}", _common.Round(J0192 / J0191, 8, MidpointRounding.ToEven)))
                     ' Each row is addressed by the PKSEQ read in the same loop, so only the row
                     ' just read is changed.
                     SqlTxt += " where PKSEQ = " & R_Reader("tb1_PKSEQ") & ";"
