@@ -210,29 +210,29 @@ Partial Public Class ClsKousinJ
 
                     ' The 41xx, 44xx and 45xx groups of both the J30 and J40 families get 0
                     ' instead of ''. Keep that split when adding columns to this statement.
-                    Upcmd = Upcmd + ",J304101 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304102 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304103 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304104 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304105 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304106 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304107 =  " & CInt(0)
+                    Upcmd = Upcmd + ",J304101 =  " & 0
+                    Upcmd = Upcmd + ",J304102 =  " & 0
+                    Upcmd = Upcmd + ",J304103 =  " & 0
+                    Upcmd = Upcmd + ",J304104 =  " & 0
+                    Upcmd = Upcmd + ",J304105 =  " & 0
+                    Upcmd = Upcmd + ",J304106 =  " & 0
+                    Upcmd = Upcmd + ",J304107 =  " & 0
 
-                    Upcmd = Upcmd + ",J304401 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304402 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304403 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304404 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304405 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304406 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304407 =  " & CInt(0)
+                    Upcmd = Upcmd + ",J304401 =  " & 0
+                    Upcmd = Upcmd + ",J304402 =  " & 0
+                    Upcmd = Upcmd + ",J304403 =  " & 0
+                    Upcmd = Upcmd + ",J304404 =  " & 0
+                    Upcmd = Upcmd + ",J304405 =  " & 0
+                    Upcmd = Upcmd + ",J304406 =  " & 0
+                    Upcmd = Upcmd + ",J304407 =  " & 0
 
-                    Upcmd = Upcmd + ",J304501 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304502 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304503 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304504 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304505 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304506 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J304507 =  " & CInt(0)
+                    Upcmd = Upcmd + ",J304501 =  " & 0
+                    Upcmd = Upcmd + ",J304502 =  " & 0
+                    Upcmd = Upcmd + ",J304503 =  " & 0
+                    Upcmd = Upcmd + ",J304504 =  " & 0
+                    Upcmd = Upcmd + ",J304505 =  " & 0
+                    Upcmd = Upcmd + ",J304506 =  " & 0
+                    Upcmd = Upcmd + ",J304507 =  " & 0
 
                     Upcmd = Upcmd + ",J400101 =  ''"
                     Upcmd = Upcmd + ",J400102 =  ''"
@@ -270,29 +270,29 @@ Partial Public Class ClsKousinJ
                     Upcmd = Upcmd + ",J404006 =  ''"
                     Upcmd = Upcmd + ",J404007 =  ''"
 
-                    Upcmd = Upcmd + ",J404101 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404102 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404103 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404104 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404105 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404106 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404107 =  " & CInt(0)
+                    Upcmd = Upcmd + ",J404101 =  " & 0
+                    Upcmd = Upcmd + ",J404102 =  " & 0
+                    Upcmd = Upcmd + ",J404103 =  " & 0
+                    Upcmd = Upcmd + ",J404104 =  " & 0
+                    Upcmd = Upcmd + ",J404105 =  " & 0
+                    Upcmd = Upcmd + ",J404106 =  " & 0
+                    Upcmd = Upcmd + ",J404107 =  " & 0
 
-                    Upcmd = Upcmd + ",J404401 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404402 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404403 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404404 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404405 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404406 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404407 =  " & CInt(0)
+                    Upcmd = Upcmd + ",J404401 =  " & 0
+                    Upcmd = Upcmd + ",J404402 =  " & 0
+                    Upcmd = Upcmd + ",J404403 =  " & 0
+                    Upcmd = Upcmd + ",J404404 =  " & 0
+                    Upcmd = Upcmd + ",J404405 =  " & 0
+                    Upcmd = Upcmd + ",J404406 =  " & 0
+                    Upcmd = Upcmd + ",J404407 =  " & 0
 
-                    Upcmd = Upcmd + ",J404501 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404502 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404503 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404504 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404505 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404506 =  " & CInt(0)
-                    Upcmd = Upcmd + ",J404507 =  " & CInt(0)
+                    Upcmd = Upcmd + ",J404501 =  " & 0
+                    Upcmd = Upcmd + ",J404502 =  " & 0
+                    Upcmd = Upcmd + ",J404503 =  " & 0
+                    Upcmd = Upcmd + ",J404504 =  " & 0
+                    Upcmd = Upcmd + ",J404505 =  " & 0
+                    Upcmd = Upcmd + ",J404506 =  " & 0
+                    Upcmd = Upcmd + ",J404507 =  " & 0
 
                     ' The WHERE uses PKSEQ alone, so each UPDATE touches exactly the row just
                     ' read.
@@ -441,12 +441,12 @@ Partial Public Class ClsKousinJ
                         & " And " & "DIV" & " = " & MyReader("tb1_DIV") + 18, "")) + 0)
 
                     ' J0041 always starts at 0.
-                    Inscmd = Inscmd + "," & CInt(0)
+                    Inscmd = Inscmd + "," & 0
                     ' J0042 takes J0017 of the lower division only. No partner value is added.
                     Inscmd = Inscmd + (",'" & (MyReader("tb1_J0017") + 0) & "'")
 
                     ' J0045 always starts at 0. J0044 receives J0010 as text.
-                    Inscmd = Inscmd + "," & CInt(0)
+                    Inscmd = Inscmd + "," & 0
 
                     Inscmd = Inscmd + ");"
 
