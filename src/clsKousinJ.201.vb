@@ -36,7 +36,7 @@ Partial Public Class ClsKousinJ
 " and  ((tb1.HCD =  " & InsurerNumber.ToString & "  and   " & gikbn1.ToString & " = 0) or ( (select SEL from 保険者マスタ where  TCD = tb1.TCD  and  HCD = tb1.HCD)  = 1  and   " & gikbn1.ToString & "= 1)) " & _
 " and  tb1.HCD between 300 and 887 "
         Try
-            dr = CType(_database, Object).ExecuteSql2(sql)
+            dr = _database.ExecuteSql2(sql)
             If dr.HasRows Then
                 Do Until dr.Read = False
                     Dim 年度 As Date = CDate(dr.Item("tb1_NENDO"))
@@ -83,7 +83,7 @@ Partial Public Class ClsKousinJ
                     sql &= ",J0018 =  " & CStr(J0018_決算年度納付金額)
                     sql &= ",J0019 =  " & CStr(J0019_決算年度納付金額計)
                     sql += " where PKSEQ = " & dr.Item("tb1_PKSEQ") & ";"
-                    CType(_database, Object).ExecuteSql(sql)
+                    _database.ExecuteSql(sql)
                 Loop
             End If
 
