@@ -10,7 +10,7 @@ Partial Public Class ClsKousinJ
     ''' instead of keeping an earlier value.
     ''' </summary>
     Public Function J060111更32(ByVal gikbn1 As Integer) As Boolean
-        Dim dc1 As Odbc.OdbcDataReader = Nothing
+        Dim reader As Odbc.OdbcDataReader = Nothing
         J060111更32 = False
         Dim ﾊﾝｲ As String
         Dim 条件 As String
@@ -122,21 +122,21 @@ Partial Public Class ClsKousinJ
 
         Try
 
-            dc1 = _database.ExecuteSql2(SQL)
+            reader = _database.ExecuteSql2(SQL)
 
             ' No matching rows means no UPDATE runs, and the result is still True.
-            If dc1.HasRows = True Then
+            If reader.HasRows = True Then
 
-                Do Until dc1.Read() <> True
+                Do Until reader.Read() <> True
 
                     SQL = "UPDATE JISY07012 SET "
                     ' NENDO, TCD, HCD, DIV and CHKKEY are written back with the values just read,
                     ' so the row keys stay unchanged. Only the slot columns differ.
-                    SQL += " NENDO = " & " '" & dc1("tb1_NENDO") & "'" '年度
-                    SQL += ",TCD =  " & dc1("tb1_TCD")
-                    SQL += ",HCD =  " & dc1("tb1_HCD")
-                    SQL += ",DIV =  " & dc1("tb1_DIV")
-                    SQL += ",CHKKEY = " & " '" & dc1("tb1_CHKKEY").ToString.Replace("'", "''") & "'" '項目名称
+                    SQL += " NENDO = " & " '" & reader("tb1_NENDO") & "'" '年度
+                    SQL += ",TCD =  " & reader("tb1_TCD")
+                    SQL += ",HCD =  " & reader("tb1_HCD")
+                    SQL += ",DIV =  " & reader("tb1_DIV")
+                    SQL += ",CHKKEY = " & " '" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'" '項目名称
                     SQL += ",J300101 =  ''"
                     SQL += ",J300102 =  ''"
                     SQL += ",J300103 =  ''"
@@ -221,7 +221,7 @@ Partial Public Class ClsKousinJ
                     SQL += ",J364505 =  " & 0
                     SQL += ",J364506 =  " & 0
                     SQL += ",J364507 =  " & 0
-                    SQL += " where PKSEQ = " & dc1("tb1_PKSEQ") & ";"
+                    SQL += " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(SQL)
 
@@ -240,8 +240,8 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J060111更32 " & ue.Message, ue)
         Finally
             ' Runs on both success and failure, so the reader is always disposed.
-            If dc1 IsNot Nothing Then
-                dc1.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
         End Try
     End Function
@@ -251,7 +251,7 @@ Partial Public Class ClsKousinJ
     ''' on the same PKSEQ, each writing a different set of columns.
     ''' </summary>
     Public Function J060111更33(ByVal gikbn1 As Integer) As Boolean
-        Dim dc1 As Odbc.OdbcDataReader = Nothing
+        Dim reader As Odbc.OdbcDataReader = Nothing
         J060111更33 = False
         Dim ﾊﾝｲ As String
         Dim 条件 As String
@@ -374,36 +374,36 @@ Partial Public Class ClsKousinJ
 
         Try
 
-            dc1 = _database.ExecuteSql2(SQL)
+            reader = _database.ExecuteSql2(SQL)
 
-            If dc1.HasRows = True Then
+            If reader.HasRows = True Then
 
-                Do Until dc1.Read() <> True
+                Do Until reader.Read() <> True
 
                     ' These casts throw on a null work-table value. The exception ends the loop at
                     ' that row and is rethrown below.
-                    Dim 被保険者数 As Decimal = dc1("tb2_J0041")
+                    Dim 被保険者数 As Decimal = reader("tb2_J0041")
                     ' The rate is rounded to 4 decimal places before use. The stored J3044xx is
                     ' then the exact factor used in the three products below.
-                    Dim 決定率 As Decimal = _common.Round(dc1("tb2_J0044"), 4, 0) ' 決定率は 小数点以下4桁
-                    Dim 給付費計金額 As Decimal = dc1("tb2_J0341")
-                    Dim 再掲居宅サービス給付費計金額 As Decimal = dc1("tb2_J0641")
+                    Dim 決定率 As Decimal = _common.Round(reader("tb2_J0044"), 4, 0) ' 決定率は 小数点以下4桁
+                    Dim 給付費計金額 As Decimal = reader("tb2_J0341")
+                    Dim 再掲居宅サービス給付費計金額 As Decimal = reader("tb2_J0641")
 
                     SQL = "UPDATE JISY07012 SET "
-                    SQL += " NENDO = " & " '" & dc1("tb1_NENDO") & "'" '年度
-                    SQL += ",TCD =  " & dc1("tb1_TCD")
-                    SQL += ",HCD =  " & dc1("tb1_HCD")
-                    SQL += ",DIV =  " & dc1("tb1_DIV")
-                    SQL += ",CHKKEY = " & " '" & dc1("tb1_CHKKEY").ToString.Replace("'", "''") & "'" '項目名称
+                    SQL += " NENDO = " & " '" & reader("tb1_NENDO") & "'" '年度
+                    SQL += ",TCD =  " & reader("tb1_TCD")
+                    SQL += ",HCD =  " & reader("tb1_HCD")
+                    SQL += ",DIV =  " & reader("tb1_DIV")
+                    SQL += ",CHKKEY = " & " '" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'" '項目名称
 
                     ' A DIV of 3 formats as "03", so "J3001" becomes J300103 and "J3345" becomes
                     ' J334503.
-                    Dim ss As Integer = dc1("tb2_DIV")
-                    SQL += ",J3001" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0001")).Replace("'", "''") & "'" '保険者区分
-                    SQL += ",J3002" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0002")).Replace("'", "''") & "'" '保険者コード
-                    SQL += ",J3003" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0003")).Replace("'", "''") & "'" '保険者名
-                    SQL += ",J3004" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0004")).Replace("'", "''") & "'" '会計区分
-                    SQL += ",J3040" & ss.ToString("d2") & "='" & Convert.ToString(dc1("tb2_J0040")).Replace("'", "''") & "'" '保険者種類
+                    Dim ss As Integer = reader("tb2_DIV")
+                    SQL += ",J3001" & ss.ToString("d2") & "='" & Convert.ToString(reader("tb2_J0001")).Replace("'", "''") & "'" '保険者区分
+                    SQL += ",J3002" & ss.ToString("d2") & "='" & Convert.ToString(reader("tb2_J0002")).Replace("'", "''") & "'" '保険者コード
+                    SQL += ",J3003" & ss.ToString("d2") & "='" & Convert.ToString(reader("tb2_J0003")).Replace("'", "''") & "'" '保険者名
+                    SQL += ",J3004" & ss.ToString("d2") & "='" & Convert.ToString(reader("tb2_J0004")).Replace("'", "''") & "'" '会計区分
+                    SQL += ",J3040" & ss.ToString("d2") & "='" & Convert.ToString(reader("tb2_J0040")).Replace("'", "''") & "'" '保険者種類
 
                     SQL += ",J3041" & ss.ToString("d2") & "=" & 被保険者数 ' J0041:被保険者数
                     SQL += ",J3044" & ss.ToString("d2") & "=" & 決定率 ' J0044:　均等割決定率
@@ -419,7 +419,7 @@ Partial Public Class ClsKousinJ
 
                     ' Each UPDATE targets a single row through PKSEQ, which comes from the reader
                     ' row currently being processed.
-                    SQL += " where PKSEQ = " & dc1("tb1_PKSEQ") & ";"
+                    SQL += " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(SQL)
 
@@ -432,8 +432,8 @@ Partial Public Class ClsKousinJ
         Catch ue As Exception
             Throw New Exception("J060111更33 " & ue.Message, ue)
         Finally
-            If dc1 IsNot Nothing Then
-                dc1.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
         End Try
     End Function

@@ -7,7 +7,7 @@ Partial Public Class ClsKousinJ
     ''' matching source row with its net amount. Returns True or throws; it never returns False.
     ''' </summary>
     Public Function J06022更31(ByVal gikbn1 As Integer) As Boolean
-        Dim dw As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
 
         Dim mReturn2 As Boolean = False
 
@@ -38,10 +38,10 @@ Partial Public Class ClsKousinJ
         ' at DIV + 18.
         sql = sql & "  where tb1.NENDO = " & " " & "'" & FiscalYear & "'" & " " & " and " & " " & "tb1.TCD = " & " " & PrefectureNumber.ToString & " " & " and " & " " & "((tb1.HCD = " & " " & InsurerNumber.ToString & " " & " and " & " " & " " & gikbn1.ToString & " = 0) or ( (select SEL from 保険者マスタ where " & " TCD = tb1.TCD " & " and " & " HCD = tb1.HCD) " & " = 1 " & " and " & " " & " " & gikbn1.ToString & "= 1)) " & " and " & " tb1.J0010<>'' " & " and " & " tb1.HCD between 300 and 887 " & " and " & " tb1.DIV between 01 and 18 " & " and " & " (tb1.J0011<>0 " & " or " & " ( (select J0011 from JISY08F211 where " & " NENDO = tb1.NENDO " & " and " & " TCD = tb1.TCD " & " and " & " HCD = tb1.HCD " & " and " & " DIV = tb1.DIV+18) " & "<>0)) "
         Try
-            dw = _database.ExecuteSql2(sql)
+            reader = _database.ExecuteSql2(sql)
 
-            If dw.HasRows Then
-                Do While dw.Read
+            If reader.HasRows Then
+                Do While reader.Read
 
                     Dim sqlout As String
                     sqlout = "insert into JISY07WK("
@@ -62,30 +62,30 @@ Partial Public Class ClsKousinJ
                     sqlout = sqlout & " ,J0045"
                     sqlout = sqlout & ")"
                     sqlout = sqlout & " values("
-                    sqlout += " '" & dw("tb1_NENDO") & "'"
+                    sqlout += " '" & reader("tb1_NENDO") & "'"
                     ' A null TUKI stays null instead of becoming an empty string.
-                    sqlout += "," & IIf(IsDBNull(dw("tb1_TUKI")), "null", "'" & dw("tb1_TUKI") & "'")
-                    sqlout += "," & dw("tb1_TCD").ToString
-                    sqlout += "," & dw("tb1_HCD").ToString
-                    sqlout += ",'" & dw("tb1_DIV") & "'"
+                    sqlout += "," & IIf(IsDBNull(reader("tb1_TUKI")), "null", "'" & reader("tb1_TUKI") & "'")
+                    sqlout += "," & reader("tb1_TCD").ToString
+                    sqlout += "," & reader("tb1_HCD").ToString
+                    sqlout += ",'" & reader("tb1_DIV") & "'"
                     ' Single quotes are doubled so text containing an apostrophe still forms one
                     ' SQL literal.
-                    sqlout += ",'" & Replace(dw("tb1_CHKKEY") & "", "'", "''") & "'"
-                    sqlout += ",'" & Replace(dw("tb1_J0001") & "", "'", "''") & "'"
-                    sqlout += ",'" & Replace(dw("tb1_J0002") & "", "'", "''") & "'"
-                    sqlout += ",'" & Replace(dw("tb1_J0003") & "", "'", "''") & "'"
-                    sqlout += ",'" & Replace(dw("tb1_J0004") & "", "'", "''") & "'"
-                    sqlout += ",'" & Replace(dw("tb1_J0010") & "", "'", "''") & "'"
+                    sqlout += ",'" & Replace(reader("tb1_CHKKEY") & "", "'", "''") & "'"
+                    sqlout += ",'" & Replace(reader("tb1_J0001") & "", "'", "''") & "'"
+                    sqlout += ",'" & Replace(reader("tb1_J0002") & "", "'", "''") & "'"
+                    sqlout += ",'" & Replace(reader("tb1_J0003") & "", "'", "''") & "'"
+                    sqlout += ",'" & Replace(reader("tb1_J0004") & "", "'", "''") & "'"
+                    sqlout += ",'" & Replace(reader("tb1_J0010") & "", "'", "''") & "'"
                     ' J0040 is this row's J0011 − J0014 plus the same difference from the partner
                     ' row at DIV + 18. For example, 500 − 120 with a partner difference of 80
                     ' gives 460. The + 0 makes the Refer2 result numeric, so + adds instead of
                     ' joining text.
-                    sqlout += "," & (dw("tb1_J0011") - dw("tb1_J0014") + Refer2("JISY08F211", "J0011-J0014", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dw("tb1_TCD") & " And " & "HCD" & " = " & dw("tb1_HCD") & " And " & "DIV" & " = " & (dw("tb1_DIV") + 18), "") + 0)
+                    sqlout += "," & (reader("tb1_J0011") - reader("tb1_J0014") + Refer2("JISY08F211", "J0011-J0014", "NENDO = '" & reader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader("tb1_TCD") & " And " & "HCD" & " = " & reader("tb1_HCD") & " And " & "DIV" & " = " & (reader("tb1_DIV") + 18), "") + 0)
                     ' J0041 and J0044 always start at 0 in the work table.
                     sqlout += ",0"
                     ' J0045 holds J0017 turned into a number by + 0 and then written as quoted
                     ' text.
-                    sqlout += ",'" & (dw("tb1_J0017") + 0) & "'"
+                    sqlout += ",'" & (reader("tb1_J0017") + 0) & "'"
                     sqlout += ",0"
                     sqlout += ");"
 
@@ -103,8 +103,8 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06022更31 " + ex.Message, ex)
         Finally
             ' The reader is released whether the loop finishes or throws.
-            If dw IsNot Nothing Then
-                dw.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
         End Try
 
@@ -116,7 +116,7 @@ Partial Public Class ClsKousinJ
     ''' throws.
     ''' </summary>
     Public Function J06022更32(ByVal gikbn1 As Integer) As Boolean
-        Dim dw As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
 
         Dim mReturn3 As Boolean = False
 
@@ -190,20 +190,20 @@ Partial Public Class ClsKousinJ
         ' entries.
         sql = sql & "  where tb1.NENDO = " & " " & "'" & FiscalYear & "'" & " " & " and " & " " & "tb1.TCD = " & " " & PrefectureNumber.ToString & " " & " and " & " " & "((tb1.HCD = " & " " & InsurerNumber.ToString & " " & " and " & " " & " " & gikbn1.ToString & " = 0) or ( (select SEL from 保険者マスタ where " & " TCD = tb1.TCD " & " and " & " HCD = tb1.HCD) " & " = 1 " & " and " & " " & " " & gikbn1.ToString & "= 1)) " & " and " & " tb1.DIV = 01 "
         Try
-            dw = _database.ExecuteSql2(sql)
+            reader = _database.ExecuteSql2(sql)
 
-            If dw.HasRows Then
-                Do While dw.Read
+            If reader.HasRows Then
+                Do While reader.Read
 
                     Dim sqlout As String
                     sqlout = "UPDATE JISY07022 SET "
                     ' The key columns are written back with the values just read, so only the J3…
                     ' columns change.
-                    sqlout += " NENDO =  " & "'" & dw("tb1_NENDO") & "'"
-                    sqlout += ",TCD =  " & dw("tb1_TCD")
-                    sqlout += ",HCD =  " & dw("tb1_HCD")
-                    sqlout += ",DIV =  " & dw("tb1_DIV")
-                    sqlout += ",CHKKEY =  " & "'" & Replace(dw("tb1_CHKKEY") & "", "'", "''") & "'"
+                    sqlout += " NENDO =  " & "'" & reader("tb1_NENDO") & "'"
+                    sqlout += ",TCD =  " & reader("tb1_TCD")
+                    sqlout += ",HCD =  " & reader("tb1_HCD")
+                    sqlout += ",DIV =  " & reader("tb1_DIV")
+                    sqlout += ",CHKKEY =  " & "'" & Replace(reader("tb1_CHKKEY") & "", "'", "''") & "'"
                     ' The J3001xx–J3040xx columns are set to empty text, and the J3041xx–J3045xx
                     ' columns to 0.
                     sqlout += ",J300101 =  " & "''"
@@ -263,7 +263,7 @@ Partial Public Class ClsKousinJ
                     sqlout += ",J304506 =  " & 0
                     sqlout += ",J304507 =  " & 0
                     ' Each update targets one row by its PKSEQ.
-                    sqlout += " where PKSEQ = " & dw("tb1_PKSEQ") & ";"
+                    sqlout += " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(sqlout)
                 Loop
@@ -275,8 +275,8 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06022更32 " + ex.Message, ex)
         Finally
             ' The reader is released whether the loop finishes or throws.
-            If dw IsNot Nothing Then
-                dw.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
         End Try
 

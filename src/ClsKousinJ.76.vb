@@ -13,7 +13,7 @@ Partial Public Class ClsKousinJ
     ''' </summary>
     Function J06004更21(ByVal gikbn1 As Integer) As Boolean
         Dim sql As String
-        Dim rr1 As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         '高額該当者
         Call _database.ExecuteSql("Delete From JISY07WK")
 
@@ -64,9 +64,9 @@ Partial Public Class ClsKousinJ
 
         Try
 
-            rr1 = _database.ExecuteSql2(sql)
-            If rr1.HasRows = True Then
-                While rr1.Read = True
+            reader = _database.ExecuteSql2(sql)
+            If reader.HasRows = True Then
+                While reader.Read = True
 
                     sql = "insert into JISY07WK("
                     sql &= "  NENDO"
@@ -87,35 +87,35 @@ Partial Public Class ClsKousinJ
                     sql &= ")"
                     sql &= " values("
 
-                    sql &= " " & SqlQuote(rr1("tb1_NENDO"))
+                    sql &= " " & SqlQuote(reader("tb1_NENDO"))
                     ' A null TUKI is written as SQL null; every other column is always quoted.
-                    sql &= "," & IIf(IsDBNull(rr1("tb1_TUKI")) = True, "null", SqlQuote(rr1("tb1_TUKI")))
+                    sql &= "," & IIf(IsDBNull(reader("tb1_TUKI")) = True, "null", SqlQuote(reader("tb1_TUKI")))
 
                     ' TCD, HCD and DIV are written unquoted as numbers.
-                    sql &= "," & rr1("tb1_TCD").ToString
-                    sql &= "," & rr1("tb1_HCD").ToString
-                    sql &= "," & rr1("tb1_DIV").ToString
-                    sql &= "," & SqlQuote(rr1("tb1_CHKKEY"))
-                    sql &= "," & SqlQuote(rr1("tb1_J0001"))
-                    sql &= "," & SqlQuote(rr1("tb1_J0002"))
-                    sql &= "," & SqlQuote(rr1("tb1_J0003"))
-                    sql &= "," & SqlQuote(rr1("tb1_J0004"))
+                    sql &= "," & reader("tb1_TCD").ToString
+                    sql &= "," & reader("tb1_HCD").ToString
+                    sql &= "," & reader("tb1_DIV").ToString
+                    sql &= "," & SqlQuote(reader("tb1_CHKKEY"))
+                    sql &= "," & SqlQuote(reader("tb1_J0001"))
+                    sql &= "," & SqlQuote(reader("tb1_J0002"))
+                    sql &= "," & SqlQuote(reader("tb1_J0003"))
+                    sql &= "," & SqlQuote(reader("tb1_J0004"))
 
-                    sql &= "," & SqlQuote(rr1("tb1_J0010"))
+                    sql &= "," & SqlQuote(reader("tb1_J0010"))
 
                     ' J0041 is the net J0011 - J0014 of this row plus that of its DIV + 18
                     ' partner. For example, 500 - 120 on this row plus 300 - 80 on the partner
                     ' gives 600. In the criteria, + binds tighter than &, so the partner DIV is a
                     ' numeric sum, for example 3 gives 21.
-                    sql &= "," & (rr1("tb1_J0011") - rr1("tb1_J0014") + Refer2("JISY08F21E", "J0011-J0014", "NENDO = " & SqlQuote(rr1("tb1_NENDO")) & " And " & "TCD" & " = " & rr1("tb1_TCD") & " And " & "HCD" & " = " & rr1("tb1_HCD") & " And " & "DIV" & " = " & rr1("tb1_DIV") + 18, "")).ToString
+                    sql &= "," & (reader("tb1_J0011") - reader("tb1_J0014") + Refer2("JISY08F21E", "J0011-J0014", "NENDO = " & SqlQuote(reader("tb1_NENDO")) & " And " & "TCD" & " = " & reader("tb1_TCD") & " And " & "HCD" & " = " & reader("tb1_HCD") & " And " & "DIV" & " = " & reader("tb1_DIV") + 18, "")).ToString
                     ' J0042 and J0045 always start at 0. J0044 copies J0017 unchanged.
                     sql &= ",0"
-                    sql &= "," & rr1("tb1_J0017").ToString
+                    sql &= "," & reader("tb1_J0017").ToString
                     sql &= ",0"
                     sql &= ");"
 
 
-                    ' Issued while rr1 is still open and reading, so the connection behind
+                    ' Issued while reader is still open and reading, so the connection behind
                     ' _database must allow a command during an open reader.
                     Call _database.ExecuteSql(sql)
 
@@ -130,8 +130,8 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06004更21 " + ex.Message, ex)
         Finally
             ' Disposes the reader whether the loop finished or threw.
-            If Not rr1 Is Nothing Then
-                rr1.Dispose()
+            If Not reader Is Nothing Then
+                reader.Dispose()
             End If
         End Try
 
@@ -143,7 +143,7 @@ Partial Public Class ClsKousinJ
     ''' </summary>
     Function J06004更22(ByVal gikbn1 As Integer) As Boolean
         Dim sql As String
-        Dim rr1 As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
 
         '該当なしの場合
         sql = "select "
@@ -301,9 +301,9 @@ Partial Public Class ClsKousinJ
 
         Try
 
-            rr1 = _database.ExecuteSql2(sql)
-            If rr1.HasRows = True Then
-                While rr1.Read = True
+            reader = _database.ExecuteSql2(sql)
+            If reader.HasRows = True Then
+                While reader.Read = True
 
                     ' Updates one row per PKSEQ, so the clearing is not atomic: a failure part way
                     ' leaves earlier rows already cleared.
@@ -436,7 +436,7 @@ Partial Public Class ClsKousinJ
                     sql &= ",J204514 =  " & 0
                     sql &= ",J204515 =  " & 0
                     ' PKSEQ is concatenated unquoted, so it is treated as numeric.
-                    sql += " where PKSEQ = " & rr1("tb1_PKSEQ") & ";"
+                    sql += " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
 
                     Call _database.ExecuteSql(sql)
 
@@ -447,8 +447,8 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06004更22 " + ex.Message, ex)
         Finally
-            If Not rr1 Is Nothing Then
-                rr1.Dispose()
+            If Not reader Is Nothing Then
+                reader.Dispose()
             End If
         End Try
 

@@ -10,7 +10,7 @@ Partial Public Class ClsKousinJ
     ''' J4040 become empty strings. Amount columns J4041, J4044 and J4045 become 0.
     ''' </summary>
     Public Function J06005更42(ByVal gikbn1 As Integer) As Boolean
-        Dim da As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim result As Boolean = False
         Dim strSQL As String
         Dim strSQL2 As String
@@ -109,11 +109,11 @@ Partial Public Class ClsKousinJ
             & "  and   " & gikbn1.ToString & "= 1)) "
 
         Try
-            da = _database.ExecuteSql2(strSQL)
+            reader = _database.ExecuteSql2(strSQL)
 
             ' If no rows match, nothing is written and the method still returns True.
-            If da.HasRows = True Then
-                While da.Read = True
+            If reader.HasRows = True Then
+                While reader.Read = True
                     strSQL2 = "UPDATE JISY07002A SET "
                     strSQL2 = strSQL2 + " J400101 = ''"
                     strSQL2 = strSQL2 + ",J400102 = ''"
@@ -197,7 +197,7 @@ Partial Public Class ClsKousinJ
 
 
                     ' Each selected row is updated individually by its PKSEQ.
-                    strSQL2 = strSQL2 & " where PKSEQ = " & da.Item("tb1_PKSEQ") & ";"
+                    strSQL2 = strSQL2 & " where PKSEQ = " & reader.Item("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(strSQL2)
                 End While
             End If
@@ -207,10 +207,10 @@ Partial Public Class ClsKousinJ
             ' prefixed to the message, and the original exception is kept as InnerException.
             Throw New Exception("J06005更42 " & oExcept.Message, oExcept)
         Finally
-            If da IsNot Nothing Then
-                da.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
-            da = Nothing
+            reader = Nothing
         End Try
 
         Return result
@@ -225,7 +225,7 @@ Partial Public Class ClsKousinJ
     ''' staging row keep their earlier values, so running J06005更42 first leaves them blank.
     ''' </summary>
     Public Function J06005更43(gikbn1 As Integer) As Boolean
-        Dim da As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim result As Boolean = False
         Dim strSQL As String
         Dim strSQL2 As String
@@ -336,41 +336,41 @@ Partial Public Class ClsKousinJ
             & " and  tb1.NENDO = tb2.NENDO  and  tb1.TCD = tb2.TCD  and  tb1.HCD = tb2.HCD  and  tb2.DIV <= 9"
 
         Try
-            da = _database.ExecuteSql2(strSQL)
+            reader = _database.ExecuteSql2(strSQL)
 
-            If da.HasRows = True Then
-                While da.Read = True
+            If reader.HasRows = True Then
+                While reader.Read = True
                     ' DIV picks the column slot. It is formatted as two digits, so DIV 3 writes
                     ' J400103, J400203 and so on. The slots in this table run from 01 to 09, and
                     ' the filter keeps DIV at or below 9.
-                    Dim div As Integer = CInt(da.Item("tb2_DIV"))
+                    Dim div As Integer = CInt(reader.Item("tb2_DIV"))
 
                     strSQL2 = "UPDATE JISY07002A SET "
 
                     ' Single quotes in staging text are doubled, so O'Neil is written as
                     ' 'O''Neil'. A null staging value becomes an empty string through
                     ' Convert.ToString.
-                    strSQL2 = strSQL2 + " J4001" + div.ToString("d2") + "=" & "'" & Convert.ToString(da.Item("tb2_J0001")).Replace("'", "''") & "'"
-                    strSQL2 = strSQL2 + ",J4002" + div.ToString("d2") + "=" & "'" & Convert.ToString(da.Item("tb2_J0002")).Replace("'", "''") & "'"
-                    strSQL2 = strSQL2 + ",J4003" + div.ToString("d2") + "=" & "'" & Convert.ToString(da.Item("tb2_J0003")).Replace("'", "''") & "'"
-                    strSQL2 = strSQL2 + ",J4004" + div.ToString("d2") + "=" & "'" & Convert.ToString(da.Item("tb2_J0004")).Replace("'", "''") & "'"
+                    strSQL2 = strSQL2 + " J4001" + div.ToString("d2") + "=" & "'" & Convert.ToString(reader.Item("tb2_J0001")).Replace("'", "''") & "'"
+                    strSQL2 = strSQL2 + ",J4002" + div.ToString("d2") + "=" & "'" & Convert.ToString(reader.Item("tb2_J0002")).Replace("'", "''") & "'"
+                    strSQL2 = strSQL2 + ",J4003" + div.ToString("d2") + "=" & "'" & Convert.ToString(reader.Item("tb2_J0003")).Replace("'", "''") & "'"
+                    strSQL2 = strSQL2 + ",J4004" + div.ToString("d2") + "=" & "'" & Convert.ToString(reader.Item("tb2_J0004")).Replace("'", "''") & "'"
 
-                    strSQL2 = strSQL2 + ",J4040" + div.ToString("d2") + "=" & "'" & Convert.ToString(da.Item("tb2_J0040")).Replace("'", "''") & "'"
+                    strSQL2 = strSQL2 + ",J4040" + div.ToString("d2") + "=" & "'" & Convert.ToString(reader.Item("tb2_J0040")).Replace("'", "''") & "'"
 
                     ' J0041 and J0044 are written without quotes. They must therefore hold numeric
                     ' values that form valid SQL literals.
-                    strSQL2 = strSQL2 + ",J4041" + div.ToString("d2") + "=" & da.Item("tb2_J0041")
-                    strSQL2 = strSQL2 + ",J4044" + div.ToString("d2") + "=" & da.Item("tb2_J0044")
+                    strSQL2 = strSQL2 + ",J4041" + div.ToString("d2") + "=" & reader.Item("tb2_J0041")
+                    strSQL2 = strSQL2 + ",J4044" + div.ToString("d2") + "=" & reader.Item("tb2_J0044")
 
                     ' J4045 is the product of J0041 and J0044, rounded by _common.Round to 0
                     ' decimal places. The format prints it with no grouping and no decimals, and
                     ' always at least one digit. For example, 120 times 1.5 is written as 180, and
                     ' a zero product as 0.
-                    strSQL2 = strSQL2 + ",J4045" + div.ToString("d2") + "=" & String.Format("{0:###########0}", _common.Round(CDec(da.Item("tb2_J0041") * da.Item("tb2_J0044")), 0, 1))
+                    strSQL2 = strSQL2 + ",J4045" + div.ToString("d2") + "=" & String.Format("{0:###########0}", _common.Round(CDec(reader.Item("tb2_J0041") * reader.Item("tb2_J0044")), 0, 1))
 
                     ' Each joined row issues its own UPDATE keyed by PKSEQ. A target row matched
                     ' by several staging rows is therefore updated once per row.
-                    strSQL2 = strSQL2 & " where PKSEQ = " & da.Item("tb1_PKSEQ") & ";"
+                    strSQL2 = strSQL2 & " where PKSEQ = " & reader.Item("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(strSQL2)
                 End While
             End If
@@ -378,10 +378,10 @@ Partial Public Class ClsKousinJ
         Catch oExcept As Exception
             Throw New Exception("J06005更43 " & oExcept.Message, oExcept)
         Finally
-            If da IsNot Nothing Then
-                da.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
-            da = Nothing
+            reader = Nothing
         End Try
 
         Return result

@@ -8,7 +8,7 @@ Partial Public Class ClsKousinJ
     '   戻値：True:正常 False:異常
     Function J060112更ST() As Boolean
 
-        Dim MT As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim rtn As Boolean = False
 
         Dim sSql As String
@@ -55,19 +55,19 @@ Partial Public Class ClsKousinJ
 
         Try
 
-            MT = _database.ExecuteSql2(sSql)
+            reader = _database.ExecuteSql2(sSql)
 
-            If MT.HasRows Then
+            If reader.HasRows Then
 
-                While MT.Read
+                While reader.Read
 
                     ' A change of TCD or HCD restarts numbering at 1. The first row always starts
                     ' a group here because HCD is at least 300 when J060122更21 fills the table.
-                    If wTCD <> MT("tb1_TCD") Or
-                        wHCD <> MT("tb1_HCD") Then
+                    If wTCD <> reader("tb1_TCD") Or
+                        wHCD <> reader("tb1_HCD") Then
 
-                        wTCD = MT("tb1_TCD")
-                        wHCD = MT("tb1_HCD")
+                        wTCD = reader("tb1_TCD")
+                        wHCD = reader("tb1_HCD")
                         wDIV = 1
 
                     Else
@@ -78,7 +78,7 @@ Partial Public Class ClsKousinJ
                     sSql2 += " DIV =  " & wDIV
                     ' CHKKEY picks the row to renumber. Quotes are doubled so the key stays one
                     ' literal.
-                    sSql2 += " where CHKKEY ='" & Replace(MT("tb1_CHKKEY") & "", "'", "''") & "';"
+                    sSql2 += " where CHKKEY ='" & Replace(reader("tb1_CHKKEY") & "", "'", "''") & "';"
 
                     _database.ExecuteSql(sSql2)
 
@@ -92,7 +92,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J060112更ST " & ex.Message, ex)
         Finally
-            If MT IsNot Nothing Then MT.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
 
         Return rtn
@@ -106,7 +106,7 @@ Partial Public Class ClsKousinJ
     '   戻値：True:正常 False:異常
     Function J060122更21(ByVal gikbn1 As Integer) As Boolean
 
-        Dim MT As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim rtn As Boolean = False
         Dim sSql As String
         Dim sSql2 As String
@@ -165,11 +165,11 @@ Partial Public Class ClsKousinJ
 
         Try
 
-            MT = _database.ExecuteSql2(sSql)
+            reader = _database.ExecuteSql2(sSql)
 
-            If MT.HasRows Then
+            If reader.HasRows Then
 
-                While MT.Read
+                While reader.Read
 
                     ' The value list must follow this column order. J0040 gets J0010, J0041 gets
                     ' medical care (KBN 7224), J0044 gets J0017, J0341 gets hospital living (7225)
@@ -204,72 +204,72 @@ Partial Public Class ClsKousinJ
 
                     sSql2 += ")"
                     sSql2 += " values("
-                    sSql2 += " '" & MT("tb1_NENDO") & "'"
+                    sSql2 += " '" & reader("tb1_NENDO") & "'"
 
                     ' A missing TUKI is written as SQL null, not as an empty string.
-                    sSql2 += "," & IIf(IsDBNull(MT("tb1_TUKI")), "null", "'" & MT("tb1_TUKI") & "'")
-                    sSql2 += "," & MT("tb1_TCD").ToString
-                    sSql2 += "," & MT("tb1_HCD").ToString
+                    sSql2 += "," & IIf(IsDBNull(reader("tb1_TUKI")), "null", "'" & reader("tb1_TUKI") & "'")
+                    sSql2 += "," & reader("tb1_TCD").ToString
+                    sSql2 += "," & reader("tb1_HCD").ToString
 
                     ' DIV keeps the source value here. J060112更ST later overwrites it with a
                     ' sequence within each insurer.
-                    sSql2 += ",'" & MT("tb1_DIV") & "'"
+                    sSql2 += ",'" & reader("tb1_DIV") & "'"
 
-                    sSql2 += ",'" & Replace(MT("tb1_CHKKEY") & "", "'", "''") & "'"
+                    sSql2 += ",'" & Replace(reader("tb1_CHKKEY") & "", "'", "''") & "'"
 
-                    sSql2 += ",'" & Replace(MT("tb1_J0001") & "", "'", "''") & "'"
-                    sSql2 += ",'" & Replace(MT("tb1_J0002") & "", "'", "''") & "'"
-                    sSql2 += ",'" & Replace(MT("tb1_J0003") & "", "'", "''") & "'"
-                    sSql2 += ",'" & Replace(MT("tb1_J0004") & "", "'", "''") & "'"
-                    sSql2 += ",'" & Replace(MT("tb1_J0010") & "", "'", "''") & "'"
+                    sSql2 += ",'" & Replace(reader("tb1_J0001") & "", "'", "''") & "'"
+                    sSql2 += ",'" & Replace(reader("tb1_J0002") & "", "'", "''") & "'"
+                    sSql2 += ",'" & Replace(reader("tb1_J0003") & "", "'", "''") & "'"
+                    sSql2 += ",'" & Replace(reader("tb1_J0004") & "", "'", "''") & "'"
+                    sSql2 += ",'" & Replace(reader("tb1_J0010") & "", "'", "''") & "'"
 
                     '◆療養の給付
                     sSql2 += "," & Refer2("JISY08KF721", "J0011-J0014",
-                    "NENDO = " & "'" & MT("tb1_NENDO") & "'" & " And " &
-                    "TCD" & " = " & MT("tb1_TCD") & " And " &
-                    "HCD" & " = " & MT("tb1_HCD") & " And " &
-                    "DIV" & " = " & MT("tb1_DIV") & " And " &
+                    "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " &
+                    "TCD" & " = " & reader("tb1_TCD") & " And " &
+                    "HCD" & " = " & reader("tb1_HCD") & " And " &
+                    "DIV" & " = " & reader("tb1_DIV") & " And " &
                     "KBN" & " = " & "'7224'", "") +
                     Refer2("JISY08KF721", "J0011-J0014",
-                    "NENDO = " & "'" & MT("tb1_NENDO") & "'" & " And " &
-                    "TCD" & " = " & MT("tb1_TCD") & " And " &
-                    "HCD" & " = " & MT("tb1_HCD") & " And " &
-                    "DIV" & " = " & MT("tb1_DIV") + 18 & " And " &
+                    "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " &
+                    "TCD" & " = " & reader("tb1_TCD") & " And " &
+                    "HCD" & " = " & reader("tb1_HCD") & " And " &
+                    "DIV" & " = " & reader("tb1_DIV") + 18 & " And " &
                     "KBN" & " = " & "'7224'", "") + 0
 
                     sSql2 += ",0"
                     '◆入院時食事療養費
-                    sSql2 += ",'" & MT("tb1_J0017") + 0 & "'"
+                    sSql2 += ",'" & reader("tb1_J0017") + 0 & "'"
 
                     sSql2 += ",0"
                     '◆入院時生活療養費
                     sSql2 += "," & Refer2("JISY08KF721", "J0011-J0014",
-                    "NENDO = " & "'" & MT("tb1_NENDO") & "'" & " And " &
-                    "TCD" & " = " & MT("tb1_TCD") & " And " &
-                    "HCD" & " = " & MT("tb1_HCD") & " And " &
-                    "DIV" & " = " & MT("tb1_DIV") & " And " &
+                    "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " &
+                    "TCD" & " = " & reader("tb1_TCD") & " And " &
+                    "HCD" & " = " & reader("tb1_HCD") & " And " &
+                    "DIV" & " = " & reader("tb1_DIV") & " And " &
                     "KBN" & " = " & "'7225'", "") +
                     Refer2("JISY08KF721", "J0011-J0014",
-                    "NENDO = " & "'" & MT("tb1_NENDO") & "'" & " And " &
-                    "TCD" & " = " & MT("tb1_TCD") & " And " &
-                    "HCD" & " = " & MT("tb1_HCD") & " And " &
-                    "DIV" & " = " & MT("tb1_DIV") + 18 & " And " &
+                    "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " &
+                    "TCD" & " = " & reader("tb1_TCD") & " And " &
+                    "HCD" & " = " & reader("tb1_HCD") & " And " &
+                    "DIV" & " = " & reader("tb1_DIV") + 18 & " And " &
                     "KBN" & " = " & "'7225'", "") + 0
 
                     sSql2 += ",0"
 
                     '◆訪問看護療養費
                     sSql2 += "," & Refer2("JISY08KF721", "J0011-J0014",
-                    "NENDO = " & "'" & MT("tb1_NENDO") & "'" & " And " &
-                    "TCD" & " = " & MT("tb1_TCD") & " And " &
-                    "HCD" & " = " & MT("tb1_HCD") & " And " &
-                    "DIV" & " = " & MT("tb1_DIV") & " And " &
+                    "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " &
+                    "TCD" & " = " & reader("tb1_TCD") & " And " &
+                    "HCD" & " = " & reader("tb1_HCD") & " And " &
+                    "DIV" & " = " & reader("tb1_DIV") & " And " &
                     "KBN" & " = " & "'7226'", "") +
                     Refer2("JISY08KF721", "J0011-J0014",
-                    "NENDO = " & "'" & MT("tb1_NENDO") & "'" & " And " &
-                    "TCD" & " = " & MT("tb1_TCD") & " And " &
-                    "HCD" & " = " & MT("tb1_HCD") & " And " &
-                    "DIV" & " = " & MT("tb1_DIV") + 18 & " And " &
+                    "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " &
+                    "TCD" & " = " & reader("tb1_TCD") & " And " &
+                    "HCD" & " = " & reader("tb1_HCD") & " And " &
+                    "DIV" & " = " & reader("tb1_DIV") + 18 & " And " &
                     "KBN" & " = " & "'7226'", "") + 0
 
                     ' The sort key is J0011 − J0014 of this row plus the same difference from the
@@ -278,12 +278,12 @@ Partial Public Class ClsKousinJ
                     sSql2 += ",0"
 
                     '◆療養の給付、入院時食事療養費、訪問看護療養費
-                    sSql2 += "," & (MT("tb1_J0011") - MT("tb1_J0014") +
+                    sSql2 += "," & (reader("tb1_J0011") - reader("tb1_J0014") +
                                     Refer2("JISY08F21C", "J0011-J0014",
-                    "NENDO = " & "'" & MT("tb1_NENDO") & "'" & " And " &
-                    "TCD" & " = " & MT("tb1_TCD") & " And " &
-                    "HCD" & " = " & MT("tb1_HCD") & " And " &
-                    "DIV" & " = " & MT("tb1_DIV") + 18, "") + 0)
+                    "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " &
+                    "TCD" & " = " & reader("tb1_TCD") & " And " &
+                    "HCD" & " = " & reader("tb1_HCD") & " And " &
+                    "DIV" & " = " & reader("tb1_DIV") + 18, "") + 0)
 
                     sSql2 += ");"
 
@@ -299,7 +299,7 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J060122更21 " & ex.Message, ex)
         Finally
-            If MT IsNot Nothing Then MT.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
 
         Return rtn

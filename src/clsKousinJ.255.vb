@@ -8,7 +8,7 @@ Partial Public Class ClsKousinJ
     Function J06021更CL2(ByVal gikbn1 As Integer) As Boolean
 
         ' Matching rows are updated one at a time by PKSEQ while this reader is still open.
-        Dim dm1 As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         J06021更CL2 = False
         Dim strSQL As String
         strSQL = "select "
@@ -151,16 +151,16 @@ Partial Public Class ClsKousinJ
         strSQL = strSQL & " " & " and  tb1.DIV = 00 "
 
         Try
-            dm1 = _database.ExecuteSql2(strSQL)
-            If dm1.HasRows = True Then
-                While dm1.Read = True
+            reader = _database.ExecuteSql2(strSQL)
+            If reader.HasRows = True Then
+                While reader.Read = True
                     Dim strsql2 As String
                     strsql2 = "UPDATE JISY07022 SET "
-                    strsql2 += " NENDO =  '" & SqlText(dm1("tb1_NENDO")) & "'"
-                    strsql2 += "," & "TCD =  " & dm1("tb1_TCD")
-                    strsql2 += "," & "HCD =  " & dm1("tb1_HCD")
-                    strsql2 += "," & "DIV =  " & dm1("tb1_DIV")
-                    strsql2 += "," & "CHKKEY =  '" & SqlText(dm1("tb1_CHKKEY")) & "'"
+                    strsql2 += " NENDO =  '" & SqlText(reader("tb1_NENDO")) & "'"
+                    strsql2 += "," & "TCD =  " & reader("tb1_TCD")
+                    strsql2 += "," & "HCD =  " & reader("tb1_HCD")
+                    strsql2 += "," & "DIV =  " & reader("tb1_DIV")
+                    strsql2 += "," & "CHKKEY =  '" & SqlText(reader("tb1_CHKKEY")) & "'"
                     strsql2 += "," & "J300101 =  ''"
                     strsql2 += "," & "J300102 =  ''"
                     strsql2 += "," & "J300103 =  ''"
@@ -277,7 +277,7 @@ Partial Public Class ClsKousinJ
                     strsql2 += "," & "J404507 =  " & 0
                     ' The key columns above are written back with the values just read. Only the
                     ' J30 and J40 columns change, and PKSEQ alone picks the row.
-                    strsql2 += " where PKSEQ = " & dm1("tb1_PKSEQ") & ";"
+                    strsql2 += " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(strsql2)
                 End While
             End If
@@ -289,8 +289,8 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06021更CL2 " & ex.Message, ex)
         Finally
             ' The reader is disposed whether the loop finished or threw.
-            If dm1 IsNot Nothing Then
-                dm1.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
         End Try
     End Function
@@ -300,7 +300,7 @@ Partial Public Class ClsKousinJ
     ''' </summary>
     Function J06021更11(ByVal gikbn1 As Integer) As Boolean
 
-        Dim dm1 As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         J06021更11 = False
 
         ' Every row of JISY07WK is removed, whatever its prefecture, insurer or year, before the
@@ -352,9 +352,9 @@ Partial Public Class ClsKousinJ
 
         Try
             ' One INSERT is issued per source row, while the reader is still open.
-            dm1 = _database.ExecuteSql2(strSQL)
-            If dm1.HasRows = True Then
-                While dm1.Read = True
+            reader = _database.ExecuteSql2(strSQL)
+            If reader.HasRows = True Then
+                While reader.Read = True
                     Dim strsql2 As String
                     strsql2 = "insert into JISY07WK("
                     strsql2 += "" & "  NENDO"
@@ -374,30 +374,30 @@ Partial Public Class ClsKousinJ
                     strsql2 += "" & " ,J0045"
                     strsql2 += "" & ")"
                     strsql2 += "" & " values("
-                    strsql2 += "" & " '" & SqlText(dm1("tb1_NENDO")) & "'"
+                    strsql2 += "" & " '" & SqlText(reader("tb1_NENDO")) & "'"
                     ' TUKI is the only column that stays NULL when the source is NULL. Every other
                     ' value goes through SqlText and becomes an empty string.
-                    strsql2 += "" & "," & IIf(IsDBNull(dm1("tb1_TUKI")), "null", "'" & SqlText(dm1("tb1_TUKI")) & "'")
-                    strsql2 += "" & "," & dm1("tb1_TCD").ToString()
-                    strsql2 += "" & "," & dm1("tb1_HCD").ToString()
-                    strsql2 += "" & ",'" & SqlText(dm1("tb1_DIV")) & "'"
-                    strsql2 += "" & ",'" & SqlText(dm1("tb1_CHKKEY")) & "'"
-                    strsql2 += "" & ",'" & SqlText(dm1("tb1_J0001")) & "'"
-                    strsql2 += "" & ",'" & SqlText(dm1("tb1_J0002")) & "'"
-                    strsql2 += "" & ",'" & SqlText(dm1("tb1_J0003")) & "'"
-                    strsql2 += "" & ",'" & SqlText(dm1("tb1_J0004")) & "'"
+                    strsql2 += "" & "," & IIf(IsDBNull(reader("tb1_TUKI")), "null", "'" & SqlText(reader("tb1_TUKI")) & "'")
+                    strsql2 += "" & "," & reader("tb1_TCD").ToString()
+                    strsql2 += "" & "," & reader("tb1_HCD").ToString()
+                    strsql2 += "" & ",'" & SqlText(reader("tb1_DIV")) & "'"
+                    strsql2 += "" & ",'" & SqlText(reader("tb1_CHKKEY")) & "'"
+                    strsql2 += "" & ",'" & SqlText(reader("tb1_J0001")) & "'"
+                    strsql2 += "" & ",'" & SqlText(reader("tb1_J0002")) & "'"
+                    strsql2 += "" & ",'" & SqlText(reader("tb1_J0003")) & "'"
+                    strsql2 += "" & ",'" & SqlText(reader("tb1_J0004")) & "'"
                     ' J0010 moves to J0040. The filter on J0010<>'' ensures it is not empty.
-                    strsql2 += "" & ",'" & SqlText(dm1("tb1_J0010")) & "'"
+                    strsql2 += "" & ",'" & SqlText(reader("tb1_J0010")) & "'"
                     ' & binds looser than + and -, so the amount is worked out before it is
                     ' appended. J0041 is this division's J0011 minus J0014, plus the same
                     ' difference from division DIV+30. For example, 1000 - 200 on division 5 and
                     ' 300 - 50 on division 35 give 1050.
-                    strsql2 += "" & "," & dm1("tb1_J0011") - dm1("tb1_J0014") + Refer2("JISY09F11", "J0011-J0014", "NENDO = '" & SqlText(dm1("tb1_NENDO")) & "'" & " And " & "TCD" & " = " & dm1("tb1_TCD") & " And " & "HCD" & " = " & dm1("tb1_HCD") & " And " & "DIV" & " = " & dm1("tb1_DIV") + 30, "") + 0
+                    strsql2 += "" & "," & reader("tb1_J0011") - reader("tb1_J0014") + Refer2("JISY09F11", "J0011-J0014", "NENDO = '" & SqlText(reader("tb1_NENDO")) & "'" & " And " & "TCD" & " = " & reader("tb1_TCD") & " And " & "HCD" & " = " & reader("tb1_HCD") & " And " & "DIV" & " = " & reader("tb1_DIV") + 30, "") + 0
                     ' J0042 and J0045 start at 0 for every work row.
                     strsql2 += "" & ",0"
                     ' Adding 0 converts J0017 to a number before it is written as a quoted
                     ' literal.
-                    strsql2 += "" & ",'" & dm1("tb1_J0017") + 0 & "'"
+                    strsql2 += "" & ",'" & reader("tb1_J0017") + 0 & "'"
                     strsql2 += "" & ",0"
                     strsql2 += "" & ");"
                     _database.ExecuteSql(strsql2)
@@ -410,8 +410,8 @@ Partial Public Class ClsKousinJ
             ' the Try is rethrown with the method name.
             Throw New Exception("J06021更11 " & ex.Message, ex)
         Finally
-            If dm1 IsNot Nothing Then
-                dm1.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
         End Try
     End Function
