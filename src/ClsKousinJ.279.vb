@@ -10,7 +10,7 @@ Partial Public Class ClsKousinJ
     '******************************************************************************
     'J06031Z　更写　　2011.05.16
     Public Function J06031Z更21(gikbn1 As Integer) As Boolean
-        Dim o As Odbc.OdbcDataReader = Nothing
+        Dim reader As Odbc.OdbcDataReader = Nothing
         Dim strSQL As String
 
         J06031Z更21 = False
@@ -63,34 +63,34 @@ Partial Public Class ClsKousinJ
                  & " or   (select J0011 from JISY09F21B where  NENDO = tb1.NENDO  and  TCD = tb1.TCD  and  HCD = tb1.HCD  and  DIVY7 = tb1.DIV+30) <>0) "
 
         Try
-            o = _database.ExecuteSql2(strSQL)
+            reader = _database.ExecuteSql2(strSQL)
             ' With no matching rows the method still returns True and inserts nothing.
-            If o.HasRows Then
-                Do While o.Read
+            If reader.HasRows Then
+                Do While reader.Read
                     ' The count for the DIV+30 row is added to this row's own J0011-J0014. For
                     ' example, DIV 2 also reads DIV 32.
-                    Dim decTokutei As Decimal = o("tb1_J0011") - o("tb1_J0014") + Refer2("JISY08F21F", "J0011-J0014",
-                         "NENDO = " & "'" & o("tb1_NENDO") & "'" & " And " _
-                        & "TCD" & " = " & o("tb1_TCD") & " And " _
-                        & "HCD" & " = " & o("tb1_HCD") & " And " _
-                        & "DIV" & " = " & (o("tb1_DIV") + 30), "") + 0
+                    Dim decTokutei As Decimal = reader("tb1_J0011") - reader("tb1_J0014") + Refer2("JISY08F21F", "J0011-J0014",
+                         "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " _
+                        & "TCD" & " = " & reader("tb1_TCD") & " And " _
+                        & "HCD" & " = " & reader("tb1_HCD") & " And " _
+                        & "DIV" & " = " & (reader("tb1_DIV") + 30), "") + 0
 
                     Dim decJumi As Decimal = Refer2("JISY09F21B", "J0011-J0014",
-                         "NENDO = " & "'" & o("tb1_NENDO") & "'" & " And " _
-                        & "TCD" & " = " & o("tb1_TCD") & " And " _
-                        & "HCD" & " = " & o("tb1_HCD") & " And " _
-                        & "DIVY7" & " = " & o("tb1_DIV"), "") + Refer2("JISY09F21B", "J0011-J0014",
-                         "NENDO = " & "'" & o("tb1_NENDO") & "'" & " And " _
-                        & "TCD" & " = " & o("tb1_TCD") & " And " _
-                        & "HCD" & " = " & o("tb1_HCD") & " And " _
-                        & "DIVY7" & " = " & o("tb1_DIV") + 30, "") + 0
+                         "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " _
+                        & "TCD" & " = " & reader("tb1_TCD") & " And " _
+                        & "HCD" & " = " & reader("tb1_HCD") & " And " _
+                        & "DIVY7" & " = " & reader("tb1_DIV"), "") + Refer2("JISY09F21B", "J0011-J0014",
+                         "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " _
+                        & "TCD" & " = " & reader("tb1_TCD") & " And " _
+                        & "HCD" & " = " & reader("tb1_HCD") & " And " _
+                        & "DIVY7" & " = " & reader("tb1_DIV") + 30, "") + 0
 
                     Dim decTotal As Decimal = decTokutei + decJumi
-                    Dim jj As Decimal = o("tb1_J0017") + 0
+                    Dim rate As Decimal = reader("tb1_J0017") + 0
                     ' Each part is rounded on its own before the parts are added, so J0045 is the
-                    ' sum of two rounded values and can differ from rounding decTotal * jj once.
-                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * jj, 0, 1) '点数
-                    Dim dblJTensu2 As Decimal = _common.Round(decJumi * jj, 0, 1) '点数
+                    ' sum of two rounded values and can differ from rounding decTotal * rate once.
+                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * rate, 0, 1) '点数
+                    Dim dblJTensu2 As Decimal = _common.Round(decJumi * rate, 0, 1) '点数
 
                     Dim dblJTtl As Decimal = dblJTensu1 + dblJTensu2 '点数
 
@@ -114,27 +114,27 @@ Partial Public Class ClsKousinJ
                     strSQL = strSQL & ")"
 
                     strSQL = strSQL & " values("
-                    strSQL = strSQL & " '" & o("tb1_NENDO") & "'"
+                    strSQL = strSQL & " '" & reader("tb1_NENDO") & "'"
                     ' A null TUKI stays SQL null instead of becoming an empty string.
-                    strSQL = strSQL & "," & IIf(IsDBNull(o("tb1_TUKI")), "null", "'" & SqlText(o("tb1_TUKI")) & "'")
-                    strSQL = strSQL & "," & o("tb1_TCD").ToString
-                    strSQL = strSQL & "," & o("tb1_HCD").ToString
+                    strSQL = strSQL & "," & IIf(IsDBNull(reader("tb1_TUKI")), "null", "'" & SqlText(reader("tb1_TUKI")) & "'")
+                    strSQL = strSQL & "," & reader("tb1_TCD").ToString
+                    strSQL = strSQL & "," & reader("tb1_HCD").ToString
                     ' The written DIV is the source DIV plus 30. Because + binds tighter than &,
                     ' the addition happens before concatenation, so DIV 2 writes 32.
-                    strSQL = strSQL & ",'" & o("tb1_DIV") + 30 & "'"
+                    strSQL = strSQL & ",'" & reader("tb1_DIV") + 30 & "'"
                     ' CHKKEY keeps its first 15 characters and ends with the new DIV. A key
                     ' shorter than 15 characters makes Substring throw, and the Catch below
                     ' reports that failure.
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_CHKKEY").ToString.Substring(0, 15)) & o("tb1_DIV") + 30 & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0001")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0002")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0003")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0004")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0010")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_CHKKEY").ToString.Substring(0, 15)) & reader("tb1_DIV") + 30 & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0001")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0002")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0003")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0004")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0010")) & "'"
                     strSQL = strSQL & ",'" & (decTokutei + decJumi) & "'"
                     ' J0041 is always written as 0 here.
                     strSQL = strSQL & ",0"
-                    strSQL = strSQL & ",'" & o("tb1_J0017") + 0 & "'"
+                    strSQL = strSQL & ",'" & reader("tb1_J0017") + 0 & "'"
                     strSQL = strSQL & ",'" & (dblJTensu1 + dblJTensu2) & "'" '点数
 
                     strSQL = strSQL & ");"
@@ -151,14 +151,14 @@ Partial Public Class ClsKousinJ
             Throw New Exception("J06031Z更21 " & ex.Message, ex)
         Finally
             ' The reader is disposed on both success and failure, including after Exit Function.
-            If Not o Is Nothing Then
-                o.Dispose()
+            If Not reader Is Nothing Then
+                reader.Dispose()
             End If
         End Try
     End Function
     'J06031Z　更写　　2011.05.16
     Public Function J06031Z更212(gikbn1 As Integer) As Boolean
-        Dim o As Odbc.OdbcDataReader = Nothing
+        Dim reader As Odbc.OdbcDataReader = Nothing
         Dim strSQL As String
 
         J06031Z更212 = False
@@ -208,22 +208,22 @@ Partial Public Class ClsKousinJ
                  & " or  ( (select J0011 from JISY08F21F where  NENDO = tb1.NENDO  and  TCD = tb1.TCD  and  HCD = tb1.HCD  and  DIV = tb1.DIV+30) <>0)) "
 
         Try
-            o = _database.ExecuteSql2(strSQL)
-            If o.HasRows Then
-                Do While o.Read
-                    Dim decTokutei As Decimal = o("tb1_J0011") - o("tb1_J0014") + Refer2("JISY08F21F", "J0011-J0014",
-                         "NENDO = " & "'" & o("tb1_NENDO") & "'" & " And " _
-                        & "TCD" & " = " & o("tb1_TCD") & " And " _
-                        & "HCD" & " = " & o("tb1_HCD") & " And " _
-                        & "DIV" & " = " & (o("tb1_DIV") + 30), "") + 0
+            reader = _database.ExecuteSql2(strSQL)
+            If reader.HasRows Then
+                Do While reader.Read
+                    Dim decTokutei As Decimal = reader("tb1_J0011") - reader("tb1_J0014") + Refer2("JISY08F21F", "J0011-J0014",
+                         "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " _
+                        & "TCD" & " = " & reader("tb1_TCD") & " And " _
+                        & "HCD" & " = " & reader("tb1_HCD") & " And " _
+                        & "DIV" & " = " & (reader("tb1_DIV") + 30), "") + 0
 
                     ' JISY09F21B is not read for these DIV values, so its part and its points stay
                     ' zero.
                     Dim decJumi As Decimal = 0
 
                     Dim decTotal As Decimal = decTokutei + decJumi
-                    Dim jj As Decimal = o("tb1_J0017") + 0
-                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * jj, 0, 1) '点数
+                    Dim rate As Decimal = reader("tb1_J0017") + 0
+                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * rate, 0, 1) '点数
                     Dim dblJTensu2 As Decimal = 0 '点数
 
                     Dim dblJTtl As Decimal = dblJTensu1 + dblJTensu2 '点数
@@ -248,22 +248,22 @@ Partial Public Class ClsKousinJ
                     strSQL = strSQL & ")"
 
                     strSQL = strSQL & " values("
-                    strSQL = strSQL & " '" & o("tb1_NENDO") & "'"
-                    strSQL = strSQL & "," & IIf(IsDBNull(o("tb1_TUKI")), "null", "'" & SqlText(o("tb1_TUKI")) & "'")
-                    strSQL = strSQL & "," & o("tb1_TCD").ToString
-                    strSQL = strSQL & "," & o("tb1_HCD").ToString
+                    strSQL = strSQL & " '" & reader("tb1_NENDO") & "'"
+                    strSQL = strSQL & "," & IIf(IsDBNull(reader("tb1_TUKI")), "null", "'" & SqlText(reader("tb1_TUKI")) & "'")
+                    strSQL = strSQL & "," & reader("tb1_TCD").ToString
+                    strSQL = strSQL & "," & reader("tb1_HCD").ToString
                     ' This matches J06031Z更21, with the written DIV equal to the source DIV plus
                     ' 30 and CHKKEY rebuilt from the same 15-character prefix.
-                    strSQL = strSQL & ",'" & o("tb1_DIV") + 30 & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_CHKKEY").ToString.Substring(0, 15)) & o("tb1_DIV") + 30 & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0001")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0002")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0003")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0004")) & "'"
-                    strSQL = strSQL & ",'" & SqlText(o("tb1_J0010")) & "'"
+                    strSQL = strSQL & ",'" & reader("tb1_DIV") + 30 & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_CHKKEY").ToString.Substring(0, 15)) & reader("tb1_DIV") + 30 & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0001")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0002")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0003")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0004")) & "'"
+                    strSQL = strSQL & ",'" & SqlText(reader("tb1_J0010")) & "'"
                     strSQL = strSQL & ",'" & (decTokutei + decJumi) & "'"
                     strSQL = strSQL & ",0"
-                    strSQL = strSQL & ",'" & o("tb1_J0017") + 0 & "'"
+                    strSQL = strSQL & ",'" & reader("tb1_J0017") + 0 & "'"
                     strSQL = strSQL & ",'" & (dblJTensu1 + dblJTensu2) & "'" '点数
 
                     strSQL = strSQL & ");"
@@ -277,8 +277,8 @@ Partial Public Class ClsKousinJ
         Catch ex As Exception
             Throw New Exception("J06031Z更212 " & ex.Message, ex)
         Finally
-            If Not o Is Nothing Then
-                o.Dispose()
+            If Not reader Is Nothing Then
+                reader.Dispose()
             End If
         End Try
     End Function
