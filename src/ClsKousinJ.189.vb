@@ -7,7 +7,7 @@ Partial Public Class ClsKousinJ
     Public Function J070323更(gikbn1 As Integer) As Boolean
         ' The reader is shared by the loop and the Finally block, so it is declared outside Try.
         Dim dr As Odbc.OdbcDataReader = Nothing
-        Dim wf As Boolean = False
+        Dim result As Boolean = False
 
         'gikbn1は=0:ヘッダー保険者
         'データＳＥＬ文
@@ -502,7 +502,7 @@ Partial Public Class ClsKousinJ
             End If
             ' This is reached only after every selected row has been written. An empty result also
             ' reaches it and returns True.
-            wf = True
+            result = True
         Catch ex As Exception
             ' The method name is prefixed to the message, and the original exception is kept as
             ' the inner exception. Because every failure is rethrown, this function never returns
@@ -512,7 +512,7 @@ Partial Public Class ClsKousinJ
             If dr IsNot Nothing Then dr.Dispose()
         End Try
 
-        Return wf
+        Return result
 
     End Function
 

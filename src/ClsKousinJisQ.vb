@@ -16,7 +16,7 @@ Partial Public Class ClsKousinJ
     Public Function J070221F更1(gikbn1 As Integer) As Boolean
         Dim r As OdbcDataReader = Nothing
         '条件が合うデータを取得
-        Dim s As New Boolean
+        Dim result As New Boolean
         Dim strSQL As String = "select "
         strSQL = strSQL & " tb1.PKSEQ as tb1_PKSEQ"
         strSQL = strSQL & ",tb1.NENDO as tb1_NENDO"
@@ -141,7 +141,7 @@ Partial Public Class ClsKousinJ
 
                 End While
             End If
-            s = True
+            result = True
 
         Catch ex As Exception
             ' Prefixes the method name and keeps the original exception as the inner one.
@@ -151,7 +151,7 @@ Partial Public Class ClsKousinJ
             If r IsNot Nothing Then r.Dispose()
 
         End Try
-        Return s
+        Return result
     End Function
 
 End Class
