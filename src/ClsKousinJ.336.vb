@@ -520,7 +520,7 @@ Partial Public Class ClsKousinJ
                 Nen = Nen.Substring(0, 4)
 
                 Nen = CStr(Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(Nen) + 1)
-                R = Gengo + " " + Nen.ToString
+                R = Gengo + " " + Nen
 
             End If
             'Reader終了
@@ -561,7 +561,7 @@ Partial Public Class ClsKousinJ
                 Nen = CType(myReader("ADDNEN"), String)
 
                 Nen = CStr(Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(Nen))
-                R = Nen.ToString + pDate.Substring(2)
+                R = Nen + pDate.Substring(2)
             End If
 
             'Reader終了
