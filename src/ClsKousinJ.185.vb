@@ -414,23 +414,23 @@ Partial Public Class ClsKousinJ
                     ' J0021–J0027 come straight from J1501–J1506. Each column issues its own
                     ' lookup, so every row makes one JISY08KF732 query per column in addition to
                     ' the eight read earlier.
-                    updStr = updStr & ",J0021 =  " & CDec(Refer2("JISY08KF732", "J1501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0022 =  " & CDec(Refer2("JISY08KF732", "J1502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0023 =  " & CDec(Refer2("JISY08KF732", "J1503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0025 =  " & CDec(Refer2("JISY08KF732", "J1504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0026 =  " & CDec(Refer2("JISY08KF732", "J1505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0027 =  " & CDec(Refer2("JISY08KF732", "J1506", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
+                    updStr = updStr & ",J0021 =  " & Refer2("JISY08KF732", "J1501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0022 =  " & Refer2("JISY08KF732", "J1502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0023 =  " & Refer2("JISY08KF732", "J1503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0025 =  " & Refer2("JISY08KF732", "J1504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0026 =  " & Refer2("JISY08KF732", "J1505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0027 =  " & Refer2("JISY08KF732", "J1506", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
                     updStr = updStr & ",J0028 =  " & Dec1508
                     updStr = updStr & ",J0029 =  " & Dec1509
                     updStr = updStr & ",J0033 =  " & (Dec0031 - Dec0032 - Dec0035 - Dec0036)
                     updStr = updStr & ",J0038 =  " & DecJ0038
                     updStr = updStr & ",J0039 =  " & DecJ0039
-                    updStr = updStr & ",J0041 =  " & CDec(Refer2("JISY08KF732", "J2501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0042 =  " & CDec(Refer2("JISY08KF732", "J2502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0043 =  " & CDec(Refer2("JISY08KF732", "J2503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0045 =  " & CDec(Refer2("JISY08KF732", "J2504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0046 =  " & CDec(Refer2("JISY08KF732", "J2505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0047 =  " & CDec(Refer2("JISY08KF732", "J2506", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
+                    updStr = updStr & ",J0041 =  " & Refer2("JISY08KF732", "J2501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0042 =  " & Refer2("JISY08KF732", "J2502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0043 =  " & Refer2("JISY08KF732", "J2503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0045 =  " & Refer2("JISY08KF732", "J2504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0046 =  " & Refer2("JISY08KF732", "J2505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0047 =  " & Refer2("JISY08KF732", "J2506", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
                     updStr = updStr & ",J0048 =  " & Dec2508
                     updStr = updStr & ",J0049 =  " & Dec2509
                     updStr = updStr & ",J0053 =  " & (Dec0051 - Dec0052 - Dec0055 - Dec0056)
@@ -443,21 +443,21 @@ Partial Public Class ClsKousinJ
                     updStr = updStr & ",J0073 =  " & (Dec0071 - Dec0072 - Dec0075 - Dec0076)
                     updStr = updStr & ",J0078 =  " & DecJ0078
                     updStr = updStr & ",J0079 =  " & DecJ0079
-                    updStr = updStr & ",J0081 =  " & CDec(Refer2("JISY08KF732", "J3501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0082 =  " & CDec(Refer2("JISY08KF732", "J3502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0083 =  " & CDec(Refer2("JISY08KF732", "J3503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0085 =  " & CDec(Refer2("JISY08KF732", "J3504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0086 =  " & CDec(Refer2("JISY08KF732", "J3505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
+                    updStr = updStr & ",J0081 =  " & Refer2("JISY08KF732", "J3501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0082 =  " & Refer2("JISY08KF732", "J3502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0083 =  " & Refer2("JISY08KF732", "J3503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0085 =  " & Refer2("JISY08KF732", "J3504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0086 =  " & Refer2("JISY08KF732", "J3505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
                     updStr = updStr & ",J0088 =  " & Dec3508
                     updStr = updStr & ",J0089 =  " & Dec3509
                     updStr = updStr & ",J0093 =  " & (Dec0091 - Dec0092 - Dec0095 - Dec0096)
                     updStr = updStr & ",J0098 =  " & DecJ0098
                     updStr = updStr & ",J0099 =  " & DecJ0099
-                    updStr = updStr & ",J0101 =  " & CDec(Refer2("JISY08KF732", "J4501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0102 =  " & CDec(Refer2("JISY08KF732", "J4502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0103 =  " & CDec(Refer2("JISY08KF732", "J4503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0105 =  " & CDec(Refer2("JISY08KF732", "J4504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
-                    updStr = updStr & ",J0106 =  " & CDec(Refer2("JISY08KF732", "J4505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", ""))
+                    updStr = updStr & ",J0101 =  " & Refer2("JISY08KF732", "J4501", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0102 =  " & Refer2("JISY08KF732", "J4502", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0103 =  " & Refer2("JISY08KF732", "J4503", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0105 =  " & Refer2("JISY08KF732", "J4504", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
+                    updStr = updStr & ",J0106 =  " & Refer2("JISY08KF732", "J4505", "NENDO = '" & OdrData("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrData("tb1_TCD") & " And " & "HCD" & " = " & OdrData("tb1_HCD") & " And " & "KBN" & " = '" & Str1 & "'", "")
                     updStr = updStr & ",J0108 =  " & Dec4508
                     updStr = updStr & ",J0109 =  " & Dec4509
                     updStr = updStr & ",J0113 =  " & (Dec0111 - Dec0112 - Dec0115 - Dec0116)
