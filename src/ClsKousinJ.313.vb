@@ -317,7 +317,7 @@ Partial Public Class ClsKousinJ
 
                     'Ｊ0039 （釧路 : 13)入力フラグ02 が 0 の時
                     Dim j0039 As Decimal = If(R_Reader("tb1_入力フラグ02") = 0,
-                                            CDec(_common.Round(j0038 * 7 / 10, 0, 1) - j0034 + j0037),
+                                            _common.Round(j0038 * 7 / 10, 0, 1) - j0034 + j0037,
                                             R_Reader("tb1_J0039"))
 
                     'J0058 （釧路 : 13) 入力フラグ03 が 0 の時
@@ -327,7 +327,7 @@ Partial Public Class ClsKousinJ
 
                     'Ｊ0059 （釧路 : 13)入力フラグ03 が 0 の時
                     Dim j0059 As Decimal = If(R_Reader("tb1_入力フラグ03") = 0,
-                                              CDec(_common.Round(j0058 * 7 / 10, 0, 1) - j0054 + j0057),
+                                              _common.Round(j0058 * 7 / 10, 0, 1) - j0054 + j0057,
                                               R_Reader("tb1_J0059"))
 
                     ' J0061 must be summed after the flag-dependent values above, so that kept
@@ -387,7 +387,7 @@ Partial Public Class ClsKousinJ
                     ' J0134 + 150. With fractional parts this can differ by 1 from rounding the
                     ' combined rate once, as J0169 does.
                     Dim j0139 As Decimal = If(R_Reader("tb1_入力フラグ07") = 0,
-                                              CDec(_common.Round(j0138 * 7 / 10, 0, 1) - j0134 + _common.Round(j0138 * j0001, 0, 1)),
+                                              _common.Round(j0138 * 7 / 10, 0, 1) - j0134 + _common.Round(j0138 * j0001, 0, 1),
                                               R_Reader("tb1_J0139"))
 
                     ' Flag 08 governs J0148 and J0149. When it is 0, J0149 is J0142 plus J0147,
