@@ -125,10 +125,10 @@ Partial Public Class ClsKousinH
 
                     MySql = "UPDATE HENY101F31 SET "
                     MySql = MySql & " H0001 =  '" & tH0001.Replace("'", "''") & "'"
-                    MySql = MySql & ",H0002 =  '" & CStr(Refer("HENY09F31", "H0002", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "")).Replace("'", "''") & "'"
-                    MySql = MySql & ",H0003 =  '" & CStr(Refer("HENY09F31", "H0003", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "")).Replace("'", "''") & "'"
-                    MySql = MySql & ",H0004 =  '" & CStr(Refer("HENY09F31", "H0004", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "")).Replace("'", "''") & "'"
-                    MySql = MySql & ",H0010 =  '" & CStr(Refer("HENY09F31", "H0010", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "")).Replace("'", "''") & "'"
+                    MySql = MySql & ",H0002 =  '" & Refer("HENY09F31", "H0002", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "").Replace("'", "''") & "'"
+                    MySql = MySql & ",H0003 =  '" & Refer("HENY09F31", "H0003", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "").Replace("'", "''") & "'"
+                    MySql = MySql & ",H0004 =  '" & Refer("HENY09F31", "H0004", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "").Replace("'", "''") & "'"
+                    MySql = MySql & ",H0010 =  '" & Refer("HENY09F31", "H0010", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "").Replace("'", "''") & "'"
                     'H0013_計
                     MySql = MySql & ",H0013 =  " & vH0011 - vH0012 - vH0014 - vH0015
                     MySql = MySql & ",H0017 =  " & _commonHelper.Round(vH0017, 4, 0)

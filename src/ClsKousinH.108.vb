@@ -97,8 +97,8 @@ Partial Public Class ClsKousinH
                     sql = sql & ",H0154 = " & " '" & rTb1_H0154.Replace("'", "''") & "'"                       '(H0154) 支払担当者
                     ' The address columns are always reloaded from the insurer master, with quotes
                     ' doubled for the SQL literal.
-                    sql = sql & ",H0151 = " & " '" & CStr(Refer("保険者マスタ", "ADD1", "TCD = " & rs("tb1_TCD") & " And " & "HCD" & " = " & rs("tb1_HCD"), "")).Replace("'", "''") & "'"     '(ADD1) 住所1
-                    sql = sql & ",H0152 = " & " '" & CStr(Refer("保険者マスタ", "ADD2", "TCD = " & rs("tb1_TCD") & " And " & "HCD" & " = " & rs("tb1_HCD"), "")).Replace("'", "''") & "'"     '(ADD2) 住所2
+                    sql = sql & ",H0151 = " & " '" & Refer("保険者マスタ", "ADD1", "TCD = " & rs("tb1_TCD") & " And " & "HCD" & " = " & rs("tb1_HCD"), "").Replace("'", "''") & "'"     '(ADD1) 住所1
+                    sql = sql & ",H0152 = " & " '" & Refer("保険者マスタ", "ADD2", "TCD = " & rs("tb1_TCD") & " And " & "HCD" & " = " & rs("tb1_HCD"), "").Replace("'", "''") & "'"     '(ADD2) 住所2
                     ' 親レコード再計算 2021/08/19
                     sql = sql & ",H0011 = " & " " & k金額1_親 + k請求金額1_親 + k入金額1_親 + k申金額1_親 '(H0011) 申　金額１
                     sql = sql & ",H0012 = " & " " & K金額2_親 + k請求金額2_親 + k入金額2_親 + k申金額2_親 '(H0012) 申　金額２

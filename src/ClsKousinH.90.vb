@@ -116,7 +116,7 @@ Partial Public Class ClsKousinH
                         sqlUpd = sqlUpd & ",H0003 =  '" & SqlText(pH0001.Substring(2, 2)) & "'"
                         sqlUpd = sqlUpd & ",H0004 =  '" & SqlText(pH0001.Substring(4, 2)) & "'"
                     End If
-                    sqlUpd = sqlUpd & ",H0010 =  '" & SqlText(Convert.ToString(Refer("附表事業名", "中名称", "NENDO = '" & CStr(pNENDO) & "' And 区分 = 1 And CD = '" & SqlText(pH0001) & "'", ""))) & "'"
+                    sqlUpd = sqlUpd & ",H0010 =  '" & SqlText(Refer("附表事業名", "中名称", "NENDO = '" & CStr(pNENDO) & "' And 区分 = 1 And CD = '" & SqlText(pH0001) & "'", "")) & "'"
                     ' H0013 is the remainder after subtracting the other three amounts.
                     sqlUpd = sqlUpd & ",H0013 =  " & (sKEIZOKU - kaigo - SOUKAGAKU - kaisei)
                     sqlUpd = sqlUpd & ",H0017 =  " & _commonHelper.Round(rat, 4, 0)
