@@ -135,17 +135,17 @@ Partial Public Class ClsKousinH
                     ' The "< 8" guard keeps the divisor Round(H0011 / 8) at 1 or more. For
                     ' example, H0011 = 80 and H0012 = 1234 give 1234 / 10 = 123.4, which rounds to
                     ' a whole number.
-                    W1 = _commonHelper.Round(If(H0011 < 8, 0, H0012 / CDec(_commonHelper.Round(H0011 / 8, 0, 1))), 0, 1)
+                    W1 = _commonHelper.Round(If(H0011 < 8, 0, H0012 / _commonHelper.Round(H0011 / 8, 0, 1)), 0, 1)
 
                     W2 = H0011 + H0021
                     ' W2 may be below 12 while H0011 is not. The guard keeps the divisor at 1 or
                     ' more, just as for W1.
-                    W3 = _commonHelper.Round(If(W2 < 12, 0, H0032 / CDec(_commonHelper.Round(W2 / 12, 0, 1))), 0, 1)
+                    W3 = _commonHelper.Round(If(W2 < 12, 0, H0032 / _commonHelper.Round(W2 / 12, 0, 1)), 0, 1)
                     ' W4 and W5 keep 3 decimals and are 0 when their divisor is 0. They are the
                     ' factors used for W8, W9, W24 and W25.
                     W4 = _commonHelper.Round(If(H0011 = 0, 0, W2 / H0011), 3, 1)
                     W5 = _commonHelper.Round(If(W1 = 0, 0, W3 / W1), 3, 1)
-                    W6 = _commonHelper.Round(If(H0051 < 8, 0, H0052 / CDec(_commonHelper.Round(H0051 / 8, 0, 1))), 0, 1)
+                    W6 = _commonHelper.Round(If(H0051 < 8, 0, H0052 / _commonHelper.Round(H0051 / 8, 0, 1)), 0, 1)
                     W8 = _commonHelper.Round(W4 * H0051, 0, 1)
                     W9 = _commonHelper.Round(W5 * W6, 0, 1)
                     W10 = _commonHelper.Round(W8 / 12, 0, 1)
@@ -169,7 +169,7 @@ Partial Public Class ClsKousinH
                     W21 = W20 + W17
                     W22 = W18 + W19 + W20 + W21
 
-                    W23 = _commonHelper.Round(If(H0291 < 8, 0, H0292 / CDec(_commonHelper.Round(H0291 / 8, 0, 1))), 0, 1)
+                    W23 = _commonHelper.Round(If(H0291 < 8, 0, H0292 / _commonHelper.Round(H0291 / 8, 0, 1)), 0, 1)
                     W24 = _commonHelper.Round(W4 * H0291, 0, 1)
                     W25 = _commonHelper.Round(W5 * W23, 0, 1)
                     W26 = _commonHelper.Round(W24 / 12, 0, 1)
