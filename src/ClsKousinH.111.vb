@@ -54,7 +54,7 @@ Partial Public Class ClsKousinH
 
         Try
             dr = _database.ExecuteSql2(S)	'SQL実行
-            Dim sqлｕｐｄです As String
+            Dim sqlUpd As String
             If dr.HasRows = True Then
                 Do While dr.Read()
 
@@ -104,59 +104,59 @@ Partial Public Class ClsKousinH
                     ' In each of the three pairs above, at most one of the f and v values is
                     ' nonzero. For example, H0062_前 = 120 and H0082_前 = 100 give fH0083_増減 = 20
                     ' and vH0083_増減 = 0. Equal values give 0 for both.
-                    sqлｕｐｄです = "UPDATE HENY01公 SET "
+                    sqlUpd = "UPDATE HENY01公 SET "
 
                     '精算前頭数
-                    sqлｕｐｄです &= " H0061 =  " & Refer2("HENY11公", _
+                    sqlUpd &= " H0061 =  " & Refer2("HENY11公", _
                                                           "H0535", _
                                                           "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), _
                                                           "")
                     '精算後頭数	
-                    sqлｕｐｄです &= ",H0063 =  " & Refer2("HENY08002公", _
+                    sqlUpd &= ",H0063 =  " & Refer2("HENY08002公", _
                                                          "H5244", _
                                                          "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), _
                                                          "")
-                    sqлｕｐｄです &= ",H0064 =  " & Refer2("HENY08002公", _
+                    sqlUpd &= ",H0064 =  " & Refer2("HENY08002公", _
                                              "H5214", _
                                              "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), _
                                              "")
                     '初期頭数	
-                    sqлｕｐｄです &= ",H0065 =  " & Refer2("HENY11公", _
+                    sqlUpd &= ",H0065 =  " & Refer2("HENY11公", _
                                                          "H0073", _
                                                          "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), _
                                                          "")
                     '計算
                     '変更後頭数	
-                    sqлｕｐｄです &= ",H0071 =  " & H0062_前 + H0152_前 + H0132_前
+                    sqlUpd &= ",H0071 =  " & H0062_前 + H0152_前 + H0132_前
                     '変更後産子数	
-                    sqлｕｐｄです &= ",H0072 =  " & H0082_前 + H0142_前 + H0122_前
+                    sqlUpd &= ",H0072 =  " & H0082_前 + H0142_前 + H0122_前
                     '変更後精産頭数	
-                    sqлｕｐｄです &= ",H0073 =  " & H0083_前 + H0143_前 + H0123_前
+                    sqlUpd &= ",H0073 =  " & H0083_前 + H0143_前 + H0123_前
                     '変換による増	
-                    sqлｕｐｄです &= ",H0074 =  " & fH0083_増減 + fH0143_増減 + fH0123_増減
+                    sqlUpd &= ",H0074 =  " & fH0083_増減 + fH0143_増減 + fH0123_増減
                     '変換による減	
-                    sqлｕｐｄです &= ",H0075 =  " & vH0083_増減 + vH0143_増減 + vH0123_増減
+                    sqlUpd &= ",H0075 =  " & vH0083_増減 + vH0143_増減 + vH0123_増減
 
                     ' Each category is stored with its own increase and decrease. H0074 and H0075
                     ' above are the sums of these three pairs. For example, increases of 20, 0 and
                     ' 5 give H0074 = 25.
-                    sqлｕｐｄです &= ",H0081 =  " & H0062_前
-                    sqлｕｐｄです &= ",H0084 =  " & fH0083_増減
-                    sqлｕｐｄです &= ",H0085 =  " & vH0083_増減
+                    sqlUpd &= ",H0081 =  " & H0062_前
+                    sqlUpd &= ",H0084 =  " & fH0083_増減
+                    sqlUpd &= ",H0085 =  " & vH0083_増減
 
-                    sqлｕｐｄです &= ",H0141 =  " & H0152_前
-                    sqлｕｐｄです &= ",H0144 =  " & fH0143_増減
-                    sqлｕｐｄです &= ",H0145 =  " & vH0143_増減
+                    sqlUpd &= ",H0141 =  " & H0152_前
+                    sqlUpd &= ",H0144 =  " & fH0143_増減
+                    sqlUpd &= ",H0145 =  " & vH0143_増減
 
-                    sqлｕｐｄです &= ",H0121 =  " & H0132_前
-                    sqлｕｐｄです &= ",H0124 =  " & fH0123_増減
-                    sqлｕｐｄです &= ",H0125 =  " & vH0123_増減
+                    sqlUpd &= ",H0121 =  " & H0132_前
+                    sqlUpd &= ",H0124 =  " & fH0123_増減
+                    sqlUpd &= ",H0125 =  " & vH0123_増減
 
-                    sqлｕｐｄです &= ",H0309 =  '" & If(H0062_前 < H0083_前, "1", "0") & "'"
+                    sqlUpd &= ",H0309 =  '" & If(H0062_前 < H0083_前, "1", "0") & "'"
 
                     ' The UPDATE is keyed on PKSEQ, so only the row just read is changed.
-                    sqлｕｐｄです += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
-                    _database.ExecuteSql(sqлｕｐｄです)	'SQL実行
+                    sqlUpd += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
+                    _database.ExecuteSql(sqlUpd)	'SQL実行
                 Loop
             End If
             ' Also reached when no row matches, so an empty selection still counts as success.

@@ -281,11 +281,11 @@ Partial Public Class ClsKousinH
             If dr.HasRows Then
                 While (dr.Read())
                     ' Counts work records in HENY08WK for the same year, prefecture and insurer.
-                    Dim kensuｸ As Decimal = Refer2("HENY08WK", "count(NENDO) as cnt", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
+                    Dim kensu As Decimal = Refer2("HENY08WK", "count(NENDO) as cnt", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     SQL = "UPDATE HENY08011A SET "
                     ' Fewer than 10 work records sets SEL to 1 and 10 or more sets it to 0. Every
                     ' selected row is rewritten, so flags left over from an earlier run are reset.
-                    SQL += " SEL =  " & If(kensuｸ < 10, 1, 0)
+                    SQL += " SEL =  " & If(kensu < 10, 1, 0)
                     SQL += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(SQL)
 
