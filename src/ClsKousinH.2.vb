@@ -118,13 +118,13 @@ Partial Public Class ClsKousinH
 
                     ' Each pair splits a difference into a gain and a loss, so at most one of the
                     ' two is non-zero and equal values give zero for both. For example, curHP 120
-                    ' and preAVMP 100 give aaa01 = 20 and axa01 = 0.
-                    Dim aaa01 As Decimal = If(curHP > preAVMP, curHP - preAVMP, 0)
-                    Dim axa01 As Decimal = If(preAVMP > curHP, preAVMP - curHP, 0)
-                    Dim aaa02 As Decimal = If(calAVWP > cal8WP, calAVWP - cal8WP, 0)
-                    Dim axa02 As Decimal = If(cal8WP > calAVWP, cal8WP - calAVWP, 0)
-                    Dim aaa03 As Decimal = If(calAVHP > aIchibiHP, calAVHP - aIchibiHP, 0)
-                    Dim axa03 As Decimal = If(aIchibiHP > calAVHP, aIchibiHP - calAVHP, 0)
+                    ' and preAVMP 100 give gain01 = 20 and loss01 = 0.
+                    Dim gain01 As Decimal = If(curHP > preAVMP, curHP - preAVMP, 0)
+                    Dim loss01 As Decimal = If(preAVMP > curHP, preAVMP - curHP, 0)
+                    Dim gain02 As Decimal = If(calAVWP > cal8WP, calAVWP - cal8WP, 0)
+                    Dim loss02 As Decimal = If(cal8WP > calAVWP, cal8WP - calAVWP, 0)
+                    Dim gain03 As Decimal = If(calAVHP > aIchibiHP, calAVHP - aIchibiHP, 0)
+                    Dim loss03 As Decimal = If(aIchibiHP > calAVHP, aIchibiHP - calAVHP, 0)
 
                     ' Every figure not derived below is reset on each run. H0039, H0041, H0132 and
                     ' H0135 are text columns, so they are set to an empty string instead of 0.
@@ -171,16 +171,16 @@ Partial Public Class ClsKousinH
                     ' These are totals of the split gains and losses, not the difference of the
                     ' totals above. One component can gain while another loses, and both amounts
                     ' count.
-                    SQLTxt += ",H0084 =  " & aaa01 + aaa03 + aaa02
-                    SQLTxt += ",H0085 =  " & axa01 + axa03 + axa02
+                    SQLTxt += ",H0084 =  " & gain01 + gain03 + gain02
+                    SQLTxt += ",H0085 =  " & loss01 + loss03 + loss02
                     SQLTxt += ",H0091 =  " & curHP
-                    SQLTxt += ",H0094 =  " & aaa01
-                    SQLTxt += ",H0095 =  " & axa01
+                    SQLTxt += ",H0094 =  " & gain01
+                    SQLTxt += ",H0095 =  " & loss01
                     SQLTxt += ",H0101_A =  " & 0
                     SQLTxt += ",H0111 =  " & 0
                     SQLTxt += ",H0121 =  " & calAVWP
-                    SQLTxt += ",H0124 =  " & aaa02
-                    SQLTxt += ",H0125 =  " & axa02
+                    SQLTxt += ",H0124 =  " & gain02
+                    SQLTxt += ",H0125 =  " & loss02
                     SQLTxt += ",H0131 =  " & 0
                     SQLTxt += ",H0132 =  ''"
                     SQLTxt += ",H0133 =  " & 0
@@ -191,8 +191,8 @@ Partial Public Class ClsKousinH
                     SQLTxt += ",H0138 =  " & 0
                     SQLTxt += ",H0139 =  " & 0
                     SQLTxt += ",H0141 =  " & calAVHP
-                    SQLTxt += ",H0144 =  " & aaa03
-                    SQLTxt += ",H0145 =  " & axa03
+                    SQLTxt += ",H0144 =  " & gain03
+                    SQLTxt += ",H0145 =  " & loss03
                     SQLTxt += ",H0160 =  " & 0
                     ' The flag is '1' only when the current HP is below the H0093 baseline, and
                     ' '0' otherwise, including when they are equal.
