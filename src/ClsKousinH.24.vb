@@ -284,18 +284,18 @@ Partial Public Class ClsKousinH
                     ' Work DIV 10–18 maps to month slots 01–09. For example, DIV 12 gives slot 03
                     ' and writes H200103, H200203, HGYO203 and so on. A DIV outside 10–18 would
                     ' name a column slot that this query never selects.
-                    Dim Mtschk As Integer = drView("tb2_DIV") - 9
-                    Sql_upd += ",H2001" & Mtschk.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0001")) & "'"
-                    Sql_upd += ",H2002" & Mtschk.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0002")) & "'"
-                    Sql_upd += ",H2003" & Mtschk.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0003")) & "'"
-                    Sql_upd += ",H2004" & Mtschk.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0004")) & "'"
-                    Sql_upd += ",H2040" & Mtschk.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0040")) & "'"
+                    Dim colSuffix As Integer = drView("tb2_DIV") - 9
+                    Sql_upd += ",H2001" & colSuffix.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0001")) & "'"
+                    Sql_upd += ",H2002" & colSuffix.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0002")) & "'"
+                    Sql_upd += ",H2003" & colSuffix.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0003")) & "'"
+                    Sql_upd += ",H2004" & colSuffix.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0004")) & "'"
+                    Sql_upd += ",H2040" & colSuffix.ToString("d2") & "=" & "'" & SqlText(drView("tb2_H0040")) & "'"
 
                     ' GYO, H0042 and H0047 are appended without quotes, so they must be numeric.
-                    Sql_upd += ",HGYO2" & Mtschk.ToString("d2") & "=" & drView("tb2_GYO")
+                    Sql_upd += ",HGYO2" & colSuffix.ToString("d2") & "=" & drView("tb2_GYO")
                     ' Work H0042 lands in H2041xx, and work H0047 lands in H2046xx.
-                    Sql_upd += ",H2041" & Mtschk.ToString("d2") & "=" & drView("tb2_H0042")
-                    Sql_upd += ",H2046" & Mtschk.ToString("d2") & "=" & drView("tb2_H0047")
+                    Sql_upd += ",H2041" & colSuffix.ToString("d2") & "=" & drView("tb2_H0042")
+                    Sql_upd += ",H2046" & colSuffix.ToString("d2") & "=" & drView("tb2_H0047")
 
                     ' The H21xx totals are rewritten with the row's own values, so they are not
                     ' changed by this update.

@@ -152,7 +152,7 @@ Partial Public Class ClsKousinH
         Dim strSQL As String
         Dim insSQL As String
         Dim updSQL As String
-        Dim belongPro As Integer
+        Dim colSuffix As Integer
 
         strSQL = "select "
         strSQL = strSQL & " tb1.PKSEQ as tb1_PKSEQ"
@@ -323,21 +323,21 @@ Partial Public Class ClsKousinH
                     updSQL = updSQL & ",H1031 =  " & rtn_rs("tb1_H1031")
                     updSQL = updSQL & ",H1032 =  " & rtn_rs("tb1_H1032")
                     updSQL = updSQL & ",H1033 =  " & rtn_rs("tb1_H1033")
-                    ' belongPro holds the work row's DIV, which is always 1 to 9 here because of
+                    ' colSuffix holds the work row's DIV, which is always 1 to 9 here because of
                     ' the filter above.
-                    belongPro = rtn_rs("tb2_DIV")
+                    colSuffix = rtn_rs("tb2_DIV")
                     ' The suffix is DIV padded to two digits, so DIV 3 writes H100103, H104003,
                     ' HGYO103, H104103 and H104603. Each work row fills only its own division's
                     ' columns.
-                    updSQL = updSQL & ",H1001" & belongPro.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0001")) & "'"
-                    updSQL = updSQL & ",H1002" & belongPro.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0002")) & "'"
-                    updSQL = updSQL & ",H1003" & belongPro.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0003")) & "'"
-                    updSQL = updSQL & ",H1004" & belongPro.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0004")) & "'"
-                    updSQL = updSQL & ",H1040" & belongPro.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0040")) & "'"
-                    updSQL = updSQL & ",HGYO1" & belongPro.ToString("d2") & "=" & rtn_rs("tb2_GYO")
+                    updSQL = updSQL & ",H1001" & colSuffix.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0001")) & "'"
+                    updSQL = updSQL & ",H1002" & colSuffix.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0002")) & "'"
+                    updSQL = updSQL & ",H1003" & colSuffix.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0003")) & "'"
+                    updSQL = updSQL & ",H1004" & colSuffix.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0004")) & "'"
+                    updSQL = updSQL & ",H1040" & colSuffix.ToString("d2") & "='" & ToSqlLiteral(rtn_rs("tb2_H0040")) & "'"
+                    updSQL = updSQL & ",HGYO1" & colSuffix.ToString("d2") & "=" & rtn_rs("tb2_GYO")
                     ' H1041xx receives H0042, which H0702更11 always stores as 0.
-                    updSQL = updSQL & ",H1041" & belongPro.ToString("d2") & "=" & rtn_rs("tb2_H0042")
-                    updSQL = updSQL & ",H1046" & belongPro.ToString("d2") & "=" & rtn_rs("tb2_H0047")
+                    updSQL = updSQL & ",H1041" & colSuffix.ToString("d2") & "=" & rtn_rs("tb2_H0042")
+                    updSQL = updSQL & ",H1046" & colSuffix.ToString("d2") & "=" & rtn_rs("tb2_H0047")
                     updSQL = updSQL & ",H1171 =  " & rtn_rs("tb1_H1171")
                     updSQL = updSQL & ",H1173 =  " & rtn_rs("tb1_H1173")
                     updSQL = updSQL & ",H1177 =  " & rtn_rs("tb1_H1177")

@@ -169,24 +169,24 @@ Partial Public Class ClsKousinH
                     strUpdate = strUpdate & ",HCD =  " & dr2("tb1_HCD")
                     strUpdate = strUpdate & ",DIV =  " & dr2("tb1_DIV")
                     strUpdate = strUpdate & ",CHKKEY =  '" & Replace(dr2("tb1_CHKKEY") & "", "'", "''") & "'"
-                    ' The DIV maps to a column suffix: DIV 12 gives cnt 3, so the targets become
+                    ' The DIV maps to a column suffix: DIV 12 gives colSuffix 3, so the targets become
                     ' H200103, H200203 and so on.
-                    Dim cnt As Integer = dr2("tb2_DIV") - 9
+                    Dim colSuffix As Integer = dr2("tb2_DIV") - 9
                     ' Appending "" turns a database null into an empty string. Doubling single
                     ' quotes keeps the value inside its SQL literal.
-                    strUpdate = strUpdate & ",H2001" & cnt.ToString("d2") & "='" & Replace(dr2("tb2_H0001") & "", "'", "''") & "'"
-                    strUpdate = strUpdate & ",H2002" & cnt.ToString("d2") & "='" & Replace(dr2("tb2_H0002") & "", "'", "''") & "'"
-                    strUpdate = strUpdate & ",H2003" & cnt.ToString("d2") & "='" & Replace(dr2("tb2_H0003") & "", "'", "''") & "'"
-                    strUpdate = strUpdate & ",H2004" & cnt.ToString("d2") & "='" & Replace(dr2("tb2_H0004") & "", "'", "''") & "'"
-                    strUpdate = strUpdate & ",H2040" & cnt.ToString("d2") & "='" & Replace(dr2("tb2_H0040") & "", "'", "''") & "'"
+                    strUpdate = strUpdate & ",H2001" & colSuffix.ToString("d2") & "='" & Replace(dr2("tb2_H0001") & "", "'", "''") & "'"
+                    strUpdate = strUpdate & ",H2002" & colSuffix.ToString("d2") & "='" & Replace(dr2("tb2_H0002") & "", "'", "''") & "'"
+                    strUpdate = strUpdate & ",H2003" & colSuffix.ToString("d2") & "='" & Replace(dr2("tb2_H0003") & "", "'", "''") & "'"
+                    strUpdate = strUpdate & ",H2004" & colSuffix.ToString("d2") & "='" & Replace(dr2("tb2_H0004") & "", "'", "''") & "'"
+                    strUpdate = strUpdate & ",H2040" & colSuffix.ToString("d2") & "='" & Replace(dr2("tb2_H0040") & "", "'", "''") & "'"
                     ' These values go in without quotes, so the source columns must hold numbers.
                     ' A null or non-numeric value leaves the statement invalid and raises an
                     ' error. The target and source codes differ by design (H0042 goes to H2041),
                     ' so keep the pairs as written.
-                    strUpdate = strUpdate & ",H2041" & cnt.ToString("d2") & "=" & dr2("tb2_H0042")
-                    strUpdate = strUpdate & ",H2043" & cnt.ToString("d2") & "=" & dr2("tb2_H0044")
-                    strUpdate = strUpdate & ",H2046" & cnt.ToString("d2") & "=" & dr2("tb2_H0047")
-                    strUpdate = strUpdate & ",H2047" & cnt.ToString("d2") & "=" & dr2("tb2_H0048")
+                    strUpdate = strUpdate & ",H2041" & colSuffix.ToString("d2") & "=" & dr2("tb2_H0042")
+                    strUpdate = strUpdate & ",H2043" & colSuffix.ToString("d2") & "=" & dr2("tb2_H0044")
+                    strUpdate = strUpdate & ",H2046" & colSuffix.ToString("d2") & "=" & dr2("tb2_H0047")
+                    strUpdate = strUpdate & ",H2047" & colSuffix.ToString("d2") & "=" & dr2("tb2_H0048")
                     ' The H217x values come from the same report row, so they are rewritten
                     ' unchanged and must also be numeric.
                     strUpdate = strUpdate & ",H2171 =  " & dr2("tb1_H2171")
