@@ -6,7 +6,7 @@ Partial Public Class ClsKousinH
         Dim reader As Odbc.OdbcDataReader = Nothing
         Dim flg_status As Boolean = False
         Dim sql_txt As String
-        Dim da_tmp As String
+        Dim insSql As String
         _database.ExecuteSql("Delete From HENY08WK")
 
         '事業所情報取得
@@ -56,49 +56,49 @@ Partial Public Class ClsKousinH
             If reader.HasRows Then
                 While reader.Read
 
-                    da_tmp = "insert into HENY08WK("
-                    da_tmp = da_tmp & "  NENDO"
-                    da_tmp = da_tmp & " ,TUKI"
-                    da_tmp = da_tmp & " ,TCD"
-                    da_tmp = da_tmp & " ,HCD"
-                    da_tmp = da_tmp & " ,DIV"
-                    da_tmp = da_tmp & " ,CHKKEY"
-                    da_tmp = da_tmp & " ,H0001"
-                    da_tmp = da_tmp & " ,H0002"
-                    da_tmp = da_tmp & " ,H0003"
-                    da_tmp = da_tmp & " ,H0004"
-                    da_tmp = da_tmp & " ,H0040"
-                    da_tmp = da_tmp & " ,H0042"
-                    da_tmp = da_tmp & " ,H0043"
-                    da_tmp = da_tmp & " ,H0044"
-                    da_tmp = da_tmp & " ,H0045"
-                    da_tmp = da_tmp & " ,H0047"
-                    da_tmp = da_tmp & " ,H0048"
-                    da_tmp = da_tmp & ")"
-                    da_tmp = da_tmp & " values("
-                    da_tmp = da_tmp + (" '" & reader("tb1_NENDO") & "'")
-                    da_tmp = da_tmp & "," & "null"
-                    da_tmp = da_tmp & "," + reader("tb1_TCD").ToString
-                    da_tmp = da_tmp & "," + reader("tb1_HCD").ToString
-                    da_tmp = da_tmp + (",'" & reader("tb1_DIV") & "'")
-                    da_tmp = da_tmp + (",'" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'")
-                    da_tmp = da_tmp + (",'" & reader("tb1_H0001").ToString.Replace("'", "''") & "'")
-                    da_tmp = da_tmp + (",'" & reader("tb1_H0002").ToString.Replace("'", "''") & "'")
-                    da_tmp = da_tmp + (",'" & reader("tb1_H0003").ToString.Replace("'", "''") & "'")
-                    da_tmp = da_tmp + (",'" & reader("tb1_H0004").ToString.Replace("'", "''") & "'")
-                    da_tmp = da_tmp + (",'" & reader("tb1_H0010").ToString.Replace("'", "''") & "'")
-                    da_tmp = da_tmp + ("," & (reader("tb1_H0011") - reader("tb1_H0014") + Refer2("HENY09F31",
+                    insSql = "insert into HENY08WK("
+                    insSql = insSql & "  NENDO"
+                    insSql = insSql & " ,TUKI"
+                    insSql = insSql & " ,TCD"
+                    insSql = insSql & " ,HCD"
+                    insSql = insSql & " ,DIV"
+                    insSql = insSql & " ,CHKKEY"
+                    insSql = insSql & " ,H0001"
+                    insSql = insSql & " ,H0002"
+                    insSql = insSql & " ,H0003"
+                    insSql = insSql & " ,H0004"
+                    insSql = insSql & " ,H0040"
+                    insSql = insSql & " ,H0042"
+                    insSql = insSql & " ,H0043"
+                    insSql = insSql & " ,H0044"
+                    insSql = insSql & " ,H0045"
+                    insSql = insSql & " ,H0047"
+                    insSql = insSql & " ,H0048"
+                    insSql = insSql & ")"
+                    insSql = insSql & " values("
+                    insSql = insSql + (" '" & reader("tb1_NENDO") & "'")
+                    insSql = insSql & "," & "null"
+                    insSql = insSql & "," + reader("tb1_TCD").ToString
+                    insSql = insSql & "," + reader("tb1_HCD").ToString
+                    insSql = insSql + (",'" & reader("tb1_DIV") & "'")
+                    insSql = insSql + (",'" & reader("tb1_CHKKEY").ToString.Replace("'", "''") & "'")
+                    insSql = insSql + (",'" & reader("tb1_H0001").ToString.Replace("'", "''") & "'")
+                    insSql = insSql + (",'" & reader("tb1_H0002").ToString.Replace("'", "''") & "'")
+                    insSql = insSql + (",'" & reader("tb1_H0003").ToString.Replace("'", "''") & "'")
+                    insSql = insSql + (",'" & reader("tb1_H0004").ToString.Replace("'", "''") & "'")
+                    insSql = insSql + (",'" & reader("tb1_H0010").ToString.Replace("'", "''") & "'")
+                    insSql = insSql + ("," & (reader("tb1_H0011") - reader("tb1_H0014") + Refer2("HENY09F31",
                                             "H0011-H0014", "NENDO = " & "'" & reader("tb1_NENDO") & "'" & " And " _
                                                  & "TCD" & " = " & reader("tb1_TCD") & " And " _
                                                  & "HCD" & " = " & reader("tb1_HCD") & " And " _
                                                  & "DIV" & " = " & reader("tb1_DIV") + 18, "") + 0))
-                    da_tmp = da_tmp & ",0"
-                    da_tmp = da_tmp & ",0"
-                    da_tmp = da_tmp & ",0"
-                    da_tmp = da_tmp + (",'" & reader("tb1_H0017") + 0 & "'")
-                    da_tmp = da_tmp & ",0"
-                    da_tmp = da_tmp & ");"
-                    _database.ExecuteSql(da_tmp)
+                    insSql = insSql & ",0"
+                    insSql = insSql & ",0"
+                    insSql = insSql & ",0"
+                    insSql = insSql + (",'" & reader("tb1_H0017") + 0 & "'")
+                    insSql = insSql & ",0"
+                    insSql = insSql & ");"
+                    _database.ExecuteSql(insSql)
 
                 End While
 

@@ -115,7 +115,7 @@ Partial Public Class ClsKousinH
         ' equal to InsurerNumber.
         SQL &= " and  tb1.HCD between 001 and 299 "
         Try
-            Dim ff As String = ""
+            Dim updSql As String = ""
 
             dr = _database.ExecuteSql2(SQL)
 
@@ -212,103 +212,103 @@ Partial Public Class ClsKousinH
                     ' There is one UPDATE per row, keyed by PKSEQ. Input columns such as H0051,
                     ' H0052, H0061, H0062, H0081, H0112 and H0122 are only read and are never
                     ' rewritten.
-                    ff = "UPDATE HENY11 SET "
-                    ff &= " H0053 =  " & w44kinR
-                    ff &= ",H0063 =  " & w44numR
+                    updSql = "UPDATE HENY11 SET "
+                    updSql &= " H0053 =  " & w44kinR
+                    updSql &= ",H0063 =  " & w44numR
 
-                    ff &= ",H0071 =  " & w31kin72 + w31num72
-                    ff &= ",H0072 =  " & w31kin74 + w31num74
-                    ff &= ",H0073 =  " & w44kinR + w44numR
+                    updSql &= ",H0071 =  " & w31kin72 + w31num72
+                    updSql &= ",H0072 =  " & w31kin74 + w31num74
+                    updSql &= ",H0073 =  " & w44kinR + w44numR
 
                     ' Example: H0081 = 1001 gives 500.5 before rounding.
-                    ff &= ",H0082 =  " & _commonHelper.Round(w32num04 * 1 / 2, 0, 1)
+                    updSql &= ",H0082 =  " & _commonHelper.Round(w32num04 * 1 / 2, 0, 1)
 
-                    ff &= ",H0111 =  " & w42num02
-                    ff &= ",H0113 =  " & w44num01
-                    ff &= ",H0121 =  " & w42num07
-                    ff &= ",H0123 =  " & w44kin02
+                    updSql &= ",H0111 =  " & w42num02
+                    updSql &= ",H0113 =  " & w44num01
+                    updSql &= ",H0121 =  " & w42num07
+                    updSql &= ",H0123 =  " & w44kin02
 
-                    ff &= ",H0131 =  " & w42num02 + w42num07
-                    ff &= ",H0132 =  " & w42kin07 + w43kin06
-                    ff &= ",H0133 =  " & w44num04
+                    updSql &= ",H0131 =  " & w42num02 + w42num07
+                    updSql &= ",H0132 =  " & w42kin07 + w43kin06
+                    updSql &= ",H0133 =  " & w44num04
                     ' w43num05 is already rounded with the same arguments, so rounding it again
                     ' here does not change the value.
-                    ff &= ",H0134 =  " & _commonHelper.Round(w43num05, 5, 0)
-                    ff &= ",H0135 =  " & _commonHelper.Round(w44num03, 0, 1)
+                    updSql &= ",H0134 =  " & _commonHelper.Round(w43num05, 5, 0)
+                    updSql &= ",H0135 =  " & _commonHelper.Round(w44num03, 0, 1)
 
-                    ff &= ",H0161 =  " & w44num02
-                    ff &= ",H0162 =  " & _commonHelper.Round(w44num06, 0, 1)
+                    updSql &= ",H0161 =  " & w44num02
+                    updSql &= ",H0162 =  " & _commonHelper.Round(w44num06, 0, 1)
 
-                    ff &= ",H0211 =  " & w45num02
-                    ff &= ",H0213 =  " & w45num01
+                    updSql &= ",H0211 =  " & w45num02
+                    updSql &= ",H0213 =  " & w45num01
 
-                    ff &= ",H0221 =  " & w52num07
-                    ff &= ",H0223 =  " & w45num06
+                    updSql &= ",H0221 =  " & w52num07
+                    updSql &= ",H0223 =  " & w45num06
 
-                    ff &= ",H0231 =  " & w45num02 + w52num07
-                    ff &= ",H0232 =  " & w52kin07 + w53kin06
-                    ff &= ",H0233 =  " & w45num04
-                    ff &= ",H0234 =  " & _commonHelper.Round(w53num05, 5, 0)
-                    ff &= ",H0235 =  " & _commonHelper.Round(w45num03, 0, 1)
+                    updSql &= ",H0231 =  " & w45num02 + w52num07
+                    updSql &= ",H0232 =  " & w52kin07 + w53kin06
+                    updSql &= ",H0233 =  " & w45num04
+                    updSql &= ",H0234 =  " & _commonHelper.Round(w53num05, 5, 0)
+                    updSql &= ",H0235 =  " & _commonHelper.Round(w45num03, 0, 1)
 
-                    ff &= ",H0261 =  " & w54num02
-                    ff &= ",H0262 =  " & _commonHelper.Round(w45num07, 0, 1)
+                    updSql &= ",H0261 =  " & w54num02
+                    updSql &= ",H0262 =  " & _commonHelper.Round(w45num07, 0, 1)
 
-                    ff &= ",H0311 =  " & w55num02
-                    ff &= ",H0313 =  " & w55num01
+                    updSql &= ",H0311 =  " & w55num02
+                    updSql &= ",H0313 =  " & w55num01
 
-                    ff &= ",H0321 =  " & w62num07
-                    ff &= ",H0323 =  " & w55num06
+                    updSql &= ",H0321 =  " & w62num07
+                    updSql &= ",H0323 =  " & w55num06
 
-                    ff &= ",H0331 =  " & w55num02 + w62num07
-                    ff &= ",H0332 =  " & w62kin07 + w63kin06
-                    ff &= ",H0333 =  " & w55num04
-                    ff &= ",H0334 =  " & _commonHelper.Round(w63num05, 5, 0)
-                    ff &= ",H0335 =  " & _commonHelper.Round(w55num03, 0, 1)
+                    updSql &= ",H0331 =  " & w55num02 + w62num07
+                    updSql &= ",H0332 =  " & w62kin07 + w63kin06
+                    updSql &= ",H0333 =  " & w55num04
+                    updSql &= ",H0334 =  " & _commonHelper.Round(w63num05, 5, 0)
+                    updSql &= ",H0335 =  " & _commonHelper.Round(w55num03, 0, 1)
 
-                    ff &= ",H0361 =  " & w64num02
-                    ff &= ",H0362 =  " & _commonHelper.Round(w55num07, 0, 1)
+                    updSql &= ",H0361 =  " & w64num02
+                    updSql &= ",H0362 =  " & _commonHelper.Round(w55num07, 0, 1)
 
-                    ff &= ",H0411 =  " & w65num02
-                    ff &= ",H0413 =  " & w74num01
+                    updSql &= ",H0411 =  " & w65num02
+                    updSql &= ",H0413 =  " & w74num01
 
-                    ff &= ",H0421 =  " & w72num07
-                    ff &= ",H0423 =  " & w74num06
+                    updSql &= ",H0421 =  " & w72num07
+                    updSql &= ",H0423 =  " & w74num06
 
-                    ff &= ",H0431 =  " & w65num02 + w72num07
-                    ff &= ",H0432 =  " & w72kin07 + w73kin06
-                    ff &= ",H0433 =  " & w74num04
-                    ff &= ",H0434 =  " & _commonHelper.Round(w73num05, 5, 0)
-                    ff &= ",H0435 =  " & _commonHelper.Round(w74num03, 0, 1)
+                    updSql &= ",H0431 =  " & w65num02 + w72num07
+                    updSql &= ",H0432 =  " & w72kin07 + w73kin06
+                    updSql &= ",H0433 =  " & w74num04
+                    updSql &= ",H0434 =  " & _commonHelper.Round(w73num05, 5, 0)
+                    updSql &= ",H0435 =  " & _commonHelper.Round(w74num03, 0, 1)
 
-                    ff &= ",H0461 =  " & w74num02
-                    ff &= ",H0462 =  " & _commonHelper.Round(w74num07, 0, 1)
+                    updSql &= ",H0461 =  " & w74num02
+                    updSql &= ",H0462 =  " & _commonHelper.Round(w74num07, 0, 1)
 
-                    ff &= ",H0511 =  " & w75num02
-                    ff &= ",H0512 =  " & w83num155
-                    ff &= ",H0513 =  " & w83num02
+                    updSql &= ",H0511 =  " & w75num02
+                    updSql &= ",H0512 =  " & w83num155
+                    updSql &= ",H0513 =  " & w83num02
 
-                    ff &= ",H0521 =  " & w82kin07
-                    ff &= ",H0522 =  " & w83num158
-                    ff &= ",H0523 =  " & w83num05
+                    updSql &= ",H0521 =  " & w82kin07
+                    updSql &= ",H0522 =  " & w83num158
+                    updSql &= ",H0523 =  " & w83num05
 
-                    ff &= ",H0531 =  " & w75num02 + w82kin07
-                    ff &= ",H0532 =  " & w83num155 + w83num158
-                    ff &= ",H0533 =  " & w83num06
+                    updSql &= ",H0531 =  " & w75num02 + w82kin07
+                    updSql &= ",H0532 =  " & w83num155 + w83num158
+                    updSql &= ",H0533 =  " & w83num06
 
                     ' A zero denominator writes 0 instead of dividing. Example: w83num14 = 300 and
                     ' w83num06 = 1200 give 0.25 before rounding.
-                    ff &= ",H0534 =  " & _commonHelper.Round(If(w83num06 = 0, 0, w83num14 / w83num06), 4, 1)
-                    ff &= ",H0535 =  " & w83num14
-                    ff &= ",H0561 =  " & w44num02 + w54num02 + w64num02 + w74num02
+                    updSql &= ",H0534 =  " & _commonHelper.Round(If(w83num06 = 0, 0, w83num14 / w83num06), 4, 1)
+                    updSql &= ",H0535 =  " & w83num14
+                    updSql &= ",H0561 =  " & w44num02 + w54num02 + w64num02 + w74num02
                     ' This is the sum of the four per-block rounded shares, not a share of the
                     ' summed bases.
-                    ff &= ",H0562 =  " & w44num06 + w45num07 + w55num07 + w74num07
-                    ff += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
+                    updSql &= ",H0562 =  " & w44num06 + w45num07 + w55num07 + w74num07
+                    updSql += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
 
                     ' Each row is written before the next one is read, so an exception partway
                     ' through leaves the earlier rows already updated.
-                    _database.ExecuteSql(ff)
+                    _database.ExecuteSql(updSql)
                 End While
             End If
 
