@@ -17,13 +17,12 @@ Partial Public Class ClsKousinH
     ''' </summary>
     Function H0702更11(ByVal gikbn1 As Integer) As Boolean
 
-        Dim rtn_rs As OdbcDataReader = Nothing '76:ADOから置換
+        Dim rtn_rs As OdbcDataReader = Nothing
 
         Dim rtn As Boolean = False
         Dim strSQL As String
         Dim insSQL As String
 
-        '76:ADOから置換 11066 
         _database.ExecuteSql("Delete From HENY08WK")
 
 
@@ -118,7 +117,6 @@ Partial Public Class ClsKousinH
                     insSQL = insSQL & ",'" & (rtn_rs("tb1_H0017") + 0) & "'"
                     insSQL = insSQL & ",0"
                     insSQL = insSQL & ");"
-                    '76:ADOから置換 11150
                     _database.ExecuteSql(insSQL)
                 Loop
             End If
@@ -127,7 +125,6 @@ Partial Public Class ClsKousinH
             rtn = True
             Return rtn
         Catch ex As Exception
-            '79:例外発生時の処理を追加
             Throw New Exception("H0702更11 " + ex.Message, ex)
         Finally
             ' The reader is disposed on both success and failure. It can still be Nothing if
@@ -148,7 +145,7 @@ Partial Public Class ClsKousinH
 
         Dim rtn_rs As OdbcDataReader = Nothing
 
-        Dim rtn As Boolean = False '74:Befor()に挿入
+        Dim rtn As Boolean = False
         Dim strSQL As String
         Dim insSQL As String
         Dim updSQL As String
@@ -348,7 +345,6 @@ Partial Public Class ClsKousinH
                     ' one row.
                     updSQL = updSQL & " where PKSEQ = " & rtn_rs("tb1_PKSEQ") & ";"
 
-                    '76:ADOから置換 11413
 
                     _database.ExecuteSql(updSQL)
                 Loop
@@ -356,7 +352,6 @@ Partial Public Class ClsKousinH
             rtn = True
             Return rtn
         Catch ex As Exception
-            '79:例外発生時の処理を追加
             Throw New Exception("H0702更12 " + ex.Message, ex)
         Finally
             If rtn_rs IsNot Nothing Then

@@ -32,7 +32,7 @@ Partial Public Class ClsKousinH
         strSQL = strSQL & " or ( (select SEL from 保険者マスタ where  TCD = tb1.TCD  and  HCD = tb1.HCD)  = 1  and   " & gikbn1.ToString & "= 1))"
         '2024/02/19 END
         '2024/02/16 END
-        strSQL = strSQL & "  and  tb1.H0010<>''"    '2020/12/09 No.29【BRINOVAN_保健事業】と同じというか情報共有となるが：「実施予定箇所数（階数）」がブランク場合は出力対象外
+        strSQL = strSQL & "  and  tb1.H0010<>''"    '2020/12/09 「実施予定箇所数（階数）」がブランク場合は出力対象外
         strSQL = strSQL & "  and  tb1.HCD between 300 and 887"
         strSQL = strSQL & "  and  tb1.DIV between 01 and 18"
         strSQL = strSQL & "  and  (tb1.H0011<>0 or ( (select H0011 from HENY101F41 where  NENDO = tb1.NENDO  and  TCD = tb1.TCD  and  HCD = tb1.HCD  and  DIV = tb1.DIV+18) <>0)) " '2020/03/24追加

@@ -12,7 +12,6 @@ Partial Public Class ClsKousinH
 
     '終了プロセス p.169
     '添付資料の09を更新
-    '2020/12 マージ 金額計算修正 【概要】2.BUG修正 110_2③
     Public Function H082F更T() As Boolean
         ' Fills H0001 to H0004 and H0017 of every HENY09F21 row for FiscalYear, PrefectureNumber
         ' and InsurerNumber. It returns True when done, even when no rows match, and throws on any

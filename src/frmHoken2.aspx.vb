@@ -6,7 +6,6 @@ Partial Public Class ClsKousinH
     '機能：ＨＥＮ差更新
     '引数：gikbn1
     '戻値：TRUE=正常終了、False=異常終了
-    'H07/11/07 課題No.52
     '**********************************************************************************
     Function H07更21(ByVal gikbn1 As Integer) As Boolean
         Dim w_sel As String
