@@ -135,24 +135,24 @@ Partial Public Class ClsKousinH
                     ' The "< 8" guard keeps the divisor Round(H0011 / 8) at 1 or more. For
                     ' example, H0011 = 80 and H0012 = 1234 give 1234 / 10 = 123.4, which rounds to
                     ' a whole number.
-                    W1 = _commonHelper.Round(If(H0011 < 8, 0, H0012 / _commonHelper.Round(H0011 / 8, 0, 1)), 0, 1)
+                    W1 = _commonHelper.Round(If(H0011 < 8, 0, H0012 / _commonHelper.Round(H0011 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)
 
                     W2 = H0011 + H0021
                     ' W2 may be below 12 while H0011 is not. The guard keeps the divisor at 1 or
                     ' more, just as for W1.
-                    W3 = _commonHelper.Round(If(W2 < 12, 0, H0032 / _commonHelper.Round(W2 / 12, 0, 1)), 0, 1)
+                    W3 = _commonHelper.Round(If(W2 < 12, 0, H0032 / _commonHelper.Round(W2 / 12, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)
                     ' W4 and W5 keep 3 decimals and are 0 when their divisor is 0. They are the
                     ' factors used for W8, W9, W24 and W25.
-                    W4 = _commonHelper.Round(If(H0011 = 0, 0, W2 / H0011), 3, 1)
-                    W5 = _commonHelper.Round(If(W1 = 0, 0, W3 / W1), 3, 1)
-                    W6 = _commonHelper.Round(If(H0051 < 8, 0, H0052 / _commonHelper.Round(H0051 / 8, 0, 1)), 0, 1)
-                    W8 = _commonHelper.Round(W4 * H0051, 0, 1)
-                    W9 = _commonHelper.Round(W5 * W6, 0, 1)
-                    W10 = _commonHelper.Round(W8 / 12, 0, 1)
+                    W4 = _commonHelper.Round(If(H0011 = 0, 0, W2 / H0011), 3, enmRoundType.ROUND_DOWN)
+                    W5 = _commonHelper.Round(If(W1 = 0, 0, W3 / W1), 3, enmRoundType.ROUND_DOWN)
+                    W6 = _commonHelper.Round(If(H0051 < 8, 0, H0052 / _commonHelper.Round(H0051 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)
+                    W8 = _commonHelper.Round(W4 * H0051, 0, enmRoundType.ROUND_DOWN)
+                    W9 = _commonHelper.Round(W5 * W6, 0, enmRoundType.ROUND_DOWN)
+                    W10 = _commonHelper.Round(W8 / 12, 0, enmRoundType.ROUND_DOWN)
                     ' The step is the larger of Round((H0372 - H0092) / 6) and Round((H0102 -
                     ' H0092) / 7), and never below 0. For example, H0092 = 100, H0372 = 160 and
                     ' H0102 = 170 give max(10, 10) = 10.
-                    W11 = _commonHelper.Round(If(_commonHelper.Round((H0372 - H0092) / 6, 0, 1) > _commonHelper.Round((H0102 - H0092) / 7, 0, 1), If(_commonHelper.Round((H0372 - H0092) / 6, 0, 1) > 0, _commonHelper.Round((H0372 - H0092) / 6, 0, 1), 0), If((_commonHelper.Round((H0102 - H0092) / 7, 0, 1)) > 0, _commonHelper.Round((H0102 - H0092) / 7, 0, 1), 0)), 0, 1)
+                    W11 = _commonHelper.Round(If(_commonHelper.Round((H0372 - H0092) / 6, 0, enmRoundType.ROUND_DOWN) > _commonHelper.Round((H0102 - H0092) / 7, 0, enmRoundType.ROUND_DOWN), If(_commonHelper.Round((H0372 - H0092) / 6, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((H0372 - H0092) / 6, 0, enmRoundType.ROUND_DOWN), 0), If((_commonHelper.Round((H0102 - H0092) / 7, 0, enmRoundType.ROUND_DOWN)) > 0, _commonHelper.Round((H0102 - H0092) / 7, 0, enmRoundType.ROUND_DOWN), 0)), 0, enmRoundType.ROUND_DOWN)
                     ' Each of the four projected values adds one more step. For example, H0102 =
                     ' 170 with step 10 gives 180, 190, 200 and 210, and W16 = 780.
                     W12 = If((H0102 + W11) < 0, 0, H0102 + W11)
@@ -162,65 +162,65 @@ Partial Public Class ClsKousinH
                     W16 = W12 + W13 + W14 + W15
                     ' This uses the same step and floor rule as W11, applied to H0192, H0382 and
                     ' H0202.
-                    W17 = _commonHelper.Round(If(_commonHelper.Round((H0382 - H0192) / 6, 0, 1) > _commonHelper.Round((H0202 - H0192) / 7, 0, 1), If(_commonHelper.Round((H0382 - H0192) / 6, 0, 1) > 0, _commonHelper.Round((H0382 - H0192) / 6, 0, 1), 0), If((_commonHelper.Round((H0202 - H0192) / 7, 0, 1)) > 0, _commonHelper.Round((H0202 - H0192) / 7, 0, 1), 0)), 0, 1)
+                    W17 = _commonHelper.Round(If(_commonHelper.Round((H0382 - H0192) / 6, 0, enmRoundType.ROUND_DOWN) > _commonHelper.Round((H0202 - H0192) / 7, 0, enmRoundType.ROUND_DOWN), If(_commonHelper.Round((H0382 - H0192) / 6, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((H0382 - H0192) / 6, 0, enmRoundType.ROUND_DOWN), 0), If((_commonHelper.Round((H0202 - H0192) / 7, 0, enmRoundType.ROUND_DOWN)) > 0, _commonHelper.Round((H0202 - H0192) / 7, 0, enmRoundType.ROUND_DOWN), 0)), 0, enmRoundType.ROUND_DOWN)
                     W18 = If((H0202 + W17) < 0, 0, H0202 + W17)
                     W19 = W18 + W17
                     W20 = W19 + W17
                     W21 = W20 + W17
                     W22 = W18 + W19 + W20 + W21
 
-                    W23 = _commonHelper.Round(If(H0291 < 8, 0, H0292 / _commonHelper.Round(H0291 / 8, 0, 1)), 0, 1)
-                    W24 = _commonHelper.Round(W4 * H0291, 0, 1)
-                    W25 = _commonHelper.Round(W5 * W23, 0, 1)
-                    W26 = _commonHelper.Round(W24 / 12, 0, 1)
+                    W23 = _commonHelper.Round(If(H0291 < 8, 0, H0292 / _commonHelper.Round(H0291 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)
+                    W24 = _commonHelper.Round(W4 * H0291, 0, enmRoundType.ROUND_DOWN)
+                    W25 = _commonHelper.Round(W5 * W23, 0, enmRoundType.ROUND_DOWN)
+                    W26 = _commonHelper.Round(W24 / 12, 0, enmRoundType.ROUND_DOWN)
                     ' (x * 4) / 8 is half of x, rounded. For example, H0331 = 7 gives 3.5 before
                     ' rounding. H0351 to H0354 then add this half to the original value.
-                    W27 = _commonHelper.Round((H0331 * 4) / 8, 0, 1)
-                    W28 = _commonHelper.Round((H0332 * 4) / 8, 0, 1)
-                    W29 = _commonHelper.Round((H0333 * 4) / 8, 0, 1)
-                    W30 = _commonHelper.Round((H0334 * 4) / 8, 0, 1)
+                    W27 = _commonHelper.Round((H0331 * 4) / 8, 0, enmRoundType.ROUND_DOWN)
+                    W28 = _commonHelper.Round((H0332 * 4) / 8, 0, enmRoundType.ROUND_DOWN)
+                    W29 = _commonHelper.Round((H0333 * 4) / 8, 0, enmRoundType.ROUND_DOWN)
+                    W30 = _commonHelper.Round((H0334 * 4) / 8, 0, enmRoundType.ROUND_DOWN)
 
                     SQL2 = "UPDATE HENY071 SET "
                     ' Values computed by Round are rounded again with the same arguments, so the
                     ' stored figures do not change. W2 and the W12 to W22 sums are written without
                     ' rounding.
-                    SQL2 &= " H0013 =  " & _commonHelper.Round(W1, 0, 1)
+                    SQL2 &= " H0013 =  " & _commonHelper.Round(W1, 0, enmRoundType.ROUND_DOWN)
                     SQL2 &= ",H0031 =  " & W2
-                    SQL2 &= ",H0033 =  " & _commonHelper.Round(W3, 0, 1)
-                    SQL2 &= ",H0041 =  " & _commonHelper.Round(W4, 3, 1)
-                    SQL2 &= ",H0043 =  " & _commonHelper.Round(W5, 3, 1)
-                    SQL2 &= ",H0053 =  " & _commonHelper.Round(W6, 0, 1)
+                    SQL2 &= ",H0033 =  " & _commonHelper.Round(W3, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0041 =  " & _commonHelper.Round(W4, 3, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0043 =  " & _commonHelper.Round(W5, 3, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0053 =  " & _commonHelper.Round(W6, 0, enmRoundType.ROUND_DOWN)
                     ' The subtraction is evaluated before the string concatenation, so the
                     ' difference itself is written.
                     SQL2 &= ",H0061 =  " & W8 - H0051
-                    SQL2 &= ",H0071 =  " & _commonHelper.Round(W8, 0, 1)
-                    SQL2 &= ",H0073 =  " & _commonHelper.Round(W9, 0, 1)
-                    SQL2 &= ",H0074 =  " & _commonHelper.Round(W9 * W10, 0, 1)
-                    SQL2 &= ",H0081_A =  " & _commonHelper.Round(W8 / 12, 0, 1)
-                    SQL2 &= ",H0122 =  " & _commonHelper.Round(W11, 0, 1)
+                    SQL2 &= ",H0071 =  " & _commonHelper.Round(W8, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0073 =  " & _commonHelper.Round(W9, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0074 =  " & _commonHelper.Round(W9 * W10, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0081_A =  " & _commonHelper.Round(W8 / 12, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0122 =  " & _commonHelper.Round(W11, 0, enmRoundType.ROUND_DOWN)
                     SQL2 &= ",H0134 =  " & W12
                     SQL2 &= ",H0144 =  " & W13
                     SQL2 &= ",H0154 =  " & W14
                     SQL2 &= ",H0164 =  " & W15
                     SQL2 &= ",H0174 =  " & W16
                     SQL2 &= ",H0184 =  " & If((H0112 + W16) < 0, 0, H0112 + W16)
-                    SQL2 &= ",H0222 =  " & _commonHelper.Round(W17, 0, 1)
+                    SQL2 &= ",H0222 =  " & _commonHelper.Round(W17, 0, enmRoundType.ROUND_DOWN)
                     SQL2 &= ",H0234 =  " & W18
                     SQL2 &= ",H0244 =  " & W19
                     SQL2 &= ",H0254 =  " & W20
                     SQL2 &= ",H0264 =  " & W21
                     SQL2 &= ",H0274 =  " & W22
                     SQL2 &= ",H0284 =  " & If((H0212 + W22) < 0, 0, H0212 + W22)
-                    SQL2 &= ",H0293 =  " & _commonHelper.Round(W23, 0, 1)
+                    SQL2 &= ",H0293 =  " & _commonHelper.Round(W23, 0, enmRoundType.ROUND_DOWN)
                     SQL2 &= ",H0301 =  " & W24 - H0291
-                    SQL2 &= ",H0311 =  " & _commonHelper.Round(W24, 0, 1)
-                    SQL2 &= ",H0313 =  " & _commonHelper.Round(W25, 0, 1)
-                    SQL2 &= ",H0314 =  " & _commonHelper.Round(W25 * W26, 0, 1)
-                    SQL2 &= ",H0321 =  " & _commonHelper.Round(W26, 0, 1)
-                    SQL2 &= ",H0341 =  " & _commonHelper.Round(W27, 0, 1)
-                    SQL2 &= ",H0342 =  " & _commonHelper.Round(W28, 0, 1)
-                    SQL2 &= ",H0343 =  " & _commonHelper.Round(W29, 0, 1)
-                    SQL2 &= ",H0344 =  " & _commonHelper.Round(W30, 0, 1)
+                    SQL2 &= ",H0311 =  " & _commonHelper.Round(W24, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0313 =  " & _commonHelper.Round(W25, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0314 =  " & _commonHelper.Round(W25 * W26, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0321 =  " & _commonHelper.Round(W26, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0341 =  " & _commonHelper.Round(W27, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0342 =  " & _commonHelper.Round(W28, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0343 =  " & _commonHelper.Round(W29, 0, enmRoundType.ROUND_DOWN)
+                    SQL2 &= ",H0344 =  " & _commonHelper.Round(W30, 0, enmRoundType.ROUND_DOWN)
                     SQL2 &= ",H0351 =  " & H0331 + W27
                     SQL2 &= ",H0352 =  " & H0332 + W28
                     SQL2 &= ",H0353 =  " & H0333 + W29

@@ -91,30 +91,30 @@ Partial Public Class ClsKousinH
                     Dim vH0019 As Decimal
 
                     'H0017_総　額　率
-                    vH0017 = _commonHelper.Round(Refer2("HENY09F31", "H0017", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), ""), 4, 0)
+                    vH0017 = _commonHelper.Round(Refer2("HENY09F31", "H0017", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
                     '率検索
                     'NENDO
-                    Dim vRATES As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, 0)
+                    Dim vRATES As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, enmRoundType.ROUND_OFF)
 
                     '入力フラグ（0 = データなし・1 = データあり）によって計算式を変える
                     'H0018_一般療養給付費＊
-                    vH0018 = If(vH0001 = 0, _commonHelper.Round((vH0011 - vH0014) * vH0017, 0, 1), tb1("tb1_H0018"))
+                    vH0018 = If(vH0001 = 0, _commonHelper.Round((vH0011 - vH0014) * vH0017, 0, enmRoundType.ROUND_DOWN), tb1("tb1_H0018"))
 
                     'H0019_在総額＊7/10
                     vH0019 = If(vH0001 = 0, _commonHelper.Round(If((vH0011 - vH0014) <> 0,
-                    _commonHelper.Round((_commonHelper.Round((vH0011 - vH0014) * 7 / 10, 0, 1) + vH0016) / (vH0011 - vH0014), 4, 1) * vH0018, 0), 0, 1), tb1("tb1_H0019"))
+                    _commonHelper.Round((_commonHelper.Round((vH0011 - vH0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + vH0016) / (vH0011 - vH0014), 4, enmRoundType.ROUND_DOWN) * vH0018, 0), 0, enmRoundType.ROUND_DOWN), tb1("tb1_H0019"))
 
                     Dim vH0019_1936 As Decimal
                     ' Example for vH0019: with H0011 - H0014 = 1000, H0016 = 50 and H0017 = 0.5,
                     ' H0018 is 500, the ratio is (700 + 50) / 1000 = 0.75, and H0019 is 375. A
                     ' zero base gives 0 instead of dividing by zero.
-                    vH0019_1936 = If(vH0001 = 0, _commonHelper.Round(vH0012 * vH0017, 0, 1), tb1("tb1_H0019"))
+                    vH0019_1936 = If(vH0001 = 0, _commonHelper.Round(vH0012 * vH0017, 0, enmRoundType.ROUND_DOWN), tb1("tb1_H0019"))
 
                     Dim vH0019_1018 As Decimal
                     ' Each part is rounded separately. With H0018 = 500 and a rate of 0.1, this
                     ' gives 350 + 50 = 400.
-                    vH0019_1018 = If(vH0001 = 0, _commonHelper.Round(vH0018 * 7 / 10, 0, 1) + _commonHelper.Round(vH0018 * vRATES, 0, 1), tb1("tb1_H0019"))
+                    vH0019_1018 = If(vH0001 = 0, _commonHelper.Round(vH0018 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(vH0018 * vRATES, 0, enmRoundType.ROUND_DOWN), tb1("tb1_H0019"))
 
                     Dim vH0019Result As Decimal
 
@@ -131,8 +131,8 @@ Partial Public Class ClsKousinH
                     MySql = MySql & ",H0010 =  '" & Refer("HENY09F31", "H0010", "NENDO = '" & tb1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tb1("tb1_TCD") & " And " & "HCD" & " = " & tb1("tb1_HCD") & " And " & "DIV" & " = " & tb1("tb1_DIV"), "").Replace("'", "''") & "'"
                     'H0013_計
                     MySql = MySql & ",H0013 =  " & vH0011 - vH0012 - vH0014 - vH0015
-                    MySql = MySql & ",H0017 =  " & _commonHelper.Round(vH0017, 4, 0)
-                    MySql = MySql & ",H0018 =  " & _commonHelper.Round(vH0018, 0, 1)
+                    MySql = MySql & ",H0017 =  " & _commonHelper.Round(vH0017, 4, enmRoundType.ROUND_OFF)
+                    MySql = MySql & ",H0018 =  " & _commonHelper.Round(vH0018, 0, enmRoundType.ROUND_DOWN)
                     MySql = MySql & ",H0019 =  " & vH0019Result
 
                     MySql = MySql & ",入力フラグ =  " & vH0001

@@ -82,23 +82,23 @@ Partial Public Class ClsKousinH
                     H0015 = dr2("tb1_H0015")
                     H0016 = dr2("tb1_H0016")
                     Dim strSQL2 As String
-                    H0017 = _commonHelper.Round(Refer2("HENY09F41", "H0017", "NENDO = '" & dr2("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr2("tb1_TCD") & " And " & "HCD" & " = " & dr2("tb1_HCD") & " And " & "DIV" & " = " & dr2("tb1_DIV"), ""), 4, 0)
+                    H0017 = _commonHelper.Round(Refer2("HENY09F41", "H0017", "NENDO = '" & dr2("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr2("tb1_TCD") & " And " & "HCD" & " = " & dr2("tb1_HCD") & " And " & "DIV" & " = " & dr2("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     strSQL2 = "年度 = '" & FiscalYear & "' And 区分コード = 05"
                     ' This rate is read for FiscalYear with category code 05, the same for
                     ' every row.
-                    H0017_A = _commonHelper.Round(Refer2("基礎率", "率", strSQL2, ""), 4, 0)
+                    H0017_A = _commonHelper.Round(Refer2("基礎率", "率", strSQL2, ""), 4, enmRoundType.ROUND_OFF)
 
                     If kbn入力ﾌﾗｸﾞ = 0 Then
                         '仮計算の場合は、画面上で計算される項目を計算
-                        H0018 = _commonHelper.Round((H0011 - H0014) * H0017, 0, 1) '金額調整
+                        H0018 = _commonHelper.Round((H0011 - H0014) * H0017, 0, enmRoundType.ROUND_DOWN) '金額調整
                         ' If H0011 - H0014 is zero, H0019 becomes 0 instead of dividing by
                         ' zero. Example: H0011 = 1000, H0014 = 200, H0016 = 160, H0017 = 1.5
                         ' gives H0018 = 1200 and (640 + 160) / 800 = 1.0, so H0019 = 1200.
-                        H0019 = _commonHelper.Round(If(((H0011 - H0014) = 0), 0, _commonHelper.Round((_commonHelper.Round(((H0011 - H0014) * 8) / 10, 0, 1) + H0016) / (H0011 - H0014), 4, 1) * (H0018)), 0, 1) '保険料調整
-                        gkMO = _commonHelper.Round(H0012 * H0017, 0, 1)
+                        H0019 = _commonHelper.Round(If(((H0011 - H0014) = 0), 0, _commonHelper.Round((_commonHelper.Round(((H0011 - H0014) * 8) / 10, 0, enmRoundType.ROUND_DOWN) + H0016) / (H0011 - H0014), 4, enmRoundType.ROUND_DOWN) * (H0018)), 0, enmRoundType.ROUND_DOWN) '保険料調整
+                        gkMO = _commonHelper.Round(H0012 * H0017, 0, enmRoundType.ROUND_DOWN)
                         ' Eight tenths of H0018 plus H0018 times the 基礎率 rate. Each part is
                         ' rounded before they are added.
-                        gkby = _commonHelper.Round(((H0018 * 8) / 10), 0, 1) + _commonHelper.Round(H0018 * H0017_A, 0, 1)
+                        gkby = _commonHelper.Round(((H0018 * 8) / 10), 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(H0018 * H0017_A, 0, enmRoundType.ROUND_DOWN)
                     Else
                         ' Confirmed rows keep their stored H0018 and H0019. gkMO and gkby also
                         ' take H0019, so H0019 is written back unchanged whatever the DIV.
@@ -127,8 +127,8 @@ Partial Public Class ClsKousinH
                     st2 = st2 & ",H0010 = " & " '" & SqlText(Refer("HENY09F41", "H0010", "NENDO = '" & dr2("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr2("tb1_TCD") & " And " & "HCD" & " = " & dr2("tb1_HCD") & " And " & "DIV" & " = " & dr2("tb1_DIV"), "")) & "'"
                     ' H0013 is recomputed for every row, provisional or not.
                     st2 = st2 & ",H0013 = " & " " & (H0011 - H0012 - H0014 - H0015)
-                    st2 = st2 & ",H0017 = " & " " & _commonHelper.Round((H0017), 4, 0)
-                    st2 = st2 & ",H0018 = " & " " & _commonHelper.Round((H0018), 0, 1)
+                    st2 = st2 & ",H0017 = " & " " & _commonHelper.Round((H0017), 4, enmRoundType.ROUND_OFF)
+                    st2 = st2 & ",H0018 = " & " " & _commonHelper.Round((H0018), 0, enmRoundType.ROUND_DOWN)
                     st2 = st2 & ",H0019 = " & " " & h0019Value
                     st2 = st2 & ",入力フラグ = " & " " & kbn入力ﾌﾗｸﾞ
                     st2 += " where PKSEQ = " & dr2("tb1_PKSEQ") & ";"

@@ -135,7 +135,7 @@ Partial Public Class ClsKousinH
                     Dim g12 As Decimal = _commonHelper.Round(Refer2("HENY091", "H0193",
                     "NENDO = '" & MyReader("tb1_NENDO") & "'" _
                     & " And " & "TCD" & " = " & MyReader("tb1_TCD") _
-                    & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, 0)
+                    & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
 
                     '繰入対象額（当年度）① 2年度
                     Dim c11_2 As Decimal = Refer2("HENY08011", "H2187",
@@ -155,7 +155,7 @@ Partial Public Class ClsKousinH
                     Dim g12_2 As Decimal = _commonHelper.Round(Refer2("HENY0912", "H0193",
                      "NENDO = '" & MyReader("tb1_NENDO") & "'" _
                      & " And " & "TCD" & " = " & MyReader("tb1_TCD") _
-                     & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, 0)
+                     & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
 
 
                     '繰入対象額（当年度）② 2年度
@@ -176,7 +176,7 @@ Partial Public Class ClsKousinH
                     Dim g12_3 As Decimal = _commonHelper.Round(Refer2("HENY0913", "H0193",
                      "NENDO = '" & MyReader("tb1_NENDO") & "'" _
                      & " And " & "TCD" & " = " & MyReader("tb1_TCD") _
-                     & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, 0)
+                     & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
 
 
                     '繰入対象額（当年度）③ 2年度
@@ -196,7 +196,7 @@ Partial Public Class ClsKousinH
                     Dim g12_4 As Decimal = _commonHelper.Round(Refer2("HENY0914", "H0193",
                     "NENDO = '" & MyReader("tb1_NENDO") & "'" _
                     & " And " & "TCD" & " = " & MyReader("tb1_TCD") _
-                    & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, 0)
+                    & " And " & "HCD" & " = " & MyReader("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
 
 
                     '繰入対象額（前前年）⑤ 2年度 ここだけ
@@ -219,19 +219,19 @@ Partial Public Class ClsKousinH
                     ' For example, c11 = 1000, d11 = 800, e11 = 500 and f12 = 300 give c5 = 200,
                     ' d5 = 200 and e5 = 400. With g12 = 0.12345 the product is 49.38 before
                     ' Round(…, 0, 1). Sections 2 to 4 below follow the same pattern.
-                    Dim f5 As Decimal = _commonHelper.Round(e5 * g12, 0, 1)
+                    Dim f5 As Decimal = _commonHelper.Round(e5 * g12, 0, enmRoundType.ROUND_DOWN)
                     Dim c52 As Decimal = c11_2 - d11_2
                     Dim d52 As Decimal = e11_2 - f12_2
                     Dim e52 As Decimal = c52 + d52
-                    Dim f52 As Decimal = _commonHelper.Round(e52 * g12_2, 0, 1)
+                    Dim f52 As Decimal = _commonHelper.Round(e52 * g12_2, 0, enmRoundType.ROUND_DOWN)
                     Dim c53 As Decimal = c11_3 - d11_3
                     Dim d53 As Decimal = e11_3 - f12_3
                     Dim e53 As Decimal = c53 + d53
-                    Dim f53 As Decimal = _commonHelper.Round(e53 * g12_3, 0, 1)
+                    Dim f53 As Decimal = _commonHelper.Round(e53 * g12_3, 0, enmRoundType.ROUND_DOWN)
                     Dim c54 As Decimal = c11_4 - d11_4
                     Dim d54 As Decimal = e11_4 - f12_4
                     Dim e54 As Decimal = c54 + d54
-                    Dim f54 As Decimal = _commonHelper.Round(e54 * g12_4, 0, 1)
+                    Dim f54 As Decimal = _commonHelper.Round(e54 * g12_4, 0, enmRoundType.ROUND_DOWN)
                     ' e6 sums the four section amounts read from tb1 (H0112, H0212, H0312, H0412).
                     ' f6 is the ⑤ lookup minus that sum.
                     Dim e6 As Decimal = d11 + d11_2 + d11_3 + d11_4
@@ -264,8 +264,8 @@ Partial Public Class ClsKousinH
                     strSQL &= ",H0133 =  " & e5 & ""
                     ' g12 has already been through Round(…, 5, 0), and f5 through Round(…, 0, 1).
                     ' These columns pass the values through the same calls again.
-                    strSQL &= ",H0134 =  " & _commonHelper.Round(g12, 5, 0) & ""
-                    strSQL &= ",H0135 =  " & _commonHelper.Round(f5, 0, 1) & ""
+                    strSQL &= ",H0134 =  " & _commonHelper.Round(g12, 5, enmRoundType.ROUND_OFF) & ""
+                    strSQL &= ",H0135 =  " & _commonHelper.Round(f5, 0, enmRoundType.ROUND_DOWN) & ""
                     strSQL &= ",H0211 =  " & c11_2 & ""
                     strSQL &= ",H0213 =  " & c52 & ""
                     strSQL &= ",H0221 =  " & e11_2 & ""
@@ -273,8 +273,8 @@ Partial Public Class ClsKousinH
                     strSQL &= ",H0231 =  " & c11_2 + e11_2 & ""
                     strSQL &= ",H0232 =  " & d11_2 + f12_2 & ""
                     strSQL &= ",H0233 =  " & e52 & ""
-                    strSQL &= ",H0234 =  " & _commonHelper.Round(g12_2, 5, 0) & ""
-                    strSQL &= ",H0235 =  " & _commonHelper.Round(f52, 0, 1) & ""
+                    strSQL &= ",H0234 =  " & _commonHelper.Round(g12_2, 5, enmRoundType.ROUND_OFF) & ""
+                    strSQL &= ",H0235 =  " & _commonHelper.Round(f52, 0, enmRoundType.ROUND_DOWN) & ""
                     strSQL &= ",H0311 =  " & c11_3 & ""
                     strSQL &= ",H0313 =  " & c53 & ""
                     strSQL &= ",H0321 =  " & e11_3 & ""
@@ -282,8 +282,8 @@ Partial Public Class ClsKousinH
                     strSQL &= ",H0331 =  " & c11_3 + e11_3 & ""
                     strSQL &= ",H0332 =  " & d11_3 + f12_3 & ""
                     strSQL &= ",H0333 =  " & e53 & ""
-                    strSQL &= ",H0334 =  " & _commonHelper.Round(g12_3, 5, 0) & ""
-                    strSQL &= ",H0335 =  " & _commonHelper.Round(f53, 0, 1) & ""
+                    strSQL &= ",H0334 =  " & _commonHelper.Round(g12_3, 5, enmRoundType.ROUND_OFF) & ""
+                    strSQL &= ",H0335 =  " & _commonHelper.Round(f53, 0, enmRoundType.ROUND_DOWN) & ""
                     strSQL &= ",H0411 =  " & c11_4 & ""
                     strSQL &= ",H0413 =  " & c54 & ""
                     strSQL &= ",H0421 =  " & e11_4 & ""
@@ -291,8 +291,8 @@ Partial Public Class ClsKousinH
                     strSQL &= ",H0431 =  " & c11_4 + e11_4 & ""
                     strSQL &= ",H0432 =  " & d11_4 + f12_4 & ""
                     strSQL &= ",H0433 =  " & e54 & ""
-                    strSQL &= ",H0434 =  " & _commonHelper.Round(g12_4, 5, 0) & ""
-                    strSQL &= ",H0435 =  " & _commonHelper.Round(f54, 0, 1) & ""
+                    strSQL &= ",H0434 =  " & _commonHelper.Round(g12_4, 5, enmRoundType.ROUND_OFF) & ""
+                    strSQL &= ",H0435 =  " & _commonHelper.Round(f54, 0, enmRoundType.ROUND_DOWN) & ""
                     strSQL &= ",H0511 =  " & c11_5 & ""
                     strSQL &= ",H0512 =  " & e6 & ""
                     strSQL &= ",H0513 =  " & f6 & ""
@@ -304,7 +304,7 @@ Partial Public Class ClsKousinH
                     strSQL &= ",H0533 =  " & e8 & ""
                     ' The guard stops a division by zero when e8 is 0, and H0534 is then stored as
                     ' 0. For example, g8 = 150 and e8 = 1000 give 0.15 before Round(…, 4, 1).
-                    strSQL &= ",H0534 =  " & _commonHelper.Round(If(e8 = 0, 0, g8 / e8), 4, 1) & ""
+                    strSQL &= ",H0534 =  " & _commonHelper.Round(If(e8 = 0, 0, g8 / e8), 4, enmRoundType.ROUND_DOWN) & ""
                     strSQL &= ",H0535 =  " & g8 & ""
 
                     ' PKSEQ ties the update to the exact row being read.

@@ -152,21 +152,21 @@ Partial Public Class ClsKousinH
 
                     ' The ratio is rounded to 5 digits here, before it is multiplied, and is
                     ' written back with the same rounding.
-                    koumoku0134 = _commonHelper.Round(Refer2("HENY10111", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, 0)                  '「様式Ⅱ.第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
+                    koumoku0134 = _commonHelper.Round(Refer2("HENY10111", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)                  '「様式Ⅱ.第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
                     koumoku0211 = Refer2("HENY08021", "H2187", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.一般・第２期　男性の計画対象者数×加算係数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータの「H2187」を引用する。
                     koumoku0212 = rs.Item("tb1_H0212")                                                                          '実績値による入力 
 
                     koumoku0221 = Refer2("HENY08022", "H2191", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.特定保健指導における比較的軽度の者に対する対応人数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータ の「H2191」を引用する。
                     koumoku0222 = rs.Item("tb1_H0222")                                                                          '実績値による入力 
 
-                    koumoku0234 = _commonHelper.Round(Refer2("HENY10112", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, 0)                  '⇒「様式Ⅱ．第2期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
+                    koumoku0234 = _commonHelper.Round(Refer2("HENY10112", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)                  '⇒「様式Ⅱ．第2期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
                     koumoku0311 = Refer2("HENY08022", "H3187", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.一般・第１期 女性の計画対象者数×加算係数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータの「H3187」を引用する。
                     koumoku0312 = rs.Item("tb1_H0312")                                                                          '実績値による入力 
 
                     koumoku0321 = Refer2("HENY08022", "H3191", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.特定保健指導における比較的軽度の者に対する対応人数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータ の「H3191」を引用する。
                     koumoku0322 = rs.Item("tb1_H0322")                                                                          '実績値による入力 
 
-                    koumoku0334 = _commonHelper.Round(Refer2("HENY10113", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, 0)                  '⇒「様式Ⅱ．第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
+                    koumoku0334 = _commonHelper.Round(Refer2("HENY10113", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)                  '⇒「様式Ⅱ．第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
 
                     koumoku0411 = Refer2("HENY08022", "H4187", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.一般・第２期 女性の計画対象者数×加算係数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータの「H4187」を引用する。
                     koumoku0412 = rs.Item("tb1_H0412")                                                                          '実績値による入力 
@@ -174,7 +174,7 @@ Partial Public Class ClsKousinH
                     koumoku0421 = Refer2("HENY08022", "H4191", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.特定保健指導における比較的軽度の者に対する対応人数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータ の「H4191」を引用する。
                     koumoku0422 = rs.Item("tb1_H0422")                                                                          '実績値による入力 
 
-                    koumoku0434 = _commonHelper.Round(Refer2("HENY10114", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, 0)                  '⇒「様式Ⅱ．第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
+                    koumoku0434 = _commonHelper.Round(Refer2("HENY10114", "H0193", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)                  '⇒「様式Ⅱ．第1期」の対象保険者であれば、「H2101:[AND]」の比率を乗じて算定する。
                     ' Period 5 has no ratio lookup; its ratio H0534 is derived from the other
                     ' periods below.
                     koumoku0511 = Refer2("HENY08022", "H4207", "NENDO = '" & rs.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rs.Item("tb1_TCD") & " And " & "HCD" & " = " & rs.Item("tb1_HCD"), "")               '「様式3-3」の別表（Ａ.一般・第１期・計画対象者数×加算係数）」の対象保険者のデータを満年度(2020年度）、H2数値(H2PK7)で突合したデータの「H4207」を引用する。
@@ -191,22 +191,22 @@ Partial Public Class ClsKousinH
                     ' The remaining count is weighted by the period ratio read above. Example:
                     ' 0133 = 40 and 0134 = 0.25 give 10. A negative count, when actuals exceed the
                     ' plan, gives a negative result.
-                    koumoku0135 = _commonHelper.Round((koumoku0133 * koumoku0134), 0, 1)
+                    koumoku0135 = _commonHelper.Round((koumoku0133 * koumoku0134), 0, enmRoundType.ROUND_DOWN)
 
                     koumoku0213 = koumoku0211 - koumoku0212
                     koumoku0223 = koumoku0221 - koumoku0222
                     koumoku0233 = koumoku0213 + koumoku0223
-                    koumoku0235 = _commonHelper.Round((koumoku0233 * koumoku0234), 0, 1)
+                    koumoku0235 = _commonHelper.Round((koumoku0233 * koumoku0234), 0, enmRoundType.ROUND_DOWN)
 
                     koumoku0313 = koumoku0311 - koumoku0312
                     koumoku0323 = koumoku0321 - koumoku0322
                     koumoku0333 = koumoku0313 + koumoku0323
-                    koumoku0335 = _commonHelper.Round((koumoku0333 * koumoku0334), 0, 1)
+                    koumoku0335 = _commonHelper.Round((koumoku0333 * koumoku0334), 0, enmRoundType.ROUND_DOWN)
 
                     koumoku0413 = koumoku0411 - koumoku0412
                     koumoku0423 = koumoku0421 - koumoku0422
                     koumoku0433 = koumoku0413 + koumoku0423
-                    koumoku0435 = _commonHelper.Round((koumoku0433 * koumoku0434), 0, 1)
+                    koumoku0435 = _commonHelper.Round((koumoku0433 * koumoku0434), 0, enmRoundType.ROUND_DOWN)
 
                     ' The period-5 actual is the sum of the four part actuals, but its plan (0511)
                     ' comes from its own reference column, so 0513 need not equal 0113 + 0213 +
@@ -236,8 +236,8 @@ Partial Public Class ClsKousinH
                     SQL2 = SQL2 & ",H0131 =  " & (koumoku0111 + koumoku0121)
                     SQL2 = SQL2 & ",H0132 =  " & (koumoku0112 + koumoku0122)
                     SQL2 = SQL2 & ",H0133 =  " & koumoku0133
-                    SQL2 = SQL2 & ",H0134 =  " & _commonHelper.Round(koumoku0134, 5, 0)
-                    SQL2 = SQL2 & ",H0135 =  " & _commonHelper.Round(koumoku0135, 0, 1)
+                    SQL2 = SQL2 & ",H0134 =  " & _commonHelper.Round(koumoku0134, 5, enmRoundType.ROUND_OFF)
+                    SQL2 = SQL2 & ",H0135 =  " & _commonHelper.Round(koumoku0135, 0, enmRoundType.ROUND_DOWN)
 
                     SQL2 = SQL2 & ",H0211 =  " & koumoku0211
                     SQL2 = SQL2 & ",H0213 =  " & koumoku0213
@@ -246,8 +246,8 @@ Partial Public Class ClsKousinH
                     SQL2 = SQL2 & ",H0231 =  " & (koumoku0211 + koumoku0221)
                     SQL2 = SQL2 & ",H0232 =  " & (koumoku0212 + koumoku0222)
                     SQL2 = SQL2 & ",H0233 =  " & (koumoku0233)
-                    SQL2 = SQL2 & ",H0234 =  " & _commonHelper.Round(koumoku0234, 5, 0)
-                    SQL2 = SQL2 & ",H0235 =  " & _commonHelper.Round(koumoku0235, 0, 1)
+                    SQL2 = SQL2 & ",H0234 =  " & _commonHelper.Round(koumoku0234, 5, enmRoundType.ROUND_OFF)
+                    SQL2 = SQL2 & ",H0235 =  " & _commonHelper.Round(koumoku0235, 0, enmRoundType.ROUND_DOWN)
 
                     SQL2 = SQL2 & ",H0311 =  " & koumoku0311
                     SQL2 = SQL2 & ",H0313 =  " & koumoku0313
@@ -256,8 +256,8 @@ Partial Public Class ClsKousinH
                     SQL2 = SQL2 & ",H0331 =  " & (koumoku0311 + koumoku0321)
                     SQL2 = SQL2 & ",H0332 =  " & (koumoku0312 + koumoku0322)
                     SQL2 = SQL2 & ",H0333 =  " & (koumoku0333)
-                    SQL2 = SQL2 & ",H0334 =  " & _commonHelper.Round(koumoku0334, 5, 0)
-                    SQL2 = SQL2 & ",H0335 =  " & _commonHelper.Round(koumoku0335, 0, 1)
+                    SQL2 = SQL2 & ",H0334 =  " & _commonHelper.Round(koumoku0334, 5, enmRoundType.ROUND_OFF)
+                    SQL2 = SQL2 & ",H0335 =  " & _commonHelper.Round(koumoku0335, 0, enmRoundType.ROUND_DOWN)
 
                     SQL2 = SQL2 & ",H0411 =  " & koumoku0411
                     SQL2 = SQL2 & ",H0413 =  " & koumoku0413
@@ -266,8 +266,8 @@ Partial Public Class ClsKousinH
                     SQL2 = SQL2 & ",H0431 =  " & (koumoku0411 + koumoku0421)
                     SQL2 = SQL2 & ",H0432 =  " & (koumoku0412 + koumoku0422)
                     SQL2 = SQL2 & ",H0433 =  " & (koumoku0433)
-                    SQL2 = SQL2 & ",H0434 =  " & _commonHelper.Round(koumoku0434, 5, 0)
-                    SQL2 = SQL2 & ",H0435 =  " & _commonHelper.Round(koumoku0435, 0, 1)
+                    SQL2 = SQL2 & ",H0434 =  " & _commonHelper.Round(koumoku0434, 5, enmRoundType.ROUND_OFF)
+                    SQL2 = SQL2 & ",H0435 =  " & _commonHelper.Round(koumoku0435, 0, enmRoundType.ROUND_DOWN)
 
                     SQL2 = SQL2 & ",H0511 =  " & koumoku0511
                     SQL2 = SQL2 & ",H0512 =  " & koumoku0512
@@ -280,7 +280,7 @@ Partial Public Class ClsKousinH
                     SQL2 = SQL2 & ",H0533 =  " & (koumoku0533)
                     ' H0534 is the overall weighted ratio, set to 0 when the remaining total is 0
                     ' to avoid dividing by zero. Example: 0535 = 30 and 0533 = 120 give 0.25.
-                    SQL2 = SQL2 & ",H0534 =  " & _commonHelper.Round(If(koumoku0533 = 0, 0, koumoku0535 / koumoku0533), 4, 1)
+                    SQL2 = SQL2 & ",H0534 =  " & _commonHelper.Round(If(koumoku0533 = 0, 0, koumoku0535 / koumoku0533), 4, enmRoundType.ROUND_DOWN)
                     SQL2 = SQL2 & ",H0535 =  " & (koumoku0535)
 
 

@@ -110,12 +110,12 @@ Partial Public Class ClsKousinH
                     '---------------------------------
                     'ROUND
                     '---------------------------------
-                    k0042 = _commonHelper.Round((k1 * 32) / 100, 0, 1)
+                    k0042 = _commonHelper.Round((k1 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
                     ' Only k2 uses 40%. All other bases use 32%, rounded by the same Round(…, 0,
                     ' 1) call.
-                    k0052 = _commonHelper.Round((k2 * 40) / 100, 0, 1)
-                    k0092 = _commonHelper.Round((k3 * 32) / 100, 0, 1)
-                    k0122 = _commonHelper.Round((k4 * 32) / 100, 0, 1)
+                    k0052 = _commonHelper.Round((k2 * 40) / 100, 0, enmRoundType.ROUND_DOWN)
+                    k0092 = _commonHelper.Round((k3 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
+                    k0122 = _commonHelper.Round((k4 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
 
                     '-------------------------------------
                     'SUM
@@ -123,8 +123,8 @@ Partial Public Class ClsKousinH
                     k0132 = k0092 + k0122
                     ' Subtotals add parts that were already rounded, so H0132 and H0152 can differ
                     ' from 32% of H0131 or H0151 rounded once.
-                    k0142 = _commonHelper.Round((k5 * 32) / 100, 0, 1)
-                    k0172 = _commonHelper.Round((k6 * 32) / 100, 0, 1)
+                    k0142 = _commonHelper.Round((k5 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
+                    k0172 = _commonHelper.Round((k6 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
                     k0152 = k0142 + k0172
                     ' The 32% total is the H0042, H0152 and H0132 parts. The 40% amount is only
                     ' H0052. For example, k1 = 1000 gives 320 and k2 = 1000 gives 400.
@@ -137,26 +137,26 @@ Partial Public Class ClsKousinH
                     ' The grand total adds the 32% and 40% totals.
                     updateSql &= ",H0031 =  " & (k0011 + k0021)
                     updateSql &= ",H0041 =  " & k1
-                    updateSql &= ",H0042 =  " & _commonHelper.Round(k0042, 0, 1)
+                    updateSql &= ",H0042 =  " & _commonHelper.Round(k0042, 0, enmRoundType.ROUND_DOWN)
                     updateSql &= ",H0051 =  " & k2
-                    updateSql &= ",H0052 =  " & _commonHelper.Round(k0052, 0, 1)
+                    updateSql &= ",H0052 =  " & _commonHelper.Round(k0052, 0, enmRoundType.ROUND_DOWN)
                     updateSql &= ",H0061 =  " & (k1 + k2)
                     updateSql &= ",H0062 =  " & (k0042 + k0052)
                     updateSql &= ",H0091 =  " & k3
-                    updateSql &= ",H0092 =  " & _commonHelper.Round(k0092, 0, 1)
+                    updateSql &= ",H0092 =  " & _commonHelper.Round(k0092, 0, enmRoundType.ROUND_DOWN)
                     updateSql &= ",H0121 =  " & k4
-                    updateSql &= ",H0122 =  " & _commonHelper.Round(k0122, 0, 1)
+                    updateSql &= ",H0122 =  " & _commonHelper.Round(k0122, 0, enmRoundType.ROUND_DOWN)
                     updateSql &= ",H0131 =  " & (k3 + k4)
                     updateSql &= ",H0132 =  " & k0132
                     updateSql &= ",H0141 =  " & k5
-                    updateSql &= ",H0142 =  " & _commonHelper.Round(k0142, 0, 1)
+                    updateSql &= ",H0142 =  " & _commonHelper.Round(k0142, 0, enmRoundType.ROUND_DOWN)
                     updateSql &= ",H0151 =  " & (k5 + k6)
                     updateSql &= ",H0152 =  " & k0152
                     updateSql &= ",H0171 =  " & k6
-                    updateSql &= ",H0172 =  " & _commonHelper.Round(k0172, 0, 1)
+                    updateSql &= ",H0172 =  " & _commonHelper.Round(k0172, 0, enmRoundType.ROUND_DOWN)
                     updateSql &= ",H0301 =  " & k9
                     ' H0302 is written here but is not part of any subtotal or total.
-                    updateSql &= ",H0302 =  " & _commonHelper.Round((k9 * 32) / 100, 0, 1)
+                    updateSql &= ",H0302 =  " & _commonHelper.Round((k9 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
                     ' Keyed on PKSEQ, so each pass updates only the row just read.
                     updateSql += " where PKSEQ = " & daH11("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(updateSql)

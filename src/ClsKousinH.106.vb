@@ -119,13 +119,13 @@ Partial Public Class ClsKousinH
 
                     ' H0053 is read as a percentage and is not in the UPDATE, so it keeps its
                     ' value across recalculations and acts as an input, not a result.
-                    Dim w一般受診 As Decimal = _commonHelper.Round(dr("tb1_H0053"), 1, 0)
+                    Dim w一般受診 As Decimal = _commonHelper.Round(dr("tb1_H0053"), 1, enmRoundType.ROUND_OFF)
                     Dim w高額合計金額 As Decimal = Refer2("HENY112", "H0535",
                                             "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") _
                                         - _commonHelper.Round(Refer2("HENY08032", "H5373*H5423",
-                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1) _
+                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN) _
                                         + _commonHelper.Round(Refer2("HENY08032", "H5403*H5423",
-                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1)
+                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN)
 
                     Dim w高額一般合計件数 As Decimal = Refer2("HENY08032", "H5254",
                                             "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
@@ -141,20 +141,20 @@ Partial Public Class ClsKousinH
                     Dim w高額合計件数 As Decimal = Refer2("HENY08032", "H5444",
                                             "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") _
                                         - _commonHelper.Round(Refer2("HENY08032", "H5371*H5424",
-                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1) _
+                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN) _
                                         + _commonHelper.Round(Refer2("HENY08032", "H5401*H5424",
-                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1) _
+                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN) _
                                         - _commonHelper.Round(Refer2("HENY08032", "H5372*H5424",
-                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1) _
+                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN) _
                                         + _commonHelper.Round(Refer2("HENY08032", "H5402*H5424",
-                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1)
+                                            "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN)
                     ' Every 定率 rate follows this pattern. When the flag column (here H0902) is 1,
                     ' the stored rate (H0214) is used. Otherwise the rate comes from 組合調整率 for
                     ' HJKBN = 1. If() evaluates only the chosen branch, so the lookup runs only
                     ' when the flag isn't 1. Rates are percentages and are divided by 100 where
                     ' applied.
                     Dim w困難度該当 As Decimal = _commonHelper.Round(If(dr("tb1_H0902") = 1, dr("tb1_H0214"), Refer2("組合調整率", "定率2",
-                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, 0)
+                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, enmRoundType.ROUND_OFF)
                     ' For TCD 13 with HCD 303, the base adds back the two rounded products: 合計金額 −
                     ' (−a + b) = 合計金額 + a − b. With 合計金額 985,000, a = 20,000 and b = 5,000, the
                     ' base is 1,000,000, and a rate of 10.5 gives 105,000 before the outer
@@ -162,81 +162,81 @@ Partial Public Class ClsKousinH
                     Dim w一般該当 As Decimal = _commonHelper.Round(If(dr("tb1_TCD") = 13 And dr("tb1_HCD") = 303,
                         (w合計金額 _
                         - (-_commonHelper.Round(Refer2("HENY08032", "H5363*H5424",
-                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1) _
+                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN) _
                         + _commonHelper.Round(Refer2("HENY08032", "H5393*H5424",
-                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1))) _
+                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN))) _
                         * w困難度該当 / 100,
-                        w合計金額 * w困難度該当 / 100), 0, 1)
+                        w合計金額 * w困難度該当 / 100), 0, enmRoundType.ROUND_DOWN)
                     Dim w後発手数料該当 As Decimal = _commonHelper.Round(If(dr("tb1_H0903") = 1, dr("tb1_H0216"), Refer2("組合調整率", "定率4",
-                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, 0)
+                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, enmRoundType.ROUND_OFF)
                     Dim w長内年月日該当 As Decimal = _commonHelper.Round(If(dr("tb1_H0905") = 1, dr("tb1_H0218"), Refer2("組合調整率", "定率6",
-                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, 0)
+                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, enmRoundType.ROUND_OFF)
                     Dim w長内公費該当 As Decimal = _commonHelper.Round(If(dr("tb1_H0906") = 1, dr("tb1_H0223"), Refer2("組合調整率", "定率7",
-                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, 0)
+                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, enmRoundType.ROUND_OFF)
                     ' For TCD 13 with HCD 303, a fixed 32% of a quarter of H5252 replaces both
                     ' rates: 10,000 → 2,500 → 800, with each step rounded. Other insurers apply
                     ' the 困難度 rate to H5251 and the 長内公費 rate to H5252, rounding each term
                     ' separately.
                     Dim w高額一般該当 As Decimal = If(dr("tb1_TCD") = 13 And dr("tb1_HCD") = 303,
                         _commonHelper.Round(_commonHelper.Round(Refer2("HENY08032", "H5252*1/4",
-                        "NENDO = '" & w対象期間 & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1) * 32 / 100, 0, 1),
+                        "NENDO = '" & w対象期間 & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN) * 32 / 100, 0, enmRoundType.ROUND_DOWN),
                         _commonHelper.Round(Refer2("HENY08032", "H5251",
                         "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") _
-                        * w困難度該当 / 100, 0, 1) _
+                        * w困難度該当 / 100, 0, enmRoundType.ROUND_DOWN) _
                         + _commonHelper.Round(Refer2("HENY08032", "H5252",
                         "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") _
-                        * w長内公費該当 / 100, 0, 1))
+                        * w長内公費該当 / 100, 0, enmRoundType.ROUND_DOWN))
                     ' TCD 13 with HCD 303 gets 0 here, as it does for 再審査該当 and 再審査後減額該当.
                     Dim w再審査高額減額該当 As Decimal = _commonHelper.Round(If(dr("tb1_TCD") = 13 And dr("tb1_HCD") = 303, 0,
                         _commonHelper.Round(Refer2("HENY08032", "H5291",
                         "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") _
-                        * w困難度該当 / 100, 0, 1) _
+                        * w困難度該当 / 100, 0, enmRoundType.ROUND_DOWN) _
                         + _commonHelper.Round(Refer2("HENY08032", "H5292",
                         "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") _
-                        * w長内公費該当 / 100, 0, 1)), 0, 1)
+                        * w長内公費該当 / 100, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)
                     Dim w高額困難該当 As Decimal = _commonHelper.Round(If(dr("tb1_H0901") = 1, dr("tb1_H0224"), Refer2("組合調整率", "定率8",
-                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, 0)
+                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, enmRoundType.ROUND_OFF)
 
                     Dim w再審査高額公費該当 As Decimal = _commonHelper.Round(Refer2("HENY08032", "H5371*H5424",
-                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1)
+                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN)
                     Dim w保険者一部負担金 As Decimal = _commonHelper.Round(Refer2("HENY08032", "H5401*H5424",
-                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1)
+                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN)
                     ' Takes the same two rounded products that 高額合計件数 uses off H5441 and adds them
                     ' back, then applies the 後発手数料 rate.
                     Dim w再審査支給減額該当 As Decimal = _commonHelper.Round((Refer2("HENY08032", "H5441",
                         "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") - w再審査高額公費該当 + w保険者一部負担金) _
-                        * w後発手数料該当 / 100, 0, 1)
+                        * w後発手数料該当 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     Dim w再審査一般半額該当 As Decimal = _commonHelper.Round(Refer2("HENY08032", "H5372*H5424",
-                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1)
+                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN)
                     Dim w再審査高額半額該当 As Decimal = _commonHelper.Round(Refer2("HENY08032", "H5402*H5424",
-                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, 1)
+                        "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 0, enmRoundType.ROUND_DOWN)
                     ' Same pattern as 再審査支給減額該当, using the 半額 products and the 高額困難 rate.
                     Dim w再審査半額該当 As Decimal = _commonHelper.Round((Refer2("HENY08032", "H5442",
                         "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") - w再審査一般半額該当 + w再審査高額半額該当) _
-                        * w高額困難該当 / 100, 0, 1)
+                        * w高額困難該当 / 100, 0, enmRoundType.ROUND_DOWN)
                     ' Sum of the two parts above, or 0 for TCD 13 with HCD 303.
-                    Dim w再審査該当 As Decimal = If(dr("tb1_TCD") = 13 And dr("tb1_HCD") = 303, 0, _commonHelper.Round(w再審査支給減額該当 + w再審査半額該当, 0, 1))
+                    Dim w再審査該当 As Decimal = If(dr("tb1_TCD") = 13 And dr("tb1_HCD") = 303, 0, _commonHelper.Round(w再審査支給減額該当 + w再審査半額該当, 0, enmRoundType.ROUND_DOWN))
                     Dim w高額再審査1該当 As Decimal = _commonHelper.Round(If(dr("tb1_H0908") = 1, dr("tb1_H0226"), Refer2("組合調整率", "定率10",
-                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, 0)
+                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, enmRoundType.ROUND_OFF)
                     Dim w高額再審査2該当 As Decimal = _commonHelper.Round(If(dr("tb1_H0909") = 1, dr("tb1_H0227"), Refer2("組合調整率", "定率11",
-                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, 0)
+                                    "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "HJKBN" & " = " & "1", "")), 1, enmRoundType.ROUND_OFF)
 
                     ' For other insurers: H5261 at the 長内年月日 rate plus H5262 at the 高額再審査2 rate,
                     ' each rounded.
-                    Dim w再審査後減額該当 As Decimal = If(dr("tb1_TCD") = 13 And dr("tb1_HCD") = 303, 0, _commonHelper.Round(Refer2("HENY08032", "H5261", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & w保険者, "") * w長内年月日該当 / 100, 0, 1) + _commonHelper.Round(Refer2("HENY08032", "H5262", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & w保険者, "") * w高額再審査2該当 / 100, 0, 1))
+                    Dim w再審査後減額該当 As Decimal = If(dr("tb1_TCD") = 13 And dr("tb1_HCD") = 303, 0, _commonHelper.Round(Refer2("HENY08032", "H5261", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & w保険者, "") * w長内年月日該当 / 100, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(Refer2("HENY08032", "H5262", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & w保険者, "") * w高額再審査2該当 / 100, 0, enmRoundType.ROUND_DOWN))
 
                     Dim w合計再審査該当 As Decimal = Refer2("HENY08032", "H5464", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
-                    Dim w再審査減額該当 As Decimal = _commonHelper.Round(Refer2("HENY08032", "H5462", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") * w高額再審査1該当 / 100, 0, 1)
+                    Dim w再審査減額該当 As Decimal = _commonHelper.Round(Refer2("HENY08032", "H5462", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "") * w高額再審査1該当 / 100, 0, enmRoundType.ROUND_DOWN)
                     ' Each percentage of the visit count is rounded separately before adding:
                     ' 1,000 visits at a rate of 12.5 give 250 + 125 = 375.
-                    Dim w外来一般公費 As Decimal = _commonHelper.Round(_commonHelper.Round(w受診件数 * 25 / 100, 0, 1) + _commonHelper.Round(w受診件数 * w一般受診 / 100, 0, 1), 0, 1)
+                    Dim w外来一般公費 As Decimal = _commonHelper.Round(_commonHelper.Round(w受診件数 * 25 / 100, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(w受診件数 * w一般受診 / 100, 0, enmRoundType.ROUND_DOWN), 0, enmRoundType.ROUND_DOWN)
                     ' The "外" values are copies of the "公" values, so the UPDATE writes identical
                     ' pairs (H0011/H0013, H0021/H0023, H0031/H0033, H0062/H0065 and so on). Giving
                     ' one side its own formula would make the pairs diverge.
                     Dim w外来一般公外 As Decimal = w外来一般公費
                     ' A fixed 13% of the 高額 amount, not a table rate.
-                    Dim w一般入院公費 As Decimal = _commonHelper.Round(w高額合計金額 * 13 / 100, 0, 1)
+                    Dim w一般入院公費 As Decimal = _commonHelper.Round(w高額合計金額 * 13 / 100, 0, enmRoundType.ROUND_DOWN)
                     ' Sum of the general and 高額 amounts, written to H0091 and included in H0061.
                     Dim w一般療入外 As Decimal = w合計金額 + w高額合計金額
                     Dim w一般療入公 As Decimal = w一般該当 + w一般入院公費
@@ -274,9 +274,9 @@ Partial Public Class ClsKousinH
                     strSQLu &= "," & "H0032" & " = " & " " & 0
                     strSQLu &= "," & "H0033" & " = " & " " & (w本人 + w入院外)
                     strSQLu &= "," & "H0041" & " = " & " " & w合計金額
-                    strSQLu &= "," & "H0042" & " = " & " " & _commonHelper.Round(w一般該当, 0, 1)
+                    strSQLu &= "," & "H0042" & " = " & " " & _commonHelper.Round(w一般該当, 0, enmRoundType.ROUND_DOWN)
                     strSQLu &= "," & "H0051" & " = " & " " & w受診件数
-                    strSQLu &= "," & "H0052" & " = " & " " & _commonHelper.Round(w外来一般公費, 0, 1)
+                    strSQLu &= "," & "H0052" & " = " & " " & _commonHelper.Round(w外来一般公費, 0, enmRoundType.ROUND_DOWN)
                     strSQLu &= "," & "H0054" & " = " & " " & 0
                     strSQLu &= "," & "H0055" & " = " & " " & w外来一般公外
                     strSQLu &= "," & "H0061" & " = " & " " & (w一般療入外 + w受診件数)
@@ -284,7 +284,7 @@ Partial Public Class ClsKousinH
                     strSQLu &= "," & "H0064" & " = " & " " & 0
                     strSQLu &= "," & "H0065" & " = " & " " & (w一般療外入公費 + w外来一般公外)
                     strSQLu &= "," & "H0081" & " = " & " " & w高額合計金額
-                    strSQLu &= "," & "H0082" & " = " & " " & _commonHelper.Round(w一般入院公費, 0, 1)
+                    strSQLu &= "," & "H0082" & " = " & " " & _commonHelper.Round(w一般入院公費, 0, enmRoundType.ROUND_DOWN)
                     strSQLu &= "," & "H0091" & " = " & " " & w一般療入外
                     strSQLu &= "," & "H0092" & " = " & " " & w一般療入公
                     strSQLu &= "," & "H0093" & " = " & " " & 0
@@ -301,7 +301,7 @@ Partial Public Class ClsKousinH
                     strSQLu &= "," & "H0144" & " = " & " " & 0
                     strSQLu &= "," & "H0145" & " = " & " " & w高額合計外公費
                     strSQLu &= "," & "H0151" & " = " & " " & w高額療養部分一般合計件数
-                    strSQLu &= "," & "H0152" & " = " & " " & _commonHelper.Round(w再審査高額減額該当, 0, 1)
+                    strSQLu &= "," & "H0152" & " = " & " " & _commonHelper.Round(w再審査高額減額該当, 0, enmRoundType.ROUND_DOWN)
                     ' Case count total for the 一部負担金 group.
                     strSQLu &= "," & "H0171" & " = " & " " & (w高額療養部分一般合計件数 + w高額合計件数)
                     strSQLu &= "," & "H0172" & " = " & " " & w一部負担金公費
@@ -313,13 +313,13 @@ Partial Public Class ClsKousinH
                     ' The effective rates are written back into the same columns that act as
                     ' overrides. After a run with the flag at 0, the column holds the looked-up
                     ' rate, and that value is used only once its flag is set to 1.
-                    strSQLu &= "," & "H0214" & " = " & " " & _commonHelper.Round(w困難度該当, 1, 0)
-                    strSQLu &= "," & "H0216" & " = " & " " & _commonHelper.Round(w後発手数料該当, 1, 0)
-                    strSQLu &= "," & "H0218" & " = " & " " & _commonHelper.Round(w長内年月日該当, 1, 0)
-                    strSQLu &= "," & "H0223" & " = " & " " & _commonHelper.Round(w長内公費該当, 1, 0)
-                    strSQLu &= "," & "H0224" & " = " & " " & _commonHelper.Round(w高額困難該当, 1, 0)
-                    strSQLu &= "," & "H0226" & " = " & " " & _commonHelper.Round(w高額再審査1該当, 1, 0)
-                    strSQLu &= "," & "H0227" & " = " & " " & _commonHelper.Round(w高額再審査2該当, 1, 0)
+                    strSQLu &= "," & "H0214" & " = " & " " & _commonHelper.Round(w困難度該当, 1, enmRoundType.ROUND_OFF)
+                    strSQLu &= "," & "H0216" & " = " & " " & _commonHelper.Round(w後発手数料該当, 1, enmRoundType.ROUND_OFF)
+                    strSQLu &= "," & "H0218" & " = " & " " & _commonHelper.Round(w長内年月日該当, 1, enmRoundType.ROUND_OFF)
+                    strSQLu &= "," & "H0223" & " = " & " " & _commonHelper.Round(w長内公費該当, 1, enmRoundType.ROUND_OFF)
+                    strSQLu &= "," & "H0224" & " = " & " " & _commonHelper.Round(w高額困難該当, 1, enmRoundType.ROUND_OFF)
+                    strSQLu &= "," & "H0226" & " = " & " " & _commonHelper.Round(w高額再審査1該当, 1, enmRoundType.ROUND_OFF)
+                    strSQLu &= "," & "H0227" & " = " & " " & _commonHelper.Round(w高額再審査2該当, 1, enmRoundType.ROUND_OFF)
                     strSQLu &= "," & "H0221" & " = " & " " & 0
                     strSQLu &= "," & "H0222" & " = " & " " & 0
                     strSQLu &= "," & "H0231" & " = " & " " & w合計再審査該当

@@ -77,13 +77,13 @@ Partial Public Class ClsKousinH
                     ' equals H0042 + H0132 + H0152 as stored, even when rounding the summed base
                     ' amounts would give a different figure. For example, 1,234 * 32 / 100 =
                     ' 394.88 before rounding.
-                    Dim baseShare As Decimal = _commonHelper.Round(baseAmount * 32 / 100, 0, 1)
-                    Dim h0073Share As Decimal = _commonHelper.Round(h0073Amount * 40 / 100, 0, 1)
-                    Dim h5211Share As Decimal = _commonHelper.Round(h5211Amount * 32 / 100, 0, 1)
-                    Dim h5272Share As Decimal = _commonHelper.Round(h5272Amount * 32 / 100, 0, 1)
+                    Dim baseShare As Decimal = _commonHelper.Round(baseAmount * 32 / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim h0073Share As Decimal = _commonHelper.Round(h0073Amount * 40 / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim h5211Share As Decimal = _commonHelper.Round(h5211Amount * 32 / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim h5272Share As Decimal = _commonHelper.Round(h5272Amount * 32 / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim shareSumA As Decimal = h5211Share + h5272Share
-                    Dim h5241Share As Decimal = _commonHelper.Round(h5241Amount * 32 / 100, 0, 1)
-                    Dim h5252Share As Decimal = _commonHelper.Round(h5252Amount * 32 / 100, 0, 1)
+                    Dim h5241Share As Decimal = _commonHelper.Round(h5241Amount * 32 / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim h5252Share As Decimal = _commonHelper.Round(h5252Amount * 32 / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim shareSumB As Decimal = h5241Share + h5252Share
                     ' H0302 is kept out of this total. It is written as its own 32% figure.
                     Dim share32Total As Decimal = baseShare + shareSumB + shareSumA
@@ -117,7 +117,7 @@ Partial Public Class ClsKousinH
                     NewSqlStr &= ",H0171 =  " & h5252Amount
                     NewSqlStr &= ",H0172 =  " & h5252Share
                     NewSqlStr &= ",H0301 =  " & h0561Amount
-                    NewSqlStr &= ",H0302 =  " & _commonHelper.Round(h0561Amount * 32 / 100, 0, 1)
+                    NewSqlStr &= ",H0302 =  " & _commonHelper.Round(h0561Amount * 32 / 100, 0, enmRoundType.ROUND_DOWN)
                     ' Each row is updated by its own PKSEQ, so every matching row is rewritten
                     ' with values from its own lookups.
                     NewSqlStr += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

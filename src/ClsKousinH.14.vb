@@ -137,15 +137,15 @@ Partial Public Class ClsKousinH
 
                     ' A zero denominator yields a ratio of 0 instead of a division error. All nine
                     ' ratios go through the helper with the same (4, 1) arguments.
-                    Dim H1042来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104101 / H1171来年度), 4, 1)
-                    Dim H1043来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104102 / H1171来年度), 4, 1)
-                    Dim H1044来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104103 / H1171来年度), 4, 1)
-                    Dim H1045来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104104 / H1171来年度), 4, 1)
-                    Dim H1046来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104105 / H1171来年度), 4, 1)
-                    Dim H1047来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104106 / H1171来年度), 4, 1)
-                    Dim H1048来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104107 / H1171来年度), 4, 1)
-                    Dim H1049来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104108 / H1171来年度), 4, 1)
-                    Dim H104Z来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104109 / H1171来年度), 4, 1)
+                    Dim H1042来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104101 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H1043来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104102 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H1044来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104103 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H1045来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104104 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H1046来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104105 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H1047来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104106 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H1048来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104107 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H1049来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104108 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104Z来年度割合 As Decimal = _commonHelper.Round(If(H1171来年度 = 0, 0, H104109 / H1171来年度), 4, enmRoundType.ROUND_DOWN)
                     ' The first category takes 1 minus the other eight rounded ratios, so the nine
                     ' sum to exactly 1. For example, if the other eight sum to 0.6667, this gives
                     ' 0.3333.
@@ -176,15 +176,15 @@ Partial Public Class ClsKousinH
                     ' A zero ratio falls back to the record's own count instead of apportioning
                     ' H0074. This also covers the zero-denominator case. Otherwise, for example,
                     ' H0074 = 1000 with a ratio of 0.25 gives 250.
-                    Dim H1042再calc As Decimal = _commonHelper.Round(If(H1042来年度再calc = 0, H104101, H0074今年度 * H1042来年度再calc), 0, 1)
-                    Dim H1043再calc As Decimal = _commonHelper.Round(If(H1043来年度再calc = 0, H104102, H0074今年度 * H1043来年度再calc), 0, 1)
-                    Dim H1044再calc As Decimal = _commonHelper.Round(If(H1044来年度再calc = 0, H104103, H0074今年度 * H1044来年度再calc), 0, 1)
-                    Dim H1045再calc As Decimal = _commonHelper.Round(If(H1045来年度再calc = 0, H104104, H0074今年度 * H1045来年度再calc), 0, 1)
-                    Dim H1046再calc As Decimal = _commonHelper.Round(If(H1046来年度再calc = 0, H104105, H0074今年度 * H1046来年度再calc), 0, 1)
-                    Dim H1047再calc As Decimal = _commonHelper.Round(If(H1047来年度再calc = 0, H104106, H0074今年度 * H1047来年度再calc), 0, 1)
-                    Dim H1048再calc As Decimal = _commonHelper.Round(If(H1048来年度再calc = 0, H104107, H0074今年度 * H1048来年度再calc), 0, 1)
-                    Dim H1049再calc As Decimal = _commonHelper.Round(If(H1049来年度再calc = 0, H104108, H0074今年度 * H1049来年度再calc), 0, 1)
-                    Dim H104Z再calc As Decimal = _commonHelper.Round(If(H104Z来年度再calc = 0, H104109, H0074今年度 * H104Z来年度再calc), 0, 1)
+                    Dim H1042再calc As Decimal = _commonHelper.Round(If(H1042来年度再calc = 0, H104101, H0074今年度 * H1042来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H1043再calc As Decimal = _commonHelper.Round(If(H1043来年度再calc = 0, H104102, H0074今年度 * H1043来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H1044再calc As Decimal = _commonHelper.Round(If(H1044来年度再calc = 0, H104103, H0074今年度 * H1044来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H1045再calc As Decimal = _commonHelper.Round(If(H1045来年度再calc = 0, H104104, H0074今年度 * H1045来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H1046再calc As Decimal = _commonHelper.Round(If(H1046来年度再calc = 0, H104105, H0074今年度 * H1046来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H1047再calc As Decimal = _commonHelper.Round(If(H1047来年度再calc = 0, H104106, H0074今年度 * H1047来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H1048再calc As Decimal = _commonHelper.Round(If(H1048来年度再calc = 0, H104107, H0074今年度 * H1048来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H1049再calc As Decimal = _commonHelper.Round(If(H1049来年度再calc = 0, H104108, H0074今年度 * H1049来年度再calc), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104Z再calc As Decimal = _commonHelper.Round(If(H104Z来年度再calc = 0, H104109, H0074今年度 * H104Z来年度再calc), 0, enmRoundType.ROUND_DOWN)
 
                     ' The first category gets H0074 minus the other eight, so the nine counts add
                     ' up to H0074 exactly despite rounding.
@@ -211,25 +211,25 @@ Partial Public Class ClsKousinH
                     Dim H104Z再calc補正 As Decimal = If(H0011来年度 <> 0 Or H0031来年度 <> 0, H104Z再calc, H104Z従前再calc)
 
                     'あてはめる年間件数は、以下のとおり
-                    Dim H1042年間  As Decimal = _commonHelper.Round(H1042再calc補正 * H104601, 0, 1)
-                    Dim H1043年間  As Decimal = _commonHelper.Round(H1043再calc補正 * H104602, 0, 1)
-                    Dim H1044年間  As Decimal = _commonHelper.Round(H1044再calc補正 * H104603, 0, 1)
-                    Dim H1045年間  As Decimal = _commonHelper.Round(H1045再calc補正 * H104604, 0, 1)
-                    Dim H1046年間  As Decimal = _commonHelper.Round(H1046再calc補正 * H104605, 0, 1)
-                    Dim H1047年間  As Decimal = _commonHelper.Round(H1047再calc補正 * H104606, 0, 1)
-                    Dim H1048年間  As Decimal = _commonHelper.Round(H1048再calc補正 * H104607, 0, 1)
-                    Dim H1049年間  As Decimal = _commonHelper.Round(H1049再calc補正 * H104608, 0, 1)
-                    Dim H104Z年間  As Decimal = _commonHelper.Round(H104Z再calc補正 * H104609, 0, 1)
+                    Dim H1042年間  As Decimal = _commonHelper.Round(H1042再calc補正 * H104601, 0, enmRoundType.ROUND_DOWN)
+                    Dim H1043年間  As Decimal = _commonHelper.Round(H1043再calc補正 * H104602, 0, enmRoundType.ROUND_DOWN)
+                    Dim H1044年間  As Decimal = _commonHelper.Round(H1044再calc補正 * H104603, 0, enmRoundType.ROUND_DOWN)
+                    Dim H1045年間  As Decimal = _commonHelper.Round(H1045再calc補正 * H104604, 0, enmRoundType.ROUND_DOWN)
+                    Dim H1046年間  As Decimal = _commonHelper.Round(H1046再calc補正 * H104605, 0, enmRoundType.ROUND_DOWN)
+                    Dim H1047年間  As Decimal = _commonHelper.Round(H1047再calc補正 * H104606, 0, enmRoundType.ROUND_DOWN)
+                    Dim H1048年間  As Decimal = _commonHelper.Round(H1048再calc補正 * H104607, 0, enmRoundType.ROUND_DOWN)
+                    Dim H1049年間  As Decimal = _commonHelper.Round(H1049再calc補正 * H104608, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104Z年間  As Decimal = _commonHelper.Round(H104Z再calc補正 * H104609, 0, enmRoundType.ROUND_DOWN)
                     ' This sums the apportioned counts, not the annual figures below it.
                     Dim H118_1年間計算結果  As Decimal = H1042再calc補正 + H1043再calc補正 + H1044再calc補正 + H1045再calc補正 + H1046再calc補正 + H1047再calc補正 + H1048再calc補正 + H1049再calc補正 + H104Z再calc補正
                     Dim H118_7合計  As Decimal = H1042年間 + H1043年間 + H1044年間 + H1045年間 + H1046年間 + H1047年間 + H1048年間 + H1049年間 + H104Z年間
                     ' When H0011 is nonzero, this is H0031's direct share of the denominator. When
                     ' H0011 is zero, it is 0 if H0031 is zero, and otherwise 1 minus the nine
                     ' category ratios, which then leaves H0031 the whole remainder.
-                    Dim H118_3割合  As Decimal = _commonHelper.Round(If(H0011来年度 <> 0, If(H1171来年度 <> 0, H0031来年度 / H1171来年度, 0), If(H0031来年度 = 0, 0, 1 - (H1042来年度再calc + H1043来年度再calc + H1044来年度再calc + H1045来年度再calc + H1046来年度再calc + H1047来年度再calc + H1048来年度再calc + H1049来年度再calc + H104Z来年度再calc))), 4, 1)
+                    Dim H118_3割合  As Decimal = _commonHelper.Round(If(H0011来年度 <> 0, If(H1171来年度 <> 0, H0031来年度 / H1171来年度, 0), If(H0031来年度 = 0, 0, 1 - (H1042来年度再calc + H1043来年度再calc + H1044来年度再calc + H1045来年度再calc + H1046来年度再calc + H1047来年度再calc + H1048来年度再calc + H1049来年度再calc + H104Z来年度再calc))), 4, enmRoundType.ROUND_DOWN)
                     ' A zero share falls back to the raw H0031 value. When H0011 is zero, H0031
                     ' takes whatever H0074 is left after the category counts.
-                    Dim H118_1実数来年度  As Decimal = _commonHelper.Round(If(H0011来年度 <> 0, If(H118_3割合 = 0, H0031来年度, H0074今年度 * H118_3割合), If(H0031来年度 = 0, 0, H0074今年度 - H118_1年間計算結果)), 0, 1)
+                    Dim H118_1実数来年度  As Decimal = _commonHelper.Round(If(H0011来年度 <> 0, If(H118_3割合 = 0, H0031来年度, H0074今年度 * H118_3割合), If(H0031来年度 = 0, 0, H0074今年度 - H118_1年間計算結果)), 0, enmRoundType.ROUND_DOWN)
                     ' When H0011 is nonzero, it takes the remainder. H118_7, H118_1 and the
                     ' category counts then add up to H0074.
                     Dim H118_7実数来年度  As Decimal = If(H0011来年度 = 0, 0, H0074今年度 - H118_1実数来年度 - H118_1年間計算結果)

@@ -120,13 +120,13 @@ Partial Public Class ClsKousinH
                     ' Each share is rounded to 4 decimals. A zero denominator gives share 0
                     ' instead of a division error. For example, col1 = 250 and H3271集計 = 1000 give
                     ' 0.25.
-                    Dim f1 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col1 / H3271集計), 4, 1)
-                    Dim f2 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col2 / H3271集計), 4, 1)
-                    Dim f3 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col3 / H3271集計), 4, 1)
-                    Dim f4 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col4 / H3271集計), 4, 1)
-                    Dim f5 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col5 / H3271集計), 4, 1)
-                    Dim f6 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col6 / H3271集計), 4, 1)
-                    Dim f7 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col7 / H3271集計), 4, 1)
+                    Dim f1 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col1 / H3271集計), 4, enmRoundType.ROUND_DOWN)
+                    Dim f2 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col2 / H3271集計), 4, enmRoundType.ROUND_DOWN)
+                    Dim f3 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col3 / H3271集計), 4, enmRoundType.ROUND_DOWN)
+                    Dim f4 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col4 / H3271集計), 4, enmRoundType.ROUND_DOWN)
+                    Dim f5 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col5 / H3271集計), 4, enmRoundType.ROUND_DOWN)
+                    Dim f6 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col6 / H3271集計), 4, enmRoundType.ROUND_DOWN)
+                    Dim f7 As Decimal = _commonHelper.Round(If(H3271集計 = 0, 0, col7 / H3271集計), 4, enmRoundType.ROUND_DOWN)
 
                     ' When hkei and hkei2 are both zero, the first share takes this remainder so
                     ' the seven rounded shares sum to exactly 1. For example, if f2 to f7 sum to
@@ -151,13 +151,13 @@ Partial Public Class ClsKousinH
                     Dim H207 As Decimal = If(H3271集計 = 0, 0, If(hkei <> 0 Or hkei2 <> 0, f7, F7H3202))
 
                     'H201-H207の小数点処理
-                    Dim H3303 As Decimal = _commonHelper.Round(If(H201 = 0, col1, rt2 * H201), 0, 1)
-                    Dim H3304 As Decimal = _commonHelper.Round(If(H202 = 0, col2, rt2 * H202), 0, 1)
-                    Dim H3305 As Decimal = _commonHelper.Round(If(H203 = 0, col3, rt2 * H203), 0, 1)
-                    Dim H3306 As Decimal = _commonHelper.Round(If(H204 = 0, col4, rt2 * H204), 0, 1)
-                    Dim H3307 As Decimal = _commonHelper.Round(If(H205 = 0, col5, rt2 * H205), 0, 1)
-                    Dim H3308 As Decimal = _commonHelper.Round(If(H206 = 0, col6, rt2 * H206), 0, 1)
-                    Dim H3309 As Decimal = _commonHelper.Round(If(H207 = 0, col7, rt2 * H207), 0, 1)
+                    Dim H3303 As Decimal = _commonHelper.Round(If(H201 = 0, col1, rt2 * H201), 0, enmRoundType.ROUND_DOWN)
+                    Dim H3304 As Decimal = _commonHelper.Round(If(H202 = 0, col2, rt2 * H202), 0, enmRoundType.ROUND_DOWN)
+                    Dim H3305 As Decimal = _commonHelper.Round(If(H203 = 0, col3, rt2 * H203), 0, enmRoundType.ROUND_DOWN)
+                    Dim H3306 As Decimal = _commonHelper.Round(If(H204 = 0, col4, rt2 * H204), 0, enmRoundType.ROUND_DOWN)
+                    Dim H3307 As Decimal = _commonHelper.Round(If(H205 = 0, col5, rt2 * H205), 0, enmRoundType.ROUND_DOWN)
+                    Dim H3308 As Decimal = _commonHelper.Round(If(H206 = 0, col6, rt2 * H206), 0, enmRoundType.ROUND_DOWN)
+                    Dim H3309 As Decimal = _commonHelper.Round(If(H207 = 0, col7, rt2 * H207), 0, enmRoundType.ROUND_DOWN)
                     ' In the same both-zero case, this remainder replaces the first amount so H5_1
                     ' to H5_7 sum to exactly rt2. For example, 1000 - 667 = 333.
                     Dim H3202minusAfter As Decimal = rt2 - (H3304 + H3305 + H3306 + H3307 + H3308 + H3309)
@@ -182,13 +182,13 @@ Partial Public Class ClsKousinH
 
 
                     'H5_1-H5_7の小数点処理
-                    Dim H3401 As Decimal = _commonHelper.Round(H5_1 * 被者, 0, 1)
-                    Dim H3402 As Decimal = _commonHelper.Round(H5_2 * 被保険者, 0, 1)
-                    Dim H3403 As Decimal = _commonHelper.Round(H5_3 * 高被, 0, 1)
-                    Dim H3404 As Decimal = _commonHelper.Round(H5_4 * 退職, 0, 1)
-                    Dim H3405 As Decimal = _commonHelper.Round(H5_5 * 退職被者, 0, 1)
-                    Dim H3406 As Decimal = _commonHelper.Round(H5_6 * 退職被, 0, 1)
-                    Dim H3407 As Decimal = _commonHelper.Round(H5_7 * 高退職, 0, 1)
+                    Dim H3401 As Decimal = _commonHelper.Round(H5_1 * 被者, 0, enmRoundType.ROUND_DOWN)
+                    Dim H3402 As Decimal = _commonHelper.Round(H5_2 * 被保険者, 0, enmRoundType.ROUND_DOWN)
+                    Dim H3403 As Decimal = _commonHelper.Round(H5_3 * 高被, 0, enmRoundType.ROUND_DOWN)
+                    Dim H3404 As Decimal = _commonHelper.Round(H5_4 * 退職, 0, enmRoundType.ROUND_DOWN)
+                    Dim H3405 As Decimal = _commonHelper.Round(H5_5 * 退職被者, 0, enmRoundType.ROUND_DOWN)
+                    Dim H3406 As Decimal = _commonHelper.Round(H5_6 * 退職被, 0, enmRoundType.ROUND_DOWN)
+                    Dim H3407 As Decimal = _commonHelper.Round(H5_7 * 高退職, 0, enmRoundType.ROUND_DOWN)
 
                     'H3401–H3406-H3407小数点処理後、加算
                     Dim H人数計の加算7 As Decimal = H5_1 + H5_2 + H5_3 + H5_4 + H5_5 + H5_6 + H5_7
@@ -196,11 +196,11 @@ Partial Public Class ClsKousinH
                     ' Share for hkei2. If hkei is nonzero, it is hkei2 / H3271集計 (0 when the total
                     ' is 0). If hkei is zero, it is whatever the seven shares leave of 1, or 0
                     ' when hkei2 is also zero.
-                    Dim H3407参照 As Decimal = _commonHelper.Round(If(hkei <> 0, If(H3271集計 <> 0, hkei2 / H3271集計, 0), If(hkei2 = 0, 0, 1 - (H201 + H202 + H203 + H204 + H205 + H206 + H207))), 4, 1)
+                    Dim H3407参照 As Decimal = _commonHelper.Round(If(hkei <> 0, If(H3271集計 <> 0, hkei2 / H3271集計, 0), If(hkei2 = 0, 0, 1 - (H201 + H202 + H203 + H204 + H205 + H206 + H207))), 4, enmRoundType.ROUND_DOWN)
                     ' Amount for hkei2. A zero share falls back to hkei2 itself. When hkei is
                     ' zero, the amount is rt2 minus the seven amounts, so no rounding difference
                     ' is lost.
-                    Dim H3402参照 As Decimal = _commonHelper.Round(If(hkei <> 0, If(H3407参照 = 0, hkei2, rt2 * H3407参照), If(hkei2 = 0, 0, rt2 - H人数計の加算7)), 0, 1)
+                    Dim H3402参照 As Decimal = _commonHelper.Round(If(hkei <> 0, If(H3407参照 = 0, hkei2, rt2 * H3407参照), If(hkei2 = 0, 0, rt2 - H人数計の加算7)), 0, enmRoundType.ROUND_DOWN)
                     ' When hkei is nonzero, this is whatever remains of rt2 after the hkei2 amount
                     ' and the seven amounts, so the three parts sum to rt2. For example, 1000 -
                     ' 200 - 700 = 100.

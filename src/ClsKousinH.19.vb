@@ -150,13 +150,13 @@ Partial Public Class ClsKousinH
                     ' Each share is the category amount divided by work62, rounded to 4 places
                     ' with mode 1. For example, 1234 / 10000 gives 0.1234. When work62 is zero the
                     ' division is skipped and the share is 0.
-                    Dim H4201base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404101 / work62), 4, 1)
-                    Dim H4202base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404102 / work62), 4, 1)
-                    Dim H4203base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404103 / work62), 4, 1)
-                    Dim H4204base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404104 / work62), 4, 1)
-                    Dim H4205base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404105 / work62), 4, 1)
-                    Dim H4206base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404106 / work62), 4, 1)
-                    Dim H4207base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404107 / work62), 4, 1)
+                    Dim H4201base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404101 / work62), 4, enmRoundType.ROUND_DOWN)
+                    Dim H4202base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404102 / work62), 4, enmRoundType.ROUND_DOWN)
+                    Dim H4203base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404103 / work62), 4, enmRoundType.ROUND_DOWN)
+                    Dim H4204base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404104 / work62), 4, enmRoundType.ROUND_DOWN)
+                    Dim H4205base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404105 / work62), 4, enmRoundType.ROUND_DOWN)
+                    Dim H4206base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404106 / work62), 4, enmRoundType.ROUND_DOWN)
+                    Dim H4207base As Decimal = _commonHelper.Round(If(work62 = 0, 0, H404107 / work62), 4, enmRoundType.ROUND_DOWN)
 
                     ' Residual share for category 1, so that the seven shares add up to exactly 1
                     ' after rounding. For example, three categories at 0.3333 each leave 1 -
@@ -184,13 +184,13 @@ Partial Public Class ClsKousinH
                     ' number with mode 1. When the share is zero, the category's own source amount
                     ' is written back unchanged instead of zero. Because every share is zero when
                     ' work62 is zero, all seven categories then keep their source amounts.
-                    Dim H4201__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4201 = 0, H404101, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4201), 0, 1)
-                    Dim H4202__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4202 = 0, H404102, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4202), 0, 1)
-                    Dim H4203__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4203 = 0, H404103, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4203), 0, 1)
-                    Dim H4204__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4204 = 0, H404104, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4204), 0, 1)
-                    Dim H4205__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4205 = 0, H404105, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4205), 0, 1)
-                    Dim H4206__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4206 = 0, H404106, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4206), 0, 1)
-                    Dim H4207__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4207 = 0, H404107, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4207), 0, 1)
+                    Dim H4201__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4201 = 0, H404101, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4201), 0, enmRoundType.ROUND_DOWN)
+                    Dim H4202__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4202 = 0, H404102, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4202), 0, enmRoundType.ROUND_DOWN)
+                    Dim H4203__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4203 = 0, H404103, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4203), 0, enmRoundType.ROUND_DOWN)
+                    Dim H4204__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4204 = 0, H404104, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4204), 0, enmRoundType.ROUND_DOWN)
+                    Dim H4205__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4205 = 0, H404105, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4205), 0, enmRoundType.ROUND_DOWN)
+                    Dim H4206__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4206 = 0, H404106, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4206), 0, enmRoundType.ROUND_DOWN)
+                    Dim H4207__from_H0071_0072__map As Decimal = _commonHelper.Round(If(H4207 = 0, H404107, H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * H4207), 0, enmRoundType.ROUND_DOWN)
                     ' Residual amount for category 1, so that the seven allocations add up to
                     ' exactly H0314. For example, with H0314 = 1000 and shares 0.3334, 0.3333 and
                     ' 0.3333, categories 2 and 3 get 333 each and category 1 gets 334.
@@ -213,13 +213,13 @@ Partial Public Class ClsKousinH
 
                     ' Each category allocation is multiplied by its own H40460x value and rounded
                     ' to a whole number.
-                    Dim S4101_work As Decimal = _commonHelper.Round(H4201__from_H0071_0072 * H404601, 0, 1)
-                    Dim S4102_work As Decimal = _commonHelper.Round(H4202__from_H0071_0072 * H404602, 0, 1)
-                    Dim S4103_work As Decimal = _commonHelper.Round(H4203__from_H0071_0072 * H404603, 0, 1)
-                    Dim S4104_work As Decimal = _commonHelper.Round(H4204__from_H0071_0072 * H404604, 0, 1)
-                    Dim S4105_work As Decimal = _commonHelper.Round(H4205__from_H0071_0072 * H404605, 0, 1)
-                    Dim S4106_work As Decimal = _commonHelper.Round(H4206__from_H0071_0072 * H404606, 0, 1)
-                    Dim S4107_work As Decimal = _commonHelper.Round(H4207__from_H0071_0072 * H404607, 0, 1)
+                    Dim S4101_work As Decimal = _commonHelper.Round(H4201__from_H0071_0072 * H404601, 0, enmRoundType.ROUND_DOWN)
+                    Dim S4102_work As Decimal = _commonHelper.Round(H4202__from_H0071_0072 * H404602, 0, enmRoundType.ROUND_DOWN)
+                    Dim S4103_work As Decimal = _commonHelper.Round(H4203__from_H0071_0072 * H404603, 0, enmRoundType.ROUND_DOWN)
+                    Dim S4104_work As Decimal = _commonHelper.Round(H4204__from_H0071_0072 * H404604, 0, enmRoundType.ROUND_DOWN)
+                    Dim S4105_work As Decimal = _commonHelper.Round(H4205__from_H0071_0072 * H404605, 0, enmRoundType.ROUND_DOWN)
+                    Dim S4106_work As Decimal = _commonHelper.Round(H4206__from_H0071_0072 * H404606, 0, enmRoundType.ROUND_DOWN)
+                    Dim S4107_work As Decimal = _commonHelper.Round(H4207__from_H0071_0072 * H404607, 0, enmRoundType.ROUND_DOWN)
 
                     Dim H4173 As Decimal = H4201__from_H0071_0072 + H4202__from_H0071_0072 + H4203__from_H0071_0072 + H4204__from_H0071_0072 + H4205__from_H0071_0072 + H4206__from_H0071_0072 + H4207__from_H0071_0072
                     Dim H4177 As Decimal = S4101_work + S4102_work + S4103_work + S4104_work + S4105_work + S4106_work + S4107_work
@@ -231,7 +231,7 @@ Partial Public Class ClsKousinH
                     Dim work89_erea As Decimal = _commonHelper.Round(If(H0011_0014__0071_0074__0171_0174 <> 0, _
                                                    If(work62 <> 0, H0031_0034__0051_0054__0091_0094__0111_0114__0161_0164 / work62, 0), _
                                                     If(H0031_0034__0051_0054__0091_0094__0111_0114__0161_0164 = 0, 0, _
-                                                    1 - (H4201 + H4202 + H4203 + H4204 + H4205 + H4206 + H4207))), 4, 1)
+                                                    1 - (H4201 + H4202 + H4203 + H4204 + H4205 + H4206 + H4207))), 4, enmRoundType.ROUND_DOWN)
 
                     ' When the first total is non-zero, this is H0314 times the share above,
                     ' rounded to a whole number. A zero share keeps the second total as it is.
@@ -241,7 +241,7 @@ Partial Public Class ClsKousinH
                                                    If(work89_erea = 0, H0031_0034__0051_0054__0091_0094__0111_0114__0161_0164, _
                                                     H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 * work89_erea), _
                                                     If(H0031_0034__0051_0054__0091_0094__0111_0114__0161_0164 = 0, 0, _
-                                                    H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 - H4173)), 0, 1)
+                                                    H0071_0072__0142_0145_and_0165_and_0132__0285_0288_and_0352__0224_0227_and_0313_and_0293__0274_0277_and_0335 - H4173)), 0, enmRoundType.ROUND_DOWN)
 
                     ' Remainder assigned to the first source total. When that total is non-zero,
                     ' this amount, work90_993 and H4173 add up to exactly H0314.

@@ -158,50 +158,50 @@ Partial Public Class ClsKousinH
 
                     ' Each line's share of H1621 is rounded at 4 digits. The If guards against
                     ' division by zero and leaves every ratio 0 when H1621 is 0.
-                    Dim 按分10601_1 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204101G / H1621), 4, 1)
-                    Dim 按分10601_2 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204102G / H1621), 4, 1)
-                    Dim 按分10601_3 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204103G / H1621), 4, 1)
-                    Dim 按分10601_4 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204104G / H1621), 4, 1)
-                    Dim 按分10601_5 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204105G / H1621), 4, 1)
-                    Dim 按分10601_6 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204106G / H1621), 4, 1)
-                    Dim 按分10601_7 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204107G / H1621), 4, 1)
-                    Dim 按分10601_8 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204108G / H1621), 4, 1)
-                    Dim 按分10601_9 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204109G / H1621), 4, 1)
+                    Dim 按分10601_1 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204101G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_2 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204102G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_3 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204103G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_4 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204104G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_5 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204105G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_6 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204106G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_7 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204107G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_8 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204108G / H1621), 4, enmRoundType.ROUND_DOWN)
+                    Dim 按分10601_9 As Decimal = _commonHelper.Round(If(H1621 = 0, 0, H204109G / H1621), 4, enmRoundType.ROUND_DOWN)
 
                     ' A ratio of 0 keeps the raw H2041 amount instead of apportioning H2183. So a
                     ' line whose quotient comes back 0 at four digits, or every line when H1621 is
                     ' 0, passes its own amount through unchanged. Example: H204101 = 30,000 and
                     ' H1621 = 120,000 give a ratio of 0.25, and with H2183 = 80,000 the line
                     ' becomes 20,000.
-                    Dim 按分20601_1 As Decimal = _commonHelper.Round(If(按分10601_1 = 0, H204101G, H2183 * 按分10601_1), 0, 1)
-                    Dim 按分20601_2 As Decimal = _commonHelper.Round(If(按分10601_2 = 0, H204102G, H2183 * 按分10601_2), 0, 1)
-                    Dim 按分20601_3 As Decimal = _commonHelper.Round(If(按分10601_3 = 0, H204103G, H2183 * 按分10601_3), 0, 1)
-                    Dim 按分20601_4 As Decimal = _commonHelper.Round(If(按分10601_4 = 0, H204104G, H2183 * 按分10601_4), 0, 1)
-                    Dim 按分20601_5 As Decimal = _commonHelper.Round(If(按分10601_5 = 0, H204105G, H2183 * 按分10601_5), 0, 1)
-                    Dim 按分20601_6 As Decimal = _commonHelper.Round(If(按分10601_6 = 0, H204106G, H2183 * 按分10601_6), 0, 1)
-                    Dim 按分20601_7 As Decimal = _commonHelper.Round(If(按分10601_7 = 0, H204107G, H2183 * 按分10601_7), 0, 1)
-                    Dim 按分20601_8 As Decimal = _commonHelper.Round(If(按分10601_8 = 0, H204108G, H2183 * 按分10601_8), 0, 1)
+                    Dim 按分20601_1 As Decimal = _commonHelper.Round(If(按分10601_1 = 0, H204101G, H2183 * 按分10601_1), 0, enmRoundType.ROUND_DOWN)
+                    Dim 按分20601_2 As Decimal = _commonHelper.Round(If(按分10601_2 = 0, H204102G, H2183 * 按分10601_2), 0, enmRoundType.ROUND_DOWN)
+                    Dim 按分20601_3 As Decimal = _commonHelper.Round(If(按分10601_3 = 0, H204103G, H2183 * 按分10601_3), 0, enmRoundType.ROUND_DOWN)
+                    Dim 按分20601_4 As Decimal = _commonHelper.Round(If(按分10601_4 = 0, H204104G, H2183 * 按分10601_4), 0, enmRoundType.ROUND_DOWN)
+                    Dim 按分20601_5 As Decimal = _commonHelper.Round(If(按分10601_5 = 0, H204105G, H2183 * 按分10601_5), 0, enmRoundType.ROUND_DOWN)
+                    Dim 按分20601_6 As Decimal = _commonHelper.Round(If(按分10601_6 = 0, H204106G, H2183 * 按分10601_6), 0, enmRoundType.ROUND_DOWN)
+                    Dim 按分20601_7 As Decimal = _commonHelper.Round(If(按分10601_7 = 0, H204107G, H2183 * 按分10601_7), 0, enmRoundType.ROUND_DOWN)
+                    Dim 按分20601_8 As Decimal = _commonHelper.Round(If(按分10601_8 = 0, H204108G, H2183 * 按分10601_8), 0, enmRoundType.ROUND_DOWN)
                     ' H2173 in the update is the sum of these separately rounded amounts, some of
                     ' which may be raw fallbacks, so it need not equal H2183. The expression
                     ' relies on + binding tighter than &, which adds the nine values before
                     ' appending the total to the SQL text.
-                    Dim 按分20601_9 As Decimal = _commonHelper.Round(If(按分10601_9 = 0, H204109G, H2183 * 按分10601_9), 0, 1)
+                    Dim 按分20601_9 As Decimal = _commonHelper.Round(If(按分10601_9 = 0, H204109G, H2183 * 按分10601_9), 0, enmRoundType.ROUND_DOWN)
 
                     ' The detail amount is the apportioned line times the matching H2046 value,
                     ' rounded at 0 digits. Continuing the example, 20,000 with H204601 = 3 gives
                     ' 60,000.
-                    Dim 詳細額_01 As Decimal = _commonHelper.Round(按分20601_1 * H204601G, 0, 1)
-                    Dim 詳細額_02 As Decimal = _commonHelper.Round(按分20601_2 * H204602G, 0, 1)
-                    Dim 詳細額_03 As Decimal = _commonHelper.Round(按分20601_3 * H204603G, 0, 1)
-                    Dim 詳細額_04 As Decimal = _commonHelper.Round(按分20601_4 * H204604G, 0, 1)
-                    Dim 詳細額_05 As Decimal = _commonHelper.Round(按分20601_5 * H204605G, 0, 1)
-                    Dim 詳細額_06 As Decimal = _commonHelper.Round(按分20601_6 * H204606G, 0, 1)
-                    Dim 詳細額_07 As Decimal = _commonHelper.Round(按分20601_7 * H204607G, 0, 1)
-                    Dim 詳細額_08 As Decimal = _commonHelper.Round(按分20601_8 * H204608G, 0, 1)
+                    Dim 詳細額_01 As Decimal = _commonHelper.Round(按分20601_1 * H204601G, 0, enmRoundType.ROUND_DOWN)
+                    Dim 詳細額_02 As Decimal = _commonHelper.Round(按分20601_2 * H204602G, 0, enmRoundType.ROUND_DOWN)
+                    Dim 詳細額_03 As Decimal = _commonHelper.Round(按分20601_3 * H204603G, 0, enmRoundType.ROUND_DOWN)
+                    Dim 詳細額_04 As Decimal = _commonHelper.Round(按分20601_4 * H204604G, 0, enmRoundType.ROUND_DOWN)
+                    Dim 詳細額_05 As Decimal = _commonHelper.Round(按分20601_5 * H204605G, 0, enmRoundType.ROUND_DOWN)
+                    Dim 詳細額_06 As Decimal = _commonHelper.Round(按分20601_6 * H204606G, 0, enmRoundType.ROUND_DOWN)
+                    Dim 詳細額_07 As Decimal = _commonHelper.Round(按分20601_7 * H204607G, 0, enmRoundType.ROUND_DOWN)
+                    Dim 詳細額_08 As Decimal = _commonHelper.Round(按分20601_8 * H204608G, 0, enmRoundType.ROUND_DOWN)
                     ' H2177 is the sum of these nine rounded detail amounts. As with H2173, + is
                     ' evaluated before &, so the total, not the digits side by side, goes into the
                     ' SQL.
-                    Dim 詳細額_09 As Decimal = _commonHelper.Round(按分20601_9 * H204609G, 0, 1)
+                    Dim 詳細額_09 As Decimal = _commonHelper.Round(按分20601_9 * H204609G, 0, enmRoundType.ROUND_DOWN)
 
 
                     'SQL文の編集

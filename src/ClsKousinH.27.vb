@@ -143,15 +143,15 @@ Partial Public Class ClsKousinH
 
                     ' Each ratio is a stored H10410n value over H1181, rounded to 4 places, and is
                     ' 0 when H1181 is 0. Example: 250 / 3000 = 0.08333… gives 0.0833.
-                    Dim 退職者医療分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104101新_被保険者数_基金合計 / H1181_新_歳出_計), 4, 1)
-                    Dim 後期高齢者支援金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104102新_被保険者数_介護医療分 / H1181_新_歳出_計), 4, 1)
-                    Dim 一般拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104103新_被保険者数_後期高齢 / H1181_新_歳出_計), 4, 1)
-                    Dim 老人保健拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104104新_被保険者数_退職者医療 / H1181_新_歳出_計), 4, 1)
-                    Dim 事務費拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104105新_被保険者数_一般拠出金その他 / H1181_新_歳出_計), 4, 1)
-                    Dim 旧老人医療費分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104106新_被保険者数_旧老人患者 / H1181_新_歳出_計), 4, 1)
-                    Dim 退職者給付分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104107新_被保険者数_老人保健1_5 / H1181_新_歳出_計), 4, 1)
-                    Dim 退対拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104108新_被保険者数_退職者給付 / H1181_新_歳出_計), 4, 1)
-                    Dim 特定健康診査等負担金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104109新_被保険者数_保険給付その他 / H1181_新_歳出_計), 4, 1)
+                    Dim 退職者医療分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104101新_被保険者数_基金合計 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 後期高齢者支援金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104102新_被保険者数_介護医療分 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 一般拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104103新_被保険者数_後期高齢 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 老人保健拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104104新_被保険者数_退職者医療 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 事務費拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104105新_被保険者数_一般拠出金その他 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 旧老人医療費分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104106新_被保険者数_旧老人患者 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 退職者給付分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104107新_被保険者数_老人保健1_5 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 退対拠出金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104108新_被保険者数_退職者給付 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
+                    Dim 特定健康診査等負担金分 As Decimal = _commonHelper.Round(If(H1181_新_歳出_計 = 0, 0, H104109新_被保険者数_保険給付その他 / H1181_新_歳出_計), 4, enmRoundType.ROUND_DOWN)
 
                     ' Remainder share: 1 minus the other eight rounded ratios, so the nine shares
                     ' add up to exactly 1 after rounding. Example: if the eight ratios sum to
@@ -183,15 +183,15 @@ Partial Public Class ClsKousinH
                     ' A zero share does not give a zero amount; the stored H10410n value is
                     ' carried through unchanged. Otherwise the amount is H0072 × share, rounded to
                     ' whole units. Example: 1,200,000 × 0.0833 = 99,960.
-                    Dim 補助金額_退職者医療分 As Decimal = _commonHelper.Round(If(退職者医療分_計 = 0, H104101新_被保険者数_基金合計, H0072_新_歳出_介護納付金_医療分 * 退職者医療分_計), 0, 1)
-                    Dim 補助金額_後期高齢者支援金分 As Decimal = _commonHelper.Round(If(後期高齢者支援金分_計 = 0, H104102新_被保険者数_介護医療分, H0072_新_歳出_介護納付金_医療分 * 後期高齢者支援金分_計), 0, 1)
-                    Dim 補助金額_一般拠出金分 As Decimal = _commonHelper.Round(If(一般拠出金分_計 = 0, H104103新_被保険者数_後期高齢, H0072_新_歳出_介護納付金_医療分 * 一般拠出金分_計), 0, 1)
-                    Dim 補助金額_老人保健拠出金分 As Decimal = _commonHelper.Round(If(老人保健拠出金分_計 = 0, H104104新_被保険者数_退職者医療, H0072_新_歳出_介護納付金_医療分 * 老人保健拠出金分_計), 0, 1)
-                    Dim 補助金額_事務費拠出金分 As Decimal = _commonHelper.Round(If(事務費拠出金分_計 = 0, H104105新_被保険者数_一般拠出金その他, H0072_新_歳出_介護納付金_医療分 * 事務費拠出金分_計), 0, 1)
-                    Dim 補助金額_旧老人医療費分 As Decimal = _commonHelper.Round(If(旧老人医療費分_計 = 0, H104106新_被保険者数_旧老人患者, H0072_新_歳出_介護納付金_医療分 * 旧老人医療費分_計), 0, 1)
-                    Dim 補助金額_退職者給付分 As Decimal = _commonHelper.Round(If(退職者給付分_計 = 0, H104107新_被保険者数_老人保健1_5, H0072_新_歳出_介護納付金_医療分 * 退職者給付分_計), 0, 1)
-                    Dim 補助金額_退対拠出金分 As Decimal = _commonHelper.Round(If(退対拠出金分_計 = 0, H104108新_被保険者数_退職者給付, H0072_新_歳出_介護納付金_医療分 * 退対拠出金分_計), 0, 1)
-                    Dim 補助金額_特定健康診査等負担金分 As Decimal = _commonHelper.Round(If(特定健康診査等負担金分_計 = 0, H104109新_被保険者数_保険給付その他, H0072_新_歳出_介護納付金_医療分 * 特定健康診査等負担金分_計), 0, 1)
+                    Dim 補助金額_退職者医療分 As Decimal = _commonHelper.Round(If(退職者医療分_計 = 0, H104101新_被保険者数_基金合計, H0072_新_歳出_介護納付金_医療分 * 退職者医療分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_後期高齢者支援金分 As Decimal = _commonHelper.Round(If(後期高齢者支援金分_計 = 0, H104102新_被保険者数_介護医療分, H0072_新_歳出_介護納付金_医療分 * 後期高齢者支援金分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_一般拠出金分 As Decimal = _commonHelper.Round(If(一般拠出金分_計 = 0, H104103新_被保険者数_後期高齢, H0072_新_歳出_介護納付金_医療分 * 一般拠出金分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_老人保健拠出金分 As Decimal = _commonHelper.Round(If(老人保健拠出金分_計 = 0, H104104新_被保険者数_退職者医療, H0072_新_歳出_介護納付金_医療分 * 老人保健拠出金分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_事務費拠出金分 As Decimal = _commonHelper.Round(If(事務費拠出金分_計 = 0, H104105新_被保険者数_一般拠出金その他, H0072_新_歳出_介護納付金_医療分 * 事務費拠出金分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_旧老人医療費分 As Decimal = _commonHelper.Round(If(旧老人医療費分_計 = 0, H104106新_被保険者数_旧老人患者, H0072_新_歳出_介護納付金_医療分 * 旧老人医療費分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_退職者給付分 As Decimal = _commonHelper.Round(If(退職者給付分_計 = 0, H104107新_被保険者数_老人保健1_5, H0072_新_歳出_介護納付金_医療分 * 退職者給付分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_退対拠出金分 As Decimal = _commonHelper.Round(If(退対拠出金分_計 = 0, H104108新_被保険者数_退職者給付, H0072_新_歳出_介護納付金_医療分 * 退対拠出金分_計), 0, enmRoundType.ROUND_DOWN)
+                    Dim 補助金額_特定健康診査等負担金分 As Decimal = _commonHelper.Round(If(特定健康診査等負担金分_計 = 0, H104109新_被保険者数_保険給付その他, H0072_新_歳出_介護納付金_医療分 * 特定健康診査等負担金分_計), 0, enmRoundType.ROUND_DOWN)
 
                     ' Amount remainder: H0072 minus the other eight rounded amounts, so the nine
                     ' amounts add up to exactly H0072 when it replaces the first amount.
@@ -220,27 +220,27 @@ Partial Public Class ClsKousinH
 
                     ' Pairs by position: H10430n × H10460n gives H10470n, rounded to whole units.
                     ' Reordering either list changes which amounts are multiplied together.
-                    Dim H104701新_歳出_負担額_一般拠出金_保険給付 As Decimal = _commonHelper.Round(H104301新_補助金額_退職者医療分 * H104601新_歳出_一般拠出金, 0, 1)
-                    Dim H104702新_歳出_負担額_一般拠出金_事業費納付金 As Decimal = _commonHelper.Round(H104302新_補助金額_後期高齢者支援金分 * H104602新_歳出_負担額_保険給付, 0, 1)
-                    Dim H104703新_歳出_負担額_一般拠出金_準備金積立額 As Decimal = _commonHelper.Round(H104303新_補助金額_一般拠出金分 * H104603新_歳出_負担額_事業費納付金, 0, 1)
-                    Dim H104704新_歳出_負担額_一般拠出金_その他 As Decimal = _commonHelper.Round(H104304新_補助金額_老人保健拠出金分 * H104604新_歳出_負担額_準備金積立額, 0, 1)
-                    Dim H104705新_歳出_交付金等_一般拠出金_移送費等 As Decimal = _commonHelper.Round(H104305新_補助金額_事務費拠出金分 * H104605新_歳出_交付金収入額_移送費等, 0, 1)
-                    Dim H104706新_歳出_交付金等_一般拠出金_財政安定化事業 As Decimal = _commonHelper.Round(H104306新_補助金額_旧老人医療費分 * H104606新_歳出_交付金収入額_財政安定化事業, 0, 1)
-                    Dim H104707新_歳出_負担額_単県高額医療費負担金_県繰入金等 As Decimal = _commonHelper.Round(H104307新_補助金額_退職者給付分 * H104607新_歳出_単県高額医療費負担金_県繰入金等, 0, 1)
-                    Dim H104708新_歳出_負担額_単県高額医療費負担金_事業主拠出 As Decimal = _commonHelper.Round(H104308新_補助金額_退対拠出金分 * H104608新_歳出_単県高額医療費負担金_事業主拠出, 0, 1)
-                    Dim H104709新_歳出_負担額_単県高額医療費負担金_その他 As Decimal = _commonHelper.Round(H104309新_補助金額_特定健康診査等負担金分 * H104609新_歳出_単県高額医療費負担金_その他, 0, 1)
+                    Dim H104701新_歳出_負担額_一般拠出金_保険給付 As Decimal = _commonHelper.Round(H104301新_補助金額_退職者医療分 * H104601新_歳出_一般拠出金, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104702新_歳出_負担額_一般拠出金_事業費納付金 As Decimal = _commonHelper.Round(H104302新_補助金額_後期高齢者支援金分 * H104602新_歳出_負担額_保険給付, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104703新_歳出_負担額_一般拠出金_準備金積立額 As Decimal = _commonHelper.Round(H104303新_補助金額_一般拠出金分 * H104603新_歳出_負担額_事業費納付金, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104704新_歳出_負担額_一般拠出金_その他 As Decimal = _commonHelper.Round(H104304新_補助金額_老人保健拠出金分 * H104604新_歳出_負担額_準備金積立額, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104705新_歳出_交付金等_一般拠出金_移送費等 As Decimal = _commonHelper.Round(H104305新_補助金額_事務費拠出金分 * H104605新_歳出_交付金収入額_移送費等, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104706新_歳出_交付金等_一般拠出金_財政安定化事業 As Decimal = _commonHelper.Round(H104306新_補助金額_旧老人医療費分 * H104606新_歳出_交付金収入額_財政安定化事業, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104707新_歳出_負担額_単県高額医療費負担金_県繰入金等 As Decimal = _commonHelper.Round(H104307新_補助金額_退職者給付分 * H104607新_歳出_単県高額医療費負担金_県繰入金等, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104708新_歳出_負担額_単県高額医療費負担金_事業主拠出 As Decimal = _commonHelper.Round(H104308新_補助金額_退対拠出金分 * H104608新_歳出_単県高額医療費負担金_事業主拠出, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104709新_歳出_負担額_単県高額医療費負担金_その他 As Decimal = _commonHelper.Round(H104309新_補助金額_特定健康診査等負担金分 * H104609新_歳出_単県高額医療費負担金_その他, 0, enmRoundType.ROUND_DOWN)
 
                     ' Rate H1032 has three cases. If the H0011 sum is non-zero, it is the H0031
                     ' sum / H1181 (0 when H1181 is 0). If the H0011 sum is 0 and the H0031 sum is
                     ' also 0, it is 0. Otherwise it is 1 minus the nine shares. It is rounded to 4
                     ' places.
-                    Dim H1032_新_被保険者数_介護医療分_年間率 As Decimal = _commonHelper.Round(If(H0011_0014_計_ウチ介護_計 <> 0, If(H1181_新_歳出_計 <> 0, H0031_0034_計_ウチ長寿_計 / H1181_新_歳出_計, 0), If(H0031_0034_計_ウチ長寿_計 = 0, 0, 1 - (退職者医療分_計 + 後期高齢者支援金分_計 + 一般拠出金分_計 + 老人保健拠出金分_計 + 事務費拠出金分_計 + 旧老人医療費分_計 + 退職者給付分_計 + 退対拠出金分_計 + 特定健康診査等負担金分_計))), 4, 1)
+                    Dim H1032_新_被保険者数_介護医療分_年間率 As Decimal = _commonHelper.Round(If(H0011_0014_計_ウチ介護_計 <> 0, If(H1181_新_歳出_計 <> 0, H0031_0034_計_ウチ長寿_計 / H1181_新_歳出_計, 0), If(H0031_0034_計_ウチ長寿_計 = 0, 0, 1 - (退職者医療分_計 + 後期高齢者支援金分_計 + 一般拠出金分_計 + 老人保健拠出金分_計 + 事務費拠出金分_計 + 旧老人医療費分_計 + 退職者給付分_計 + 退対拠出金分_計 + 特定健康診査等負担金分_計))), 4, enmRoundType.ROUND_DOWN)
                     Dim H1177_新_歳出_計_保険給付 As Decimal = H104701新_歳出_負担額_一般拠出金_保険給付 + H104702新_歳出_負担額_一般拠出金_事業費納付金 + H104703新_歳出_負担額_一般拠出金_準備金積立額 + H104704新_歳出_負担額_一般拠出金_その他 + H104705新_歳出_交付金等_一般拠出金_移送費等 + H104706新_歳出_交付金等_一般拠出金_財政安定化事業 + H104707新_歳出_負担額_単県高額医療費負担金_県繰入金等 + H104708新_歳出_負担額_単県高額医療費負担金_事業主拠出 + H104709新_歳出_負担額_単県高額医療費負担金_その他
                     Dim H1173_新_歳出_計_その他 As Decimal = H104301新_補助金額_退職者医療分 + H104302新_補助金額_後期高齢者支援金分 + H104303新_補助金額_一般拠出金分 + H104304新_補助金額_老人保健拠出金分 + H104305新_補助金額_事務費拠出金分 + H104306新_補助金額_旧老人医療費分 + H104307新_補助金額_退職者給付分 + H104308新_補助金額_退対拠出金分 + H104309新_補助金額_特定健康診査等負担金分
                     ' If the H0011 sum is non-zero, this is H0072 × rate, falling back to the raw
                     ' H0031 sum when the rate is 0. If the H0011 sum is 0, it is whatever of H0072
                     ' is left after H1173 (0 when the H0031 sum is 0).
-                    Dim H1033_新_被保険者数_介護医療分_その他_計 As Decimal = _commonHelper.Round(If(H0011_0014_計_ウチ介護_計 <> 0, If(H1032_新_被保険者数_介護医療分_年間率 = 0, H0031_0034_計_ウチ長寿_計, H0072_新_歳出_介護納付金_医療分 * H1032_新_被保険者数_介護医療分_年間率), If(H0031_0034_計_ウチ長寿_計 = 0, 0, H0072_新_歳出_介護納付金_医療分 - H1173_新_歳出_計_その他)), 0, 1)
+                    Dim H1033_新_被保険者数_介護医療分_その他_計 As Decimal = _commonHelper.Round(If(H0011_0014_計_ウチ介護_計 <> 0, If(H1032_新_被保険者数_介護医療分_年間率 = 0, H0031_0034_計_ウチ長寿_計, H0072_新_歳出_介護納付金_医療分 * H1032_新_被保険者数_介護医療分_年間率), If(H0031_0034_計_ウチ長寿_計 = 0, 0, H0072_新_歳出_介護納付金_医療分 - H1173_新_歳出_計_その他)), 0, enmRoundType.ROUND_DOWN)
                     ' Takes the remainder, so H1023 + H1033 + H1173 equals H0072 whenever the
                     ' H0011 sum is non-zero. The result is not rounded here.
                     Dim H1023_新_被保険者数_基金合計_その他_計 As Decimal = If(H0011_0014_計_ウチ介護_計 = 0, 0, H0072_新_歳出_介護納付金_医療分 - H1033_新_被保険者数_介護医療分_その他_計 - H1173_新_歳出_計_その他)

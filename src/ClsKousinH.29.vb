@@ -160,15 +160,15 @@ Partial Public Class ClsKousinH
                     ' terms shifts every ratio and amount written for this row.
                     Dim wkJG As Decimal = wkHP + wkHQ + wkIJ + wkJD 'U２７食費等の費用・人数配分額の計
                     '新しい割合
-                    Dim wkP4101 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHR / wkJG), 4, 1) '食費（朝）
-                    Dim wkP4102 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHS / wkJG), 4, 1) '食費（昼）
-                    Dim wkP4103 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHT / wkJG), 4, 1) '食費（夕）
-                    Dim wkP4104 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHU / wkJG), 4, 1) '介護老人保健施設
-                    Dim wkP4105 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHV / wkJG), 4, 1) '介護療養施設
-                    Dim wkP4106 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHW / wkJG), 4, 1)
-                    Dim wkP4107 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHX / wkJG), 4, 1)
-                    Dim wkP4108 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHY / wkJG), 4, 1)
-                    Dim wkP4109 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHZ / wkJG), 4, 1)
+                    Dim wkP4101 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHR / wkJG), 4, enmRoundType.ROUND_DOWN) '食費（朝）
+                    Dim wkP4102 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHS / wkJG), 4, enmRoundType.ROUND_DOWN) '食費（昼）
+                    Dim wkP4103 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHT / wkJG), 4, enmRoundType.ROUND_DOWN) '食費（夕）
+                    Dim wkP4104 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHU / wkJG), 4, enmRoundType.ROUND_DOWN) '介護老人保健施設
+                    Dim wkP4105 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHV / wkJG), 4, enmRoundType.ROUND_DOWN) '介護療養施設
+                    Dim wkP4106 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHW / wkJG), 4, enmRoundType.ROUND_DOWN)
+                    Dim wkP4107 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHX / wkJG), 4, enmRoundType.ROUND_DOWN)
+                    Dim wkP4108 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHY / wkJG), 4, enmRoundType.ROUND_DOWN)
+                    Dim wkP4109 As Decimal = _commonHelper.Round(If(wkJG = 0, 0, wkHZ / wkJG), 4, enmRoundType.ROUND_DOWN)
 
                     ' This is the remainder ratio for 4201, so that this row's 4202 to 4209 ratios
                     ' plus the HENY08021A ratios IL to IT total 1 and 4201 absorbs the 4-place
@@ -199,15 +199,15 @@ Partial Public Class ClsKousinH
                     ' A zero ratio falls back to the raw cost instead of a zero amount. This
                     ' covers both JG = 0 and a share that rounded to 0. Otherwise the amount is IK
                     ' times the ratio, rounded to whole units: 1,200,000 × 0.0833 = 99,960.
-                    Dim wkP4101_1 As Decimal = _commonHelper.Round(If(wkZ4201 = 0, wkHR, wkIK * wkZ4201), 0, 1) '食費（朝)
-                    Dim wkP4102_1 As Decimal = _commonHelper.Round(If(wkAA4202 = 0, wkHS, wkIK * wkAA4202), 0, 1) '食費（昼)
-                    Dim wkP4103_1 As Decimal = _commonHelper.Round(If(wkAB4203 = 0, wkHT, wkIK * wkAB4203), 0, 1) '食費（夕)
-                    Dim wkP4104_1 As Decimal = _commonHelper.Round(If(wkAC4204 = 0, wkHU, wkIK * wkAC4204), 0, 1) '介護老人保健施設
-                    Dim wkP4105_1 As Decimal = _commonHelper.Round(If(wkAD4205 = 0, wkHV, wkIK * wkAD4205), 0, 1) '介護療養施設
-                    Dim wkP4106_1 As Decimal = _commonHelper.Round(If(wkAE4206 = 0, wkHW, wkIK * wkAE4206), 0, 1)
-                    Dim wkP4107_1 As Decimal = _commonHelper.Round(If(wkAF4207 = 0, wkHX, wkIK * wkAF4207), 0, 1)
-                    Dim wkP4108_1 As Decimal = _commonHelper.Round(If(wkAG4208 = 0, wkHY, wkIK * wkAG4208), 0, 1)
-                    Dim wkP4109_1 As Decimal = _commonHelper.Round(If(wkAH4209 = 0, wkHZ, wkIK * wkAH4209), 0, 1)
+                    Dim wkP4101_1 As Decimal = _commonHelper.Round(If(wkZ4201 = 0, wkHR, wkIK * wkZ4201), 0, enmRoundType.ROUND_DOWN) '食費（朝)
+                    Dim wkP4102_1 As Decimal = _commonHelper.Round(If(wkAA4202 = 0, wkHS, wkIK * wkAA4202), 0, enmRoundType.ROUND_DOWN) '食費（昼)
+                    Dim wkP4103_1 As Decimal = _commonHelper.Round(If(wkAB4203 = 0, wkHT, wkIK * wkAB4203), 0, enmRoundType.ROUND_DOWN) '食費（夕)
+                    Dim wkP4104_1 As Decimal = _commonHelper.Round(If(wkAC4204 = 0, wkHU, wkIK * wkAC4204), 0, enmRoundType.ROUND_DOWN) '介護老人保健施設
+                    Dim wkP4105_1 As Decimal = _commonHelper.Round(If(wkAD4205 = 0, wkHV, wkIK * wkAD4205), 0, enmRoundType.ROUND_DOWN) '介護療養施設
+                    Dim wkP4106_1 As Decimal = _commonHelper.Round(If(wkAE4206 = 0, wkHW, wkIK * wkAE4206), 0, enmRoundType.ROUND_DOWN)
+                    Dim wkP4107_1 As Decimal = _commonHelper.Round(If(wkAF4207 = 0, wkHX, wkIK * wkAF4207), 0, enmRoundType.ROUND_DOWN)
+                    Dim wkP4108_1 As Decimal = _commonHelper.Round(If(wkAG4208 = 0, wkHY, wkIK * wkAG4208), 0, enmRoundType.ROUND_DOWN)
+                    Dim wkP4109_1 As Decimal = _commonHelper.Round(If(wkAH4209 = 0, wkHZ, wkIK * wkAH4209), 0, enmRoundType.ROUND_DOWN)
 
                     ' This is the remainder amount for 4301. This row's 4302 to 4309 amounts plus
                     ' the HENY08021A amounts IU to JC then total IK, and 4301 absorbs the
@@ -236,26 +236,26 @@ Partial Public Class ClsKousinH
                     Dim wkBG4309_1 As Decimal = If(wkHP <> 0 Or wkHQ <> 0, wkP4109_1, wkBG4309)
                     ' Each allocated amount is multiplied by the matching 46xx value and rounded
                     ' to whole units.
-                    Dim wkAJ4601 As Decimal = _commonHelper.Round(wkY4301 * wkIA, 0, 1) '食費（朝）
-                    Dim wkAK4602 As Decimal = _commonHelper.Round(wkAZ4302_1 * wkIB, 0, 1) '食費（昼）
-                    Dim wkAL4603 As Decimal = _commonHelper.Round(wkBA4303_1 * wkIC, 0, 1) '食費（夕）
-                    Dim wkAM4604 As Decimal = _commonHelper.Round(wkBB4304_1 * wkID, 0, 1) '介護老人保健施設
-                    Dim wkAN4605 As Decimal = _commonHelper.Round(wkBC4305_1 * wkIE, 0, 1) '介護療養施設
-                    Dim wkAO4606 As Decimal = _commonHelper.Round(wkBD4306_1 * wkIF, 0, 1) '認知症対応型共同生活介護
-                    Dim wkAP4607 As Decimal = _commonHelper.Round(wkBE4307_1 * wkIG, 0, 1) '特定施設入居者生活介護
-                    Dim wkAQ4608 As Decimal = _commonHelper.Round(wkBF4308_1 * wkIH, 0, 1) '福祉用具貸与
-                    Dim wkAR4609 As Decimal = _commonHelper.Round(wkBG4309_1 * wkII, 0, 1) '居宅療養管理指導
+                    Dim wkAJ4601 As Decimal = _commonHelper.Round(wkY4301 * wkIA, 0, enmRoundType.ROUND_DOWN) '食費（朝）
+                    Dim wkAK4602 As Decimal = _commonHelper.Round(wkAZ4302_1 * wkIB, 0, enmRoundType.ROUND_DOWN) '食費（昼）
+                    Dim wkAL4603 As Decimal = _commonHelper.Round(wkBA4303_1 * wkIC, 0, enmRoundType.ROUND_DOWN) '食費（夕）
+                    Dim wkAM4604 As Decimal = _commonHelper.Round(wkBB4304_1 * wkID, 0, enmRoundType.ROUND_DOWN) '介護老人保健施設
+                    Dim wkAN4605 As Decimal = _commonHelper.Round(wkBC4305_1 * wkIE, 0, enmRoundType.ROUND_DOWN) '介護療養施設
+                    Dim wkAO4606 As Decimal = _commonHelper.Round(wkBD4306_1 * wkIF, 0, enmRoundType.ROUND_DOWN) '認知症対応型共同生活介護
+                    Dim wkAP4607 As Decimal = _commonHelper.Round(wkBE4307_1 * wkIG, 0, enmRoundType.ROUND_DOWN) '特定施設入居者生活介護
+                    Dim wkAQ4608 As Decimal = _commonHelper.Round(wkBF4308_1 * wkIH, 0, enmRoundType.ROUND_DOWN) '福祉用具貸与
+                    Dim wkAR4609 As Decimal = _commonHelper.Round(wkBG4309_1 * wkII, 0, enmRoundType.ROUND_DOWN) '居宅療養管理指導
                     Dim wkY4701 As Decimal = wkY4301 + wkAZ4302_1 + wkBA4303_1 + wkBB4304_1 + wkBC4305_1 + wkBD4306_1 + wkBE4307_1 + wkBF4308_1 + wkBG4309_1
                     Dim wkAJYm As Decimal = wkAJ4601 + wkAK4602 + wkAL4603 + wkAM4604 + wkAN4605 + wkAO4606 + wkAP4607 + wkAQ4608 + wkAR4609
                     ' The HQ share has three cases. With HP nonzero it is HQ / JG, for example 600
                     ' / 3000 = 0.2. With HP zero and HQ nonzero it is whatever remains of 1 after
                     ' the 4201 to 4209 ratios and the HENY08021A ratios. With both zero it is 0.
-                    Dim wkZ22171 As Decimal = _commonHelper.Round(If(wkHP <> 0, If(wkJG <> 0, wkHQ / wkJG, 0), If(wkHQ = 0, 0, 1 - (wkZ4201 + wkAA4202 + wkAB4203 + wkAC4204 + wkAD4205 + wkAE4206 + wkAF4207 + wkAG4208 + wkAH4209) - (wkIL + wkIM + wkIN + wkIO + wkIP + wkIQ + wkIR + wkIS + wkIT))), 4, 1)
+                    Dim wkZ22171 As Decimal = _commonHelper.Round(If(wkHP <> 0, If(wkJG <> 0, wkHQ / wkJG, 0), If(wkHQ = 0, 0, 1 - (wkZ4201 + wkAA4202 + wkAB4203 + wkAC4204 + wkAD4205 + wkAE4206 + wkAF4207 + wkAG4208 + wkAH4209) - (wkIL + wkIM + wkIN + wkIO + wkIP + wkIQ + wkIR + wkIS + wkIT))), 4, enmRoundType.ROUND_DOWN)
                     ' With HP nonzero this is IK times the HQ share, for example 1,200,000 × 0.2 =
                     ' 240,000, and a zero share falls back to HQ itself. With HP zero and HQ
                     ' nonzero it takes whatever IK leaves after H2173 and JE, so no separate HP
                     ' remainder is needed.
-                    Dim wkZ22172 As Decimal = _commonHelper.Round(If(wkHP <> 0, If(wkZ22171 = 0, wkHQ, wkIK * wkZ22171), If(wkHQ = 0, 0, wkIK - wkY4701 - wkJE)), 0, 1)
+                    Dim wkZ22172 As Decimal = _commonHelper.Round(If(wkHP <> 0, If(wkZ22171 = 0, wkHQ, wkIK * wkZ22171), If(wkHQ = 0, 0, wkIK - wkY4701 - wkJE)), 0, enmRoundType.ROUND_DOWN)
                     ' When HP is nonzero, this slot takes whatever is left of IK, so H2023 + H2033
                     ' + H2173 + JE always add up to IK exactly and absorb all rounding. For
                     ' example, IK 1,200,000, H2033 240,000, H2173 700,000 and JE 50,000 give

@@ -100,7 +100,7 @@ Partial Public Class ClsKousinH
                     ' multiplies by 加算金額. Example: count 1,300, SH 1,000, step 100 and 加算金額 500
                     ' give 3 × 500 = 1,500. A zero step gives no add-on and avoids dividing by
                     ' zero.
-                    Dim w_hoj01 = If(w_ghn <> 0, _commonHelper.Round((w_ay1 - w_sh) / w_ghn, 0, 1) * w_kfeat, 0)
+                    Dim w_hoj01 = If(w_ghn <> 0, _commonHelper.Round((w_ay1 - w_sh) / w_ghn, 0, enmRoundType.ROUND_DOWN) * w_kfeat, 0)
                     ' The base amount is only recalculated when the count stored in H0022 differs
                     ' from the fresh HENY02 count; otherwise the stored H0031 is kept. H0022 is
                     ' overwritten with w_ay1 below, so a rerun with unchanged counts leaves the
@@ -119,7 +119,7 @@ Partial Public Class ClsKousinH
                     Dim w_hoj02 = If(w_tki <> "1" And w_tki <> "2" And w_tki <> "3" And w_tki <> "4" And w_tki <> "5" And w_tki <> "6" And w_tki <> "7", 0, Refer2("別表06", "加算金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_kjk & "'" & " And " & w_ay1 & " >= " & "SH" & " And " & w_ay1 & " <= " & "EH", ""))
                     Dim w_ghn2 = If(w_tki <> "1" And w_tki <> "2" And w_tki <> "3" And w_tki <> "4" And w_tki <> "5" And w_tki <> "6" And w_tki <> "7", 0, Refer2("別表06", "増加被保険者", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_kjk & "'" & " And " & w_ay1 & " >= " & "SH" & " And " & w_ay1 & " <= " & "EH", ""))
                     Dim w_sh2 = If(w_tki <> "1" And w_tki <> "2" And w_tki <> "3" And w_tki <> "4" And w_tki <> "5" And w_tki <> "6" And w_tki <> "7", 0, Refer2("別表06", "SH", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_kjk & "'" & " And " & w_ay1 & " >= " & "SH" & " And " & w_ay1 & " <= " & "EH", ""))
-                    Dim w_hoj02_1 = If(w_ghn2 <> 0, _commonHelper.Round((w_ay1 - w_sh2) / w_ghn2, 0, 1) * w_hoj02, 0)
+                    Dim w_hoj02_1 = If(w_ghn2 <> 0, _commonHelper.Round((w_ay1 - w_sh2) / w_ghn2, 0, enmRoundType.ROUND_DOWN) * w_hoj02, 0)
                     Dim nkin As Decimal = Rs5("tb1_H0040")
                     ' When ZKM = 1 the stored H0040 is kept as is. Otherwise it is recalculated
                     ' when the count changed or the stored amount is zero, so a zero is refilled
@@ -139,7 +139,7 @@ Partial Public Class ClsKousinH
                     Dim w_hoj03 = If(hknnd = 0, 0, Refer2("別表06", "加算金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn & "'" & " And " & w_ay1 & " >= " & "SH" & " And " & w_ay1 & " <= " & "EH", ""))
                     Dim w_ghn3 = If(hknnd = 0, 0, Refer2("別表06", "増加被保険者", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn & "'" & " And " & w_ay1 & " >= " & "SH" & " And " & w_ay1 & " <= " & "EH", ""))
                     Dim w_sh3 = If(hknnd = 0, 0, Refer2("別表06", "SH", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn & "'" & " And " & w_ay1 & " >= " & "SH" & " And " & w_ay1 & " <= " & "EH", ""))
-                    Dim w_hoj03_1 = If(w_ghn3 <> 0, _commonHelper.Round((w_ay1 - w_sh3) / w_ghn3, 0, 1) * w_hoj03, 0)
+                    Dim w_hoj03_1 = If(w_ghn3 <> 0, _commonHelper.Round((w_ay1 - w_sh3) / w_ghn3, 0, enmRoundType.ROUND_DOWN) * w_hoj03, 0)
                     Dim nKAigai As Decimal = Rs5("tb1_H0043")
                     Dim updH43 As Decimal = If(w_pk = 1 = True, nKAigai, If(Rs5("tb1_H0022") <> w_ay1 Or nKAigai = 0, Refer2("別表06", "金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn & "'" & " And " & w_ay1 & " >= " & "SH" & " And " & w_ay1 & " <= " & "EH", "") + w_hoj03_1, Rs5("tb1_H0043")))
                     Dim updsp = Refer2("HENY051", "H0053", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs5("tb1_TCD") & " And " & "HCD" & " = " & Rs5("tb1_HCD"), "")
@@ -153,17 +153,17 @@ Partial Public Class ClsKousinH
                     Dim sg1262 As Decimal = Rs5("tb1_H0062")
                     Dim report62 = Refer2("HENY13", "H0062", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs5("tb1_TCD") & " And " & "HCD" & " = " & Rs5("tb1_HCD"), "")
                     Dim C07 As Decimal = Rs5("tb1_H0092")
-                    Dim C08 = _commonHelper.Round(CDec(Rs5("tb1_H0093")), 0, 1)
+                    Dim C08 = _commonHelper.Round(CDec(Rs5("tb1_H0093")), 0, enmRoundType.ROUND_DOWN)
                     Dim s142 = Refer2("HENY02", "H0142", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs5("tb1_TCD") & " And " & "HCD" & " = " & Rs5("tb1_HCD"), "")
                     Dim sReport142 = Refer2("HENY13", "H0142", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs5("tb1_TCD") & " And " & "HCD" & " = " & Rs5("tb1_HCD"), "")
                     Dim w_ay2 As Decimal = Rs5("tb1_H0122")
-                    Dim w_a2 = _commonHelper.Round(CDec(Rs5("tb1_H0123")), 0, 1)
+                    Dim w_a2 = _commonHelper.Round(CDec(Rs5("tb1_H0123")), 0, enmRoundType.ROUND_DOWN)
                     ' The 別表07 block repeats the 別表06 logic keyed by s142. H0111 is the stored
                     ' count that triggers recalculation, and H0132/H0136 are the class fields.
                     Dim w_kf2_2 = Refer2("別表07", "加算金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "00" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", "")
                     Dim w_ghn4 = Refer2("別表07", "増加被保険者", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "00" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", "")
                     Dim w_sh4 = Refer2("別表07", "SH", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "00" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", "")
-                    Dim w_hojo07 = If(w_ghn4 <> 0, _commonHelper.Round((s142 - w_sh4) / w_ghn4, 0, 1) * w_kf2_2, 0)
+                    Dim w_hojo07 = If(w_ghn4 <> 0, _commonHelper.Round((s142 - w_sh4) / w_ghn4, 0, enmRoundType.ROUND_DOWN) * w_kf2_2, 0)
                     Dim updH131 As Decimal = If(Rs5("tb1_H0111") <> s142, Refer2("別表07", "金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "00" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", "") + w_hojo07, Rs5("tb1_H0131"))
                     Dim w_tki_2 As String = If(IsDBNull(Rs5("tb1_H0132")) = True, "0", If(w_pk = 1 = True,
                           "0", If(Rs5("tb1_H0132") <> "1" And Rs5("tb1_H0132") <> "2" And Rs5("tb1_H0132") <> "3" And Rs5("tb1_H0132") <> "4" And Rs5("tb1_H0132") <> "5" And Rs5("tb1_H0132") <> "6" And Rs5("tb1_H0132") <> "7", "0", Rs5("tb1_H0132"))))
@@ -171,7 +171,7 @@ Partial Public Class ClsKousinH
                     Dim w_hojo07_2_1 = If(w_tki_2 <> "1" And w_tki_2 <> "2" And w_tki_2 <> "3" And w_tki_2 <> "4" And w_tki_2 <> "5" And w_tki_2 <> "6" And w_tki_2 <> "7", 0, Refer2("別表07", "加算金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_kjk2 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", ""))
                     Dim w_ghn5 = If(w_tki_2 <> "1" And w_tki_2 <> "2" And w_tki_2 <> "3" And w_tki_2 <> "4" And w_tki_2 <> "5" And w_tki_2 <> "6" And w_tki_2 <> "7", 0, Refer2("別表07", "増加被保険者", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_kjk2 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", ""))
                     Dim w_sh5 = If(w_tki_2 <> "1" And w_tki_2 <> "2" And w_tki_2 <> "3" And w_tki_2 <> "4" And w_tki_2 <> "5" And w_tki_2 <> "6" And w_tki_2 <> "7", 0, Refer2("別表07", "SH", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_kjk2 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", ""))
-                    Dim w_hojo07_2 = If(w_ghn5 <> 0, _commonHelper.Round((s142 - w_sh5) / w_ghn5, 0, 1) * w_hojo07_2_1, 0)
+                    Dim w_hojo07_2 = If(w_ghn5 <> 0, _commonHelper.Round((s142 - w_sh5) / w_ghn5, 0, enmRoundType.ROUND_DOWN) * w_hojo07_2_1, 0)
                     Dim nkai3 As Decimal = Rs5("tb1_H0133")
                     Dim updH133 As Decimal = If(w_pk = 1 = True, nkai3, If(Rs5("tb1_H0111") <> s142 Or nkai3 = 0, Refer2("別表07", "金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_kjk2 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", "") + w_hojo07_2, Rs5("tb1_H0133")))
                     Dim nkai4 As Decimal = Rs5("tb1_H0134")
@@ -186,7 +186,7 @@ Partial Public Class ClsKousinH
                     Dim w_hojo07_3 = If(hknnd62 = 0, 0, Refer2("別表07", "加算金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn62 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", ""))
                     Dim w_ghn_d62 = If(hknnd62 = 0, 0, Refer2("別表07", "増加被保険者", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn62 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", ""))
                     Dim w_sh_d62 = If(hknnd62 = 0, 0, Refer2("別表07", "SH", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn62 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", ""))
-                    Dim w_hoj07_d62 = If(w_ghn_d62 <> 0, _commonHelper.Round((s142 - w_sh_d62) / w_ghn_d62, 0, 1) * w_hojo07_3, 0)
+                    Dim w_hoj07_d62 = If(w_ghn_d62 <> 0, _commonHelper.Round((s142 - w_sh_d62) / w_ghn_d62, 0, enmRoundType.ROUND_DOWN) * w_hojo07_3, 0)
                     Dim nkai5 As Decimal = Rs5("tb1_H0137")
                     Dim updH137 As Decimal = If(w_pk = 1 = True, nkai5, If(Rs5("tb1_H0111") <> s142 Or nkai5 = 0, Refer2("別表07", "金額", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "DIV" & " = " & "1" & " And " & "区分" & " = " & "'" & w_hkn62 & "'" & " And " & s142 & " >= " & "SH" & " And " & s142 & " <= " & "EH", "") + w_hoj07_d62, Rs5("tb1_H0137")))
                     Dim sgak_h172 = Refer2("HENY13", "H0172", "NENDO = '" & Rs5("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs5("tb1_TCD") & " And " & "HCD" & " = " & Rs5("tb1_HCD"), "")
@@ -209,7 +209,7 @@ Partial Public Class ClsKousinH
                     ' the computed total H73SUM and updH53, then rounded to a whole number.
                     ' Example: H73SUM 1,200,000, updH53 1,000,000 and rate 80 give 1,000,000 × 80
                     ' / 100 = 800,000.
-                    Dim LASTH74 = _commonHelper.Round(If(H73SUM > updH53, updH53 * s082 / 100, H73SUM * s082 / 100), 0, 1)
+                    Dim LASTH74 = _commonHelper.Round(If(H73SUM > updH53, updH53 * s082 / 100, H73SUM * s082 / 100), 0, enmRoundType.ROUND_DOWN)
                     Dim W124 = If(sgak_h172 > w_h142, sgak_h172 - w_h142, 0)
                     Dim w125 = If(w_h142 > sgak_h172, w_h142 - sgak_h172, 0)
 
@@ -232,7 +232,7 @@ Partial Public Class ClsKousinH
                     updxx62 += ",H0052 =  " & updtr
                     updxx62 += ",H0053 =  " & updH53
                     updxx62 += ",H0160 =  " & s082
-                    updxx62 += ",H0061 =  " & _commonHelper.Round(LASTH74, 0, 1)
+                    updxx62 += ",H0061 =  " & _commonHelper.Round(LASTH74, 0, enmRoundType.ROUND_DOWN)
                     ' The new grant is compared with the previously stored H0062 in the same way,
                     ' giving an excess in H0064 and a shortfall in H0065.
                     updxx62 += ",H0064 =  " & If(LASTH74 > sg1262, LASTH74 - sg1262, 0)

@@ -121,13 +121,13 @@ Partial Public Class ClsKousinH
                     Dim byH0284 As Decimal = Refer2("HENY072", "H0284", "NENDO = '" & dr("tb1_NENDO") & "'" &
                                                                        " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     '----------------- H0284自動積算----------------------------------------------------------------
-                    Dim byH300102 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304101 / byH3181), 4, 1)           '普通
-                    Dim byH300103 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304102 / byH3181), 4, 1)           '臨時
-                    Dim byH300104 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304103 / byH3181), 4, 1)           '雑所得
-                    Dim byH300105 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304104 / byH3181), 4, 1)           '一時・住民
-                    Dim byH300106 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304105 / byH3181), 4, 1)           '一時
-                    Dim byH300107 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304106 / byH3181), 4, 1)           '住民
-                    Dim byH300108 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304107 / byH3181), 4, 1)           'その他
+                    Dim byH300102 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304101 / byH3181), 4, enmRoundType.ROUND_DOWN)           '普通
+                    Dim byH300103 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304102 / byH3181), 4, enmRoundType.ROUND_DOWN)           '臨時
+                    Dim byH300104 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304103 / byH3181), 4, enmRoundType.ROUND_DOWN)           '雑所得
+                    Dim byH300105 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304104 / byH3181), 4, enmRoundType.ROUND_DOWN)           '一時・住民
+                    Dim byH300106 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304105 / byH3181), 4, enmRoundType.ROUND_DOWN)           '一時
+                    Dim byH300107 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304106 / byH3181), 4, enmRoundType.ROUND_DOWN)           '住民
+                    Dim byH300108 As Decimal = _commonHelper.Round(If(byH3181 = 0, 0, byH304107 / byH3181), 4, enmRoundType.ROUND_DOWN)           'その他
                     ' 普通 takes whatever share the other six categories leave, so the seven shares
                     ' add to exactly 1 despite rounding. It is only used when both related totals
                     ' are 0; then H3181 equals H3171. Example: if 臨時 and 雑所得 round to 0.3333 each
@@ -151,13 +151,13 @@ Partial Public Class ClsKousinH
                     Dim byH304206 As Decimal = If(byH3181 = 0, 0, If(byH0011_0014 <> 0 Or byH0031_0034 <> 0, byH300107, byH3003025))    '住民
                     Dim byH304207 As Decimal = If(byH3181 = 0, 0, If(byH0011_0014 <> 0 Or byH0031_0034 <> 0, byH300108, byH3003026))    'その他
                     '-----------------------------------------------------------------------------------------------
-                    Dim byH300202 As Decimal = _commonHelper.Round(If(byH304201 = 0, byH304101, byH0284 * byH304201), 0, 1)
-                    Dim byH300203 As Decimal = _commonHelper.Round(If(byH304202 = 0, byH304102, byH0284 * byH304202), 0, 1)
-                    Dim byH300204 As Decimal = _commonHelper.Round(If(byH304203 = 0, byH304103, byH0284 * byH304203), 0, 1)
-                    Dim byH300205 As Decimal = _commonHelper.Round(If(byH304204 = 0, byH304104, byH0284 * byH304204), 0, 1)
-                    Dim byH300206 As Decimal = _commonHelper.Round(If(byH304205 = 0, byH304105, byH0284 * byH304205), 0, 1)
-                    Dim byH300207 As Decimal = _commonHelper.Round(If(byH304206 = 0, byH304106, byH0284 * byH304206), 0, 1)
-                    Dim byH300208 As Decimal = _commonHelper.Round(If(byH304207 = 0, byH304107, byH0284 * byH304207), 0, 1)
+                    Dim byH300202 As Decimal = _commonHelper.Round(If(byH304201 = 0, byH304101, byH0284 * byH304201), 0, enmRoundType.ROUND_DOWN)
+                    Dim byH300203 As Decimal = _commonHelper.Round(If(byH304202 = 0, byH304102, byH0284 * byH304202), 0, enmRoundType.ROUND_DOWN)
+                    Dim byH300204 As Decimal = _commonHelper.Round(If(byH304203 = 0, byH304103, byH0284 * byH304203), 0, enmRoundType.ROUND_DOWN)
+                    Dim byH300205 As Decimal = _commonHelper.Round(If(byH304204 = 0, byH304104, byH0284 * byH304204), 0, enmRoundType.ROUND_DOWN)
+                    Dim byH300206 As Decimal = _commonHelper.Round(If(byH304205 = 0, byH304105, byH0284 * byH304205), 0, enmRoundType.ROUND_DOWN)
+                    Dim byH300207 As Decimal = _commonHelper.Round(If(byH304206 = 0, byH304106, byH0284 * byH304206), 0, enmRoundType.ROUND_DOWN)
+                    Dim byH300208 As Decimal = _commonHelper.Round(If(byH304207 = 0, byH304107, byH0284 * byH304207), 0, enmRoundType.ROUND_DOWN)
                     ' 普通 takes the part of H0284 the other six categories leave, so the seven
                     ' amounts add to H0284 exactly. Example: H0284 = 1000 and shares 0.3334,
                     ' 0.3333, 0.3333 give 333 and 333 for 臨時 and 雑所得, and 普通 gets 1000 - 666 =
@@ -179,21 +179,21 @@ Partial Public Class ClsKousinH
                     Dim byH304306 As Decimal = If(byH0011_0014 <> 0 Or byH0031_0034 <> 0, byH300207, byH3003035)    '住民
                     Dim byH304307 As Decimal = If(byH0011_0014 <> 0 Or byH0031_0034 <> 0, byH300208, byH3003036)    'その他
                     '-----------------------------------------------------------------------------------------------
-                    Dim byH304701 As Decimal = _commonHelper.Round(byH304301 * byH304601, 0, 1)    '普通
-                    Dim byH304702 As Decimal = _commonHelper.Round(byH304302 * byH304602, 0, 1)    '臨時
-                    Dim byH304703 As Decimal = _commonHelper.Round(byH304303 * byH304603, 0, 1)    '雑所得
-                    Dim byH304704 As Decimal = _commonHelper.Round(byH304304 * byH304604, 0, 1)    '一時・住民
-                    Dim byH304705 As Decimal = _commonHelper.Round(byH304305 * byH304605, 0, 1)    '一時
-                    Dim byH304706 As Decimal = _commonHelper.Round(byH304306 * byH304606, 0, 1)    '住民
-                    Dim byH304707 As Decimal = _commonHelper.Round(byH304307 * byH304607, 0, 1)    'その他
+                    Dim byH304701 As Decimal = _commonHelper.Round(byH304301 * byH304601, 0, enmRoundType.ROUND_DOWN)    '普通
+                    Dim byH304702 As Decimal = _commonHelper.Round(byH304302 * byH304602, 0, enmRoundType.ROUND_DOWN)    '臨時
+                    Dim byH304703 As Decimal = _commonHelper.Round(byH304303 * byH304603, 0, enmRoundType.ROUND_DOWN)    '雑所得
+                    Dim byH304704 As Decimal = _commonHelper.Round(byH304304 * byH304604, 0, enmRoundType.ROUND_DOWN)    '一時・住民
+                    Dim byH304705 As Decimal = _commonHelper.Round(byH304305 * byH304605, 0, enmRoundType.ROUND_DOWN)    '一時
+                    Dim byH304706 As Decimal = _commonHelper.Round(byH304306 * byH304606, 0, enmRoundType.ROUND_DOWN)    '住民
+                    Dim byH304707 As Decimal = _commonHelper.Round(byH304307 * byH304607, 0, enmRoundType.ROUND_DOWN)    'その他
                     Dim byH3173 As Decimal = byH304301 + byH304302 + byH304303 + byH304304 + byH304305 + byH304306 + byH304307
                     Dim byH3177 As Decimal = byH304701 + byH304702 + byH304703 + byH304704 + byH304705 + byH304706 + byH304707
                     '--------------------------
-                    Dim byH3032 As Decimal = _commonHelper.Round(If(byH0011_0014 <> 0, If(byH3181 <> 0, byH0031_0034 / byH3181, 0), If(byH0031_0034 = 0, 0, 1 - (byH304201 + byH304202 + byH304203 + byH304204 + byH304205 + byH304206 + byH304207))), 4, 1)
+                    Dim byH3032 As Decimal = _commonHelper.Round(If(byH0011_0014 <> 0, If(byH3181 <> 0, byH0031_0034 / byH3181, 0), If(byH0031_0034 = 0, 0, 1 - (byH304201 + byH304202 + byH304203 + byH304204 + byH304205 + byH304206 + byH304207))), 4, enmRoundType.ROUND_DOWN)
                     ' These branches mirror the share rule: the share times H0284, falling back to
                     ' the raw 厚年 total when the share is 0, or the remainder of H0284 after the
                     ' category amounts when there is no 健保 total.
-                    Dim byH3033 As Decimal = _commonHelper.Round(If(byH0011_0014 <> 0, If(byH3032 = 0, byH0031_0034, byH0284 * byH3032), If(byH0031_0034 = 0, 0, byH0284 - byH3173)), 0, 1)
+                    Dim byH3033 As Decimal = _commonHelper.Round(If(byH0011_0014 <> 0, If(byH3032 = 0, byH0031_0034, byH0284 * byH3032), If(byH0031_0034 = 0, 0, byH0284 - byH3173)), 0, enmRoundType.ROUND_DOWN)
                     ' 健保 absorbs the remainder, so H3023 + H3033 + H3173 equals H0284 whenever the
                     ' 健保 total is non-zero. When it is 0 the amount is 0 and 厚年 takes the
                     ' remainder instead.

@@ -220,13 +220,13 @@ Partial Public Class ClsKousinH
                                    ""
                                    )
 
-                    措置入院率 = _commonHelper.Round(If(計UP = 0, 0, 措置入院UP / 計UP), 4, 1)
-                    短期入所率 = _commonHelper.Round(If(計UP = 0, 0, 短期入所UP / 計UP), 4, 1)
-                    高額給付率 = _commonHelper.Round(If(計UP = 0, 0, 高額給付UP / 計UP), 4, 1)
-                    訪問看護率 = _commonHelper.Round(If(計UP = 0, 0, 訪問看護UP / 計UP), 4, 1)
-                    救護施設率 = _commonHelper.Round(If(計UP = 0, 0, 救護施設UP / 計UP), 4, 1)
-                    入院外率 = _commonHelper.Round(If(計UP = 0, 0, 入院外UP / 計UP), 4, 1)
-                    施術率 = _commonHelper.Round(If(計UP = 0, 0, 施術UP / 計UP), 4, 1)
+                    措置入院率 = _commonHelper.Round(If(計UP = 0, 0, 措置入院UP / 計UP), 4, enmRoundType.ROUND_DOWN)
+                    短期入所率 = _commonHelper.Round(If(計UP = 0, 0, 短期入所UP / 計UP), 4, enmRoundType.ROUND_DOWN)
+                    高額給付率 = _commonHelper.Round(If(計UP = 0, 0, 高額給付UP / 計UP), 4, enmRoundType.ROUND_DOWN)
+                    訪問看護率 = _commonHelper.Round(If(計UP = 0, 0, 訪問看護UP / 計UP), 4, enmRoundType.ROUND_DOWN)
+                    救護施設率 = _commonHelper.Round(If(計UP = 0, 0, 救護施設UP / 計UP), 4, enmRoundType.ROUND_DOWN)
+                    入院外率 = _commonHelper.Round(If(計UP = 0, 0, 入院外UP / 計UP), 4, enmRoundType.ROUND_DOWN)
+                    施術率 = _commonHelper.Round(If(計UP = 0, 0, 施術UP / 計UP), 4, enmRoundType.ROUND_DOWN)
                     措置入院調整率 = 1 - (短期入所率 + 高額給付率 + 訪問看護率 + 救護施設率 + 入院外率 + 施術率)
                     短期入所調整率 = 短期入所率
                     高額給付調整率 = 高額給付率
@@ -270,13 +270,13 @@ Partial Public Class ClsKousinH
                                          施術調整率
                                      ))
 
-                    措置入院額 = _commonHelper.Round(If(措置入院比率 = 0, 措置入院UP, 施術ススUP * 措置入院比率), 0, 1)
-                    短期入所額 = _commonHelper.Round(If(短期入所比率 = 0, 短期入所UP, 施術ススUP * 短期入所比率), 0, 1)
-                    高額給付額 = _commonHelper.Round(If(高額給付比率 = 0, 高額給付UP, 施術ススUP * 高額給付比率), 0, 1)
-                    訪問看護額 = _commonHelper.Round(If(訪問看護比率 = 0, 訪問看護UP, 施術ススUP * 訪問看護比率), 0, 1)
-                    救護施設額 = _commonHelper.Round(If(救護施設比率 = 0, 救護施設UP, 施術ススUP * 救護施設比率), 0, 1)
-                    入院外額 = _commonHelper.Round(If(入院外比率 = 0, 入院外UP, 施術ススUP * 入院外比率), 0, 1)
-                    施術額 = _commonHelper.Round(If(施術比率 = 0, 施術UP, 施術ススUP * 施術比率), 0, 1)
+                    措置入院額 = _commonHelper.Round(If(措置入院比率 = 0, 措置入院UP, 施術ススUP * 措置入院比率), 0, enmRoundType.ROUND_DOWN)
+                    短期入所額 = _commonHelper.Round(If(短期入所比率 = 0, 短期入所UP, 施術ススUP * 短期入所比率), 0, enmRoundType.ROUND_DOWN)
+                    高額給付額 = _commonHelper.Round(If(高額給付比率 = 0, 高額給付UP, 施術ススUP * 高額給付比率), 0, enmRoundType.ROUND_DOWN)
+                    訪問看護額 = _commonHelper.Round(If(訪問看護比率 = 0, 訪問看護UP, 施術ススUP * 訪問看護比率), 0, enmRoundType.ROUND_DOWN)
+                    救護施設額 = _commonHelper.Round(If(救護施設比率 = 0, 救護施設UP, 施術ススUP * 救護施設比率), 0, enmRoundType.ROUND_DOWN)
+                    入院外額 = _commonHelper.Round(If(入院外比率 = 0, 入院外UP, 施術ススUP * 入院外比率), 0, enmRoundType.ROUND_DOWN)
+                    施術額 = _commonHelper.Round(If(施術比率 = 0, 施術UP, 施術ススUP * 施術比率), 0, enmRoundType.ROUND_DOWN)
                     措置入院調整額 = 施術ススUP - (短期入所額 + 高額給付額 + 訪問看護額 + 救護施設額 + 入院外額 + 施術額)
                     短期入所調整額 = 短期入所額
                     高額給付調整額 = 高額給付額
@@ -293,13 +293,13 @@ Partial Public Class ClsKousinH
                     施術配分額 = If(ススUP <> 0 Or 按分UP <> 0, 施術額, 施術調整額)
                     配分額計 = 措置入院配分額 + 短期入所配分額 + 高額給付配分額 + 訪問看護配分額 + 救護施設配分額 + 入院外配分額 + 施術配分額
 
-                    措置入院HEN額 = _commonHelper.Round(措置入院配分額 * 措置入院HEN, 0, 1)
-                    短期入所HEN額 = _commonHelper.Round(短期入所配分額 * 短期入所HEN, 0, 1)
-                    高額給付HEN額 = _commonHelper.Round(高額給付配分額 * 高額給付HEN, 0, 1)
-                    訪問看護HEN額 = _commonHelper.Round(訪問看護配分額 * 訪問看護HEN, 0, 1)
-                    救護施設HEN額 = _commonHelper.Round(救護施設配分額 * 救護施設HEN, 0, 1)
-                    入院外HEN額 = _commonHelper.Round(入院外配分額 * 入院外HEN, 0, 1)
-                    施術HEN額 = _commonHelper.Round(施術配分額 * 施術HEN, 0, 1)
+                    措置入院HEN額 = _commonHelper.Round(措置入院配分額 * 措置入院HEN, 0, enmRoundType.ROUND_DOWN)
+                    短期入所HEN額 = _commonHelper.Round(短期入所配分額 * 短期入所HEN, 0, enmRoundType.ROUND_DOWN)
+                    高額給付HEN額 = _commonHelper.Round(高額給付配分額 * 高額給付HEN, 0, enmRoundType.ROUND_DOWN)
+                    訪問看護HEN額 = _commonHelper.Round(訪問看護配分額 * 訪問看護HEN, 0, enmRoundType.ROUND_DOWN)
+                    救護施設HEN額 = _commonHelper.Round(救護施設配分額 * 救護施設HEN, 0, enmRoundType.ROUND_DOWN)
+                    入院外HEN額 = _commonHelper.Round(入院外配分額 * 入院外HEN, 0, enmRoundType.ROUND_DOWN)
+                    施術HEN額 = _commonHelper.Round(施術配分額 * 施術HEN, 0, enmRoundType.ROUND_DOWN)
                     ' Each HEN額 is rounded to a whole number on its own and no remainder is
                     ' absorbed here, so HEN額計 is just the sum of the rounded parts.
                     HEN額計 = 措置入院HEN額 + 短期入所HEN額 + 高額給付HEN額 + 訪問看護HEN額 + 救護施設HEN額 + 入院外HEN額 + 施術HEN額
@@ -307,11 +307,11 @@ Partial Public Class ClsKousinH
                     按分率 = _commonHelper.Round(If(ススUP <> 0,
                                                    If(計UP <> 0, 按分UP / 計UP, 0),
                                                    If(按分UP = 0, 0, 1 - (措置入院比率 + 短期入所比率 + 高額給付比率 + 訪問看護比率 + 救護施設比率 + 入院外比率 + 施術比率))
-                                                   ), 4, 1)
+                                                   ), 4, enmRoundType.ROUND_DOWN)
                     按分額 = _commonHelper.Round(If(ススUP <> 0,
                                                    If(按分率 = 0, 按分UP, 施術ススUP * 按分率),
                                                    If(按分UP = 0, 0, 施術ススUP - 配分額計)
-                                                   ), 0, 1)
+                                                   ), 0, enmRoundType.ROUND_DOWN)
                     スス額 = If(ススUP = 0, 0, 施術ススUP - 按分額 - 配分額計)
 
                     StrSQL = "UPDATE HENY08022 SET "

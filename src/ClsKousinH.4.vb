@@ -92,8 +92,8 @@ Partial Public Class ClsKousinH
                     mySQL += ",H0132 =  " & s2
                     ' The divisor is always 12, even for months holding zero. For example, s1 =
                     ' 1000 gives 83.33 before rounding to 0 decimals.
-                    mySQL += ",H0141 =  " & _commonHelper.Round(s1 / 12, 0, 1)
-                    mySQL += ",H0142 =  " & _commonHelper.Round(s2 / 12, 0, 1)
+                    mySQL += ",H0141 =  " & _commonHelper.Round(s1 / 12, 0, enmRoundType.ROUND_DOWN)
+                    mySQL += ",H0142 =  " & _commonHelper.Round(s2 / 12, 0, enmRoundType.ROUND_DOWN)
                     mySQL += " where PKSEQ = " & DR("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(mySQL)
                 Loop

@@ -138,8 +138,8 @@ Partial Public Class ClsKousinH
                     ' Each average is its annual total divided by 12, kept to zero decimals by
                     ' mode 1 of _commonHelper.Round. A total of 1,200 gives exactly 100, while
                     ' 1,234 gives 102.83 before that rounding.
-                    SQL &= ",H0141 =  " & _commonHelper.Round(A13 / 12, 0, 1)
-                    SQL &= ",H0142 =  " & _commonHelper.Round(A14 / 12, 0, 1)
+                    SQL &= ",H0141 =  " & _commonHelper.Round(A13 / 12, 0, enmRoundType.ROUND_DOWN)
+                    SQL &= ",H0142 =  " & _commonHelper.Round(A14 / 12, 0, enmRoundType.ROUND_DOWN)
                     ' The update targets the PKSEQ of the row just read, which is why the select
                     ' returns PKSEQ, so each source row is rewritten on its own.
                     SQL &= " where PKSEQ = " & dr("tb1_PKSEQ") & ";" 'UPD 2017.10.19

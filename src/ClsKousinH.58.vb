@@ -315,28 +315,28 @@ Partial Public Class ClsKousinH
 
                     ' Each ratio is 0 when its divisor is 0, so an insurer with zero figures gets
                     ' a zero ratio instead of a DivideByZeroException from Decimal division.
-                    AA8 = _commonHelper.Round(If(Y8 = 0, 0, Z8 / Y8), 12, 1)
+                    AA8 = _commonHelper.Round(If(Y8 = 0, 0, Z8 / Y8), 12, enmRoundType.ROUND_DOWN)
 
-                    AA12 = _commonHelper.Round(If(Y12 = 0, 0, Z12 / Y12), 12, 1)
+                    AA12 = _commonHelper.Round(If(Y12 = 0, 0, Z12 / Y12), 12, enmRoundType.ROUND_DOWN)
 
                     ' AA13 is the share of Y13 in Y13 + Z13, unlike the other ratios, which are Z
                     ' over Y. H5424 stores 1 - AA13 as the other share. When both are zero, AA13
                     ' is 0 and H5424 becomes 1.
-                    AA13 = _commonHelper.Round(If(Y13 + Z13 = 0, 0, Y13 / (Y13 + Z13)), 12, 1)
+                    AA13 = _commonHelper.Round(If(Y13 + Z13 = 0, 0, Y13 / (Y13 + Z13)), 12, enmRoundType.ROUND_DOWN)
 
-                    AA15 = _commonHelper.Round(If(Y15 = 0, 0, Z15 / Y15), 12, 1)
+                    AA15 = _commonHelper.Round(If(Y15 = 0, 0, Z15 / Y15), 12, enmRoundType.ROUND_DOWN)
 
                     ' The row 9 split uses AA12, and rows 7 and 10 both use AA15, so these ratios
                     ' must be computed first.
-                    AB9 = _commonHelper.Round(Y9 * AA12, 0, 1)
-                    AC9 = _commonHelper.Round(Z9 * AA12, 0, 1)
+                    AB9 = _commonHelper.Round(Y9 * AA12, 0, enmRoundType.ROUND_DOWN)
+                    AC9 = _commonHelper.Round(Z9 * AA12, 0, enmRoundType.ROUND_DOWN)
 
-                    AB6 = _commonHelper.Round(Y6 * AA8, 0, 1)
+                    AB6 = _commonHelper.Round(Y6 * AA8, 0, enmRoundType.ROUND_DOWN)
                     ' AC6 takes three quarters of Z6 times AA8, and AD6 below takes the rest of
                     ' the rounded Z6 times AA8, so AC6 + AD6 + AF6 always equals Z6. For example,
                     ' Z6 = 1000 and AA8 = 0.5 give AC6 = 375, AD6 = 500 - 375 = 125 and AF6 = 1000
                     ' - 375 - 125 = 500.
-                    AC6 = _commonHelper.Round(Z6 * AA8 * 3 / 4, 0, 1)
+                    AC6 = _commonHelper.Round(Z6 * AA8 * 3 / 4, 0, enmRoundType.ROUND_DOWN)
 
                     ' Each remainder is the source minus its rounded share and is never rounded
                     ' itself, so AB9 + AE9 equals Y9 exactly. For example, Y9 = 200 with AA12 =
@@ -347,14 +347,14 @@ Partial Public Class ClsKousinH
                     AE6 = Y6 - AB6
                     ' AD6 must be computed after AC6 and before AF6, or the three-way split of Z6
                     ' no longer adds up.
-                    AD6 = _commonHelper.Round(Z6 * AA8, 0, 1) - AC6
+                    AD6 = _commonHelper.Round(Z6 * AA8, 0, enmRoundType.ROUND_DOWN) - AC6
                     AF6 = Z6 - AC6 - AD6
 
-                    AB10 = _commonHelper.Round(Y10 * AA15, 0, 1)
-                    AC10 = _commonHelper.Round(Z10 * AA15, 0, 1)
+                    AB10 = _commonHelper.Round(Y10 * AA15, 0, enmRoundType.ROUND_DOWN)
+                    AC10 = _commonHelper.Round(Z10 * AA15, 0, enmRoundType.ROUND_DOWN)
 
-                    AB7 = _commonHelper.Round(Y7 * AA15, 0, 1)
-                    AC7 = _commonHelper.Round(Z7 * AA15, 0, 1)
+                    AB7 = _commonHelper.Round(Y7 * AA15, 0, enmRoundType.ROUND_DOWN)
+                    AC7 = _commonHelper.Round(Z7 * AA15, 0, enmRoundType.ROUND_DOWN)
 
                     AE7 = Y7 - AB7
                     AF7 = Z7 - AC7
@@ -370,12 +370,12 @@ Partial Public Class ClsKousinH
                     Sqlcmd &= ",H4204 =  " & AD8
                     ' Each rate divides a total by a figure from HENY08031 (E5, E7 or E8) and is 0
                     ' when that figure is 0.
-                    Sqlcmd &= ",H4205 =  " & _commonHelper.Round(If(E5 = 0, 0, AD8 / E5), 3, 1)
+                    Sqlcmd &= ",H4205 =  " & _commonHelper.Round(If(E5 = 0, 0, AD8 / E5), 3, enmRoundType.ROUND_DOWN)
                     Sqlcmd &= ",H4207 =  " & F5 + G5 + H10 + O10
                     Sqlcmd &= ",H4208 =  " & AD9
-                    Sqlcmd &= ",H4209 =  " & _commonHelper.Round(If(E7 = 0, 0, AD9 / E7), 3, 1)
+                    Sqlcmd &= ",H4209 =  " & _commonHelper.Round(If(E7 = 0, 0, AD9 / E7), 3, enmRoundType.ROUND_DOWN)
                     Sqlcmd &= ",H4210 =  " & AD12
-                    Sqlcmd &= ",H4211 =  " & _commonHelper.Round(If(E8 = 0, 0, AD12 / E8), 3, 1)
+                    Sqlcmd &= ",H4211 =  " & _commonHelper.Round(If(E8 = 0, 0, AD12 / E8), 3, enmRoundType.ROUND_DOWN)
                     Sqlcmd &= ",H1191 =  " & U7
                     Sqlcmd &= ",H2191 =  " & U10
                     Sqlcmd &= ",H3191 =  " & U11

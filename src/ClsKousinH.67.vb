@@ -271,21 +271,21 @@ Partial Public Class ClsKousinH
                     ' Each slot ratio is its H1041 value over H120101. The guard makes a zero base
                     ' give 0 instead of a divide error. Example: slot values 600, 300 and 100 with
                     ' H0111 and H0311 at 0 give ratios 0.6, 0.3 and 0.1 before rounding.
-                    Dim H104501 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041010 / H120101), 4, 1)
-                    Dim H104502 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041020 / H120101), 4, 1)
-                    Dim H104503 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041030 / H120101), 4, 1)
-                    Dim H104504 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041040 / H120101), 4, 1)
-                    Dim H104505 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041050 / H120101), 4, 1)
-                    Dim H104506 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041060 / H120101), 4, 1)
-                    Dim H104507 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041070 / H120101), 4, 1)
-                    Dim H104508 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041080 / H120101), 4, 1)
-                    Dim H104509 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041090 / H120101), 4, 1)
-                    Dim H104510 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041100 / H120101), 4, 1)
-                    Dim H104511 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041110 / H120101), 4, 1)
-                    Dim H104512 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041120 / H120101), 4, 1)
-                    Dim H104513 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041130 / H120101), 4, 1)
-                    Dim H104514 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041140 / H120101), 4, 1)
-                    Dim H104515 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041150 / H120101), 4, 1)
+                    Dim H104501 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041010 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104502 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041020 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104503 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041030 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104504 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041040 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104505 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041050 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104506 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041060 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104507 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041070 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104508 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041080 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104509 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041090 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104510 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041100 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104511 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041110 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104512 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041120 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104513 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041130 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104514 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041140 / H120101), 4, enmRoundType.ROUND_DOWN)
+                    Dim H104515 As Decimal = _commonHelper.Round(If(H120101 = 0, 0, H1041150 / H120101), 4, enmRoundType.ROUND_DOWN)
                     ' Slot 1's ratio is 1 minus the rounded ratios of slots 2 to 15, so the
                     ' fifteen ratios total exactly 1 after rounding. Example: if slots 2 to 15 sum
                     ' to 0.6667, slot 1 gets 0.3333. This form is used only when H0111 and H0311
@@ -327,21 +327,21 @@ Partial Public Class ClsKousinH
                     ' A slot with a zero ratio keeps its own H1041 value as its amount instead of
                     ' a share of H1213. Every ratio is zero when H120101 is zero, so in that case
                     ' each working amount is the slot's H1041 value.
-                    Dim H104301wk As Decimal = _commonHelper.Round(If(H104201 = 0, H1041010, H1213 * H104201), 0, 1)
-                    Dim H104302wk As Decimal = _commonHelper.Round(If(H104202 = 0, H1041020, H1213 * H104202), 0, 1)
-                    Dim H104303wk As Decimal = _commonHelper.Round(If(H104203 = 0, H1041030, H1213 * H104203), 0, 1)
-                    Dim H104304wk As Decimal = _commonHelper.Round(If(H104204 = 0, H1041040, H1213 * H104204), 0, 1)
-                    Dim H104305wk As Decimal = _commonHelper.Round(If(H104205 = 0, H1041050, H1213 * H104205), 0, 1)
-                    Dim H104306wk As Decimal = _commonHelper.Round(If(H104206 = 0, H1041060, H1213 * H104206), 0, 1)
-                    Dim H104307wk As Decimal = _commonHelper.Round(If(H104207 = 0, H1041070, H1213 * H104207), 0, 1)
-                    Dim H104308wk As Decimal = _commonHelper.Round(If(H104208 = 0, H1041080, H1213 * H104208), 0, 1)
-                    Dim H104309wk As Decimal = _commonHelper.Round(If(H104209 = 0, H1041090, H1213 * H104209), 0, 1)
-                    Dim H104310wk As Decimal = _commonHelper.Round(If(H104210 = 0, H1041100, H1213 * H104210), 0, 1)
-                    Dim H104311wk As Decimal = _commonHelper.Round(If(H104211 = 0, H1041110, H1213 * H104211), 0, 1)
-                    Dim H104312wk As Decimal = _commonHelper.Round(If(H104212 = 0, H1041120, H1213 * H104212), 0, 1)
-                    Dim H104313wk As Decimal = _commonHelper.Round(If(H104213 = 0, H1041130, H1213 * H104213), 0, 1)
-                    Dim H104314wk As Decimal = _commonHelper.Round(If(H104214 = 0, H1041140, H1213 * H104214), 0, 1)
-                    Dim H104315wk As Decimal = _commonHelper.Round(If(H104215 = 0, H1041150, H1213 * H104215), 0, 1)
+                    Dim H104301wk As Decimal = _commonHelper.Round(If(H104201 = 0, H1041010, H1213 * H104201), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104302wk As Decimal = _commonHelper.Round(If(H104202 = 0, H1041020, H1213 * H104202), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104303wk As Decimal = _commonHelper.Round(If(H104203 = 0, H1041030, H1213 * H104203), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104304wk As Decimal = _commonHelper.Round(If(H104204 = 0, H1041040, H1213 * H104204), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104305wk As Decimal = _commonHelper.Round(If(H104205 = 0, H1041050, H1213 * H104205), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104306wk As Decimal = _commonHelper.Round(If(H104206 = 0, H1041060, H1213 * H104206), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104307wk As Decimal = _commonHelper.Round(If(H104207 = 0, H1041070, H1213 * H104207), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104308wk As Decimal = _commonHelper.Round(If(H104208 = 0, H1041080, H1213 * H104208), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104309wk As Decimal = _commonHelper.Round(If(H104209 = 0, H1041090, H1213 * H104209), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104310wk As Decimal = _commonHelper.Round(If(H104210 = 0, H1041100, H1213 * H104210), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104311wk As Decimal = _commonHelper.Round(If(H104211 = 0, H1041110, H1213 * H104211), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104312wk As Decimal = _commonHelper.Round(If(H104212 = 0, H1041120, H1213 * H104212), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104313wk As Decimal = _commonHelper.Round(If(H104213 = 0, H1041130, H1213 * H104213), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104314wk As Decimal = _commonHelper.Round(If(H104214 = 0, H1041140, H1213 * H104214), 0, enmRoundType.ROUND_DOWN)
+                    Dim H104315wk As Decimal = _commonHelper.Round(If(H104215 = 0, H1041150, H1213 * H104215), 0, enmRoundType.ROUND_DOWN)
                     ' Slot 1 takes whatever part of H1213 the rounded amounts of slots 2 to 15
                     ' leave, so the fifteen amounts add up to H1213 exactly. Example: H1213 = 1000
                     ' and slots 2 and 3 at 333 each, the rest 0, give slot 1 1000 - 666 = 334. A
@@ -382,21 +382,21 @@ Partial Public Class ClsKousinH
                     Dim H104315 As Decimal = If(H0111 <> 0 Or H0311 <> 0, H104315wk, H104315wk2)
                     ' Each final slot amount is the allocated amount times its H1046 value,
                     ' rounded the same way as the amounts. H1207 below is their total.
-                    Dim H104701 As Decimal = _commonHelper.Round(H104301 * H1046010, 0, 1)
-                    Dim H104702 As Decimal = _commonHelper.Round(H104302 * H1046020, 0, 1)
-                    Dim H104703 As Decimal = _commonHelper.Round(H104303 * H1046030, 0, 1)
-                    Dim H104704 As Decimal = _commonHelper.Round(H104304 * H1046040, 0, 1)
-                    Dim H104705 As Decimal = _commonHelper.Round(H104305 * H1046050, 0, 1)
-                    Dim H104706 As Decimal = _commonHelper.Round(H104306 * H1046060, 0, 1)
-                    Dim H104707 As Decimal = _commonHelper.Round(H104307 * H1046070, 0, 1)
-                    Dim H104708 As Decimal = _commonHelper.Round(H104308 * H1046080, 0, 1)
-                    Dim H104709 As Decimal = _commonHelper.Round(H104309 * H1046090, 0, 1)
-                    Dim H104710 As Decimal = _commonHelper.Round(H104310 * H1046100, 0, 1)
-                    Dim H104711 As Decimal = _commonHelper.Round(H104311 * H1046110, 0, 1)
-                    Dim H104712 As Decimal = _commonHelper.Round(H104312 * H1046120, 0, 1)
-                    Dim H104713 As Decimal = _commonHelper.Round(H104313 * H1046130, 0, 1)
-                    Dim H104714 As Decimal = _commonHelper.Round(H104314 * H1046140, 0, 1)
-                    Dim H104715 As Decimal = _commonHelper.Round(H104315 * H1046150, 0, 1)
+                    Dim H104701 As Decimal = _commonHelper.Round(H104301 * H1046010, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104702 As Decimal = _commonHelper.Round(H104302 * H1046020, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104703 As Decimal = _commonHelper.Round(H104303 * H1046030, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104704 As Decimal = _commonHelper.Round(H104304 * H1046040, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104705 As Decimal = _commonHelper.Round(H104305 * H1046050, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104706 As Decimal = _commonHelper.Round(H104306 * H1046060, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104707 As Decimal = _commonHelper.Round(H104307 * H1046070, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104708 As Decimal = _commonHelper.Round(H104308 * H1046080, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104709 As Decimal = _commonHelper.Round(H104309 * H1046090, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104710 As Decimal = _commonHelper.Round(H104310 * H1046100, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104711 As Decimal = _commonHelper.Round(H104311 * H1046110, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104712 As Decimal = _commonHelper.Round(H104312 * H1046120, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104713 As Decimal = _commonHelper.Round(H104313 * H1046130, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104714 As Decimal = _commonHelper.Round(H104314 * H1046140, 0, enmRoundType.ROUND_DOWN)
+                    Dim H104715 As Decimal = _commonHelper.Round(H104315 * H1046150, 0, enmRoundType.ROUND_DOWN)
                     Dim H1207 As Decimal = H104701 + H104702 + H104703 + H104704 + H104705 + H104706 + H104707 + H104708 + H104709 + H104710 + H104711 + H104712 + H104713 + H104714 + H104715
                     ' H1203 is the total of the allocated slot amounts before multiplication. When
                     ' H0111 and H0311 are both zero, the slot 1 remainder makes it equal H1213
@@ -406,12 +406,12 @@ Partial Public Class ClsKousinH
                     ' is zero. When H0111 is zero but H0311 is not, H1032 is 1 minus the slot
                     ' ratios, so it absorbs the rounding the slots leave. When both are zero it is
                     ' 0.
-                    Dim H1032 As Decimal = _commonHelper.Round(If(H0111 <> 0, If(H120101 <> 0, H0311 / H120101, 0), If(H0311 = 0, 0, 1 - (H104201 + H104202 + H104203 + H104204 + H104205 + H104206 + H104207 + H104208 + H104209 + H104210 + H104211 + H104212 + H104213 + H104214 + H104215))), 4, 1)
+                    Dim H1032 As Decimal = _commonHelper.Round(If(H0111 <> 0, If(H120101 <> 0, H0311 / H120101, 0), If(H0311 = 0, 0, 1 - (H104201 + H104202 + H104203 + H104204 + H104205 + H104206 + H104207 + H104208 + H104209 + H104210 + H104211 + H104212 + H104213 + H104214 + H104215))), 4, enmRoundType.ROUND_DOWN)
                     ' When H0111 is non-zero, H1033 is H1213 times H1032, falling back to the raw
                     ' H0311 when H1032 is zero. When H0111 is zero, H1033 is H1213 minus the slot
                     ' amounts, so H1033 and the slots alone cover H1213. It is 0 if H0311 is also
                     ' zero.
-                    Dim H1033 As Decimal = _commonHelper.Round(If(H0111 <> 0, If(H1032 = 0, H0311, H1213 * H1032), If(H0311 = 0, 0, H1213 - H1203)), 0, 1)
+                    Dim H1033 As Decimal = _commonHelper.Round(If(H0111 <> 0, If(H1032 = 0, H0311, H1213 * H1032), If(H0311 = 0, 0, H1213 - H1203)), 0, enmRoundType.ROUND_DOWN)
                     ' H1023 takes what is left of H1213 after H1033 and the slot amounts, so H1023
                     ' + H1033 + H1203 = H1213 whenever H0111 is non-zero. Example: H1213 = 2000,
                     ' H1033 = 600 and H1203 = 400 give H1023 = 1000. With H0111 at zero it is

@@ -306,21 +306,21 @@ Partial Public Class ClsKousinH
                     ' The If guards against division by zero: a zero H2211 yields 0 instead of an
                     ' exception. Shares are rounded to 4 places before use, so everything derived
                     ' from them sees the rounded value. For example, 600 / 2,400 gives 0.25.
-                    Dim Share01 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204101 / H2211), 4, 1)
-                    Dim Share02 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204102 / H2211), 4, 1)
-                    Dim Share03 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204103 / H2211), 4, 1)
-                    Dim Share04 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204104 / H2211), 4, 1)
-                    Dim Share05 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204105 / H2211), 4, 1)
-                    Dim Share06 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204106 / H2211), 4, 1)
-                    Dim Share07 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204107 / H2211), 4, 1)
-                    Dim Share08 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204108 / H2211), 4, 1)
-                    Dim Share09 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204109 / H2211), 4, 1)
-                    Dim Share10 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204110 / H2211), 4, 1)
-                    Dim Share11 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204111 / H2211), 4, 1)
-                    Dim Share12 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204112 / H2211), 4, 1)
-                    Dim Share13 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204113 / H2211), 4, 1)
-                    Dim Share14 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204114 / H2211), 4, 1)
-                    Dim Share15 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204115 / H2211), 4, 1)
+                    Dim Share01 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204101 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share02 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204102 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share03 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204103 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share04 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204104 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share05 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204105 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share06 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204106 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share07 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204107 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share08 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204108 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share09 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204109 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share10 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204110 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share11 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204111 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share12 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204112 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share13 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204113 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share14 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204114 / H2211), 4, enmRoundType.ROUND_DOWN)
+                    Dim Share15 As Decimal = _commonHelper.Round(If(H2211 = 0, 0, H204115 / H2211), 4, enmRoundType.ROUND_DOWN)
 
                     Dim H2203_32_33 As Decimal = Refer2("HENY08003A", "H2203", "NENDO = '" & HensyuReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & HensyuReader("tb1_TCD") & " And " & "HCD" & " = " & HensyuReader("tb1_HCD"), "")
                     Dim H22047 As Decimal = Refer2("HENY08003A", "H2207", "NENDO = '" & HensyuReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & HensyuReader("tb1_TCD") & " And " & "HCD" & " = " & HensyuReader("tb1_HCD"), "")
@@ -367,21 +367,21 @@ Partial Public Class ClsKousinH
                     ' A zero ratio does not produce a zero amount. It falls back to the stored
                     ' count H2041NN, so when H2211 is 0 every category writes its own count into
                     ' H2043NN. Otherwise, for example, 1,000,000 × 0.25 gives 250,000.
-                    Dim Amount01 As Decimal = _commonHelper.Round(If(Ratio204201 = 0, H204101, h204100 * Ratio204201), 0, 1)
-                    Dim Amount02 As Decimal = _commonHelper.Round(If(Ratio204202 = 0, H204102, h204100 * Ratio204202), 0, 1)
-                    Dim Amount03 As Decimal = _commonHelper.Round(If(Ratio204203 = 0, H204103, h204100 * Ratio204203), 0, 1)
-                    Dim Amount04 As Decimal = _commonHelper.Round(If(Ratio204204 = 0, H204104, h204100 * Ratio204204), 0, 1)
-                    Dim Amount05 As Decimal = _commonHelper.Round(If(Ratio204205 = 0, H204105, h204100 * Ratio204205), 0, 1)
-                    Dim Amount06 As Decimal = _commonHelper.Round(If(Ratio204206 = 0, H204106, h204100 * Ratio204206), 0, 1)
-                    Dim Amount07 As Decimal = _commonHelper.Round(If(Ratio204207 = 0, H204107, h204100 * Ratio204207), 0, 1)
-                    Dim Amount08 As Decimal = _commonHelper.Round(If(Ratio204208 = 0, H204108, h204100 * Ratio204208), 0, 1)
-                    Dim Amount09 As Decimal = _commonHelper.Round(If(Ratio204209 = 0, H204109, h204100 * Ratio204209), 0, 1)
-                    Dim Amount10 As Decimal = _commonHelper.Round(If(Ratio204210 = 0, H204110, h204100 * Ratio204210), 0, 1)
-                    Dim Amount11 As Decimal = _commonHelper.Round(If(Ratio204211 = 0, H204111, h204100 * Ratio204211), 0, 1)
-                    Dim Amount12 As Decimal = _commonHelper.Round(If(Ratio204212 = 0, H204112, h204100 * Ratio204212), 0, 1)
-                    Dim Amount13 As Decimal = _commonHelper.Round(If(Ratio204213 = 0, H204113, h204100 * Ratio204213), 0, 1)
-                    Dim Amount14 As Decimal = _commonHelper.Round(If(Ratio204214 = 0, H204114, h204100 * Ratio204214), 0, 1)
-                    Dim Amount15 As Decimal = _commonHelper.Round(If(Ratio204215 = 0, H204115, h204100 * Ratio204215), 0, 1)
+                    Dim Amount01 As Decimal = _commonHelper.Round(If(Ratio204201 = 0, H204101, h204100 * Ratio204201), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount02 As Decimal = _commonHelper.Round(If(Ratio204202 = 0, H204102, h204100 * Ratio204202), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount03 As Decimal = _commonHelper.Round(If(Ratio204203 = 0, H204103, h204100 * Ratio204203), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount04 As Decimal = _commonHelper.Round(If(Ratio204204 = 0, H204104, h204100 * Ratio204204), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount05 As Decimal = _commonHelper.Round(If(Ratio204205 = 0, H204105, h204100 * Ratio204205), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount06 As Decimal = _commonHelper.Round(If(Ratio204206 = 0, H204106, h204100 * Ratio204206), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount07 As Decimal = _commonHelper.Round(If(Ratio204207 = 0, H204107, h204100 * Ratio204207), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount08 As Decimal = _commonHelper.Round(If(Ratio204208 = 0, H204108, h204100 * Ratio204208), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount09 As Decimal = _commonHelper.Round(If(Ratio204209 = 0, H204109, h204100 * Ratio204209), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount10 As Decimal = _commonHelper.Round(If(Ratio204210 = 0, H204110, h204100 * Ratio204210), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount11 As Decimal = _commonHelper.Round(If(Ratio204211 = 0, H204111, h204100 * Ratio204211), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount12 As Decimal = _commonHelper.Round(If(Ratio204212 = 0, H204112, h204100 * Ratio204212), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount13 As Decimal = _commonHelper.Round(If(Ratio204213 = 0, H204113, h204100 * Ratio204213), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount14 As Decimal = _commonHelper.Round(If(Ratio204214 = 0, H204114, h204100 * Ratio204214), 0, enmRoundType.ROUND_DOWN)
+                    Dim Amount15 As Decimal = _commonHelper.Round(If(Ratio204215 = 0, H204115, h204100 * Ratio204215), 0, enmRoundType.ROUND_DOWN)
                     ' Amount01b is the remainder of h204100 after the other fourteen amounts and
                     ' the fifteen H2043NN amounts held in HENY08003A. Used as Value204301, it
                     ' makes the allocated amounts reconcile to h204100 when both HENY0912 groups
@@ -424,21 +424,21 @@ Partial Public Class ClsKousinH
 
                     ' Each H2047NN is the allocated H2043NN amount times H2046NN, rounded to whole
                     ' units. For example, 250,000 × 3 gives 750,000.
-                    Dim Value204701 As Decimal = _commonHelper.Round(Value204301 * H204601, 0, 1)
-                    Dim Value204702 As Decimal = _commonHelper.Round(Value204302 * H204602, 0, 1)
-                    Dim Value204703 As Decimal = _commonHelper.Round(Value204303 * H204603, 0, 1)
-                    Dim Value204704 As Decimal = _commonHelper.Round(Value204304 * H204604, 0, 1)
-                    Dim Value204705 As Decimal = _commonHelper.Round(Value204305 * H204605, 0, 1)
-                    Dim Value204706 As Decimal = _commonHelper.Round(Value204306 * H204606, 0, 1)
-                    Dim Value204707 As Decimal = _commonHelper.Round(Value204307 * H204607, 0, 1)
-                    Dim Value204708 As Decimal = _commonHelper.Round(Value204308 * H204608, 0, 1)
-                    Dim Value204709 As Decimal = _commonHelper.Round(Value204309 * H204609, 0, 1)
-                    Dim Value204710 As Decimal = _commonHelper.Round(Value204310 * H204610, 0, 1)
-                    Dim Value204711 As Decimal = _commonHelper.Round(Value204311 * H204611, 0, 1)
-                    Dim Value204712 As Decimal = _commonHelper.Round(Value204312 * H204612, 0, 1)
-                    Dim Value204713 As Decimal = _commonHelper.Round(Value204313 * H204613, 0, 1)
-                    Dim Value204714 As Decimal = _commonHelper.Round(Value204314 * H204614, 0, 1)
-                    Dim Value204715 As Decimal = _commonHelper.Round(Value204315 * H204615, 0, 1)
+                    Dim Value204701 As Decimal = _commonHelper.Round(Value204301 * H204601, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204702 As Decimal = _commonHelper.Round(Value204302 * H204602, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204703 As Decimal = _commonHelper.Round(Value204303 * H204603, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204704 As Decimal = _commonHelper.Round(Value204304 * H204604, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204705 As Decimal = _commonHelper.Round(Value204305 * H204605, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204706 As Decimal = _commonHelper.Round(Value204306 * H204606, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204707 As Decimal = _commonHelper.Round(Value204307 * H204607, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204708 As Decimal = _commonHelper.Round(Value204308 * H204608, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204709 As Decimal = _commonHelper.Round(Value204309 * H204609, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204710 As Decimal = _commonHelper.Round(Value204310 * H204610, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204711 As Decimal = _commonHelper.Round(Value204311 * H204611, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204712 As Decimal = _commonHelper.Round(Value204312 * H204612, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204713 As Decimal = _commonHelper.Round(Value204313 * H204613, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204714 As Decimal = _commonHelper.Round(Value204314 * H204614, 0, enmRoundType.ROUND_DOWN)
+                    Dim Value204715 As Decimal = _commonHelper.Round(Value204315 * H204615, 0, enmRoundType.ROUND_DOWN)
 
                     ' The totals are sums of values that are already rounded, so H2203 and H2207
                     ' equal the column-by-column sums that are written.
@@ -448,11 +448,11 @@ Partial Public Class ClsKousinH
                     ' H2211 is 0); for example 600 / 2,400 gives 0.25. Otherwise it is the share
                     ' left after the fifteen ratios and the fifteen H2042NN shares from
                     ' HENY08003A, and 0 when H0031to0034 is also 0.
-                    Dim Value2032 As Decimal = _commonHelper.Round(If(H0011to0014 <> 0, If(H2211 <> 0, H0031to0034 / H2211, 0), If(H0031to0034 = 0, 0, 1 - (Ratio204201 + Ratio204202 + Ratio204203 + Ratio204204 + Ratio204205 + Ratio204206 + Ratio204207 + Ratio204208 + Ratio204209 + Ratio204210 + Ratio204211 + Ratio204212 + Ratio204213 + Ratio204214 + Ratio204215) - (H0421to04212 + H204202 + H204203 + H204204 + H204205 + H204206 + H204207 + H204208 + H204209 + H204210 + H204211 + H204212 + H204213 + H204214 + H204215))), 4, 1)
+                    Dim Value2032 As Decimal = _commonHelper.Round(If(H0011to0014 <> 0, If(H2211 <> 0, H0031to0034 / H2211, 0), If(H0031to0034 = 0, 0, 1 - (Ratio204201 + Ratio204202 + Ratio204203 + Ratio204204 + Ratio204205 + Ratio204206 + Ratio204207 + Ratio204208 + Ratio204209 + Ratio204210 + Ratio204211 + Ratio204212 + Ratio204213 + Ratio204214 + Ratio204215) - (H0421to04212 + H204202 + H204203 + H204204 + H204205 + H204206 + H204207 + H204208 + H204209 + H204210 + H204211 + H204212 + H204213 + H204214 + H204215))), 4, enmRoundType.ROUND_DOWN)
                     ' Value2033 needs Value2032 and Total2203 first, so these steps cannot be
                     ' reordered. Example with H0011to0014 nonzero: 1,000,000 × 0.25 gives 250,000.
                     ' If Value2032 rounded to 0, the raw H0031to0034 count is used instead.
-                    Dim Value2033 As Decimal = _commonHelper.Round(If(H0011to0014 <> 0, If(Value2032 = 0, H0031to0034, h204100 * Value2032), If(H0031to0034 = 0, 0, h204100 - Total2203 - H2203_32_33)), 0, 1)
+                    Dim Value2033 As Decimal = _commonHelper.Round(If(H0011to0014 <> 0, If(Value2032 = 0, H0031to0034, h204100 * Value2032), If(H0031to0034 = 0, 0, h204100 - Total2203 - H2203_32_33)), 0, enmRoundType.ROUND_DOWN)
                     ' Value2023 is the remainder of h204100, so the three parts add back to it.
                     ' For example, 1,000,000 − 250,000 − 600,000 (Total2203) − 50,000
                     ' (H2203_32_33) gives 100,000. It is 0 when H0011to0014 is 0, and in that case

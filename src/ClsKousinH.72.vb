@@ -183,15 +183,15 @@ Partial Public Class ClsKousinH
 
                     ' Each ratio is rounded to 4 decimal places, for example 1,234 / 5,000 =
                     ' 0.2468. A zero denominator gives 0 instead of a division error.
-                    Dim w_Ratio1 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304101 / w_H3211), 4, 1)
-                    Dim w_Ratio2 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304102 / w_H3211), 4, 1)
-                    Dim w_Ratio3 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304103 / w_H3211), 4, 1)
-                    Dim w_Ratio4 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304104 / w_H3211), 4, 1)
-                    Dim w_Ratio5 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304105 / w_H3211), 4, 1)
-                    Dim w_Ratio6 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304106 / w_H3211), 4, 1)
-                    Dim w_Ratio7 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304107 / w_H3211), 4, 1)
-                    Dim w_Ratio8 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304108 / w_H3211), 4, 1)
-                    Dim w_Ratio9 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304109 / w_H3211), 4, 1)
+                    Dim w_Ratio1 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304101 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio2 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304102 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio3 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304103 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio4 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304104 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio5 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304105 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio6 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304106 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio7 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304107 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio8 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304108 / w_H3211), 4, enmRoundType.ROUND_DOWN)
+                    Dim w_Ratio9 As Decimal = _commonHelper.Round(If(w_H3211 = 0, 0, w_H304109 / w_H3211), 4, enmRoundType.ROUND_DOWN)
 
                     ' This is used only when both base totals are zero. Category 1 takes 1
                     ' minus the other eight ratios, so the nine ratios sum to exactly 1. For
@@ -223,15 +223,15 @@ Partial Public Class ClsKousinH
                     ' The target w_H3213 is split by ratio and rounded to whole units, for
                     ' example 1,000,000 × 0.2468 = 246,800. A zero ratio keeps the stored
                     ' category amount instead of writing 0.
-                    Dim w_Amount1 As Decimal = _commonHelper.Round(If(w_H304201 = 0, w_H304101, w_H3213 * w_H304201), 0, 1)
-                    Dim w_Amount2 As Decimal = _commonHelper.Round(If(w_H304202 = 0, w_H304102, w_H3213 * w_H304202), 0, 1)
-                    Dim w_Amount3 As Decimal = _commonHelper.Round(If(w_H304203 = 0, w_H304103, w_H3213 * w_H304203), 0, 1)
-                    Dim w_Amount4 As Decimal = _commonHelper.Round(If(w_H304204 = 0, w_H304104, w_H3213 * w_H304204), 0, 1)
-                    Dim w_Amount5 As Decimal = _commonHelper.Round(If(w_H304205 = 0, w_H304105, w_H3213 * w_H304205), 0, 1)
-                    Dim w_Amount6 As Decimal = _commonHelper.Round(If(w_H304206 = 0, w_H304106, w_H3213 * w_H304206), 0, 1)
-                    Dim w_Amount7 As Decimal = _commonHelper.Round(If(w_H304207 = 0, w_H304107, w_H3213 * w_H304207), 0, 1)
-                    Dim w_Amount8 As Decimal = _commonHelper.Round(If(w_H304208 = 0, w_H304108, w_H3213 * w_H304208), 0, 1)
-                    Dim w_Amount9 As Decimal = _commonHelper.Round(If(w_H304209 = 0, w_H304109, w_H3213 * w_H304209), 0, 1)
+                    Dim w_Amount1 As Decimal = _commonHelper.Round(If(w_H304201 = 0, w_H304101, w_H3213 * w_H304201), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount2 As Decimal = _commonHelper.Round(If(w_H304202 = 0, w_H304102, w_H3213 * w_H304202), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount3 As Decimal = _commonHelper.Round(If(w_H304203 = 0, w_H304103, w_H3213 * w_H304203), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount4 As Decimal = _commonHelper.Round(If(w_H304204 = 0, w_H304104, w_H3213 * w_H304204), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount5 As Decimal = _commonHelper.Round(If(w_H304205 = 0, w_H304105, w_H3213 * w_H304205), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount6 As Decimal = _commonHelper.Round(If(w_H304206 = 0, w_H304106, w_H3213 * w_H304206), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount7 As Decimal = _commonHelper.Round(If(w_H304207 = 0, w_H304107, w_H3213 * w_H304207), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount8 As Decimal = _commonHelper.Round(If(w_H304208 = 0, w_H304108, w_H3213 * w_H304208), 0, enmRoundType.ROUND_DOWN)
+                    Dim w_Amount9 As Decimal = _commonHelper.Round(If(w_H304209 = 0, w_H304109, w_H3213 * w_H304209), 0, enmRoundType.ROUND_DOWN)
 
                     ' Category 1 absorbs the rounding difference, so the nine amounts add up
                     ' to exactly w_H3213. This remainder is used only when both base totals
@@ -266,27 +266,27 @@ Partial Public Class ClsKousinH
                     ' and rounded to whole units, for example 246,800 × 0.7 = 172,760. This
                     ' uses the recalculated H30430n amounts, so it must follow the split
                     ' above.
-                    Dim w_H304701 As Decimal = _commonHelper.Round(w_H304301 * w_H304601, 0, 1)
-                    Dim w_H304702 As Decimal = _commonHelper.Round(w_H304302 * w_H304602, 0, 1)
-                    Dim w_H304703 As Decimal = _commonHelper.Round(w_H304303 * w_H304603, 0, 1)
-                    Dim w_H304704 As Decimal = _commonHelper.Round(w_H304304 * w_H304604, 0, 1)
-                    Dim w_H304705 As Decimal = _commonHelper.Round(w_H304305 * w_H304605, 0, 1)
-                    Dim w_H304706 As Decimal = _commonHelper.Round(w_H304306 * w_H304606, 0, 1)
-                    Dim w_H304707 As Decimal = _commonHelper.Round(w_H304307 * w_H304607, 0, 1)
-                    Dim w_H304708 As Decimal = _commonHelper.Round(w_H304308 * w_H304608, 0, 1)
-                    Dim w_H304709 As Decimal = _commonHelper.Round(w_H304309 * w_H304609, 0, 1)
+                    Dim w_H304701 As Decimal = _commonHelper.Round(w_H304301 * w_H304601, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304702 As Decimal = _commonHelper.Round(w_H304302 * w_H304602, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304703 As Decimal = _commonHelper.Round(w_H304303 * w_H304603, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304704 As Decimal = _commonHelper.Round(w_H304304 * w_H304604, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304705 As Decimal = _commonHelper.Round(w_H304305 * w_H304605, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304706 As Decimal = _commonHelper.Round(w_H304306 * w_H304606, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304707 As Decimal = _commonHelper.Round(w_H304307 * w_H304607, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304708 As Decimal = _commonHelper.Round(w_H304308 * w_H304608, 0, enmRoundType.ROUND_DOWN)
+                    Dim w_H304709 As Decimal = _commonHelper.Round(w_H304309 * w_H304609, 0, enmRoundType.ROUND_DOWN)
 
                     Dim w_H3207 As Decimal = w_H304701 + w_H304702 + w_H304703 + w_H304704 + w_H304705 + w_H304706 + w_H304707 + w_H304708 + w_H304709
 
                     ' If H3021 is nonzero, H3032 is the share of H3031 in w_H3211. If only
                     ' H3031 is nonzero, H3032 is what the nine category ratios leave of 1. If
                     ' both are zero, H3032 is 0. The result is rounded to 4 places.
-                    Dim w_H3032 As Decimal = _commonHelper.Round(If(w_H3021 <> 0, If(w_H3211 <> 0, w_H3031 / w_H3211, 0), If(w_H3031 = 0, 0, 1 - (w_H304201 + w_H304202 + w_H304203 + w_H304204 + w_H304205 + w_H304206 + w_H304207 + w_H304208 + w_H304209))), 4, 1)
+                    Dim w_H3032 As Decimal = _commonHelper.Round(If(w_H3021 <> 0, If(w_H3211 <> 0, w_H3031 / w_H3211, 0), If(w_H3031 = 0, 0, 1 - (w_H304201 + w_H304202 + w_H304203 + w_H304204 + w_H304205 + w_H304206 + w_H304207 + w_H304208 + w_H304209))), 4, enmRoundType.ROUND_DOWN)
                     ' If H3021 is nonzero, H3033 is the target times H3032, or the base total
                     ' itself when H3032 is 0. Otherwise H3033 is the target minus the category
                     ' amounts, so the two add to w_H3213 exactly. This needs w_H3203, so the
                     ' order of these steps matters.
-                    Dim w_H3033 As Decimal = _commonHelper.Round(If(w_H3021 <> 0, If(w_H3032 = 0, w_H3031, w_H3213 * w_H3032), If(w_H3031 = 0, 0, w_H3213 - w_H3203)), 0, 1)
+                    Dim w_H3033 As Decimal = _commonHelper.Round(If(w_H3021 <> 0, If(w_H3032 = 0, w_H3031, w_H3213 * w_H3032), If(w_H3031 = 0, 0, w_H3213 - w_H3203)), 0, enmRoundType.ROUND_DOWN)
                     ' H3023 takes whatever H3033 and the categories leave of the target, so
                     ' H3023 + H3033 + H3203 = H3213. For example, 1,000,000 - 300,000 -
                     ' 650,000 = 50,000. It is 0 when H3021 is zero.

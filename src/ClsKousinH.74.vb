@@ -292,15 +292,15 @@ Partial Public Class ClsKousinH
                     ' TA is the common denominator, and a zero TA gives ratio 0 instead of
                     ' dividing by zero. Ratios are rounded to 4 places. Example: 300 / 900 gives
                     ' 0.3333.
-                    ks1 = _commonHelper.Round(If(TA = 0, 0, H0913_7 / TA), 4, 1)
-                    ks2 = _commonHelper.Round(If(TA = 0, 0, H0421_1 / TA), 4, 1)
-                    ks3 = _commonHelper.Round(If(TA = 0, 0, H0421_2 / TA), 4, 1)
-                    ks4 = _commonHelper.Round(If(TA = 0, 0, H0421_3 / TA), 4, 1)
-                    ks5 = _commonHelper.Round(If(TA = 0, 0, H0421_4 / TA), 4, 1)
-                    ks6 = _commonHelper.Round(If(TA = 0, 0, H0421_5 / TA), 4, 1)
-                    ks7 = _commonHelper.Round(If(TA = 0, 0, H0421_6 / TA), 4, 1)
-                    ks8 = _commonHelper.Round(If(TA = 0, 0, H0421_7 / TA), 4, 1)
-                    ks9 = _commonHelper.Round(If(TA = 0, 0, H0421_8 / TA), 4, 1)
+                    ks1 = _commonHelper.Round(If(TA = 0, 0, H0913_7 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks2 = _commonHelper.Round(If(TA = 0, 0, H0421_1 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks3 = _commonHelper.Round(If(TA = 0, 0, H0421_2 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks4 = _commonHelper.Round(If(TA = 0, 0, H0421_3 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks5 = _commonHelper.Round(If(TA = 0, 0, H0421_4 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks6 = _commonHelper.Round(If(TA = 0, 0, H0421_5 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks7 = _commonHelper.Round(If(TA = 0, 0, H0421_6 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks8 = _commonHelper.Round(If(TA = 0, 0, H0421_7 / TA), 4, enmRoundType.ROUND_DOWN)
+                    ks9 = _commonHelper.Round(If(TA = 0, 0, H0421_8 / TA), 4, enmRoundType.ROUND_DOWN)
 
                     ' The first ratio is the remainder, so sg1..sg9 add up to exactly 1 despite
                     ' the 4-place rounding. Example: ks2..ks9 adding to 0.6666 give sg1=0.3334
@@ -331,15 +331,15 @@ Partial Public Class ClsKousinH
                     ' A ratio of 0 takes the stored amount itself rather than TB*0, so a zero TA
                     ' leaves the stored figures in place. Otherwise TB is spread by ratio and
                     ' rounded to whole units. Example: TB=10000 with sg=0.3334 gives 3334.
-                    amt1 = _commonHelper.Round(If(sg1 = 0, H0913_7, TB * sg1), 0, 1)
-                    amt2 = _commonHelper.Round(If(sg2 = 0, H0421_1, TB * sg2), 0, 1)
-                    amt3 = _commonHelper.Round(If(sg3 = 0, H0421_2, TB * sg3), 0, 1)
-                    amt4 = _commonHelper.Round(If(sg4 = 0, H0421_3, TB * sg4), 0, 1)
-                    amt5 = _commonHelper.Round(If(sg5 = 0, H0421_4, TB * sg5), 0, 1)
-                    amt6 = _commonHelper.Round(If(sg6 = 0, H0421_5, TB * sg6), 0, 1)
-                    amt7 = _commonHelper.Round(If(sg7 = 0, H0421_6, TB * sg7), 0, 1)
-                    amt8 = _commonHelper.Round(If(sg8 = 0, H0421_7, TB * sg8), 0, 1)
-                    amt9 = _commonHelper.Round(If(sg9 = 0, H0421_8, TB * sg9), 0, 1)
+                    amt1 = _commonHelper.Round(If(sg1 = 0, H0913_7, TB * sg1), 0, enmRoundType.ROUND_DOWN)
+                    amt2 = _commonHelper.Round(If(sg2 = 0, H0421_1, TB * sg2), 0, enmRoundType.ROUND_DOWN)
+                    amt3 = _commonHelper.Round(If(sg3 = 0, H0421_2, TB * sg3), 0, enmRoundType.ROUND_DOWN)
+                    amt4 = _commonHelper.Round(If(sg4 = 0, H0421_3, TB * sg4), 0, enmRoundType.ROUND_DOWN)
+                    amt5 = _commonHelper.Round(If(sg5 = 0, H0421_4, TB * sg5), 0, enmRoundType.ROUND_DOWN)
+                    amt6 = _commonHelper.Round(If(sg6 = 0, H0421_5, TB * sg6), 0, enmRoundType.ROUND_DOWN)
+                    amt7 = _commonHelper.Round(If(sg7 = 0, H0421_6, TB * sg7), 0, enmRoundType.ROUND_DOWN)
+                    amt8 = _commonHelper.Round(If(sg8 = 0, H0421_7, TB * sg8), 0, enmRoundType.ROUND_DOWN)
+                    amt9 = _commonHelper.Round(If(sg9 = 0, H0421_8, TB * sg9), 0, enmRoundType.ROUND_DOWN)
 
                     ' Same remainder rule as sg1, but for amounts: adj1..adj9 add up to exactly
                     ' TB. Example: TB=10000 with amt2..amt9 adding to 6666 gives adj1=3334.
@@ -367,26 +367,26 @@ Partial Public Class ClsKousinH
 
                     ' Each support amount is the adjusted amount times the matching H4046xx value,
                     ' rounded to whole units. Example: 3334 * 0.5 gives 1667.
-                    sup1 = _commonHelper.Round(adj1 * H19a_1, 0, 1)
-                    sup2 = _commonHelper.Round(adj2 * H19a_2, 0, 1)
-                    sup3 = _commonHelper.Round(adj3 * H19a_3, 0, 1)
-                    sup4 = _commonHelper.Round(adj4 * H19a_4, 0, 1)
-                    sup5 = _commonHelper.Round(adj5 * H19a_5, 0, 1)
-                    sup6 = _commonHelper.Round(adj6 * H19a_6, 0, 1)
-                    sup7 = _commonHelper.Round(adj7 * H19a_7, 0, 1)
-                    sup8 = _commonHelper.Round(adj8 * H19a_8, 0, 1)
-                    sup9 = _commonHelper.Round(adj9 * H19a_9, 0, 1)
+                    sup1 = _commonHelper.Round(adj1 * H19a_1, 0, enmRoundType.ROUND_DOWN)
+                    sup2 = _commonHelper.Round(adj2 * H19a_2, 0, enmRoundType.ROUND_DOWN)
+                    sup3 = _commonHelper.Round(adj3 * H19a_3, 0, enmRoundType.ROUND_DOWN)
+                    sup4 = _commonHelper.Round(adj4 * H19a_4, 0, enmRoundType.ROUND_DOWN)
+                    sup5 = _commonHelper.Round(adj5 * H19a_5, 0, enmRoundType.ROUND_DOWN)
+                    sup6 = _commonHelper.Round(adj6 * H19a_6, 0, enmRoundType.ROUND_DOWN)
+                    sup7 = _commonHelper.Round(adj7 * H19a_7, 0, enmRoundType.ROUND_DOWN)
+                    sup8 = _commonHelper.Round(adj8 * H19a_8, 0, enmRoundType.ROUND_DOWN)
+                    sup9 = _commonHelper.Round(adj9 * H19a_9, 0, enmRoundType.ROUND_DOWN)
                     supTotal = sup1 + sup2 + sup3 + sup4 + sup5 + sup6 + sup7 + sup8 + sup9
 
                     ' This ratio depends on which HENY0914 total is present. If the first total is
                     ' non-zero, it is the second total's own share of TA. If only the second total
                     ' is non-zero, it is the remainder 1 minus sg1..sg9, so sg1..sg10 add up to
                     ' exactly 1. If both are zero it is 0.
-                    sg10 = _commonHelper.Round(If(H0914_1_1 <> 0, If(TA <> 0, H0914_1_2 / TA, 0), If(H0914_1_2 = 0, 0, 1 - (sg1 + sg2 + sg3 + sg4 + sg5 + sg6 + sg7 + sg8 + sg9))), 4, 1)
+                    sg10 = _commonHelper.Round(If(H0914_1_1 <> 0, If(TA <> 0, H0914_1_2 / TA, 0), If(H0914_1_2 = 0, 0, 1 - (sg1 + sg2 + sg3 + sg4 + sg5 + sg6 + sg7 + sg8 + sg9))), 4, enmRoundType.ROUND_DOWN)
                     ' This amount follows the same three cases as sg10. With a zero sg10 it falls
                     ' back to the stored second total, and in the remainder case it takes whatever
                     ' TB is left after adjTotal.
-                    amt10 = _commonHelper.Round(If(H0914_1_1 <> 0, If(sg10 = 0, H0914_1_2, TB * sg10), If(H0914_1_2 = 0, 0, TB - adjTotal)), 0, 1)
+                    amt10 = _commonHelper.Round(If(H0914_1_1 <> 0, If(sg10 = 0, H0914_1_2, TB * sg10), If(H0914_1_2 = 0, 0, TB - adjTotal)), 0, enmRoundType.ROUND_DOWN)
                     ' Whenever the first HENY0914 total is non-zero, this takes the rest of TB, so
                     ' amt11 + amt10 + adjTotal equals TB exactly. Example: TB=10000,
                     ' adjTotal=6000, amt10=2500 gives amt11=1500.

@@ -173,29 +173,29 @@ Partial Public Class ClsKousinH
                     ' The guard keeps the rounded divisor at 1 or more, so there is no division by
                     ' zero. Example: H0011 = 16, H0012 = 50000 gives 50000 / 2 = 25000. Below 8
                     ' the result is 0.
-                    xxH0013 = _commonHelper.Round(If(wH0011 < 8, 0, wH0012 / _commonHelper.Round(wH0011 / 8, 0, 1)), 0, 1)  '（0標）個人_月額保険料
+                    xxH0013 = _commonHelper.Round(If(wH0011 < 8, 0, wH0012 / _commonHelper.Round(wH0011 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)  '（0標）個人_月額保険料
 
                     xxH0031 = wH0011 + wH0021       '（0被特標）個人_延月数
 
                     ' Same pattern with 12. Example: xxH0031 = 30 gives a divisor of Round(2.5).
-                    xxH0033 = _commonHelper.Round(If(xxH0031 < 12, 0, wH0032 / _commonHelper.Round(xxH0031 / 12, 0, 1)), 0, 1) '（0特標）個人_組合運動費
+                    xxH0033 = _commonHelper.Round(If(xxH0031 < 12, 0, wH0032 / _commonHelper.Round(xxH0031 / 12, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN) '（0特標）個人_組合運動費
                     ' *小数点第４位以下四捨五入
-                    xxH0041 = _commonHelper.Round(If(wH0011 = 0, 0, xxH0031 / wH0011), 3, 1)  '（0被）個人_被扶養者率
+                    xxH0041 = _commonHelper.Round(If(wH0011 = 0, 0, xxH0031 / wH0011), 3, enmRoundType.ROUND_DOWN)  '（0被）個人_被扶養者率
 
                     ' xxH0013 is 0 whenever H0011 < 8, so this rate is also 0 then.
-                    xxH0043 = _commonHelper.Round(If(xxH0013 = 0, 0, xxH0033 / xxH0013), 3, 1)    '（0特）個人_被扶養者率（特定）
+                    xxH0043 = _commonHelper.Round(If(xxH0013 = 0, 0, xxH0033 / xxH0013), 3, enmRoundType.ROUND_DOWN)    '（0特）個人_被扶養者率（特定）
 
-                    xxH0053 = _commonHelper.Round(If(wH0051 < 8, 0, wH0052 / _commonHelper.Round(wH0051 / 8, 0, 1)), 0, 1)     '（0特準）個人_月額特定保険料
+                    xxH0053 = _commonHelper.Round(If(wH0051 < 8, 0, wH0052 / _commonHelper.Round(wH0051 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)     '（0特準）個人_月額特定保険料
 
-                    xxH0061 = _commonHelper.Round(xxH0041 * wH0051, 0, 1)         '（0被準）個人_標準報酬額(3月まで)
-                    xxH0071 = _commonHelper.Round(xxH0043 * xxH0053, 0, 1)         '（0被標）個人_標準報酬額算定基礎額(3月まで)
+                    xxH0061 = _commonHelper.Round(xxH0041 * wH0051, 0, enmRoundType.ROUND_DOWN)         '（0被準）個人_標準報酬額(3月まで)
+                    xxH0071 = _commonHelper.Round(xxH0043 * xxH0053, 0, enmRoundType.ROUND_DOWN)         '（0被標）個人_標準報酬額算定基礎額(3月まで)
 
-                    xxH0081_A = _commonHelper.Round(xxH0061 / 12, 0, 1)   '（0被標）個人_標準報酬月額(月次)
+                    xxH0081_A = _commonHelper.Round(xxH0061 / 12, 0, enmRoundType.ROUND_DOWN)   '（0被標）個人_標準報酬月額(月次)
 
                     ' Takes the larger of Round((H0372 − H0092) / 6) and Round((H0102 − H0092) /
                     ' 7), and uses 0 if that is negative. Example: 1300, 100 and 800 give 200
                     ' against 100, so the result is 200.
-                    xxH0122 = _commonHelper.Round(If(_commonHelper.Round((wH0372 - wH0092) / 6, 0, 1) > _commonHelper.Round((wH0102 - wH0092) / 7, 0, 1), If(_commonHelper.Round((wH0372 - wH0092) / 6, 0, 1) > 0, _commonHelper.Round((wH0372 - wH0092) / 6, 0, 1), 0), If(_commonHelper.Round((wH0102 - wH0092) / 7, 0, 1) > 0, _commonHelper.Round((wH0102 - wH0092) / 7, 0, 1), 0)), 0, 1)
+                    xxH0122 = _commonHelper.Round(If(_commonHelper.Round((wH0372 - wH0092) / 6, 0, enmRoundType.ROUND_DOWN) > _commonHelper.Round((wH0102 - wH0092) / 7, 0, enmRoundType.ROUND_DOWN), If(_commonHelper.Round((wH0372 - wH0092) / 6, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((wH0372 - wH0092) / 6, 0, enmRoundType.ROUND_DOWN), 0), If(_commonHelper.Round((wH0102 - wH0092) / 7, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((wH0102 - wH0092) / 7, 0, enmRoundType.ROUND_DOWN), 0)), 0, enmRoundType.ROUND_DOWN)
                     ' Only this first step is clamped at 0. Each later column adds xxH0122 once
                     ' more. Example: H0102 = 500 and xxH0122 = 200 give 700, 900, 1100 and 1300,
                     ' and H0174 = 4000.
@@ -206,7 +206,7 @@ Partial Public Class ClsKousinH
                     xxH0174 = xxH0134 + xxH0144 + xxH0154 + xxH0164
 
                     ' Same rule as H0122–H0174, using H0382, H0192 and H0202.
-                    xxH0222 = _commonHelper.Round(If(_commonHelper.Round((wH0382 - wH0192) / 6, 0, 1) > _commonHelper.Round((wH0202 - wH0192) / 7, 0, 1), If(_commonHelper.Round((wH0382 - wH0192) / 6, 0, 1) > 0, _commonHelper.Round((wH0382 - wH0192) / 6, 0, 1), 0), If(_commonHelper.Round((wH0202 - wH0192) / 7, 0, 1) > 0, _commonHelper.Round((wH0202 - wH0192) / 7, 0, 1), 0)), 0, 1)
+                    xxH0222 = _commonHelper.Round(If(_commonHelper.Round((wH0382 - wH0192) / 6, 0, enmRoundType.ROUND_DOWN) > _commonHelper.Round((wH0202 - wH0192) / 7, 0, enmRoundType.ROUND_DOWN), If(_commonHelper.Round((wH0382 - wH0192) / 6, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((wH0382 - wH0192) / 6, 0, enmRoundType.ROUND_DOWN), 0), If(_commonHelper.Round((wH0202 - wH0192) / 7, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((wH0202 - wH0192) / 7, 0, enmRoundType.ROUND_DOWN), 0)), 0, enmRoundType.ROUND_DOWN)
                     xxH0234 = If((wH0202 + xxH0222) < 0, 0, wH0202 + xxH0222)
                     xxH0244 = xxH0234 + xxH0222
                     xxH0254 = xxH0244 + xxH0222
@@ -214,35 +214,35 @@ Partial Public Class ClsKousinH
                     xxH0274 = xxH0234 + xxH0244 + xxH0254 + xxH0264   '（0被特標）個人_計
 
                     ' Same guarded-division pattern as xxH0013, using H0291 and H0292.
-                    xxH0293 = _commonHelper.Round(If(wH0291 < 8, 0, wH0292 / _commonHelper.Round(wH0291 / 8, 0, 1)), 0, 1)     '（0標）個人_保険者負担額
+                    xxH0293 = _commonHelper.Round(If(wH0291 < 8, 0, wH0292 / _commonHelper.Round(wH0291 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)     '（0標）個人_保険者負担額
 
-                    xxH0301 = _commonHelper.Round(xxH0041 * wH0291, 0, 1)         '（0標）個人_標準報酬額(3月まで)
-                    xxH0311 = _commonHelper.Round(xxH0043 * xxH0293, 0, 1)       '（0被準）個人_標準報酬額算定基礎額(3月まで)
-                    xxH0321 = _commonHelper.Round(xxH0301 / 12, 0, 1)              '（0標）個人_標準報酬月額(月次)
+                    xxH0301 = _commonHelper.Round(xxH0041 * wH0291, 0, enmRoundType.ROUND_DOWN)         '（0標）個人_標準報酬額(3月まで)
+                    xxH0311 = _commonHelper.Round(xxH0043 * xxH0293, 0, enmRoundType.ROUND_DOWN)       '（0被準）個人_標準報酬額算定基礎額(3月まで)
+                    xxH0321 = _commonHelper.Round(xxH0301 / 12, 0, enmRoundType.ROUND_DOWN)              '（0標）個人_標準報酬月額(月次)
 
                     ' × 4 / 8 halves the read amount before rounding. Example: 1000 gives 500.
-                    xxH0341 = _commonHelper.Round(wH0331 * 4 / 8, 0, 1)      '（Ａ）現物_本人
-                    xxH0342 = _commonHelper.Round(wH0332 * 4 / 8, 0, 1)      '（Ｂ）現物_被扶養者
-                    xxH0343 = _commonHelper.Round(wH0333 * 4 / 8, 0, 1)      '（Ｃ）現物_入院時食事
-                    xxH0344 = _commonHelper.Round(wH0334 * 4 / 8, 0, 1)     '（Ｄ）現物_標準負担額
+                    xxH0341 = _commonHelper.Round(wH0331 * 4 / 8, 0, enmRoundType.ROUND_DOWN)      '（Ａ）現物_本人
+                    xxH0342 = _commonHelper.Round(wH0332 * 4 / 8, 0, enmRoundType.ROUND_DOWN)      '（Ｂ）現物_被扶養者
+                    xxH0343 = _commonHelper.Round(wH0333 * 4 / 8, 0, enmRoundType.ROUND_DOWN)      '（Ｃ）現物_入院時食事
+                    xxH0344 = _commonHelper.Round(wH0334 * 4 / 8, 0, enmRoundType.ROUND_DOWN)     '（Ｄ）現物_標準負担額
 
                     sql = "UPDATE HENY071 SET "
-                    sql += " H0013 =  " & _commonHelper.Round(xxH0013, 0, 1)   '（0標）                              個人_月額保険料
+                    sql += " H0013 =  " & _commonHelper.Round(xxH0013, 0, enmRoundType.ROUND_DOWN)   '（0標）                              個人_月額保険料
                     sql += ",H0031 =  " & xxH0031   '（0被特標）延月数                   個人_延月数
-                    sql += ",H0033 =  " & _commonHelper.Round(xxH0033, 0, 1)   '（0特標）組合運動費                 個人_組合運動費
-                    sql += ",H0041 =  " & _commonHelper.Round(xxH0041, 3, 1)   '（0被）被扶養者率_一般              個人_被扶養者率
-                    sql += ",H0043 =  " & _commonHelper.Round(xxH0043, 3, 1)   '（0特）被扶養者率_特定              個人_被扶養者率_特定
-                    sql += ",H0053 =  " & _commonHelper.Round(xxH0053, 0, 1)   '（0特準）月額特定保険料             個人_月額特定保険料
+                    sql += ",H0033 =  " & _commonHelper.Round(xxH0033, 0, enmRoundType.ROUND_DOWN)   '（0特標）組合運動費                 個人_組合運動費
+                    sql += ",H0041 =  " & _commonHelper.Round(xxH0041, 3, enmRoundType.ROUND_DOWN)   '（0被）被扶養者率_一般              個人_被扶養者率
+                    sql += ",H0043 =  " & _commonHelper.Round(xxH0043, 3, enmRoundType.ROUND_DOWN)   '（0特）被扶養者率_特定              個人_被扶養者率_特定
+                    sql += ",H0053 =  " & _commonHelper.Round(xxH0053, 0, enmRoundType.ROUND_DOWN)   '（0特準）月額特定保険料             個人_月額特定保険料
                     ' Column and variable numbers do not line up from here on. H0061 gets the
                     ' difference from H0051, H0071 gets xxH0061, and H0073 gets xxH0071.
                     sql += ",H0061 =  " & (xxH0061 - wH0051)     '（0被準）標準報酬総額(4月まで)      個人_標準報酬額(3月まで)
-                    sql += ",H0071 =  " & _commonHelper.Round(xxH0061, 0, 1)   '（0被標）標準報酬月額(4月まで)      個人_標準報酬額算定基礎額(3月まで)
-                    sql += ",H0073 =  " & _commonHelper.Round(xxH0071, 0, 1)   '（0被準）保険者負担額               個人_保険者負担額
-                    sql += ",H0074 =  " & _commonHelper.Round(xxH0071 * xxH0081_A, 0, 1)   '（0被保）被保険者負担額             個人_被保険者負担額
+                    sql += ",H0071 =  " & _commonHelper.Round(xxH0061, 0, enmRoundType.ROUND_DOWN)   '（0被標）標準報酬月額(4月まで)      個人_標準報酬額算定基礎額(3月まで)
+                    sql += ",H0073 =  " & _commonHelper.Round(xxH0071, 0, enmRoundType.ROUND_DOWN)   '（0被準）保険者負担額               個人_保険者負担額
+                    sql += ",H0074 =  " & _commonHelper.Round(xxH0071 * xxH0081_A, 0, enmRoundType.ROUND_DOWN)   '（0被保）被保険者負担額             個人_被保険者負担額
                     ' Recomputed from xxH0061, so this matches xxH0081_A.
-                    sql += ",H0081_A =  " & _commonHelper.Round(xxH0061 / 12, 0, 1)  '（0被標）標準報酬月額(月次)        個人_標準報酬月額(月次)
+                    sql += ",H0081_A =  " & _commonHelper.Round(xxH0061 / 12, 0, enmRoundType.ROUND_DOWN)  '（0被標）標準報酬月額(月次)        個人_標準報酬月額(月次)
 
-                    sql += ",H0122 =  " & _commonHelper.Round(xxH0122, 0, 1)  '（0標）被扶養者負担額               個人_被扶養者負担額
+                    sql += ",H0122 =  " & _commonHelper.Round(xxH0122, 0, enmRoundType.ROUND_DOWN)  '（0標）被扶養者負担額               個人_被扶養者負担額
 
                     sql += ",H0134 =  " & xxH0134   '（0準）保険者負担額                 個人_保険者負担額
                     sql += ",H0144 =  " & xxH0144   '（0被）被扶養者負担額               個人_被扶養者負担額
@@ -252,7 +252,7 @@ Partial Public Class ClsKousinH
                     ' The grand total is clamped at 0, even though its parts may not be.
                     sql += ",H0184 =  " & If((wH0112 + xxH0174) < 0, 0, wH0112 + xxH0174)    '（0特）合計（1.2）                  個人_合計
 
-                    sql += ",H0222 =  " & _commonHelper.Round(xxH0222, 0, 1)   '（0）標準報酬総額(4月まで)          個人_標準報酬額(3月まで)
+                    sql += ",H0222 =  " & _commonHelper.Round(xxH0222, 0, enmRoundType.ROUND_DOWN)   '（0）標準報酬総額(4月まで)          個人_標準報酬額(3月まで)
                     sql += ",H0234 =  " & xxH0234   '（0特準）標準報酬月額               個人_標準報酬額算定基礎額(3月まで)
                     sql += ",H0244 =  " & xxH0244   '（0準）保険者負担額                 個人_保険者負担額
                     sql += ",H0254 =  " & xxH0254   '（0被特）被扶養者負担額             個人_被扶養者負担額
@@ -260,18 +260,18 @@ Partial Public Class ClsKousinH
                     sql += ",H0274 =  " & xxH0274   '（0被特標）計                       個人_計
                     sql += ",H0284 =  " & If((wH0212 + xxH0274) < 0, 0, wH0212 + xxH0274)   '（0）  計                           個人_計
 
-                    sql += ",H0293 =  " & _commonHelper.Round(xxH0293, 0, 1)     '（0標）保険者負担額                 個人_保険者負担額
+                    sql += ",H0293 =  " & _commonHelper.Round(xxH0293, 0, enmRoundType.ROUND_DOWN)     '（0標）保険者負担額                 個人_保険者負担額
                     ' As with H0061, this stores the difference from H0291, and H0311 takes the
                     ' undifferenced xxH0301.
                     sql += ",H0301 =  " & (xxH0301 - wH0291)  '（0標）標準報酬総額(4月まで)          個人_標準報酬額(3月まで)
-                    sql += ",H0311 =  " & _commonHelper.Round(xxH0301, 0, 1)      '（0被準）標準報酬月額(4月まで)       個人_標準報酬額算定基礎額(3月まで)
-                    sql += ",H0313 =  " & _commonHelper.Round(xxH0311, 0, 1)      '（0準）保険者負担額                 個人_保険者負担額
-                    sql += ",H0314 =  " & _commonHelper.Round(xxH0311 * xxH0321, 0, 1)   '（0被保）被保険者負担額             個人_被保険者負担額
-                    sql += ",H0321 =  " & _commonHelper.Round(xxH0321, 0, 1)   '（0標）標準報酬月額(月次)           個人_標準報酬月額(月次)
-                    sql += ",H0341 =  " & _commonHelper.Round(xxH0341, 0, 1)   '（Ａ）現物_本人
-                    sql += ",H0342 =  " & _commonHelper.Round(xxH0342, 0, 1)   '（Ｂ）現物_被扶養者
-                    sql += ",H0343 =  " & _commonHelper.Round(xxH0343, 0, 1)   '（Ｃ）現物_入院時食事
-                    sql += ",H0344 =  " & _commonHelper.Round(xxH0344, 0, 1)   '（Ｄ）現物_標準負担額
+                    sql += ",H0311 =  " & _commonHelper.Round(xxH0301, 0, enmRoundType.ROUND_DOWN)      '（0被準）標準報酬月額(4月まで)       個人_標準報酬額算定基礎額(3月まで)
+                    sql += ",H0313 =  " & _commonHelper.Round(xxH0311, 0, enmRoundType.ROUND_DOWN)      '（0準）保険者負担額                 個人_保険者負担額
+                    sql += ",H0314 =  " & _commonHelper.Round(xxH0311 * xxH0321, 0, enmRoundType.ROUND_DOWN)   '（0被保）被保険者負担額             個人_被保険者負担額
+                    sql += ",H0321 =  " & _commonHelper.Round(xxH0321, 0, enmRoundType.ROUND_DOWN)   '（0標）標準報酬月額(月次)           個人_標準報酬月額(月次)
+                    sql += ",H0341 =  " & _commonHelper.Round(xxH0341, 0, enmRoundType.ROUND_DOWN)   '（Ａ）現物_本人
+                    sql += ",H0342 =  " & _commonHelper.Round(xxH0342, 0, enmRoundType.ROUND_DOWN)   '（Ｂ）現物_被扶養者
+                    sql += ",H0343 =  " & _commonHelper.Round(xxH0343, 0, enmRoundType.ROUND_DOWN)   '（Ｃ）現物_入院時食事
+                    sql += ",H0344 =  " & _commonHelper.Round(xxH0344, 0, enmRoundType.ROUND_DOWN)   '（Ｄ）現物_標準負担額
 
                     ' The read amount plus its rounded half. Example: 1000 gives 1500.
                     sql += ",H0351 =  " & (wH0331 + xxH0341)  '（Ａ）現物_本人

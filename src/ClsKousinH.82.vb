@@ -184,7 +184,7 @@ Partial Public Class ClsKousinH
                                                If((RuijikeijyoReader("tb1_HCD") >= "300" And RuijikeijyoReader("tb1_HCD") <= "887"), _
                                                     Refer2("基礎率", "率", "年度 = " & "'" & FiscalYear & "'" & _
                                                                                                  " And 区分コード = 05", _
-                                                           ""), 0)), 4, 0)
+                                                           ""), 0)), 4, enmRoundType.ROUND_OFF)
                     ' A NULL in any column read into a Decimal makes the conversion throw. That
                     ' ends the whole run through the Catch.
                     Dim 給付費1_旧 As Decimal = RuijikeijyoReader("tb1_H0011") '給付費合計
@@ -326,12 +326,12 @@ Partial Public Class ClsKousinH
                     ' Claim 2 is 80 % of claim 1, rounded to a whole unit, plus H0036. Claim 1
                     ' here is H0031 − H0034. Example: claim 1 of 12,345 gives 9,876 before H0036
                     ' is added.
-                    Dim 請求額2_食事療養標準負担額 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ02") = 0, _commonHelper.Round(請求額1_食事療養標準負担額 * 8 / 10, 0, 1) + 一部負担金外_食事療養旧, RuijikeijyoReader("tb1_H0038"))
+                    Dim 請求額2_食事療養標準負担額 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ02") = 0, _commonHelper.Round(請求額1_食事療養標準負担額 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + 一部負担金外_食事療養旧, RuijikeijyoReader("tb1_H0038"))
 
                     Dim 請求額1_生活療養標準負担額 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ03") = 0, 給付費3_旧 - 生活療養_生活療養旧, RuijikeijyoReader("tb1_H0057"))
                     ' The same 80 % rule applies to this group, with claim 1 = H0051 − H0054 and
                     ' H0056 added.
-                    Dim 請求額2_生活療養標準負担額 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ03") = 0, _commonHelper.Round(請求額1_生活療養標準負担額 * 8 / 10, 0, 1) + 一部負担金等_生活療養旧, RuijikeijyoReader("tb1_H0058"))
+                    Dim 請求額2_生活療養標準負担額 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ03") = 0, _commonHelper.Round(請求額1_生活療養標準負担額 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + 一部負担金等_生活療養旧, RuijikeijyoReader("tb1_H0058"))
 
                     ' 計1 and 計2 are sums of amounts written in this same update. 計1 = H0017 +
                     ' H0027 + H0037 + H0047 + H0057. 計2 = H0018 + H0028 + H0038 + H0048 + H0058.
@@ -361,7 +361,7 @@ Partial Public Class ClsKousinH
                     Dim 公費1_請求額1 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ07") = 0, 給付費3_新 - 食事療養_生活療養新, RuijikeijyoReader("tb1_H0137"))
                     ' The 80 % part and the 率 part are each rounded separately before they are
                     ' added. Example: claim 1 of 1,000 with 率 0.0150 gives 800 + 15 = 815.
-                    Dim 公費1_請求額2 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ07") = 0, _commonHelper.Round(公費1_請求額1 * 8 / 10, 0, 1) + _commonHelper.Round(公費1_請求額1 * 率, 0, 1), RuijikeijyoReader("tb1_H0138"))
+                    Dim 公費1_請求額2 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ07") = 0, _commonHelper.Round(公費1_請求額1 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(公費1_請求額1 * 率, 0, enmRoundType.ROUND_DOWN), RuijikeijyoReader("tb1_H0138"))
 
                     ' Claim 1 = H0141 − H0144 and claim 2 = H0142 + H0146.
                     Dim 公費2_請求額1 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ08") = 0, 公費1_給付費 - 公費1_一部負担生保, RuijikeijyoReader("tb1_H0147"))
@@ -376,7 +376,7 @@ Partial Public Class ClsKousinH
                     Dim 公費3_請求額1 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ09") = 0, 公費2_給付費 - 公費2_一部負担生保, RuijikeijyoReader("tb1_H0167"))
                     ' Here the 80 % and 率 factors are combined first and rounded once, unlike
                     ' 公費1_請求額2. With claim 1 of 1,000 and 率 0.0150 this is 1,000 × 0.815 = 815.
-                    Dim 公費3_請求額2 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ09") = 0, _commonHelper.Round(公費3_請求額1 * (0.8 + 率), 0, 1), RuijikeijyoReader("tb1_H0168"))
+                    Dim 公費3_請求額2 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ09") = 0, _commonHelper.Round(公費3_請求額1 * (0.8 + 率), 0, enmRoundType.ROUND_DOWN), RuijikeijyoReader("tb1_H0168"))
 
                     ' Claim 1 = H0171 − H0174 and claim 2 = H0172 + H0176.
                     Dim 公費_療養の給付等1 As Decimal = If(RuijikeijyoReader("tb1_入力フラグ10") = 0, 公費3_給付費 - 公費3_一部負担生保, RuijikeijyoReader("tb1_H0177"))
@@ -396,7 +396,7 @@ Partial Public Class ClsKousinH
                     ' One UPDATE is built per row from the values computed above. Every value is
                     ' concatenated into the statement text.
                     UpSql = "UPDATE HENY0912 SET "
-                    UpSql = UpSql & " H0001 =  " & _commonHelper.Round(率, 4, 0) '給付率
+                    UpSql = UpSql & " H0001 =  " & _commonHelper.Round(率, 4, enmRoundType.ROUND_OFF) '給付率
                     ' 給付対象額 is 給付費合計 minus the group's three deduction columns: H0013 = H0011 −
                     ' H0012 − H0014 − H0015. Example: 100,000 − 30,000 − 5,000 − 1,000 = 64,000.
                     ' H0033, H0053, H0073, H0093, H0113, H0133, H0143, H0163 and H0173 follow the
@@ -535,7 +535,7 @@ Partial Public Class ClsKousinH
                     UpSql = UpSql & ",H0163 =  " & 公費2_給付費 - 公費2_一部負担対象 - 公費2_一部負担生保 - 公費2_一部負担食事 '給付対象額
                     UpSql = UpSql & ",H0166 =  " & 公費2_一部負担生活
                     UpSql = UpSql & ",H0167 =  " & 公費3_請求額1
-                    UpSql = UpSql & ",H0168 =  " & _commonHelper.Round(公費3_請求額2, 0, 1) '請求額（食事等）
+                    UpSql = UpSql & ",H0168 =  " & _commonHelper.Round(公費3_請求額2, 0, enmRoundType.ROUND_DOWN) '請求額（食事等）
                     UpSql = UpSql & ",H0173 =  " & 公費3_給付費 - 公費3_一部負担対象 - 公費3_一部負担生保 - 公費3_一部負担食事 '給付対象額
                     UpSql = UpSql & ",H0177 =  " & 公費_療養の給付等1 '請求額（給付費等）
                     UpSql = UpSql & ",H0178 =  " & 公費_療養の給付等2 '請求額（食事等）
@@ -548,7 +548,7 @@ Partial Public Class ClsKousinH
                     ' This is the H0192 total divided by the H0191 total, kept to four decimals. A
                     ' zero H0191 total stores 0 instead of dividing. Example: 812,300 / 1,000,000
                     ' = 0.8123.
-                    UpSql = UpSql & ",H0193 =  " & _commonHelper.Round(If(件数 <> 0, 点数 / 件数, 0), 4, 1) '決定率
+                    UpSql = UpSql & ",H0193 =  " & _commonHelper.Round(If(件数 <> 0, 点数 / 件数, 0), 4, enmRoundType.ROUND_DOWN) '決定率
 
                     ' Only the row just read is updated, identified by its PKSEQ.
                     UpSql += " where PKSEQ = " & RuijikeijyoReader("tb1_PKSEQ") & ";"

@@ -189,7 +189,7 @@ Partial Public Class ClsKousinH
                     End If
                     ' The rate is rounded before any use, so every formula below works with the
                     ' same value.
-                    w_km = _commonHelper.Round(w_km, 4, 0)
+                    w_km = _commonHelper.Round(w_km, 4, enmRoundType.ROUND_OFF)
 
                     ' Assigning a column to Decimal throws on a database null. That ends the whole
                     ' run through the Catch, and the same holds for every raw column read below.
@@ -307,14 +307,14 @@ Partial Public Class ClsKousinH
                     ' give 20 * 7 / 10 = 14, plus H0036. Both values depend on flag 02, so an
                     ' entered H0037 never feeds a derived H0038.
                     Dim w_件数_一次健診_3HE158日 As Decimal = If(myReader("tb1_入力フラグ02") = 0, _
-                        _commonHelper.Round(((w_件数_歯科_3HE158日 * 7) / 10), 0, 1) + w_qk_小計1_歯科_3HE158H, _
+                        _commonHelper.Round(((w_件数_歯科_3HE158日 * 7) / 10), 0, enmRoundType.ROUND_DOWN) + w_qk_小計1_歯科_3HE158H, _
                         myReader("tb1_H0038"))
                     Dim w_件数_健診_3HE158日 As Decimal = If(myReader("tb1_入力フラグ03") = 0, _
                          (w_qk_小計1_健診_3HE158日 - w_qk_小計1_健診_3HT158H), myReader("tb1_H0057"))
                     ' The rule is the same as for H0038, with H0057 and H0056 in place of H0037
                     ' and H0036.
                     Dim w_件数_一次健診_3HE258日 As Decimal = If(myReader("tb1_入力フラグ03") = 0, _
-                        _commonHelper.Round(((w_件数_健診_3HE158日 * 7) / 10), 0, 1) + w_qk_小計1_健診_3HE158H, _
+                        _commonHelper.Round(((w_件数_健診_3HE158日 * 7) / 10), 0, enmRoundType.ROUND_DOWN) + w_qk_小計1_健診_3HE158H, _
                         myReader("tb1_H0058"))
                     ' H0061 adds the first-column counts H0017, H0037 and H0057 to the HENY09F32
                     ' subtotals H1148 and H2148. Any reordering must keep this after the counts it
@@ -357,8 +357,8 @@ Partial Public Class ClsKousinH
                     ' which can differ from rounding their sum. Example: 10 cases at a rate of 0.3
                     ' give 7 + 3 = 10.
                     Dim w_件数_計画_面談_3HT558H As Decimal = If(myReader("tb1_入力フラグ07") = 0, _
-                        (_commonHelper.Round(((w_件数_計画_面談_3HE558日 * 7) / 10), 0, 1) + _
-                        _commonHelper.Round((w_件数_計画_面談_3HE558日 * w_km), 0, 1)), _
+                        (_commonHelper.Round(((w_件数_計画_面談_3HE558日 * 7) / 10), 0, enmRoundType.ROUND_DOWN) + _
+                        _commonHelper.Round((w_件数_計画_面談_3HE558日 * w_km), 0, enmRoundType.ROUND_DOWN)), _
                         myReader("tb1_H0138"))
                     Dim w_件数_実績_支援_3HE558日 As Decimal = If(myReader("tb1_入力フラグ08") = 0, _
                         (w_qk_小計1_実績_健診_3HE558日 - w_qk_小計1_実績_健診_3HT558H), _
@@ -377,7 +377,7 @@ Partial Public Class ClsKousinH
                     ' give 10 * 1.0 = 10. With a rate of 0, only the 70 percent factor remains.
                     Dim w_件数_積極的支援H22_H28_3HE2058日 As Decimal = If(myReader("tb1_入力フラグ09") _
                         = 0, _commonHelper.Round((w_件数_積極的支援H22_H28_3HE1058日 * (0.7 _
-                        + w_km)), 0, 1), myReader("tb1_H0168"))
+                        + w_km)), 0, enmRoundType.ROUND_DOWN), myReader("tb1_H0168"))
                     Dim w_件数_積極的支援H22_H28_3HE3058日 As Decimal = _
                         If(myReader("tb1_入力フラグ10") = 0, (w_qk_積極的支援H22_H28_3HE1058日 - _
                         w_qk_小計1_積極的支援H22_H28_3HT558H), myReader("tb1_H0177"))
@@ -402,7 +402,7 @@ Partial Public Class ClsKousinH
 
                     ' The same rounding as at the top of the row is applied here, so H0001 stores
                     ' the rate the formulas actually used.
-                    SqlStr &= " H0001 = " & " " & _commonHelper.Round(w_km, 4, 0)
+                    SqlStr &= " H0001 = " & " " & _commonHelper.Round(w_km, 4, enmRoundType.ROUND_OFF)
                     ' The remainder columns are recomputed on every run, whatever the entry flags
                     ' say. Each is the subtotal minus the other three parts. Example: H0011 −
                     ' H0012 − H0014 − H0015 = 100 − 20 − 30 − 10 = 40. No floor is applied, so the
@@ -532,7 +532,7 @@ Partial Public Class ClsKousinH
                     ' This rounds a value already rounded when it was derived. When 入力フラグ09 is
                     ' nonzero, the entered H0168 passes through this rounding too, so the entered
                     ' value is also stored rounded.
-                    SqlStr &= ",H0168 = " & " " & _commonHelper.Round(w_件数_積極的支援H22_H28_3HE2058日, 0, 1)
+                    SqlStr &= ",H0168 = " & " " & _commonHelper.Round(w_件数_積極的支援H22_H28_3HE2058日, 0, enmRoundType.ROUND_DOWN)
                     SqlStr &= ",H0173 = " & " " & (w_qk_積極的支援H22_H28_3HE1058日 - _
                         w_qk_積極的支援H22_H28_3HE2058日 - w_qk_小計1_積極的支援H22_H28_3HT558H - _
                         w_qk_積極的支援H22_H28_3HE1058H)
@@ -545,7 +545,7 @@ Partial Public Class ClsKousinH
                     ' The ratio is H0192 / H0191, stored as 0 when H0191 is 0 so no division by
                     ' zero occurs. Example: 150 / 200 = 0.75.
                     SqlStr &= ",H0193 = " & " " & _commonHelper.Round(If(w_計__3HE6058日 <> 0, _
-                        (w_計__3HE6058H / w_計__3HE6058日), 0), 4, 1)
+                        (w_計__3HE6058H / w_計__3HE6058日), 0), 4, enmRoundType.ROUND_DOWN)
                     ' Only PKSEQ limits this update, so it targets the row just read by the
                     ' reader.
                     SqlStr += " where " & "PKSEQ = " & myReader("tb1_PKSEQ") & ";"

@@ -59,7 +59,7 @@ Partial Public Class ClsKousinH
                               & ",H0002 =  '" & Replace(Mid(Wk地単コード, 2, 2), "'", "''") & "'" _
                               & ",H0003 =  '" & Replace(Mid(Wk地単コード, 4, 2), "'", "''") & "'" _
                               & ",H0004 =  '" & Replace(Mid(Wk地単コード, 6, 2), "'", "''") & "'" _
-                              & ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & Wk地単コード & "'", ""), 4, 0)
+                              & ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & dw("tb1_NENDO") & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & Wk地単コード & "'", ""), 4, enmRoundType.ROUND_OFF)
                     ' Each row is updated by its own key while the reader stays open.
                     wSql = wSql + (" where PKSEQ = " & dw("tb1_PKSEQ") & ";")
 

@@ -63,12 +63,12 @@ Partial Public Class ClsKousinH
                     Dim wH0011_1 As Decimal = Rs1("tb1_H0015")
                     Dim wH0012_1 As Decimal = Rs1("tb1_H0016")
 
-                    Dim wH0003_1 As Decimal = _commonHelper.Round(If(Rs1("tb1_HCD") >= "001" And Rs1("tb1_HCD") <= "299", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If(Rs1("tb1_HCD") >= "300" And Rs1("tb1_HCD") <= "887", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, 0)
-                    Dim wH0024_1 As Decimal = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & wﾈﾝﾄﾞ & "' And 区分 = 1 And CD = '" & wH0001 & "'", ""), 4, 0)
-                    Dim Kei As Decimal = If(w入力フラグ = 0, _commonHelper.Round((wH0013_1 - wH0010_1) * wH0024_1, 0, 1), Rs1("tb1_H0018"))
-                    Dim wH0005_1 As Decimal = If(w入力フラグ = 0, _commonHelper.Round((Kei * 8 / 10), 0, 1) + _commonHelper.Round((Kei * wH0003_1), 0, 1), Rs1("tb1_H0019"))
-                    Dim wH0006_1 As Decimal = If(w入力フラグ = 0, _commonHelper.Round(If((wH0013_1 - wH0010_1) <> 0, _commonHelper.Round(((_commonHelper.Round(((wH0013_1 - wH0010_1) * 8 / 10), 0, 1) + wH0012_1) / (wH0013_1 - wH0010_1)), 4, 1) * (Kei), 0), 0, 1), Rs1("tb1_H0019"))
-                    Dim wH0021_1 As Decimal = If(w入力フラグ = 0, _commonHelper.Round((wH0020_1 * wH0024_1), 0, 1), Rs1("tb1_H0019"))
+                    Dim wH0003_1 As Decimal = _commonHelper.Round(If(Rs1("tb1_HCD") >= "001" And Rs1("tb1_HCD") <= "299", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If(Rs1("tb1_HCD") >= "300" And Rs1("tb1_HCD") <= "887", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, enmRoundType.ROUND_OFF)
+                    Dim wH0024_1 As Decimal = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & wﾈﾝﾄﾞ & "' And 区分 = 1 And CD = '" & wH0001 & "'", ""), 4, enmRoundType.ROUND_OFF)
+                    Dim Kei As Decimal = If(w入力フラグ = 0, _commonHelper.Round((wH0013_1 - wH0010_1) * wH0024_1, 0, enmRoundType.ROUND_DOWN), Rs1("tb1_H0018"))
+                    Dim wH0005_1 As Decimal = If(w入力フラグ = 0, _commonHelper.Round((Kei * 8 / 10), 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round((Kei * wH0003_1), 0, enmRoundType.ROUND_DOWN), Rs1("tb1_H0019"))
+                    Dim wH0006_1 As Decimal = If(w入力フラグ = 0, _commonHelper.Round(If((wH0013_1 - wH0010_1) <> 0, _commonHelper.Round(((_commonHelper.Round(((wH0013_1 - wH0010_1) * 8 / 10), 0, enmRoundType.ROUND_DOWN) + wH0012_1) / (wH0013_1 - wH0010_1)), 4, enmRoundType.ROUND_DOWN) * (Kei), 0), 0, enmRoundType.ROUND_DOWN), Rs1("tb1_H0019"))
+                    Dim wH0021_1 As Decimal = If(w入力フラグ = 0, _commonHelper.Round((wH0020_1 * wH0024_1), 0, enmRoundType.ROUND_DOWN), Rs1("tb1_H0019"))
                     Dim wH0010_2 As Decimal = If(Rs1("tb1_DIV") >= "31" And Rs1("tb1_DIV") <= "60", wH0021_1, If(Rs1("tb1_DIV") >= "16" And Rs1("tb1_DIV") <= "30", wH0006_1, wH0005_1))
                     sql = "UPDATE HENY092F21 SET "
                     sql += " H0001 =  '" & Replace(wH0001, "'", "''") & "'"
@@ -83,8 +83,8 @@ Partial Public Class ClsKousinH
                     End If
                     sql += ",H0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & wﾈﾝﾄﾞ & "' And 区分 = 1 And CD = '" & wH0001 & "'", ""), "'", "''") & "'"
                     sql += ",H0013 =  " & (wH0013_1 - wH0020_1 - wH0010_1 - wH0011_1)
-                    sql += ",H0017 =  " & _commonHelper.Round(wH0024_1, 4, 0)
-                    sql += ",H0018 =  " & _commonHelper.Round(Kei, 0, 1)
+                    sql += ",H0017 =  " & _commonHelper.Round(wH0024_1, 4, enmRoundType.ROUND_OFF)
+                    sql += ",H0018 =  " & _commonHelper.Round(Kei, 0, enmRoundType.ROUND_DOWN)
                     sql += ",H0019 =  " & wH0010_2
                     sql += ",入力フラグ =  " & w入力フラグ
                     sql += " where PKSEQ = " & Rs1("tb1_PKSEQ") & ";"

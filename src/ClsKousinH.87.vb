@@ -48,7 +48,7 @@ Partial Public Class ClsKousinH
 						strSQL1 = strSQL1 & ",H0003 =  '" & Replace(Mid(wk1, 4, 2), "'", "''") & "'"
 						strSQL1 = strSQL1 & ",H0004 =  '" & Replace(Mid(wk1, 6, 2), "'", "''") & "'"
 						' The rate is looked up by the same code under 区分 = 1, then rounded.
-						strSQL1 = strSQL1 & ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & .Item("tb1_NENDO") & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & wk1 & "'", ""), 4, 0)
+						strSQL1 = strSQL1 & ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & .Item("tb1_NENDO") & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & wk1 & "'", ""), 4, enmRoundType.ROUND_OFF)
 						' Each row is updated by its own PKSEQ while the reader is still open.
 						strSQL1 += " where PKSEQ = " & .Item("tb1_PKSEQ") & ";"
 						_database.ExecuteSql(strSQL1)

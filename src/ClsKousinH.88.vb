@@ -71,20 +71,20 @@ Partial Public Class ClsKousinH
                     Dim Hh0100 As Decimal = _commonHelper.Round(If(reader1("tb1_HCD") >= "001" And reader1("tb1_HCD") <= "299", _
                                                         Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), _
                                                         If(reader1("tb1_HCD") >= "300" And reader1("tb1_HCD") <= "887", _
-                                                            Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, 0)
-                    Dim Hh0017 As Decimal = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & wNENDO & "' And 区分 = 1 And CD = '" & naiyoaddSql & "'", ""), 4, 0)
+                                                            Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, enmRoundType.ROUND_OFF)
+                    Dim Hh0017 As Decimal = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & wNENDO & "' And 区分 = 1 And CD = '" & naiyoaddSql & "'", ""), 4, enmRoundType.ROUND_OFF)
                     ' With H0011 = 10000, H0014 = 2000 and a rate of 0.1234, the value before
                     ' rounding is 987.2.
-                    Dim Hh0018 As Decimal = _commonHelper.Round((Hh0011 - Hh0014) * Hh0017, 0, 1)
+                    Dim Hh0018 As Decimal = _commonHelper.Round((Hh0011 - Hh0014) * Hh0017, 0, enmRoundType.ROUND_DOWN)
 
 
-                    Dim Hh0161 As Decimal = _commonHelper.Round((Hh0018 * 8 / 10), 0, 1) + _commonHelper.Round(Hh0018 * Hh0100, 0, 1)
+                    Dim Hh0161 As Decimal = _commonHelper.Round((Hh0018 * 8 / 10), 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(Hh0018 * Hh0100, 0, enmRoundType.ROUND_DOWN)
                     ' A zero H0011 minus H0014 gives 0 here instead of dividing by zero. With a
                     ' difference of 1000 and H0016 of 50, the ratio is (800 + 50) / 1000 = 0.85,
                     ' which is then multiplied by Hh0018.
-                    Dim Hh0161x As Decimal = _commonHelper.Round(If(Not (Hh0011 - Hh0014) = 0, _commonHelper.Round((_commonHelper.Round((Hh0011 - Hh0014) * 8 / 10, 0, 1) + Hh0016) / (Hh0011 - Hh0014), 4, 1) * Hh0018, 0), 0, 1)
+                    Dim Hh0161x As Decimal = _commonHelper.Round(If(Not (Hh0011 - Hh0014) = 0, _commonHelper.Round((_commonHelper.Round((Hh0011 - Hh0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + Hh0016) / (Hh0011 - Hh0014), 4, enmRoundType.ROUND_DOWN) * Hh0018, 0), 0, enmRoundType.ROUND_DOWN)
 
-                    Dim Hh0019 As Decimal = _commonHelper.Round(Hh0012 * Hh0017, 0, 1)
+                    Dim Hh0019 As Decimal = _commonHelper.Round(Hh0012 * Hh0017, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV chooses the saved amount: 31 to 60 takes Hh0019, 16 to 30 takes Hh0161x,
                     ' and any other DIV falls through to Hh0161.
@@ -110,8 +110,8 @@ Partial Public Class ClsKousinH
                     ' Appending "" keeps Replace from failing when the lookup returns Nothing.
                     Sql = Sql & ",H0010 =  '" & (Refer("附表事業名", "中名称", "NENDO = '" & wNENDO & "' And 区分 = 1 And CD = '" & naiyoaddSql & "'", "") & "").Replace("'", "''") & "'"
                     Sql = Sql & ",H0013 =  " & (Hh0011 - Hh0012 - Hh0014 - Hh0015)
-                    Sql = Sql & ",H0017 =  " & _commonHelper.Round(Hh0017, 4, 0)
-                    Sql = Sql & ",H0018 =  " & _commonHelper.Round(Hh0018, 0, 1)
+                    Sql = Sql & ",H0017 =  " & _commonHelper.Round(Hh0017, 4, enmRoundType.ROUND_OFF)
+                    Sql = Sql & ",H0018 =  " & _commonHelper.Round(Hh0018, 0, enmRoundType.ROUND_DOWN)
                     Sql = Sql & ",H0019 =  " & Hh0019x
 
                     Sql += " where PKSEQ = " & reader1("tb1_PKSEQ") & ";"

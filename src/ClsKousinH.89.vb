@@ -126,7 +126,7 @@ Partial Public Class ClsKousinH
                                                 "NENDO = '" & R1("tb1_NENDO") & "'" &
                                                 " And " & "区分" & " = " & "1" &
                                                 " And " & "CD" & " = " & "'" & TID & "'", ""
-                                                ), RoundDef, 0)
+                                                ), RoundDef, enmRoundType.ROUND_OFF)
 
 
                     S += " where PKSEQ = " & R1("tb1_PKSEQ") & ";"

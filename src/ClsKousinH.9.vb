@@ -93,8 +93,8 @@ Partial Public Class ClsKousinH
 
                     ' H0411 and H0431 come from the HENY071 row with the same NENDO, TCD and HCD,
                     ' rounded to 3 places before they are used as multipliers.
-                    Dim H0411 = _commonHelper.Round(Refer2("HENY071", "H0041", "NENDO = '" & cnt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & cnt("tb1_TCD") & " And " & "HCD" & " = " & cnt("tb1_HCD") & "", ""), 3, 1)
-                    Dim H0431 = _commonHelper.Round(Refer2("HENY071", "H0043", "NENDO = '" & cnt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & cnt("tb1_TCD") & " And " & "HCD" & " = " & cnt("tb1_HCD") & "", ""), 3, 1)
+                    Dim H0411 = _commonHelper.Round(Refer2("HENY071", "H0041", "NENDO = '" & cnt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & cnt("tb1_TCD") & " And " & "HCD" & " = " & cnt("tb1_HCD") & "", ""), 3, enmRoundType.ROUND_DOWN)
+                    Dim H0431 = _commonHelper.Round(Refer2("HENY071", "H0043", "NENDO = '" & cnt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & cnt("tb1_TCD") & " And " & "HCD" & " = " & cnt("tb1_HCD") & "", ""), 3, enmRoundType.ROUND_DOWN)
 
                     Dim H0051 As Decimal = cnt("tb1_H0051")
                     Dim H0052 As Decimal = cnt("tb1_H0052")
@@ -116,14 +116,14 @@ Partial Public Class ClsKousinH
                     ' When H0051 is below 8 the result is 0. From 8 upward, H0051 / 8 rounds to at
                     ' least 1, so the divisor is never zero. Example: H0051 = 24, H0052 = 600
                     ' gives 600 / 3 = 200.
-                    Dim H0053 = _commonHelper.Round(If(H0051 < 8, 0, H0052 / _commonHelper.Round(H0051 / 8, 0, 1)), 0, 1)
-                    Dim H0071 = _commonHelper.Round(H0411 * H0051, 0, 1)
-                    Dim H0073 = _commonHelper.Round(H0431 * H0053, 0, 1)
-                    Dim H0074 = _commonHelper.Round(H0071 / 12, 0, 1)
+                    Dim H0053 = _commonHelper.Round(If(H0051 < 8, 0, H0052 / _commonHelper.Round(H0051 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)
+                    Dim H0071 = _commonHelper.Round(H0411 * H0051, 0, enmRoundType.ROUND_DOWN)
+                    Dim H0073 = _commonHelper.Round(H0431 * H0053, 0, enmRoundType.ROUND_DOWN)
+                    Dim H0074 = _commonHelper.Round(H0071 / 12, 0, enmRoundType.ROUND_DOWN)
                     ' Takes the larger of two yearly steps, (H0372 - H0092) / 6 and (H0102 -
                     ' H0092) / 7, each rounded to a whole number, and never goes below 0. Example:
                     ' H0092 = 100, H0372 = 160, H0102 = 135 gives 10 and 5, so the result is 10.
-                    Dim H0122 = _commonHelper.Round(If(_commonHelper.Round((H0372 - H0092) / 6, 0, 1) > _commonHelper.Round((H0102 - H0092) / 7, 0, 1), If(_commonHelper.Round((H0372 - H0092) / 6, 0, 1) > 0, _commonHelper.Round((H0372 - H0092) / 6, 0, 1), 0), If(_commonHelper.Round((H0102 - H0092) / 7, 0, 1) > 0, _commonHelper.Round((H0102 - H0092) / 7, 0, 1), 0)), 0, 1)
+                    Dim H0122 = _commonHelper.Round(If(_commonHelper.Round((H0372 - H0092) / 6, 0, enmRoundType.ROUND_DOWN) > _commonHelper.Round((H0102 - H0092) / 7, 0, enmRoundType.ROUND_DOWN), If(_commonHelper.Round((H0372 - H0092) / 6, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((H0372 - H0092) / 6, 0, enmRoundType.ROUND_DOWN), 0), If(_commonHelper.Round((H0102 - H0092) / 7, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((H0102 - H0092) / 7, 0, enmRoundType.ROUND_DOWN), 0)), 0, enmRoundType.ROUND_DOWN)
 
                     ' Only the first year is clamped at 0. Because H0122 is never negative, the
                     ' later years never fall below it. Example: H0102 = 135, H0122 = 10 gives 145,
@@ -136,7 +136,7 @@ Partial Public Class ClsKousinH
                     Dim H0174 As Decimal = H0134 + H0144 + H0154 + H0164
 
                     ' Same step rule as H0122, applied to the H0192, H0202 and H0382 figures.
-                    Dim H0222 = _commonHelper.Round(If(_commonHelper.Round((H0382 - H0192) / 6, 0, 1) > _commonHelper.Round((H0202 - H0192) / 7, 0, 1), If(_commonHelper.Round((H0382 - H0192) / 6, 0, 1) > 0, _commonHelper.Round((H0382 - H0192) / 6, 0, 1), 0), If(_commonHelper.Round((H0202 - H0192) / 7, 0, 1) > 0, _commonHelper.Round((H0202 - H0192) / 7, 0, 1), 0)), 0, 1)
+                    Dim H0222 = _commonHelper.Round(If(_commonHelper.Round((H0382 - H0192) / 6, 0, enmRoundType.ROUND_DOWN) > _commonHelper.Round((H0202 - H0192) / 7, 0, enmRoundType.ROUND_DOWN), If(_commonHelper.Round((H0382 - H0192) / 6, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((H0382 - H0192) / 6, 0, enmRoundType.ROUND_DOWN), 0), If(_commonHelper.Round((H0202 - H0192) / 7, 0, enmRoundType.ROUND_DOWN) > 0, _commonHelper.Round((H0202 - H0192) / 7, 0, enmRoundType.ROUND_DOWN), 0)), 0, enmRoundType.ROUND_DOWN)
 
                     Dim H0234 = If(H0202 + H0222 < 0, 0, H0202 + H0222)
                     Dim H0244 = H0234 + H0222
@@ -146,28 +146,28 @@ Partial Public Class ClsKousinH
                     Dim H0274 As Decimal = H0234 + H0244 + H0254 + H0264
 
                     ' Same guard as H0053: below 8 gives 0, so the divisor is at least 1.
-                    Dim H0293 = _commonHelper.Round(If(H0291 < 8, 0, H0292 / _commonHelper.Round(H0291 / 8, 0, 1)), 0, 1)
-                    Dim H0301 = _commonHelper.Round(H0411 * H0291, 0, 1)
-                    Dim H0313 = _commonHelper.Round(H0431 * H0293, 0, 1)
-                    Dim H0314 = _commonHelper.Round(H0301 / 12, 0, 1)
+                    Dim H0293 = _commonHelper.Round(If(H0291 < 8, 0, H0292 / _commonHelper.Round(H0291 / 8, 0, enmRoundType.ROUND_DOWN)), 0, enmRoundType.ROUND_DOWN)
+                    Dim H0301 = _commonHelper.Round(H0411 * H0291, 0, enmRoundType.ROUND_DOWN)
+                    Dim H0313 = _commonHelper.Round(H0431 * H0293, 0, enmRoundType.ROUND_DOWN)
+                    Dim H0314 = _commonHelper.Round(H0301 / 12, 0, enmRoundType.ROUND_DOWN)
 
                     ' Each value is half of its source, rounded. Example: H0332 = 10 gives 5.
-                    Dim H0341 = _commonHelper.Round(H0331 * 4 / 8, 0, 1)
-                    Dim H0342 = _commonHelper.Round(H0332 * 4 / 8, 0, 1)
-                    Dim H0343 = _commonHelper.Round(H0333 * 4 / 8, 0, 1)
-                    Dim H0344 = _commonHelper.Round(H0334 * 4 / 8, 0, 1)
+                    Dim H0341 = _commonHelper.Round(H0331 * 4 / 8, 0, enmRoundType.ROUND_DOWN)
+                    Dim H0342 = _commonHelper.Round(H0332 * 4 / 8, 0, enmRoundType.ROUND_DOWN)
+                    Dim H0343 = _commonHelper.Round(H0333 * 4 / 8, 0, enmRoundType.ROUND_DOWN)
+                    Dim H0344 = _commonHelper.Round(H0334 * 4 / 8, 0, enmRoundType.ROUND_DOWN)
 
                     ' Each row is written by its own UPDATE, keyed on PKSEQ, while the reader is
                     ' still open on the same table.
                     sql = "UPDATE HENY072 SET "
 
-                    sql &= " H0053 =  " & _commonHelper.Round(H0053, 0, 1)
+                    sql &= " H0053 =  " & _commonHelper.Round(H0053, 0, enmRoundType.ROUND_DOWN)
                     sql &= ",H0061 =  " & H0071 - H0051
-                    sql &= ",H0071 =  " & _commonHelper.Round(H0071, 0, 1)
-                    sql &= ",H0073 =  " & _commonHelper.Round(H0073, 0, 1)
-                    sql &= ",H0074 =  " & _commonHelper.Round(H0073 * H0074, 0, 1)
-                    sql &= ",H0081_A =  " & _commonHelper.Round(H0071 / 12, 0, 1)
-                    sql &= ",H0122 =  " & _commonHelper.Round(H0122, 0, 1)
+                    sql &= ",H0071 =  " & _commonHelper.Round(H0071, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0073 =  " & _commonHelper.Round(H0073, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0074 =  " & _commonHelper.Round(H0073 * H0074, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0081_A =  " & _commonHelper.Round(H0071 / 12, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0122 =  " & _commonHelper.Round(H0122, 0, enmRoundType.ROUND_DOWN)
                     sql &= ",H0134 =  " & H0134
                     sql &= ",H0144 =  " & H0144
                     sql &= ",H0154 =  " & H0154
@@ -176,7 +176,7 @@ Partial Public Class ClsKousinH
                     ' The total is clamped at 0, so a negative H0112 cannot make it go below 0.
                     sql &= ",H0184 =  " & If(H0112 + H0174 < 0, 0, H0112 + H0174)
 
-                    sql &= ",H0222 =  " & _commonHelper.Round(H0222, 0, 1)
+                    sql &= ",H0222 =  " & _commonHelper.Round(H0222, 0, enmRoundType.ROUND_DOWN)
                     sql &= ",H0234 =  " & H0234
                     sql &= ",H0244 =  " & H0244
                     sql &= ",H0254 =  " & H0254
@@ -184,16 +184,16 @@ Partial Public Class ClsKousinH
                     sql &= ",H0274 =  " & H0274
                     sql &= ",H0284 =  " & If(H0212 + H0274 < 0, 0, H0212 + H0274)
 
-                    sql &= ",H0293 =  " & _commonHelper.Round(H0293, 0, 1)
+                    sql &= ",H0293 =  " & _commonHelper.Round(H0293, 0, enmRoundType.ROUND_DOWN)
                     sql &= ",H0301 =  " & H0301 - H0291
-                    sql &= ",H0311 =  " & _commonHelper.Round(H0301, 0, 1)
-                    sql &= ",H0313 =  " & _commonHelper.Round(H0313, 0, 1)
-                    sql &= ",H0314 =  " & _commonHelper.Round(H0313 * H0314, 0, 1)
-                    sql &= ",H0321 =  " & _commonHelper.Round(H0314, 0, 1)
-                    sql &= ",H0341 =  " & _commonHelper.Round(H0341, 0, 1)
-                    sql &= ",H0342 =  " & _commonHelper.Round(H0342, 0, 1)
-                    sql &= ",H0343 =  " & _commonHelper.Round(H0343, 0, 1)
-                    sql &= ",H0344 =  " & _commonHelper.Round(H0344, 0, 1)
+                    sql &= ",H0311 =  " & _commonHelper.Round(H0301, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0313 =  " & _commonHelper.Round(H0313, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0314 =  " & _commonHelper.Round(H0313 * H0314, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0321 =  " & _commonHelper.Round(H0314, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0341 =  " & _commonHelper.Round(H0341, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0342 =  " & _commonHelper.Round(H0342, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0343 =  " & _commonHelper.Round(H0343, 0, enmRoundType.ROUND_DOWN)
+                    sql &= ",H0344 =  " & _commonHelper.Round(H0344, 0, enmRoundType.ROUND_DOWN)
                     ' Source value plus its rounded half. Example: H0332 = 10 gives 15.
                     sql &= ",H0351 =  " & H0331 + H0341
                     sql &= ",H0352 =  " & H0332 + H0342

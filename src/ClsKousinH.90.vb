@@ -86,19 +86,19 @@ Partial Public Class ClsKousinH
                     SEII = rN2("tb1_H0016")
                     ' The base rate comes from 区分コード 01 for insurers 001 to 299 and 05 for 300 to
                     ' 887. Anything else gets 0. The code comparisons are string comparisons.
-                    tyoseiritu = _commonHelper.Round(If((rN2("tb1_HCD") >= "001") And (rN2("tb1_HCD") <= "299"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If((rN2("tb1_HCD") >= "300") And (rN2("tb1_HCD") <= "887"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, 0)
-                    rat = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & CStr(pNENDO) & "' And 区分 = 1 And CD = '" & SqlText(pH0001) & "'", ""), 4, 0)
+                    tyoseiritu = _commonHelper.Round(If((rN2("tb1_HCD") >= "001") And (rN2("tb1_HCD") <= "299"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If((rN2("tb1_HCD") >= "300") And (rN2("tb1_HCD") <= "887"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, enmRoundType.ROUND_OFF)
+                    rat = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & CStr(pNENDO) & "' And 区分 = 1 And CD = '" & SqlText(pH0001) & "'", ""), 4, enmRoundType.ROUND_OFF)
                     ' Manually entered rows keep their stored H0018. Otherwise, for example, (1000
                     ' − 200) × 0.5 = 400.
-                    rat2 = If(nyuuryoku = 0, _commonHelper.Round((sKEIZOKU - SOUKAGAKU) * rat, 0, 1), rN2("tb1_H0018"))
+                    rat2 = If(nyuuryoku = 0, _commonHelper.Round((sKEIZOKU - SOUKAGAKU) * rat, 0, enmRoundType.ROUND_DOWN), rN2("tb1_H0018"))
                     ' The two parts are rounded separately. With rat2 400 and a base rate of 0.1,
                     ' this gives 280 + 40 = 320.
-                    siji = If(nyuuryoku = 0, _commonHelper.Round(rat2 * 7 / 10, 0, 1) + _commonHelper.Round(rat2 * tyoseiritu, 0, 1), rN2("tb1_H0019"))
+                    siji = If(nyuuryoku = 0, _commonHelper.Round(rat2 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(rat2 * tyoseiritu, 0, enmRoundType.ROUND_DOWN), rN2("tb1_H0019"))
 
                     ' A zero difference yields 0 instead of dividing by zero. The ratio is rounded
                     ' to 4 places before it is applied to rat2.
-                    H0019_3 = If(nyuuryoku = 0, _commonHelper.Round(If(sKEIZOKU - SOUKAGAKU <> 0, _commonHelper.Round((_commonHelper.Round((sKEIZOKU - SOUKAGAKU) * 7 / 10, 0, 1) + SEII) / (sKEIZOKU - SOUKAGAKU), 4, 1) * rat2, 0), 0, 1), rN2("tb1_H0019"))
-                    H0019_4 = If(nyuuryoku = 0, _commonHelper.Round(kaigo * rat, 0, 1), rN2("tb1_H0019"))
+                    H0019_3 = If(nyuuryoku = 0, _commonHelper.Round(If(sKEIZOKU - SOUKAGAKU <> 0, _commonHelper.Round((_commonHelper.Round((sKEIZOKU - SOUKAGAKU) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + SEII) / (sKEIZOKU - SOUKAGAKU), 4, enmRoundType.ROUND_DOWN) * rat2, 0), 0, enmRoundType.ROUND_DOWN), rN2("tb1_H0019"))
+                    H0019_4 = If(nyuuryoku = 0, _commonHelper.Round(kaigo * rat, 0, enmRoundType.ROUND_DOWN), rN2("tb1_H0019"))
                     ' DIV 19 to 36 uses the 介護 amount, and 10 to 18 uses the ratio amount. All
                     ' other DIV values use siji. The DIV comparisons are string comparisons.
                     H0019_2 = If(rN2("tb1_DIV") >= "19" And rN2("tb1_DIV") <= "36", H0019_4, If(rN2("tb1_DIV") >= "10" And rN2("tb1_DIV") <= "18", H0019_3, siji))
@@ -119,8 +119,8 @@ Partial Public Class ClsKousinH
                     sqlUpd = sqlUpd & ",H0010 =  '" & SqlText(Refer("附表事業名", "中名称", "NENDO = '" & CStr(pNENDO) & "' And 区分 = 1 And CD = '" & SqlText(pH0001) & "'", "")) & "'"
                     ' H0013 is the remainder after subtracting the other three amounts.
                     sqlUpd = sqlUpd & ",H0013 =  " & (sKEIZOKU - kaigo - SOUKAGAKU - kaisei)
-                    sqlUpd = sqlUpd & ",H0017 =  " & _commonHelper.Round(rat, 4, 0)
-                    sqlUpd = sqlUpd & ",H0018 =  " & _commonHelper.Round(rat2, 0, 1)
+                    sqlUpd = sqlUpd & ",H0017 =  " & _commonHelper.Round(rat, 4, enmRoundType.ROUND_OFF)
+                    sqlUpd = sqlUpd & ",H0018 =  " & _commonHelper.Round(rat2, 0, enmRoundType.ROUND_DOWN)
                     sqlUpd = sqlUpd & ",H0019 =  " & H0019_2
                     sqlUpd = sqlUpd & ",入力フラグ =  " & nyuuryoku
                     ' Each row is updated by PKSEQ while the reader is still open on the same

@@ -79,22 +79,22 @@ Partial Public Class ClsKousinH
                     ' 300-887 uses 05, and any other code gives 0.
                     Dim lv_率 As Decimal = _commonHelper.Round(If(dr1.Item("tb1_HCD") >= "001" And dr1.Item("tb1_HCD") <= "299", _
                                                    Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), _
-                                           If(dr1.Item("tb1_HCD") >= "300" And dr1.Item("tb1_HCD") <= "887", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, 0)
+                                           If(dr1.Item("tb1_HCD") >= "300" And dr1.Item("tb1_HCD") <= "887", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, enmRoundType.ROUND_OFF)
 
 
                     Dim lv_調整率 As Decimal = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & lv_tb1_ﾈﾝﾄﾞ _
-                                                    & "' And 区分 = 1 And CD = '" & lv_tb1_H0001.Replace("'", "''") & "'", ""), 4, 0)
+                                                    & "' And 区分 = 1 And CD = '" & lv_tb1_H0001.Replace("'", "''") & "'", ""), 4, enmRoundType.ROUND_OFF)
                     '==> H0018
-                    Dim lv_H0018 As Decimal = If(lv_tb1_入力フラグ = 0, _commonHelper.Round(((lv_tb1_H0011 - lv_tb1_H0014) * lv_調整率), 0, 1), dr1.Item("tb1_H0018"))
+                    Dim lv_H0018 As Decimal = If(lv_tb1_入力フラグ = 0, _commonHelper.Round(((lv_tb1_H0011 - lv_tb1_H0014) * lv_調整率), 0, enmRoundType.ROUND_DOWN), dr1.Item("tb1_H0018"))
                     '==> H0019
-                    Dim lv_H0019 As Decimal = If(lv_tb1_入力フラグ = 0, _commonHelper.Round(lv_H0018 * 8 / 10, 0, 1) + _commonHelper.Round(lv_H0018 * lv_率, 0, 1), dr1.Item("tb1_H0019"))
+                    Dim lv_H0019 As Decimal = If(lv_tb1_入力フラグ = 0, _commonHelper.Round(lv_H0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(lv_H0018 * lv_率, 0, enmRoundType.ROUND_DOWN), dr1.Item("tb1_H0019"))
                     '==> H0020
                     Dim lv_H0020 As Decimal = If(lv_tb1_入力フラグ = 0, _
                                                   _commonHelper.Round(If((lv_tb1_H0011 - lv_tb1_H0014) <> 0, _
-                                                      _commonHelper.Round((_commonHelper.Round((lv_tb1_H0011 - lv_tb1_H0014) * 8 / 10, 0, 1) + lv_tb1_H0016) / (lv_tb1_H0011 - lv_tb1_H0014), 4, 1) * lv_H0018, 0), 0, 1),
+                                                      _commonHelper.Round((_commonHelper.Round((lv_tb1_H0011 - lv_tb1_H0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + lv_tb1_H0016) / (lv_tb1_H0011 - lv_tb1_H0014), 4, enmRoundType.ROUND_DOWN) * lv_H0018, 0), 0, enmRoundType.ROUND_DOWN),
                                                                  dr1.Item("tb1_H0019"))
                     '給付費
-                    Dim lv_給付費 As Decimal = If(lv_tb1_入力フラグ = 0, _commonHelper.Round(lv_tb1_H0012 * lv_調整率, 0, 1), dr1.Item("tb1_H0019"))
+                    Dim lv_給付費 As Decimal = If(lv_tb1_入力フラグ = 0, _commonHelper.Round(lv_tb1_H0012 * lv_調整率, 0, enmRoundType.ROUND_DOWN), dr1.Item("tb1_H0019"))
                     ' When the input flag is nonzero, all three candidates are the stored H0019,
                     ' so the billed amount is unchanged whatever DIV is. Example: H0011=1000,
                     ' H0014=200, 調整率=0.5, H0016=40 gives H0018=400, and H0020=(640+40)/800=0.85,
@@ -131,8 +131,8 @@ Partial Public Class ClsKousinH
                     sql &= ",H0013 =  " & lv_tb1_H0011 - lv_tb1_H0012 - lv_tb1_H0014 - lv_tb1_H0015
                     ' H0017 keeps the adjustment rate at four decimals, the same precision used
                     ' for H0018.
-                    sql &= ",H0017 =  " & _commonHelper.Round(lv_調整率, 4, 0)
-                    sql &= ",H0018 =  " & _commonHelper.Round(lv_H0018, 0, 1)
+                    sql &= ",H0017 =  " & _commonHelper.Round(lv_調整率, 4, enmRoundType.ROUND_OFF)
+                    sql &= ",H0018 =  " & _commonHelper.Round(lv_H0018, 0, enmRoundType.ROUND_DOWN)
                     sql &= ",H0019 =  " & lv_請求額
                     sql &= ",入力フラグ =  " & lv_tb1_入力フラグ
 

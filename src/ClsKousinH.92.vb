@@ -67,7 +67,7 @@ Partial Public Class ClsKousinH
                     strSQL &= ",H0002 =  '" & Replace(Mid(strH0001, 2, 2), "'", "''") & "'"
                     strSQL &= ",H0003 =  '" & Replace(Mid(strH0001, 4, 2), "'", "''") & "'"
                     strSQL &= ",H0004 =  '" & Replace(Mid(strH0001, 6, 2), "'", "''") & "'"
-                    strSQL &= ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & strH0001 & "'", ""), 4, 0)
+                    strSQL &= ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "区分" & " = " & "1" & " And " & "CD" & " = " & "'" & strH0001 & "'", ""), 4, enmRoundType.ROUND_OFF)
 
                     strSQL &= " where PKSEQ = " & rsA!tb1_PKSEQ & ";"
 

@@ -234,7 +234,7 @@ Partial Public Class ClsKousinH
                     ' The key uses FiscalYear only, not the row, so every row in one run gets the
                     ' same rate. The row's NENDO equals FiscalYear through the WHERE filter, so
                     ' the ledger lookups and the rate refer to the same year.
-                    Dim 基礎率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "'" & " And " & "区分コード" & " = 05", ""), 4, 0)
+                    Dim 基礎率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "'" & " And " & "区分コード" & " = 05", ""), 4, enmRoundType.ROUND_OFF)
                     ' Each 入力フラグ guards one pair of columns. A value of 0 recalculates both
                     ' columns of the pair, and any other value keeps the stored H values. The
                     ' group and grand totals below are always recomputed from whichever values the
@@ -245,9 +245,9 @@ Partial Public Class ClsKousinH
                     ' Needs calc0037 first, and 8 / 10 keeps the arithmetic in Decimal. Example:
                     ' H0031 = 15000 and H0034 = 2500 give calc0037 = 12500, whose 80% is 10000, so
                     ' H0038 = 10000 + H0036.
-                    Dim calc0038 As Decimal = If(OdbcDr("tb1_入力フラグ02") = 0, _commonHelper.Round(calc0037 * 8 / 10, 0, 1) + val0036, OdbcDr("tb1_H0038"))
+                    Dim calc0038 As Decimal = If(OdbcDr("tb1_入力フラグ02") = 0, _commonHelper.Round(calc0037 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + val0036, OdbcDr("tb1_H0038"))
                     Dim calc0057 As Decimal = If(OdbcDr("tb1_入力フラグ03") = 0, val0051 - val0054, OdbcDr("tb1_H0057"))
-                    Dim calc0058 As Decimal = If(OdbcDr("tb1_入力フラグ03") = 0, _commonHelper.Round(calc0057 * 8 / 10, 0, 1) + val0056, OdbcDr("tb1_H0058"))
+                    Dim calc0058 As Decimal = If(OdbcDr("tb1_入力フラグ03") = 0, _commonHelper.Round(calc0057 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + val0056, OdbcDr("tb1_H0058"))
                     ' The totals line up with written columns: H0061 = H0017 + H0027 + H0037 +
                     ' H0047 + H0057. H0062 is built the same way from H0018, H0028, H0038, H0048
                     ' and H0058.
@@ -268,7 +268,7 @@ Partial Public Class ClsKousinH
                     Dim calc0137 As Decimal = If(OdbcDr("tb1_入力フラグ07") = 0, val0131 - val0134, OdbcDr("tb1_H0137"))
                     ' The 80% part and the rate part are rounded separately and then added.
                     ' Example: a base of 10000 with a rate of 0.1 gives 8000 + 1000 = 9000.
-                    Dim calc0138 As Decimal = If(OdbcDr("tb1_入力フラグ07") = 0, _commonHelper.Round(calc0137 * 8 / 10, 0, 1) + _commonHelper.Round(calc0137 * 基礎率, 0, 1), OdbcDr("tb1_H0138"))
+                    Dim calc0138 As Decimal = If(OdbcDr("tb1_入力フラグ07") = 0, _commonHelper.Round(calc0137 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(calc0137 * 基礎率, 0, enmRoundType.ROUND_DOWN), OdbcDr("tb1_H0138"))
                     Dim calc0147 As Decimal = If(OdbcDr("tb1_入力フラグ08") = 0, val0141 - val0144, OdbcDr("tb1_H0147"))
                     Dim calc0148 As Decimal = If(OdbcDr("tb1_入力フラグ08") = 0, val0142 + val0146, OdbcDr("tb1_H0148"))
                     Dim calc0151 As Decimal = calc0137 + calc0147
@@ -279,7 +279,7 @@ Partial Public Class ClsKousinH
                     ' calc0138. This formula adds the rate before a single rounding, while
                     ' calc0138 rounds the 80% part and the rate part separately. The same base can
                     ' therefore give different results in the two sections.
-                    Dim calc0168 As Decimal = If(OdbcDr("tb1_入力フラグ09") = 0, _commonHelper.Round(calc0167 * (0.8 + 基礎率), 0, 1), OdbcDr("tb1_H0168"))
+                    Dim calc0168 As Decimal = If(OdbcDr("tb1_入力フラグ09") = 0, _commonHelper.Round(calc0167 * (0.8 + 基礎率), 0, enmRoundType.ROUND_DOWN), OdbcDr("tb1_H0168"))
                     Dim calc0177 As Decimal = If(OdbcDr("tb1_入力フラグ10") = 0, val0171 - val0174, OdbcDr("tb1_H0177"))
                     Dim calc0178 As Decimal = If(OdbcDr("tb1_入力フラグ10") = 0, val0172 + val0176, OdbcDr("tb1_H0178"))
                     Dim calc0181 As Decimal = calc0167 + calc0177
@@ -292,7 +292,7 @@ Partial Public Class ClsKousinH
                     USQL = "UPDATE HENY10112 SET "
                     ' Stores the same rounded rate that calc0138 and calc0168 used, so the record
                     ' shows the rate its amounts were built from.
-                    USQL = USQL & " H0001 =  " & _commonHelper.Round(基礎率, 4, 0)
+                    USQL = USQL & " H0001 =  " & _commonHelper.Round(基礎率, 4, enmRoundType.ROUND_OFF)
                     ' & binds looser than -, so the four-way difference is computed as a Decimal
                     ' before it is appended. This column, like H0033, H0053, H0073, H0093, H0113,
                     ' H0133, H0143, H0163 and H0173, is recalculated on every run whatever the
@@ -369,7 +369,7 @@ Partial Public Class ClsKousinH
                     ' through this Round call. A manually entered H0168 can therefore be written
                     ' back changed, while every other flagged pair is written back exactly as
                     ' stored.
-                    USQL = USQL & ",H0168 =  " & _commonHelper.Round(calc0168, 0, 1)
+                    USQL = USQL & ",H0168 =  " & _commonHelper.Round(calc0168, 0, enmRoundType.ROUND_DOWN)
                     USQL = USQL & ",H0173 =  " & val0171 - val0172 - val0174 - val0175
                     USQL = USQL & ",H0177 =  " & calc0177
                     USQL = USQL & ",H0178 =  " & calc0178
@@ -380,7 +380,7 @@ Partial Public Class ClsKousinH
                     ' Decimal division by zero throws, hence the guard: when the H0191 total is
                     ' zero the ratio is stored as 0. Example: H0191 = 50000 and H0192 = 41000 give
                     ' 41000 / 50000 = 0.82, passed through Round(…, 4, 1).
-                    USQL = USQL & ",H0193 =  " & _commonHelper.Round(If(calc0191 <> 0, calc0192 / calc0191, 0), 4, 1)
+                    USQL = USQL & ",H0193 =  " & _commonHelper.Round(If(calc0191 <> 0, calc0192 / calc0191, 0), 4, enmRoundType.ROUND_DOWN)
                     ' PKSEQ ties each UPDATE to the row just read, so a row is written at most
                     ' once per run.
                     USQL += " where PKSEQ = " & OdbcDr("tb1_PKSEQ") & ";"

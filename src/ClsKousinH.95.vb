@@ -312,7 +312,7 @@ Partial Public Class ClsKousinH
 
                     ' The condition uses only FiscalYear, not the row, so every row gets the same
                     ' 率, rounded to four places. It is also stored in H0001.
-                    Dim 率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, 0)
+                    Dim 率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, enmRoundType.ROUND_OFF)
 
 
                     ' Each group follows one pattern: the third field is the first minus the
@@ -331,13 +331,13 @@ Partial Public Class ClsKousinH
                     ' E.g. H0037 = 955 gives 955 * 7 / 10 = 668.5, rounded to a whole number with
                     ' mode 1, then H0036 is added.
                     H0038 = If(dr("tb1_入力フラグ02") = 0,
-                        _commonHelper.Round(H0037 * 7 / 10, 0, 1) + H0036,
+                        _commonHelper.Round(H0037 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + H0036,
                         dr("tb1_H0038"))
 
                     H0053 = H0051 - H0052 - H0054 - H0055
                     H0057 = If(dr("tb1_入力フラグ03") = 0, H0051 - H0054, dr("tb1_H0057"))
                     H0058 = If(dr("tb1_入力フラグ03") = 0,
-                    _commonHelper.Round(H0057 * 7 / 10, 0, 1) + H0056,
+                    _commonHelper.Round(H0057 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + H0056,
                     dr("tb1_H0058"))
 
                     ' These must run after the three group blocks above, so that H0061/H0062 use
@@ -371,7 +371,7 @@ Partial Public Class ClsKousinH
                     ' e.g. 1005 * 0.7 = 703.5 and 1005 * 0.0915 = 91.9575 rounded one by one,
                     ' against 795.4575 rounded once.
                     H0138 = If(dr("tb1_入力フラグ07") = 0,
-                    _commonHelper.Round(H0137 * 7 / 10, 0, 1) + _commonHelper.Round(H0137 * 率, 0, 1),
+                    _commonHelper.Round(H0137 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(H0137 * 率, 0, enmRoundType.ROUND_DOWN),
                     dr("tb1_H0138"))
                     H0143 = H0141 - H0142 - H0144 - H0145
                     H0147 = If(dr("tb1_入力フラグ08") = 0, H0141 - H0144, dr("tb1_H0147"))
@@ -384,7 +384,7 @@ Partial Public Class ClsKousinH
                     H0167 = If(dr("tb1_入力フラグ09") = 0, H0161 - H0164, dr("tb1_H0167"))
                     ' 0.7 is a Double literal, so this product is worked out in Double, not
                     ' Decimal, before the mode 1 rounding, unlike the 7 / 10 products above.
-                    H0168 = If(dr("tb1_入力フラグ09") = 0, _commonHelper.Round(H0167 * (0.7 + 率), 0, 1), dr("tb1_H0168"))
+                    H0168 = If(dr("tb1_入力フラグ09") = 0, _commonHelper.Round(H0167 * (0.7 + 率), 0, enmRoundType.ROUND_DOWN), dr("tb1_H0168"))
                     H0173 = H0171 - H0172 - H0174 - H0175
                     H0177 = If(dr("tb1_入力フラグ10") = 0, H0171 - H0174, dr("tb1_H0177"))
                     H0178 = If(dr("tb1_入力フラグ10") = 0, H0172 + H0176, dr("tb1_H0178"))
@@ -400,7 +400,7 @@ Partial Public Class ClsKousinH
 
                     sql = "UPDATE HENY10113 SET "
 
-                    sql += " H0001 =  " & _commonHelper.Round(率, 4, 0)
+                    sql += " H0001 =  " & _commonHelper.Round(率, 4, enmRoundType.ROUND_OFF)
                     sql += ",H0013 =  " & H0013
                     sql += ",H0017 =  " & H0017
                     sql += ",H0018 =  " & H0018
@@ -491,7 +491,7 @@ Partial Public Class ClsKousinH
                     sql += ",H0167 =  " & H0167
                     ' H0168 is rounded again on write, so even a value kept under 入力フラグ09 is
                     ' stored as a whole number.
-                    sql += ",H0168 =  " & _commonHelper.Round(H0168, 0, 1)
+                    sql += ",H0168 =  " & _commonHelper.Round(H0168, 0, enmRoundType.ROUND_DOWN)
                     sql += ",H0173 =  " & H0173
                     sql += ",H0177 =  " & H0177
                     sql += ",H0178 =  " & H0178
@@ -499,7 +499,7 @@ Partial Public Class ClsKousinH
                     sql += ",H0182 =  " & H0182
                     sql += ",H0191 =  " & H0191
                     sql += ",H0192 =  " & H0192
-                    sql += ",H0193 =  " & _commonHelper.Round(H0193, 4, 1)
+                    sql += ",H0193 =  " & _commonHelper.Round(H0193, 4, enmRoundType.ROUND_DOWN)
 
                     ' Each update targets only the row it was read from, by PKSEQ.
                     sql += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

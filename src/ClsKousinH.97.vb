@@ -94,23 +94,23 @@ Partial Public Class ClsKousinH
                                                    "TCD" & " = " & tmpDr("tb1_TCD") & " And " & _
                                                    "HCD" & " = " & tmpDr("tb1_HCD") & " And " & _
                                                    "DIV" & " = " & tmpDr("tb1_DIV")
-                    Dim h0017 As Decimal = _commonHelper.Round(Me.Refer2("HENY09F11", "H0017", keys, ""), 4, 0)
+                    Dim h0017 As Decimal = _commonHelper.Round(Me.Refer2("HENY09F11", "H0017", keys, ""), 4, enmRoundType.ROUND_OFF)
 
                     ''策定率
                     keys = "年度 = '" & FiscalYear & "' And 区分コード = 05"
-                    Dim saitei_ritu As Decimal = _commonHelper.Round(Me.Refer2("基礎率", "率", keys, ""), 4, 0)
+                    Dim saitei_ritu As Decimal = _commonHelper.Round(Me.Refer2("基礎率", "率", keys, ""), 4, enmRoundType.ROUND_OFF)
 
                     '使用額　H0018 (0)
-                    Dim h0018 As Decimal = If(nyuryoku = 0, _commonHelper.Round((((H0011 - H0014) * h0017)), 0, 1), tmpDr("tb1_H0018"))
+                    Dim h0018 As Decimal = If(nyuryoku = 0, _commonHelper.Round((((H0011 - H0014) * h0017)), 0, enmRoundType.ROUND_DOWN), tmpDr("tb1_H0018"))
 
                     '予防接種 H0019
-                    Dim h0019_1 As Decimal = If(nyuryoku = 0, _commonHelper.Round(If((H0011 - H0014) <> 0, _commonHelper.Round((_commonHelper.Round((H0011 - H0014) * 7 / 10, 0, 1) - H0161 + H0016) / (H0011 - H0014), 4, 1) * h0018, 0), 0, 1), tmpDr("tb1_H0019"))
+                    Dim h0019_1 As Decimal = If(nyuryoku = 0, _commonHelper.Round(If((H0011 - H0014) <> 0, _commonHelper.Round((_commonHelper.Round((H0011 - H0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) - H0161 + H0016) / (H0011 - H0014), 4, enmRoundType.ROUND_DOWN) * h0018, 0), 0, enmRoundType.ROUND_DOWN), tmpDr("tb1_H0019"))
 
                     '実績法定給付費
-                    Dim H0023 As Decimal = If(nyuryoku = 0, _commonHelper.Round((H0012 * h0017), 0, 1), tmpDr("tb1_H0019"))
+                    Dim H0023 As Decimal = If(nyuryoku = 0, _commonHelper.Round((H0012 * h0017), 0, enmRoundType.ROUND_DOWN), tmpDr("tb1_H0019"))
 
                     '高額医療 H0019
-                    Dim h0019_4 As Decimal = If(nyuryoku = 0, ((_commonHelper.Round((h0018 * 7 / 10), 0, 1) - ((_commonHelper.Round((H0161 * h0017), 0, 1))) + _commonHelper.Round((h0018 * saitei_ritu), 0, 1))), tmpDr("tb1_H0019"))
+                    Dim h0019_4 As Decimal = If(nyuryoku = 0, ((_commonHelper.Round((h0018 * 7 / 10), 0, enmRoundType.ROUND_DOWN) - ((_commonHelper.Round((H0161 * h0017), 0, enmRoundType.ROUND_DOWN))) + _commonHelper.Round((h0018 * saitei_ritu), 0, enmRoundType.ROUND_DOWN))), tmpDr("tb1_H0019"))
 
 
                     Dim wH0019 As Decimal
@@ -156,8 +156,8 @@ Partial Public Class ClsKousinH
                     sqlstr2 &= ",H0013" & " = " & (H0011 - H0012 - H0014 - H0015)
 
                     ' h0017 is already rounded to 4 places, so this rounding does not change it.
-                    sqlstr2 &= ",H0017" & " = " & (_commonHelper.Round(h0017, 4, 0))
-                    sqlstr2 &= ",H0018" & " = " & (_commonHelper.Round(h0018, 0, 1))
+                    sqlstr2 &= ",H0017" & " = " & (_commonHelper.Round(h0017, 4, enmRoundType.ROUND_OFF))
+                    sqlstr2 &= ",H0018" & " = " & (_commonHelper.Round(h0018, 0, enmRoundType.ROUND_DOWN))
                     sqlstr2 &= ",H0019" & " = " & (wH0019)
                     ' The flag is written back, so a reset made above stays after this run.
                     sqlstr2 &= ",入力フラグ" & " = " & nyuryoku

@@ -112,27 +112,27 @@ Partial Public Class ClsKousinH
 
                     '現金給付率
                     Dim w19現金給付率 As Decimal = _commonHelper.Round(If(wk_KAI = 0, Refer2("HENY09F21", "H0017", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, ""),
-                                                Refer2("HENY092F21", "H0017", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")), 4, 0)
+                                                Refer2("HENY092F21", "H0017", "NENDO = '" & myReader2.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader2.Item("tb1_TCD") & " And " & "HCD" & " = " & myReader2.Item("tb1_HCD") & " And " & "DIV" & " = " & wk_DIV5, "")), 4, enmRoundType.ROUND_OFF)
 
                     '計算用率
-                    Dim w計算用率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, 0)
+                    Dim w計算用率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, enmRoundType.ROUND_OFF)
                     ' Before rounding, with 標準負担額 10000, 特別療養費 2000 and rate 0.7: (10000 − 2000) ×
                     ' 0.7 = 5600.
-                    Dim w20現金給費用額 As Decimal = CDec(If(wk_入力フラグ = 0, _commonHelper.Round((wk_標準負担額 - w32特別療養費) * w19現金給付率, 0, 1), myReader2.Item("tb1_H0018")))
+                    Dim w20現金給費用額 As Decimal = CDec(If(wk_入力フラグ = 0, _commonHelper.Round((wk_標準負担額 - w32特別療養費) * w19現金給付率, 0, enmRoundType.ROUND_DOWN), myReader2.Item("tb1_H0018")))
 
                     'w21付加金額
                     Dim w21付加金額 As Decimal = CDec(If(wk_入力フラグ = 0,
-                          _commonHelper.Round(If((wk_標準負担額 - w32特別療養費) <> 0, (_commonHelper.Round((((_commonHelper.Round((wk_標準負担額 - w32特別療養費) * 8 / 10, 0, 1) + wk_生活療養費) / (wk_標準負担額 - w32特別療養費))), 4, 1) * w20現金給費用額), 0), 0, 1),
+                          _commonHelper.Round(If((wk_標準負担額 - w32特別療養費) <> 0, (_commonHelper.Round((((_commonHelper.Round((wk_標準負担額 - w32特別療養費) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + wk_生活療養費) / (wk_標準負担額 - w32特別療養費))), 4, enmRoundType.ROUND_DOWN) * w20現金給費用額), 0), 0, enmRoundType.ROUND_DOWN),
                           myReader2.Item("tb1_H0019")))
 
                     '一部負担金額
                     Dim w一部負担金額 As Decimal = CDec(If(wk_入力フラグ = 0,
-                          _commonHelper.Round(wk_一部負担金 * w19現金給付率, 0, 1),
+                          _commonHelper.Round(wk_一部負担金 * w19現金給付率, 0, enmRoundType.ROUND_DOWN),
                           myReader2.Item("tb1_H0019")))
 
                     '総計
                     Dim w総計2 As Decimal = CDec(If(wk_入力フラグ = 0,
-                          _commonHelper.Round(w20現金給費用額 * 8 / 10, 0, 1) + _commonHelper.Round(w20現金給費用額 * w計算用率, 0, 1),
+                          _commonHelper.Round(w20現金給費用額 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(w20現金給費用額 * w計算用率, 0, enmRoundType.ROUND_DOWN),
                           myReader2.Item("tb1_H0019")))
 
                     'H0019 区分別
@@ -163,8 +163,8 @@ Partial Public Class ClsKousinH
                     'H0013  =  普通収入額
                     SQLcmd += ",H0013 =  " & wk_標準負担額 - wk_一部負担金 - w32特別療養費 - wk_食事療養費
 
-                    SQLcmd += ",H0017 =  " & _commonHelper.Round(w19現金給付率, 4, 0)
-                    SQLcmd += ",H0018 =  " & _commonHelper.Round(w20現金給費用額, 0, 1)
+                    SQLcmd += ",H0017 =  " & _commonHelper.Round(w19現金給付率, 4, enmRoundType.ROUND_OFF)
+                    SQLcmd += ",H0018 =  " & _commonHelper.Round(w20現金給費用額, 0, enmRoundType.ROUND_DOWN)
                     ' The H0019 ranges differ from the DIV5 ranges. DIV 31–60 takes 一部負担金額, DIV
                     ' 16–30 takes 付加金額, and all other values take 総計2.
                     SQLcmd += ",H0019 =  " & w更新H0019

@@ -68,22 +68,22 @@ Partial Public Class ClsKousinH
                         r審料額補 = OdbcDataReader("tb1_H0015")
                         r率 = OdbcDataReader("tb1_H0016")
                         rSyohin = _commonHelper.Round(Refer2("HENY09F21" _
-                                      , "H0017", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), ""), 4, 0)
+                                      , "H0017", "NENDO = " & "'" & OdbcDataReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdbcDataReader("tb1_TCD") & " And " & "HCD" & " = " & OdbcDataReader("tb1_HCD") & " And " & "DIV" & " = " & OdbcDataReader("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
                         ' Premium minus review fee, times the H0017 factor, rounded to whole
                         ' units. For example, (1000 - 200) * 0.5 gives 400.
-                        rHoken = _commonHelper.Round((r保料額 - r審料額) * rSyohin, 0, 1)
+                        rHoken = _commonHelper.Round((r保料額 - r審料額) * rSyohin, 0, enmRoundType.ROUND_DOWN)
                         ' When premium equals review fee, this yields 0 instead of dividing by
                         ' zero. For example, with a difference of 800 and r率 60: 640 + 60 = 700,
                         ' 700 / 800 = 0.875, and 0.875 * 400 = 350.
-                        rgaku1 = _commonHelper.Round(If(r保料額 - r審料額 <> 0, _commonHelper.Round((_commonHelper.Round((r保料額 - r審料額) * 8 / 10, 0, 1) + r率) / (r保料額 - r審料額), 4, 1) * rHoken, 0D), 0, 1)
-                        rgaku2 = _commonHelper.Round(r保料額補 * rSyohin, 0, 1)
+                        rgaku1 = _commonHelper.Round(If(r保料額 - r審料額 <> 0, _commonHelper.Round((_commonHelper.Round((r保料額 - r審料額) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + r率) / (r保料額 - r審料額), 4, enmRoundType.ROUND_DOWN) * rHoken, 0D), 0, enmRoundType.ROUND_DOWN)
+                        rgaku2 = _commonHelper.Round(r保料額補 * rSyohin, 0, enmRoundType.ROUND_DOWN)
                         ' The condition uses only FiscalYear, so every row gets the same rate.
-                        rRitu = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, 0)
+                        rRitu = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, enmRoundType.ROUND_OFF)
                         ' Each part is rounded separately before adding, so the sum can differ
                         ' from rounding the total. For example, rHoken 400 and rRitu 0.1 give 320
                         ' + 40 = 360.
-                        rgaku3 = _commonHelper.Round(rHoken * 8 / 10, 0, 1) + _commonHelper.Round(rHoken * rRitu, 0, 1)
+                        rgaku3 = _commonHelper.Round(rHoken * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(rHoken * rRitu, 0, enmRoundType.ROUND_DOWN)
 
                 ' DIV 31 to 60 takes the adjustment amount, 16 to 30 the ratio-scaled amount, and
                 ' any other value the base-rate amount.
@@ -109,8 +109,8 @@ Partial Public Class ClsKousinH
                     query += ",H0013 =  " & (r保料額 - r保料額補 - r審料額 - r審料額補)
                         ' rSyohin and rHoken are already rounded the same way, so these calls
                         ' leave the values unchanged.
-                        query += ",H0017 =  " & _commonHelper.Round(rSyohin, 4, 0)
-                        query += ",H0018 =  " & _commonHelper.Round(rHoken, 0, 1)
+                        query += ",H0017 =  " & _commonHelper.Round(rSyohin, 4, enmRoundType.ROUND_OFF)
+                        query += ",H0018 =  " & _commonHelper.Round(rHoken, 0, enmRoundType.ROUND_DOWN)
                         query += ",H0019 =  " & rgaku
                         query += " where PKSEQ = " & OdbcDataReader("tb1_PKSEQ") & ";"
 

@@ -56,21 +56,21 @@ Partial Public Class ClsKousinH
 
                         ' Insurers 001–299 use base rate 01 and 300–887 use 05; any other code
                         ' gets a rate of 0.
-                        Dim 給付率 As Decimal = _commonHelper.Round(If((dr("tb1_HCD") >= "001" And dr("tb1_HCD") <= "299"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If((dr("tb1_HCD") >= "300" And dr("tb1_HCD") <= "887"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, 0)
+                        Dim 給付率 As Decimal = _commonHelper.Round(If((dr("tb1_HCD") >= "001" And dr("tb1_HCD") <= "299"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If((dr("tb1_HCD") >= "300" And dr("tb1_HCD") <= "887"), Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, enmRoundType.ROUND_OFF)
 
-                        Dim 附表率 As Decimal = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & tb1_NENDO & "' And 区分 = 1 And CD = '" & sqlH0001 & "'", ""), 4, 0)
+                        Dim 附表率 As Decimal = _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & tb1_NENDO & "' And 区分 = 1 And CD = '" & sqlH0001 & "'", ""), 4, enmRoundType.ROUND_OFF)
                         ' When the input flag is set, H0018 and every H0019 candidate keep their
                         ' stored values.
-                        Dim rtH0018 As Decimal = If(tb1_入力フラグ = 0, _commonHelper.Round((tb1_H0011 - tb1_H0014) * 附表率, 0, 1), dr("tb1_H0018"))
-                        Dim rtH0019 As Decimal = If(tb1_入力フラグ = 0, _commonHelper.Round((rtH0018 * 7 / 10), 0, 1) - _commonHelper.Round(tb1_H0161 * 附表率, 0, 1) + _commonHelper.Round(rtH0018 * 給付率, 0, 1), dr("tb1_H0019"))
+                        Dim rtH0018 As Decimal = If(tb1_入力フラグ = 0, _commonHelper.Round((tb1_H0011 - tb1_H0014) * 附表率, 0, enmRoundType.ROUND_DOWN), dr("tb1_H0018"))
+                        Dim rtH0019 As Decimal = If(tb1_入力フラグ = 0, _commonHelper.Round((rtH0018 * 7 / 10), 0, enmRoundType.ROUND_DOWN) - _commonHelper.Round(tb1_H0161 * 附表率, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(rtH0018 * 給付率, 0, enmRoundType.ROUND_DOWN), dr("tb1_H0019"))
 
                         ' A zero H0011 - H0014 yields 0 instead of dividing. With a difference of
                         ' 800, H0161 100 and H0016 40, the ratio is (560 - 100 + 40) / 800 =
                         ' 0.625, which is then multiplied by rtH0018.
                         Dim rtH0019_30 As Decimal = If(tb1_入力フラグ = 0,
-                           _commonHelper.Round(If(tb1_H0011 - tb1_H0014 <> 0, _commonHelper.Round((_commonHelper.Round((tb1_H0011 - tb1_H0014) * 7 / 10, 0, 1) - tb1_H0161 + tb1_H0016) / (tb1_H0011 - tb1_H0014), 4, 1) * rtH0018, 0), 0, 1), dr("tb1_H0019"))
+                           _commonHelper.Round(If(tb1_H0011 - tb1_H0014 <> 0, _commonHelper.Round((_commonHelper.Round((tb1_H0011 - tb1_H0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) - tb1_H0161 + tb1_H0016) / (tb1_H0011 - tb1_H0014), 4, enmRoundType.ROUND_DOWN) * rtH0018, 0), 0, enmRoundType.ROUND_DOWN), dr("tb1_H0019"))
 
-                        Dim rtH0019_But As Decimal = If(tb1_入力フラグ = 0, _commonHelper.Round(tb1_H0012 * 附表率, 0, 1), dr("tb1_H0019"))
+                        Dim rtH0019_But As Decimal = If(tb1_入力フラグ = 0, _commonHelper.Round(tb1_H0012 * 附表率, 0, enmRoundType.ROUND_DOWN), dr("tb1_H0019"))
                         ' DIV 31–60 takes the H0012-based amount, DIV 16–30 takes the ratio-based
                         ' amount, and everything else takes rtH0019.
                         Dim 調整後金額 As Decimal = If((dr("tb1_DIV") >= "31" And dr("tb1_DIV") <= "60"), rtH0019_But, If((dr("tb1_DIV") >= "16" And dr("tb1_DIV") <= "30"), rtH0019_30, rtH0019))
@@ -92,8 +92,8 @@ Partial Public Class ClsKousinH
                         SQL &= ",H0010 = " & " '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & tb1_NENDO & "' And 区分 = 1 And CD = '" & sqlH0001 & "'", ""), "'", "''") & "'"
                         ' H0013 is recalculated even for rows with the input flag set.
                         SQL &= ",H0013 = " & " " & tb1_H0011 - tb1_H0012 - tb1_H0014 - tb1_H0015
-                        SQL &= ",H0017 = " & " " & _commonHelper.Round(附表率, 4, 0)
-                        SQL &= ",H0018 = " & " " & _commonHelper.Round(rtH0018, 0, 1)
+                        SQL &= ",H0017 = " & " " & _commonHelper.Round(附表率, 4, enmRoundType.ROUND_OFF)
+                        SQL &= ",H0018 = " & " " & _commonHelper.Round(rtH0018, 0, enmRoundType.ROUND_DOWN)
                         SQL &= ",H0019 = " & " " & 調整後金額
                         SQL &= ",入力フラグ = " & " " & tb1_入力フラグ
                         SQL += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

@@ -160,12 +160,12 @@ Partial Public Class ClsKousinH
                     Updsql += ",H4304 =  " & K4304
                     ' A month count of zero writes 0 instead of dividing by zero; the same guard
                     ' applies to H4309 and H4311.
-                    Updsql += ",H4305 =  " & _commonHelper.Round(If(HM0012 = 0, 0, K4304 / HM0012), 3, 1)
+                    Updsql += ",H4305 =  " & _commonHelper.Round(If(HM0012 = 0, 0, K4304 / HM0012), 3, enmRoundType.ROUND_DOWN)
                     Updsql += ",H4307 =  " & K1217 + K2217 + K3217 + K4217
                     Updsql += ",H4308 =  " & K4308
-                    Updsql += ",H4309 =  " & _commonHelper.Round(If(HM0016 = 0, 0, K4308 / HM0016), 3, 1)
+                    Updsql += ",H4309 =  " & _commonHelper.Round(If(HM0016 = 0, 0, K4308 / HM0016), 3, enmRoundType.ROUND_DOWN)
                     Updsql += ",H4310 =  " & K4310
-                    Updsql += ",H4311 =  " & _commonHelper.Round(If(HM0023 = 0, 0, K4310 / HM0023), 3, 1)
+                    Updsql += ",H4311 =  " & _commonHelper.Round(If(HM0023 = 0, 0, K4310 / HM0023), 3, enmRoundType.ROUND_DOWN)
 
                     Updsql += ",H1191 =  " & K1191kei
                     Updsql += ",H2191 =  " & K2191kei

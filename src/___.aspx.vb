@@ -80,7 +80,7 @@ Partial Public Class ClsKousinH
                     'sql文作成
                     'H0017 -- 調整率
                     sqlup = sqlup + ",H0017 =  " & _commonHelper.Round(Refer2("附表事業名", "調整率", "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "区分" & " = " &
-                    "1" & " And " & "CD" & " = " & "'" & h0001 & "'", ""), 4, 0)
+                    "1" & " And " & "CD" & " = " & "'" & h0001 & "'", ""), 4, enmRoundType.ROUND_OFF)
                     ' Each record is updated on its own, keyed by PKSEQ.
                     sqlup = sqlup + " where PKSEQ = " & sr("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sqlup)

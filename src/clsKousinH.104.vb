@@ -136,25 +136,25 @@ Partial Public Class ClsKousinH
                     Dim w43kin06 As Decimal = dr("tb1_H0122")
                     ' The rate is rounded once here, and that rounded value is used both in the
                     ' product for w44num03 and in H0134.
-                    Dim w43num05 As Decimal = _commonHelper.Round(Refer2("HENY091", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, 0)
+                    Dim w43num05 As Decimal = _commonHelper.Round(Refer2("HENY091", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
                     Dim w44num02 As Decimal = Refer2("HENY08003", "H1221", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w45num02 As Decimal = Refer2("HENY08003", "H2217", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w52kin07 As Decimal = dr("tb1_H0212")
                     Dim w52num07 As Decimal = Refer2("HENY08002", "H2191", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w53kin06 As Decimal = dr("tb1_H0222")
-                    Dim w53num05 As Decimal = _commonHelper.Round(Refer2("HENY0912", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, 0)
+                    Dim w53num05 As Decimal = _commonHelper.Round(Refer2("HENY0912", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
                     Dim w54num02 As Decimal = Refer2("HENY08003", "H2221", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w55num02 As Decimal = Refer2("HENY08002", "H3217", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w62kin07 As Decimal = dr("tb1_H0312")
                     Dim w62num07 As Decimal = Refer2("HENY08002", "H3191", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w63kin06 As Decimal = dr("tb1_H0322")
-                    Dim w63num05 As Decimal = _commonHelper.Round(Refer2("HENY0913", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, 0)
+                    Dim w63num05 As Decimal = _commonHelper.Round(Refer2("HENY0913", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
                     Dim w64num02 As Decimal = Refer2("HENY08003", "H3221", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w65num02 As Decimal = Refer2("HENY08002", "H4217", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w72kin07 As Decimal = dr("tb1_H0412")
                     Dim w72num07 As Decimal = Refer2("HENY08002", "H4191", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w73kin06 As Decimal = dr("tb1_H0422")
-                    Dim w73num05 As Decimal = _commonHelper.Round(Refer2("HENY0914", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, 0)
+                    Dim w73num05 As Decimal = _commonHelper.Round(Refer2("HENY0914", "H0193", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), ""), 5, enmRoundType.ROUND_OFF)
                     Dim w74num02 As Decimal = Refer2("HENY08003", "H4221", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w75num02 As Decimal = Refer2("HENY08002", "H4307", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
                     Dim w82kin07 As Decimal = Refer2("HENY08002", "H5191", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD"), "")
@@ -170,29 +170,29 @@ Partial Public Class ClsKousinH
                     Dim w44num01 As Decimal = w42num02 - w42kin07
                     Dim w44kin02 As Decimal = w42num07 - w43kin06
                     Dim w44num04 As Decimal = w44num01 + w44kin02
-                    Dim w44num03 As Decimal = _commonHelper.Round(w44num04 * w43num05, 0, 1)
+                    Dim w44num03 As Decimal = _commonHelper.Round(w44num04 * w43num05, 0, enmRoundType.ROUND_DOWN)
                     ' Example: w44num02 = 250 gives 250 * 32 / 100 = 80 before rounding.
-                    Dim w44num06 As Decimal = _commonHelper.Round(w44num02 * 32 / 100, 0, 1)
+                    Dim w44num06 As Decimal = _commonHelper.Round(w44num02 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     ' The next three blocks repeat the pattern above, each with its own lookup
                     ' columns and its own rate table.
                     Dim w45num01 As Decimal = w45num02 - w52kin07
                     Dim w45num06 As Decimal = w52num07 - w53kin06
                     Dim w45num04 As Decimal = w45num01 + w45num06
-                    Dim w45num03 As Decimal = _commonHelper.Round(w45num04 * w53num05, 0, 1)
-                    Dim w45num07 As Decimal = _commonHelper.Round(w54num02 * 32 / 100, 0, 1)
+                    Dim w45num03 As Decimal = _commonHelper.Round(w45num04 * w53num05, 0, enmRoundType.ROUND_DOWN)
+                    Dim w45num07 As Decimal = _commonHelper.Round(w54num02 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     Dim w55num01 As Decimal = w55num02 - w62kin07
                     Dim w55num06 As Decimal = w62num07 - w63kin06
                     Dim w55num04 As Decimal = w55num01 + w55num06
-                    Dim w55num03 As Decimal = _commonHelper.Round(w55num04 * w63num05, 0, 1)
-                    Dim w55num07 As Decimal = _commonHelper.Round(w64num02 * 32 / 100, 0, 1)
+                    Dim w55num03 As Decimal = _commonHelper.Round(w55num04 * w63num05, 0, enmRoundType.ROUND_DOWN)
+                    Dim w55num07 As Decimal = _commonHelper.Round(w64num02 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     Dim w74num01 As Decimal = w65num02 - w72kin07
                     Dim w74num06 As Decimal = w72num07 - w73kin06
                     Dim w74num04 As Decimal = w74num01 + w74num06
-                    Dim w74num03 As Decimal = _commonHelper.Round(w74num04 * w73num05, 0, 1)
-                    Dim w74num07 As Decimal = _commonHelper.Round(w74num02 * 32 / 100, 0, 1)
+                    Dim w74num03 As Decimal = _commonHelper.Round(w74num04 * w73num05, 0, enmRoundType.ROUND_DOWN)
+                    Dim w74num07 As Decimal = _commonHelper.Round(w74num02 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     ' These are the totals across the four blocks. H0512 is the sum of the four
                     ' kin07 amounts, and H0513 is w75num02 minus that sum.
@@ -221,7 +221,7 @@ Partial Public Class ClsKousinH
                     updSql &= ",H0073 =  " & w44kinR + w44numR
 
                     ' Example: H0081 = 1001 gives 500.5 before rounding.
-                    updSql &= ",H0082 =  " & _commonHelper.Round(w32num04 * 1 / 2, 0, 1)
+                    updSql &= ",H0082 =  " & _commonHelper.Round(w32num04 * 1 / 2, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0111 =  " & w42num02
                     updSql &= ",H0113 =  " & w44num01
@@ -233,11 +233,11 @@ Partial Public Class ClsKousinH
                     updSql &= ",H0133 =  " & w44num04
                     ' w43num05 is already rounded with the same arguments, so rounding it again
                     ' here does not change the value.
-                    updSql &= ",H0134 =  " & _commonHelper.Round(w43num05, 5, 0)
-                    updSql &= ",H0135 =  " & _commonHelper.Round(w44num03, 0, 1)
+                    updSql &= ",H0134 =  " & _commonHelper.Round(w43num05, 5, enmRoundType.ROUND_OFF)
+                    updSql &= ",H0135 =  " & _commonHelper.Round(w44num03, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0161 =  " & w44num02
-                    updSql &= ",H0162 =  " & _commonHelper.Round(w44num06, 0, 1)
+                    updSql &= ",H0162 =  " & _commonHelper.Round(w44num06, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0211 =  " & w45num02
                     updSql &= ",H0213 =  " & w45num01
@@ -248,11 +248,11 @@ Partial Public Class ClsKousinH
                     updSql &= ",H0231 =  " & w45num02 + w52num07
                     updSql &= ",H0232 =  " & w52kin07 + w53kin06
                     updSql &= ",H0233 =  " & w45num04
-                    updSql &= ",H0234 =  " & _commonHelper.Round(w53num05, 5, 0)
-                    updSql &= ",H0235 =  " & _commonHelper.Round(w45num03, 0, 1)
+                    updSql &= ",H0234 =  " & _commonHelper.Round(w53num05, 5, enmRoundType.ROUND_OFF)
+                    updSql &= ",H0235 =  " & _commonHelper.Round(w45num03, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0261 =  " & w54num02
-                    updSql &= ",H0262 =  " & _commonHelper.Round(w45num07, 0, 1)
+                    updSql &= ",H0262 =  " & _commonHelper.Round(w45num07, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0311 =  " & w55num02
                     updSql &= ",H0313 =  " & w55num01
@@ -263,11 +263,11 @@ Partial Public Class ClsKousinH
                     updSql &= ",H0331 =  " & w55num02 + w62num07
                     updSql &= ",H0332 =  " & w62kin07 + w63kin06
                     updSql &= ",H0333 =  " & w55num04
-                    updSql &= ",H0334 =  " & _commonHelper.Round(w63num05, 5, 0)
-                    updSql &= ",H0335 =  " & _commonHelper.Round(w55num03, 0, 1)
+                    updSql &= ",H0334 =  " & _commonHelper.Round(w63num05, 5, enmRoundType.ROUND_OFF)
+                    updSql &= ",H0335 =  " & _commonHelper.Round(w55num03, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0361 =  " & w64num02
-                    updSql &= ",H0362 =  " & _commonHelper.Round(w55num07, 0, 1)
+                    updSql &= ",H0362 =  " & _commonHelper.Round(w55num07, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0411 =  " & w65num02
                     updSql &= ",H0413 =  " & w74num01
@@ -278,11 +278,11 @@ Partial Public Class ClsKousinH
                     updSql &= ",H0431 =  " & w65num02 + w72num07
                     updSql &= ",H0432 =  " & w72kin07 + w73kin06
                     updSql &= ",H0433 =  " & w74num04
-                    updSql &= ",H0434 =  " & _commonHelper.Round(w73num05, 5, 0)
-                    updSql &= ",H0435 =  " & _commonHelper.Round(w74num03, 0, 1)
+                    updSql &= ",H0434 =  " & _commonHelper.Round(w73num05, 5, enmRoundType.ROUND_OFF)
+                    updSql &= ",H0435 =  " & _commonHelper.Round(w74num03, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0461 =  " & w74num02
-                    updSql &= ",H0462 =  " & _commonHelper.Round(w74num07, 0, 1)
+                    updSql &= ",H0462 =  " & _commonHelper.Round(w74num07, 0, enmRoundType.ROUND_DOWN)
 
                     updSql &= ",H0511 =  " & w75num02
                     updSql &= ",H0512 =  " & w83num155
@@ -298,7 +298,7 @@ Partial Public Class ClsKousinH
 
                     ' A zero denominator writes 0 instead of dividing. Example: w83num14 = 300 and
                     ' w83num06 = 1200 give 0.25 before rounding.
-                    updSql &= ",H0534 =  " & _commonHelper.Round(If(w83num06 = 0, 0, w83num14 / w83num06), 4, 1)
+                    updSql &= ",H0534 =  " & _commonHelper.Round(If(w83num06 = 0, 0, w83num14 / w83num06), 4, enmRoundType.ROUND_DOWN)
                     updSql &= ",H0535 =  " & w83num14
                     updSql &= ",H0561 =  " & w44num02 + w54num02 + w64num02 + w74num02
                     ' This is the sum of the four per-block rounded shares, not a share of the

@@ -123,7 +123,7 @@ Partial Public Class ClsKousinH
                     cmdUpdTBL = "UPDATE HENY11公 SET "
                     ' Example: H0081 = 7 gives 3.5, and that value is then rounded by
                     ' _commonHelper.Round with arguments 0 and 1.
-                    cmdUpdTBL = cmdUpdTBL & " H0082 =  " & _commonHelper.Round(H0081 * 1 / 2, 0, 1)  '診療科
+                    cmdUpdTBL = cmdUpdTBL & " H0082 =  " & _commonHelper.Round(H0081 * 1 / 2, 0, enmRoundType.ROUND_DOWN)  '診療科
                     cmdUpdTBL += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(cmdUpdTBL)
                 End While
