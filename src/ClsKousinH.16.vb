@@ -195,15 +195,15 @@ Partial Public Class ClsKousinH
                     ' division by zero.
                     Dim R23 As Decimal = R0 + R1 + R2 + R22
                     ' Ratios are kept to 4 places. For example, R26 = 1 and R23 = 3 give 0.3333.
-                    Dim W26 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R26 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W27 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R27 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W28 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R28 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W29 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R29 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W30 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R30 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W31 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R31 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W32 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R32 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W33 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R33 / R23), 4, MidpointRounding.AwayFromZero)
-                    Dim W34 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R34 / R23), 4, MidpointRounding.AwayFromZero)
+                    Dim W26 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R26 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W27 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R27 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W28 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R28 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W29 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R29 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W30 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R30 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W31 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R31 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W32 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R32 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W33 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R33 / R23), 4, enmRoundType.ROUND_DOWN)
+                    Dim W34 As Decimal = _commonHelper.Round(If(R23 = 0, 0, R34 / R23), 4, enmRoundType.ROUND_DOWN)
 
                     ' W3 is what is left of 1 after the other eight ratios and the stored ratios
                     ' R4 to R12. Used as W25, it makes all the ratios add up to exactly 1 despite
@@ -237,15 +237,15 @@ Partial Public Class ClsKousinH
                     ' When R23 is zero every ratio is 0, so all nine amounts fall back to the
                     ' stored values. Example: R3 = 1000 and W45 = 0.3333 give 333.3, which becomes
                     ' 333.
-                    Dim W53 As Decimal = _commonHelper.Round(If(W25 = 0, R26, R3 * W25), 0, MidpointRounding.AwayFromZero)
-                    Dim W54 As Decimal = _commonHelper.Round(If(W45 = 0, R27, R3 * W45), 0, MidpointRounding.AwayFromZero)
-                    Dim W55 As Decimal = _commonHelper.Round(If(W46 = 0, R28, R3 * W46), 0, MidpointRounding.AwayFromZero)
-                    Dim W56 As Decimal = _commonHelper.Round(If(W47 = 0, R29, R3 * W47), 0, MidpointRounding.AwayFromZero)
-                    Dim W57 As Decimal = _commonHelper.Round(If(W48 = 0, R30, R3 * W48), 0, MidpointRounding.AwayFromZero)
-                    Dim W58 As Decimal = _commonHelper.Round(If(W49 = 0, R31, R3 * W49), 0, MidpointRounding.AwayFromZero)
-                    Dim W59 As Decimal = _commonHelper.Round(If(W50 = 0, R32, R3 * W50), 0, MidpointRounding.AwayFromZero)
-                    Dim W60 As Decimal = _commonHelper.Round(If(W51 = 0, R33, R3 * W51), 0, MidpointRounding.AwayFromZero)
-                    Dim W61 As Decimal = _commonHelper.Round(If(W52 = 0, R34, R3 * W52), 0, MidpointRounding.AwayFromZero)
+                    Dim W53 As Decimal = _commonHelper.Round(If(W25 = 0, R26, R3 * W25), 0, enmRoundType.ROUND_DOWN)
+                    Dim W54 As Decimal = _commonHelper.Round(If(W45 = 0, R27, R3 * W45), 0, enmRoundType.ROUND_DOWN)
+                    Dim W55 As Decimal = _commonHelper.Round(If(W46 = 0, R28, R3 * W46), 0, enmRoundType.ROUND_DOWN)
+                    Dim W56 As Decimal = _commonHelper.Round(If(W47 = 0, R29, R3 * W47), 0, enmRoundType.ROUND_DOWN)
+                    Dim W57 As Decimal = _commonHelper.Round(If(W48 = 0, R30, R3 * W48), 0, enmRoundType.ROUND_DOWN)
+                    Dim W58 As Decimal = _commonHelper.Round(If(W49 = 0, R31, R3 * W49), 0, enmRoundType.ROUND_DOWN)
+                    Dim W59 As Decimal = _commonHelper.Round(If(W50 = 0, R32, R3 * W50), 0, enmRoundType.ROUND_DOWN)
+                    Dim W60 As Decimal = _commonHelper.Round(If(W51 = 0, R33, R3 * W51), 0, enmRoundType.ROUND_DOWN)
+                    Dim W61 As Decimal = _commonHelper.Round(If(W52 = 0, R34, R3 * W52), 0, enmRoundType.ROUND_DOWN)
 
                     ' This remainder works the same way for amounts. Used as W36, it makes the
                     ' amounts plus R13 to R21 add up to exactly R3, with no rounding drift.
@@ -272,15 +272,15 @@ Partial Public Class ClsKousinH
 
                     ' Each allocated amount is multiplied by its matching H2046xx value from the
                     ' same row and rounded to a whole number.
-                    Dim R64 As Decimal = _commonHelper.Round(W36 * R50, 0, MidpointRounding.AwayFromZero)
-                    Dim R65 As Decimal = _commonHelper.Round(W37 * R51, 0, MidpointRounding.AwayFromZero)
-                    Dim R66 As Decimal = _commonHelper.Round(W38 * R52, 0, MidpointRounding.AwayFromZero)
-                    Dim R67 As Decimal = _commonHelper.Round(W39 * R53, 0, MidpointRounding.AwayFromZero)
-                    Dim R68 As Decimal = _commonHelper.Round(W40 * R54, 0, MidpointRounding.AwayFromZero)
-                    Dim R69 As Decimal = _commonHelper.Round(W41 * R55, 0, MidpointRounding.AwayFromZero)
-                    Dim R70 As Decimal = _commonHelper.Round(W42 * R56, 0, MidpointRounding.AwayFromZero)
-                    Dim R71 As Decimal = _commonHelper.Round(W43 * R57, 0, MidpointRounding.AwayFromZero)
-                    Dim R72 As Decimal = _commonHelper.Round(W44 * R58, 0, MidpointRounding.AwayFromZero)
+                    Dim R64 As Decimal = _commonHelper.Round(W36 * R50, 0, enmRoundType.ROUND_DOWN)
+                    Dim R65 As Decimal = _commonHelper.Round(W37 * R51, 0, enmRoundType.ROUND_DOWN)
+                    Dim R66 As Decimal = _commonHelper.Round(W38 * R52, 0, enmRoundType.ROUND_DOWN)
+                    Dim R67 As Decimal = _commonHelper.Round(W39 * R53, 0, enmRoundType.ROUND_DOWN)
+                    Dim R68 As Decimal = _commonHelper.Round(W40 * R54, 0, enmRoundType.ROUND_DOWN)
+                    Dim R69 As Decimal = _commonHelper.Round(W41 * R55, 0, enmRoundType.ROUND_DOWN)
+                    Dim R70 As Decimal = _commonHelper.Round(W42 * R56, 0, enmRoundType.ROUND_DOWN)
+                    Dim R71 As Decimal = _commonHelper.Round(W43 * R57, 0, enmRoundType.ROUND_DOWN)
+                    Dim R72 As Decimal = _commonHelper.Round(W44 * R58, 0, enmRoundType.ROUND_DOWN)
 
                     ' R63 adds the unrounded selected amounts. It is stored as H2173 and
                     ' subtracted in R25 and R35.
@@ -298,11 +298,11 @@ Partial Public Class ClsKousinH
                     ' This must come after W25 to W52. If R0 is zero, R24 is the share left after
                     ' all other ratios, or 0 when R1 is zero too. Otherwise R24 is R1 / R23,
                     ' guarded again because R23 can still be zero when the inputs cancel out.
-                    Dim R24 As Decimal = _commonHelper.Round(If(R0 = 0, If(R1 = 0, 0, 1 - (W25 + W45 + W46 + W47 + W48 + W49 + W50 + W51 + W52) - (R4 + R5 + R6 + R7 + R8 + R9 + R10 + R11 + R12)), If(R23 = 0, 0, R1 / R23)), 4, MidpointRounding.AwayFromZero)
+                    Dim R24 As Decimal = _commonHelper.Round(If(R0 = 0, If(R1 = 0, 0, 1 - (W25 + W45 + W46 + W47 + W48 + W49 + W50 + W51 + W52) - (R4 + R5 + R6 + R7 + R8 + R9 + R10 + R11 + R12)), If(R23 = 0, 0, R1 / R23)), 4, enmRoundType.ROUND_DOWN)
                     ' This must come after R63 and R24. If R0 is zero, R25 is R3 less the
                     ' allocated amounts and R59. A zero R24 keeps R1 itself rather than producing
                     ' 0.
-                    Dim R25 As Decimal = _commonHelper.Round(If(R0 = 0, If(R1 = 0, 0, R3 - R63 - R59), If(R24 = 0, R1, R3 * R24)), 0, MidpointRounding.AwayFromZero)
+                    Dim R25 As Decimal = _commonHelper.Round(If(R0 = 0, If(R1 = 0, 0, R3 - R63 - R59), If(R24 = 0, R1, R3 * R24)), 0, enmRoundType.ROUND_DOWN)
 
                     ' R35 takes whatever part of R3 is not covered by R25, R63 and R59. It is 0
                     ' when R0 is zero, so it has to be computed after R25.

@@ -191,7 +191,7 @@ Partial Public Class ClsKousinH
                     ' 001 to 299 and 05 for 300 to 887. It falls back to 0 only when HCD is in
                     ' neither band. It is rounded to 4 places with banker's rounding, so 0.12345
                     ' becomes 0.1234. It feeds H0001, H0138 and H0168.
-                    Dim dec実受診率 As Decimal = _commonHelper.Round(If(odrHENY091("tb1_HCD") >= "001" And odrHENY091("tb1_HCD") <= "299", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If(odrHENY091("tb1_HCD") >= "300" And odrHENY091("tb1_HCD") <= "887", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, MidpointRounding.ToEven)
+                    Dim dec実受診率 As Decimal = _commonHelper.Round(If(odrHENY091("tb1_HCD") >= "001" And odrHENY091("tb1_HCD") <= "299", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""), If(odrHENY091("tb1_HCD") >= "300" And odrHENY091("tb1_HCD") <= "887", Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 0)), 4, enmRoundType.ROUND_OFF)
 
                     ' These amounts are converted straight from the reader into Decimal. A NULL in
                     ' any of these columns cannot be converted, so it throws and ends the whole
@@ -389,11 +389,11 @@ Partial Public Class ClsKousinH
                     ' Seventy percent of H0037 is rounded half away from zero before H0039 is
                     ' subtracted and H0036 is added. For example, with H0037 = 1005, 703.5 rounds
                     ' to 704; with H0039 = 100 and H0036 = 50 the result is 654.
-                    H0038 = If(odrHENY091("tb1_入力フラグ02") = 0, _commonHelper.Round(H0037 * 7 / 10, 0, MidpointRounding.AwayFromZero) - H0039 + H0036, odrHENY091("tb1_H0038"))
+                    H0038 = If(odrHENY091("tb1_入力フラグ02") = 0, _commonHelper.Round(H0037 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - H0039 + H0036, odrHENY091("tb1_H0038"))
 
                     H0057 = If(odrHENY091("tb1_入力フラグ03") = 0, H0051 - H0054, odrHENY091("tb1_H0057"))
 
-                    H0058 = If(odrHENY091("tb1_入力フラグ03") = 0, _commonHelper.Round(H0057 * 7 / 10, 0, MidpointRounding.AwayFromZero) - H0059 + H0056, odrHENY091("tb1_H0058"))
+                    H0058 = If(odrHENY091("tb1_入力フラグ03") = 0, _commonHelper.Round(H0057 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - H0059 + H0056, odrHENY091("tb1_H0058"))
 
                     ' The section totals mix the flag-guarded subtotals with amounts from
                     ' HENY09F12. They must be computed after the If lines above so that kept
@@ -425,7 +425,7 @@ Partial Public Class ClsKousinH
                     ' Like H0038, but the final term adds the rate share of H0137 instead of a
                     ' column. For example, with H0137 = 1000 and a rate of 0.1234, the result is
                     ' 700 - H0139 + 123.
-                    H0138 = If(odrHENY091("tb1_入力フラグ07") = 0, _commonHelper.Round(H0137 * 7 / 10, 0, MidpointRounding.AwayFromZero) - H0139 + _commonHelper.Round(H0137 * dec実受診率, 0, MidpointRounding.AwayFromZero), odrHENY091("tb1_H0138"))
+                    H0138 = If(odrHENY091("tb1_入力フラグ07") = 0, _commonHelper.Round(H0137 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - H0139 + _commonHelper.Round(H0137 * dec実受診率, 0, enmRoundType.ROUND_DOWN), odrHENY091("tb1_H0138"))
 
                     H0147 = If(odrHENY091("tb1_入力フラグ08") = 0, H0141 - H0144, odrHENY091("tb1_H0147"))
 
@@ -438,7 +438,7 @@ Partial Public Class ClsKousinH
 
                     ' The multiplier is 0.7 plus the reference rate. For example, with H0167 =
                     ' 2000 and a rate of 0.1234, 2000 × 0.8234 = 1646.8, which rounds to 1647.
-                    H0168 = If(odrHENY091("tb1_入力フラグ09") = 0, _commonHelper.Round(H0167 * (0.7 + dec実受診率), 0, MidpointRounding.AwayFromZero), odrHENY091("tb1_H0168"))
+                    H0168 = If(odrHENY091("tb1_入力フラグ09") = 0, _commonHelper.Round(H0167 * (0.7 + dec実受診率), 0, enmRoundType.ROUND_DOWN), odrHENY091("tb1_H0168"))
 
                     H0177 = If(odrHENY091("tb1_入力フラグ10") = 0, H0171 - H0174, odrHENY091("tb1_H0177"))
 
@@ -456,7 +456,7 @@ Partial Public Class ClsKousinH
                     wk_sql = "UPDATE HENY091 SET "
                     ' dec実受診率 is already rounded to 4 places the same way, so the stored H0001
                     ' equals the rate used in the calculations above.
-                    wk_sql &= " H0001 =  " & _commonHelper.Round(dec実受診率, 4, MidpointRounding.ToEven)
+                    wk_sql &= " H0001 =  " & _commonHelper.Round(dec実受診率, 4, enmRoundType.ROUND_OFF)
 
                     ' The H00x3 columns are always recalculated as first minus second, fourth and
                     ' fifth column. No 入力フラグ protects them.
@@ -591,7 +591,7 @@ Partial Public Class ClsKousinH
                     ' When flag 09 is set, H0168 holds the stored manual value. This rounding then
                     ' forces that value to a whole number too, while a recalculated H0168 is
                     ' already whole.
-                    wk_sql &= ",H0168 =  " & _commonHelper.Round(H0168, 0, MidpointRounding.AwayFromZero)
+                    wk_sql &= ",H0168 =  " & _commonHelper.Round(H0168, 0, enmRoundType.ROUND_DOWN)
 
                     wk_sql &= ",H0173 =  " & H0171 - H0172 - H0174 - H0175
 
@@ -608,7 +608,7 @@ Partial Public Class ClsKousinH
                     ' The ratio of the two grand totals is rounded to 4 places half away from
                     ' zero. For example, 1234 / 3000 = 0.41133… gives 0.4113. A zero H0191 gives 0
                     ' instead of dividing by zero.
-                    wk_sql &= ",H0193 =  " & _commonHelper.Round(If(H0191 <> 0, H0192 / H0191, 0D), 4, MidpointRounding.AwayFromZero)
+                    wk_sql &= ",H0193 =  " & _commonHelper.Round(If(H0191 <> 0, H0192 / H0191, 0D), 4, enmRoundType.ROUND_DOWN)
 
                     ' The row is targeted by its own PKSEQ, so each update touches only the row
                     ' just read.

@@ -284,7 +284,7 @@ Partial Public Class ClsKousinH
                                                       Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 01", ""),
                                                       If(reader1("tb1_HCD") >= "300" And reader1("tb1_HCD") <= "887",
                                                          Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""),
-                                                         0D)), 4, MidpointRounding.ToEven)
+                                                         0D)), 4, enmRoundType.ROUND_OFF)
 
                     ' These reads convert the column to Decimal. A NULL in any of them throws,
                     ' which ends the whole run through the Catch below.
@@ -372,9 +372,9 @@ Partial Public Class ClsKousinH
                     ' amount 1,237 gives 989.6, which becomes 990, and then H1808 is added. This
                     ' uses the amount already chosen on the previous line, so the line order
                     ' matters.
-                    H_ZEI_BEFORE2 = If(reader1("tb1_入力フラグ02") = 0, _commonHelper.Round(H_KINGAKU_BEFORE2 * 8 / 10, 0, MidpointRounding.AwayFromZero) + H1808, reader1("tb1_H0038"))
+                    H_ZEI_BEFORE2 = If(reader1("tb1_入力フラグ02") = 0, _commonHelper.Round(H_KINGAKU_BEFORE2 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + H1808, reader1("tb1_H0038"))
                     H_KINGAKU_BEFORE5 = If(reader1("tb1_入力フラグ03") = 0, H0901 - H0907, reader1("tb1_H0057"))
-                    H_ZEI_BEFORE5 = If(reader1("tb1_入力フラグ03") = 0, _commonHelper.Round(H_KINGAKU_BEFORE5 * 8 / 10, 0, MidpointRounding.AwayFromZero) + H0911, reader1("tb1_H0058"))
+                    H_ZEI_BEFORE5 = If(reader1("tb1_入力フラグ03") = 0, _commonHelper.Round(H_KINGAKU_BEFORE5 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + H0911, reader1("tb1_H0058"))
 
                     H_GOUKEI_BEFORE1 = H_KINGAKU_BEFORE + H1801 + H_KINGAKU_BEFORE2 + H0808 + H_KINGAKU_BEFORE5
                     H_GOUKEI_BEFORE2 = H_ZEI_BEFORE + H1802 + H_ZEI_BEFORE2 + H0809 + H_ZEI_BEFORE5
@@ -395,7 +395,7 @@ Partial Public Class ClsKousinH
                     ' The two parts are rounded separately and then added. Example: amount 1,001
                     ' at rate 0.1235 gives 801 + 124 = 925. Category 11 below rounds once and
                     ' would give 924 for the same inputs.
-                    H_ZEI_BEFORE9 = If(reader1("tb1_入力フラグ07") = 0, _commonHelper.Round(H_KINGAKU_BEFORE9 * 8 / 10, 0, MidpointRounding.AwayFromZero) + _commonHelper.Round(H_KINGAKU_BEFORE9 * RPT_RATE, 0, MidpointRounding.AwayFromZero), reader1("tb1_H0138"))
+                    H_ZEI_BEFORE9 = If(reader1("tb1_入力フラグ07") = 0, _commonHelper.Round(H_KINGAKU_BEFORE9 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(H_KINGAKU_BEFORE9 * RPT_RATE, 0, enmRoundType.ROUND_DOWN), reader1("tb1_H0138"))
                     H_KINGAKU_BEFORE10 = If(reader1("tb1_入力フラグ08") = 0, H1411 - H1417, reader1("tb1_H0147"))
                     H_ZEI_BEFORE10 = If(reader1("tb1_入力フラグ08") = 0, H1413 + H1419, reader1("tb1_H0148"))
 
@@ -406,7 +406,7 @@ Partial Public Class ClsKousinH
                     ' 0.8 is a Double literal, so 0.8 + RPT_RATE and the product are evaluated as
                     ' Double rather than Decimal before rounding. Example: 1,000 × (0.8 + 0.1235)
                     ' = 923.5, which becomes 924.
-                    H_ZEI_BEFORE11 = If(reader1("tb1_入力フラグ09") = 0, _commonHelper.Round(H_KINGAKU_BEFORE11 * (0.8 + RPT_RATE), 0, MidpointRounding.AwayFromZero), reader1("tb1_H0168"))
+                    H_ZEI_BEFORE11 = If(reader1("tb1_入力フラグ09") = 0, _commonHelper.Round(H_KINGAKU_BEFORE11 * (0.8 + RPT_RATE), 0, enmRoundType.ROUND_DOWN), reader1("tb1_H0168"))
                     H_KINGAKU_BEFORE12 = If(reader1("tb1_入力フラグ10") = 0, H1701 - H1707, reader1("tb1_H0177"))
                     H_ZEI_BEFORE12 = If(reader1("tb1_入力フラグ10") = 0, H1703 + H1709, reader1("tb1_H0178"))
 
@@ -422,7 +422,7 @@ Partial Public Class ClsKousinH
                     sql = "UPDATE HENY0914" & " SET "
 
                     ' RPT_RATE already has 4 places, so this rounding leaves the value unchanged.
-                    sql += " H0001 =  " & _commonHelper.Round(RPT_RATE, 4, MidpointRounding.ToEven)
+                    sql += " H0001 =  " & _commonHelper.Round(RPT_RATE, 4, enmRoundType.ROUND_OFF)
                     ' Each group's balance is its first column minus its second, fourth and fifth
                     ' columns. Example: H0011 1,000, H0012 200, H0014 50 and H0015 30 give H0013
                     ' 720. The same pattern repeats for H0033, H0053, H0073 and onward.
@@ -513,7 +513,7 @@ Partial Public Class ClsKousinH
                     ' The rounding applies to the written value only. When flag 09 is non-zero, a
                     ' stored H0168 with a fraction is saved as a whole number, while
                     ' H_GOUKEI_BEFORE8 and H_GOUKEI_BEFORE10 were summed from the unrounded value.
-                    sql += ",H0168 =  " & _commonHelper.Round(H_ZEI_BEFORE11, 0, MidpointRounding.AwayFromZero)
+                    sql += ",H0168 =  " & _commonHelper.Round(H_ZEI_BEFORE11, 0, enmRoundType.ROUND_DOWN)
 
                     sql += ",H0173 =  " & (H1701 - H1703 - H1707 - H1708)
                     sql += ",H0177 =  " & H_KINGAKU_BEFORE12
@@ -527,7 +527,7 @@ Partial Public Class ClsKousinH
                     ' 0, which avoids division by zero. It is rounded to 4 places half away from
                     ' zero. Example: 123,457 / 1,000,000 = 0.123457, which becomes 0.1235.
                     sql += ",H0193 =  " & _commonHelper.Round(If(H_GOUKEI_BEFORE9 <> 0,
-                                        H_GOUKEI_BEFORE10 / H_GOUKEI_BEFORE9, 0D), 4, MidpointRounding.AwayFromZero)
+                                        H_GOUKEI_BEFORE10 / H_GOUKEI_BEFORE9, 0D), 4, enmRoundType.ROUND_DOWN)
 
                     ' PKSEQ from the selected row identifies the record. The read values are
                     ' concatenated into the SQL text, not passed as parameters.

@@ -240,7 +240,7 @@ Partial Public Class ClsKousinH
                     Dim d9_H0175 As Decimal = dr.Item("tb1_H0175") '基本健診(10割額）
                     Dim d9_H0176 As Decimal = dr.Item("tb1_H0176") '歯科健診(10割額）
                     '計算過程の数値を再計算する
-                    Dim 率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = " & "05", ""), 4, MidpointRounding.ToEven)
+                    Dim 率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = " & "05", ""), 4, enmRoundType.ROUND_OFF)
                     ' Each 入力フラグ guards one pair of values. 0 means recompute from the source
                     ' columns, and any other value keeps what is stored in the row. Flag 01 covers
                     ' H0017/H0018, and flags 02 to 10 cover the later pairs in order.
@@ -251,9 +251,9 @@ Partial Public Class ClsKousinH
                     ' whole number before H0039 is taken off and H0036 added. Example: H0037 =
                     ' 1005, H0039 = 100 and H0036 = 50 give 704 − 100 + 50 = 654, because 703.5
                     ' rounds up. H0058 follows the same rule.
-                    Dim d2_H0038 As Decimal = If(dr.Item("tb1_入力フラグ02") = 0, _commonHelper.Round(d2_H0037 * 7 / 10, 0, MidpointRounding.AwayFromZero) - d2_H0039 + d2_H0036, dr.Item("tb1_H0038")) '歯科健診（４割額）
+                    Dim d2_H0038 As Decimal = If(dr.Item("tb1_入力フラグ02") = 0, _commonHelper.Round(d2_H0037 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - d2_H0039 + d2_H0036, dr.Item("tb1_H0038")) '歯科健診（４割額）
                     Dim d3_H0057 As Decimal = If(dr.Item("tb1_入力フラグ03") = 0, d3_H0051 - d3_H0054, dr.Item("tb1_H0057")) '基本健診（４割額）
-                    Dim d3_H0058 As Decimal = If(dr.Item("tb1_入力フラグ03") = 0, _commonHelper.Round(d3_H0057 * 7 / 10, 0, MidpointRounding.AwayFromZero) - d3_H0059 + d3_H0056, dr.Item("tb1_H0058")) '歯科健診（４割額）
+                    Dim d3_H0058 As Decimal = If(dr.Item("tb1_入力フラグ03") = 0, _commonHelper.Round(d3_H0057 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - d3_H0059 + d3_H0056, dr.Item("tb1_H0058")) '歯科健診（４割額）
                     ' s1 and s2 add groups 1 to 3 plus their Refer2 values. Example: 100 + 10 +
                     ' 200 + 20 + 300 = 630.
                     Dim s1_高額合算1 As Decimal = d1_H0017 + d1_H1148 + d2_H0037 + d2_H2148 + d3_H0057 '高額合算1（５月診療）
@@ -272,7 +272,7 @@ Partial Public Class ClsKousinH
                     ' The two parts are rounded separately, each to a whole number with halves
                     ' away from zero. Example: H0137 = 1000, H0139 = 100 and 率 = 0.0525 give 700 −
                     ' 100 + 53 = 653, because 52.5 rounds up to 53.
-                    Dim d6_H0138 As Decimal = If(dr.Item("tb1_入力フラグ07") = 0, _commonHelper.Round(d6_H0137 * 7 / 10, 0, MidpointRounding.AwayFromZero) - d6_H0139 + _commonHelper.Round(d6_H0137 * 率, 0, MidpointRounding.AwayFromZero), dr.Item("tb1_H0138")) '歯科健診（４割額）
+                    Dim d6_H0138 As Decimal = If(dr.Item("tb1_入力フラグ07") = 0, _commonHelper.Round(d6_H0137 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - d6_H0139 + _commonHelper.Round(d6_H0137 * 率, 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_H0138")) '歯科健診（４割額）
                     Dim d7_H0147 As Decimal = If(dr.Item("tb1_入力フラグ08") = 0, d7_H0141 - d7_H0144, dr.Item("tb1_H0147")) '基本健診（４割額）
                     ' This follows the same form as H0018, H0142 + H0146. H0178 uses the same
                     ' rule.
@@ -283,7 +283,7 @@ Partial Public Class ClsKousinH
                     ' 0.7 is a Double literal, so 0.7 + 率 and the product are worked in Double
                     ' before being rounded to a whole number. Example: H0167 = 2000 and 率 = 0.05
                     ' give 2000 × 0.75 = 1500.
-                    Dim d8_H0168 As Decimal = If(dr.Item("tb1_入力フラグ09") = 0, _commonHelper.Round(d8_H0167 * (0.7 + 率), 0, MidpointRounding.AwayFromZero), dr.Item("tb1_H0168")) '歯科健診（４割額）
+                    Dim d8_H0168 As Decimal = If(dr.Item("tb1_入力フラグ09") = 0, _commonHelper.Round(d8_H0167 * (0.7 + 率), 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_H0168")) '歯科健診（４割額）
                     Dim d9_H0177 As Decimal = If(dr.Item("tb1_入力フラグ10") = 0, d9_H0171 - d9_H0174, dr.Item("tb1_H0177")) '基本健診（４割額）
                     Dim d9_H0178 As Decimal = If(dr.Item("tb1_入力フラグ10") = 0, d9_H0172 + d9_H0176, dr.Item("tb1_H0178")) '歯科健診（４割額）
                     Dim s7_高額加算3 As Decimal = d8_H0167 + d9_H0177 '高額加算3（12月診療）
@@ -296,7 +296,7 @@ Partial Public Class ClsKousinH
                     sql = "UPDATE HENY1011 SET "
 
                     '' <!--１－１（１）新規加入-->
-                    sql = sql & " H0001 =  " & _commonHelper.Round(率, 4, MidpointRounding.ToEven).ToString() '医療費適正化取り組み係数
+                    sql = sql & " H0001 =  " & _commonHelper.Round(率, 4, enmRoundType.ROUND_OFF).ToString() '医療費適正化取り組み係数
                     ' Values go into the SQL text through ToString(), which follows the current
                     ' culture. The statement only parses where the decimal separator is a period.
                     ' This column is H0011 − H0012 − H0014 − H0015, for example 10000 − 3000 − 500
@@ -376,7 +376,7 @@ Partial Public Class ClsKousinH
                     ' When 入力フラグ09 is 0, d8_H0168 is already whole and this rounding changes
                     ' nothing. Otherwise it rounds the stored H0168 to a whole number before
                     ' writing it back.
-                    sql = sql & ",H0168 =  " & _commonHelper.Round(d8_H0168, 0, MidpointRounding.AwayFromZero).ToString() 'H0167 * (0.7 + H0001)
+                    sql = sql & ",H0168 =  " & _commonHelper.Round(d8_H0168, 0, enmRoundType.ROUND_DOWN).ToString() 'H0167 * (0.7 + H0001)
                     sql = sql & ",H0173 =  " & (d9_H0171 - d9_H0172 - d9_H0174 - d9_H0175).ToString()
                     sql = sql & ",H0177 =  " & d9_H0177.ToString()
                     sql = sql & ",H0178 =  " & d9_H0178.ToString()
@@ -386,7 +386,7 @@ Partial Public Class ClsKousinH
                     sql = sql & ",H0192 =  " & 四割額A.ToString() '四割額計
                     ' Decimal division by zero throws, so a zero 五割額A yields 0 instead. Example:
                     ' 四割額A = 1000 and 五割額A = 3000 give 0.3333 after rounding to 4 places.
-                    sql = sql & ",H0193 =  " & _commonHelper.Round(If(五割額A <> 0, 四割額A / 五割額A, 0D), 4, MidpointRounding.AwayFromZero).ToString() '加入率
+                    sql = sql & ",H0193 =  " & _commonHelper.Round(If(五割額A <> 0, 四割額A / 五割額A, 0D), 4, enmRoundType.ROUND_DOWN).ToString() '加入率
 
                     ' The UPDATE is keyed on the PKSEQ of the row just read. The reader on
                     ' HENY1011 is still open while this statement runs.

@@ -226,7 +226,7 @@ Partial Public Class ClsKousinH
 
                     ' 率 depends only on FiscalYear, so every row gets the same value. It is stored
                     ' with 4 places using banker's rounding, e.g. 0.12345 becomes 0.1234.
-                    Dim 率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, MidpointRounding.ToEven)
+                    Dim 率 As Decimal = _commonHelper.Round(Refer2("基礎率", "率", "年度 = '" & FiscalYear & "' And 区分コード = 05", ""), 4, enmRoundType.ROUND_OFF)
 
                     ' Each 入力フラグ governs one column pair. At 0 the pair is computed from the prior
                     ' counts. Any other value keeps the figures already stored in the row.
@@ -236,9 +236,9 @@ Partial Public Class ClsKousinH
                     ' 0.8 of the balance is rounded to a whole number before H0036 is added, e.g.
                     ' 123 * 8 / 10 = 98.4 rounds to 98. 8x/10 never ends in .5, so the midpoint
                     ' rule never applies.
-                    Dim H0038_0 As Decimal = CDec(If(odr("tb1_入力フラグ02") = 0, _commonHelper.Round(H0037_0 * 8 / 10, 0, MidpointRounding.AwayFromZero) + H0036, odr("tb1_H0038")))
+                    Dim H0038_0 As Decimal = CDec(If(odr("tb1_入力フラグ02") = 0, _commonHelper.Round(H0037_0 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + H0036, odr("tb1_H0038")))
                     Dim H0057_0 As Decimal = CDec(If(odr("tb1_入力フラグ03") = 0, H0051 - H0054, odr("tb1_H0057")))
-                    Dim H0058_0 As Decimal = CDec(If(odr("tb1_入力フラグ03") = 0, _commonHelper.Round(H0057_0 * 8 / 10, 0, MidpointRounding.AwayFromZero) + H0056, odr("tb1_H0058")))
+                    Dim H0058_0 As Decimal = CDec(If(odr("tb1_入力フラグ03") = 0, _commonHelper.Round(H0057_0 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + H0056, odr("tb1_H0058")))
                     ' Group total of categories 1 to 5. The parts may come from computed, kept or
                     ' HENY101F42 values, so a kept pair still feeds the total.
                     Dim H0061_0 As Decimal = H0017_0 + H0027_0 + H0037_0 + H0047_0 + H0057_0
@@ -258,7 +258,7 @@ Partial Public Class ClsKousinH
                     Dim H0137_0 As Decimal = CDec(If(odr("tb1_入力フラグ07") = 0, H0131 - H0134, odr("tb1_H0137")))
                     ' Both parts are rounded separately and then added. With H0137_0 = 3 and 率 =
                     ' 0.25, this gives 2 + 1 = 3 (2.4 rounds to 2, 0.75 rounds to 1).
-                    Dim H0138_0 As Decimal = CDec(If(odr("tb1_入力フラグ07") = 0, _commonHelper.Round(H0137_0 * 8 / 10, 0, MidpointRounding.AwayFromZero) + _commonHelper.Round(H0137_0 * 率, 0, MidpointRounding.AwayFromZero), odr("tb1_H0138")))
+                    Dim H0138_0 As Decimal = CDec(If(odr("tb1_入力フラグ07") = 0, _commonHelper.Round(H0137_0 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(H0137_0 * 率, 0, enmRoundType.ROUND_DOWN), odr("tb1_H0138")))
                     Dim H0147_0 As Decimal = CDec(If(odr("tb1_入力フラグ08") = 0, H0141 - H0144, odr("tb1_H0147")))
                     Dim H0148_0 As Decimal = CDec(If(odr("tb1_入力フラグ08") = 0, H0142 + H0146, odr("tb1_H0148")))
                     Dim H0151_0 As Decimal = H0137_0 + H0147_0
@@ -268,7 +268,7 @@ Partial Public Class ClsKousinH
                     ' literal, so the product is computed as Double before CDec. With 3 and 0.25,
                     ' 3 * 1.05 = 3.15 gives 3, so the two formulas can differ by 1 for some
                     ' inputs.
-                    Dim H0168_0 As Decimal = CDec(If(odr("tb1_入力フラグ09") = 0, _commonHelper.Round(CDec(H0167_0 * (0.8 + 率)), 0, MidpointRounding.AwayFromZero), odr("tb1_H0168")))
+                    Dim H0168_0 As Decimal = CDec(If(odr("tb1_入力フラグ09") = 0, _commonHelper.Round(CDec(H0167_0 * (0.8 + 率)), 0, enmRoundType.ROUND_DOWN), odr("tb1_H0168")))
                     Dim H0177_0 As Decimal = CDec(If(odr("tb1_入力フラグ10") = 0, H0171 - H0174, odr("tb1_H0177")))
                     Dim H0178_0 As Decimal = CDec(If(odr("tb1_入力フラグ10") = 0, H0172 + H0176, odr("tb1_H0178")))
                     Dim H0181_0 As Decimal = H0167_0 + H0177_0
@@ -281,7 +281,7 @@ Partial Public Class ClsKousinH
                     'それぞれの固有キー(PKSEQ)を挿入してUPDATE
                     Dim strUpdSQL As String = "UPDATE HENY10114 SET "
                     ' 率 already carries 4 places, so this rounding leaves it unchanged.
-                    strUpdSQL += " H0001 =  " & _commonHelper.Round(率, 4, MidpointRounding.ToEven)
+                    strUpdSQL += " H0001 =  " & _commonHelper.Round(率, 4, enmRoundType.ROUND_OFF)
                     ' Written on every row regardless of the input flags, e.g. 1000 - 200 - 30 -
                     ' 10 = 760. The other H00x3 columns follow the same subtraction.
                     strUpdSQL += ",H0013 =  " & (H0011 - H0012 - H0014 - H0015)
@@ -353,7 +353,7 @@ Partial Public Class ClsKousinH
                     strUpdSQL += ",H0167 =  " & H0167_0
                     ' When 入力フラグ09 is nonzero, a kept H0168 with decimals is rounded to a whole
                     ' number here. A computed value is already whole.
-                    strUpdSQL += ",H0168 =  " & _commonHelper.Round(H0168_0, 0, MidpointRounding.AwayFromZero)
+                    strUpdSQL += ",H0168 =  " & _commonHelper.Round(H0168_0, 0, enmRoundType.ROUND_DOWN)
                     strUpdSQL += ",H0173 =  " & (H0171 - H0172 - H0174 - H0175)
                     strUpdSQL += ",H0177 =  " & H0177_0
                     strUpdSQL += ",H0178 =  " & H0178_0
@@ -364,7 +364,7 @@ Partial Public Class ClsKousinH
                     ' Ratio of grand dependents to grand insured, rounded to 4 places away from
                     ' zero, e.g. 1234 / 5000 = 0.2468. It is 0 when H0191_0 is 0, so an empty row
                     ' never divides by zero.
-                    strUpdSQL += ",H0193 =  " & _commonHelper.Round(If(H0191_0 <> 0, H0192_0 / H0191_0, 0D), 4, MidpointRounding.AwayFromZero)
+                    strUpdSQL += ",H0193 =  " & _commonHelper.Round(If(H0191_0 <> 0, H0192_0 / H0191_0, 0D), 4, enmRoundType.ROUND_DOWN)
                     ' Each row is updated by its own PKSEQ, one statement per row, while the
                     ' reader is still open.
                     strUpdSQL += " where PKSEQ = " & odr("tb1_PKSEQ") & ";"
