@@ -148,16 +148,16 @@ Partial Public Class ClsKousinH
     '''-----------------------------------------------------------------------------'''
     Public Function Refer(pTable As String, pItem As String, Optional pCond As String = "", Optional pDsn As String = "") As String
         Dim res As String = ""
-        Dim sres As Boolean = False
+        Dim isExpression As Boolean = False
         Dim myReader As OdbcDataReader = Nothing
         Dim cmdSelect As String = ""
         Dim tbl As New DataTable
         Dim wColType As String
-        Dim fg As Boolean = False
+        Dim isNumber As Boolean = False
         ''**ADD  2011.10.15   型と項目数制御を追加
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 Or pItem.IndexOf("*") >= 0 Or pItem.IndexOf("/") >= 0 Then
-            sres = True
-            fg = True
+            isExpression = True
+            isNumber = True
             pItem += " as item"    ''項目が引き算の時にNULLで返るのを避ける
         End If
         cmdSelect = "SELECT " & pItem & " FROM " & pTable
@@ -167,7 +167,7 @@ Partial Public Class ClsKousinH
         cmdSelect = cmdSelect & ";"
 
         Try
-            If sres = False Then
+            If isExpression = False Then
                 ''スキーマ情報の取得
                 tbl = _database.GetSchema(pTable.ToLower)
 
@@ -177,16 +177,16 @@ Partial Public Class ClsKousinH
                         wColType = tbl.Rows(i)("TYPE_NAME")
 
                         ' Text, date and time columns return "" when NULL or missing. All other
-                        ' types return "0". If no schema row matches, fg stays False and "" is
+                        ' types return "0". If no schema row matches, isNumber stays False and "" is
                         ' returned.
                         If wColType.IndexOf("varchar", StringComparison.OrdinalIgnoreCase) >= 0 Or
                            wColType.IndexOf("char", StringComparison.OrdinalIgnoreCase) >= 0 Or
                            wColType.IndexOf("date", StringComparison.OrdinalIgnoreCase) >= 0 Or
                            wColType.IndexOf("time", StringComparison.OrdinalIgnoreCase) >= 0 Or
                            wColType.IndexOf("timestamp", StringComparison.OrdinalIgnoreCase) >= 0 Then
-                            fg = False
+                            isNumber = False
                         Else
-                            fg = True
+                            isNumber = True
                         End If
                         Exit For
                     End If
@@ -197,13 +197,13 @@ Partial Public Class ClsKousinH
                 ' Only the first row is read. Any further matching rows are ignored.
                 myReader.Read()
                 ''**MOD  2011.10.15   ユーザーパラメータを変更
-                If sres = True Then
-                    res = GetValue(myReader, "item", fg)
+                If isExpression = True Then
+                    res = GetValue(myReader, "item", isNumber)
                 Else
-                    res = GetValue(myReader, pItem, fg)
+                    res = GetValue(myReader, pItem, isNumber)
                 End If
             Else
-                If fg = True Then
+                If isNumber = True Then
                     res = "0"
                 Else
                     res = ""
