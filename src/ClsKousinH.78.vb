@@ -233,7 +233,7 @@ Partial Public Class ClsKousinH
             ' The reader stays open while the per-row updates are run through
             ' _database.ExecuteSql.
             Rs = _database.ExecuteSql2(SQLstr)
-            Dim strun As String
+            Dim strUpd As String
             ' When no row matches, the loop is skipped and the method still reports success.
             If Rs.HasRows = True Then
                 ' This loops while Read returns True, so each selected row is handled exactly
@@ -241,227 +241,227 @@ Partial Public Class ClsKousinH
                 Do Until Rs.Read <> True
                     ' The statement is rebuilt from scratch for every row, so no values carry over
                     ' from the previous row.
-                    strun = "UPDATE HENY08003 SET "
+                    strUpd = "UPDATE HENY08003 SET "
                     ' NENDO, TCD, HCD and DIV are written back with their own values, so the row
                     ' keeps its fiscal year, prefecture, insurer and division. NENDO is quoted
                     ' with its quotes doubled. TCD, HCD and DIV go in unquoted and must be numeric
                     ' and non-NULL.
-                    strun = strun & " NENDO =  '" & Replace(Rs.Item("tb1_NENDO").ToString, "'", "''") & "'"
-                    strun = strun & ",TCD =  " & Rs.Item("tb1_TCD")
-                    strun = strun & ",HCD =  " & Rs.Item("tb1_HCD")
-                    strun = strun & ",DIV =  " & Rs.Item("tb1_DIV")
+                    strUpd = strUpd & " NENDO =  '" & Replace(Rs.Item("tb1_NENDO").ToString, "'", "''") & "'"
+                    strUpd = strUpd & ",TCD =  " & Rs.Item("tb1_TCD")
+                    strUpd = strUpd & ",HCD =  " & Rs.Item("tb1_HCD")
+                    strUpd = strUpd & ",DIV =  " & Rs.Item("tb1_DIV")
                     ' The H2001 to H2004 and H2040 columns are text code fields, and every one
                     ' becomes an empty string. That is 5 groups of 15 suffixes, 01 to 15, so 75
                     ' columns.
-                    strun = strun & ",H200101 =  ''"
-                    strun = strun & ",H200102 =  ''"
-                    strun = strun & ",H200103 =  ''"
-                    strun = strun & ",H200104 =  ''"
-                    strun = strun & ",H200105 =  ''"
-                    strun = strun & ",H200106 =  ''"
-                    strun = strun & ",H200107 =  ''"
-                    strun = strun & ",H200108 =  ''"
-                    strun = strun & ",H200109 =  ''"
-                    strun = strun & ",H200110 =  ''"
-                    strun = strun & ",H200111 =  ''"
-                    strun = strun & ",H200112 =  ''"
-                    strun = strun & ",H200113 =  ''"
-                    strun = strun & ",H200114 =  ''"
-                    strun = strun & ",H200115 =  ''"
-                    strun = strun & ",H200201 =  ''"
-                    strun = strun & ",H200202 =  ''"
-                    strun = strun & ",H200203 =  ''"
-                    strun = strun & ",H200204 =  ''"
-                    strun = strun & ",H200205 =  ''"
-                    strun = strun & ",H200206 =  ''"
-                    strun = strun & ",H200207 =  ''"
-                    strun = strun & ",H200208 =  ''"
-                    strun = strun & ",H200209 =  ''"
-                    strun = strun & ",H200210 =  ''"
-                    strun = strun & ",H200211 =  ''"
-                    strun = strun & ",H200212 =  ''"
-                    strun = strun & ",H200213 =  ''"
-                    strun = strun & ",H200214 =  ''"
-                    strun = strun & ",H200215 =  ''"
-                    strun = strun & ",H200301 =  ''"
-                    strun = strun & ",H200302 =  ''"
-                    strun = strun & ",H200303 =  ''"
-                    strun = strun & ",H200304 =  ''"
-                    strun = strun & ",H200305 =  ''"
-                    strun = strun & ",H200306 =  ''"
-                    strun = strun & ",H200307 =  ''"
-                    strun = strun & ",H200308 =  ''"
-                    strun = strun & ",H200309 =  ''"
-                    strun = strun & ",H200310 =  ''"
-                    strun = strun & ",H200311 =  ''"
-                    strun = strun & ",H200312 =  ''"
-                    strun = strun & ",H200313 =  ''"
-                    strun = strun & ",H200314 =  ''"
-                    strun = strun & ",H200315 =  ''"
-                    strun = strun & ",H200401 =  ''"
-                    strun = strun & ",H200402 =  ''"
-                    strun = strun & ",H200403 =  ''"
-                    strun = strun & ",H200404 =  ''"
-                    strun = strun & ",H200405 =  ''"
-                    strun = strun & ",H200406 =  ''"
-                    strun = strun & ",H200407 =  ''"
-                    strun = strun & ",H200408 =  ''"
-                    strun = strun & ",H200409 =  ''"
-                    strun = strun & ",H200410 =  ''"
-                    strun = strun & ",H200411 =  ''"
-                    strun = strun & ",H200412 =  ''"
-                    strun = strun & ",H200413 =  ''"
-                    strun = strun & ",H200414 =  ''"
-                    strun = strun & ",H200415 =  ''"
-                    strun = strun & ",H204001 =  ''"
-                    strun = strun & ",H204002 =  ''"
-                    strun = strun & ",H204003 =  ''"
-                    strun = strun & ",H204004 =  ''"
-                    strun = strun & ",H204005 =  ''"
-                    strun = strun & ",H204006 =  ''"
-                    strun = strun & ",H204007 =  ''"
-                    strun = strun & ",H204008 =  ''"
-                    strun = strun & ",H204009 =  ''"
-                    strun = strun & ",H204010 =  ''"
-                    strun = strun & ",H204011 =  ''"
-                    strun = strun & ",H204012 =  ''"
-                    strun = strun & ",H204013 =  ''"
-                    strun = strun & ",H204014 =  ''"
-                    strun = strun & ",H204015 =  ''"
+                    strUpd = strUpd & ",H200101 =  ''"
+                    strUpd = strUpd & ",H200102 =  ''"
+                    strUpd = strUpd & ",H200103 =  ''"
+                    strUpd = strUpd & ",H200104 =  ''"
+                    strUpd = strUpd & ",H200105 =  ''"
+                    strUpd = strUpd & ",H200106 =  ''"
+                    strUpd = strUpd & ",H200107 =  ''"
+                    strUpd = strUpd & ",H200108 =  ''"
+                    strUpd = strUpd & ",H200109 =  ''"
+                    strUpd = strUpd & ",H200110 =  ''"
+                    strUpd = strUpd & ",H200111 =  ''"
+                    strUpd = strUpd & ",H200112 =  ''"
+                    strUpd = strUpd & ",H200113 =  ''"
+                    strUpd = strUpd & ",H200114 =  ''"
+                    strUpd = strUpd & ",H200115 =  ''"
+                    strUpd = strUpd & ",H200201 =  ''"
+                    strUpd = strUpd & ",H200202 =  ''"
+                    strUpd = strUpd & ",H200203 =  ''"
+                    strUpd = strUpd & ",H200204 =  ''"
+                    strUpd = strUpd & ",H200205 =  ''"
+                    strUpd = strUpd & ",H200206 =  ''"
+                    strUpd = strUpd & ",H200207 =  ''"
+                    strUpd = strUpd & ",H200208 =  ''"
+                    strUpd = strUpd & ",H200209 =  ''"
+                    strUpd = strUpd & ",H200210 =  ''"
+                    strUpd = strUpd & ",H200211 =  ''"
+                    strUpd = strUpd & ",H200212 =  ''"
+                    strUpd = strUpd & ",H200213 =  ''"
+                    strUpd = strUpd & ",H200214 =  ''"
+                    strUpd = strUpd & ",H200215 =  ''"
+                    strUpd = strUpd & ",H200301 =  ''"
+                    strUpd = strUpd & ",H200302 =  ''"
+                    strUpd = strUpd & ",H200303 =  ''"
+                    strUpd = strUpd & ",H200304 =  ''"
+                    strUpd = strUpd & ",H200305 =  ''"
+                    strUpd = strUpd & ",H200306 =  ''"
+                    strUpd = strUpd & ",H200307 =  ''"
+                    strUpd = strUpd & ",H200308 =  ''"
+                    strUpd = strUpd & ",H200309 =  ''"
+                    strUpd = strUpd & ",H200310 =  ''"
+                    strUpd = strUpd & ",H200311 =  ''"
+                    strUpd = strUpd & ",H200312 =  ''"
+                    strUpd = strUpd & ",H200313 =  ''"
+                    strUpd = strUpd & ",H200314 =  ''"
+                    strUpd = strUpd & ",H200315 =  ''"
+                    strUpd = strUpd & ",H200401 =  ''"
+                    strUpd = strUpd & ",H200402 =  ''"
+                    strUpd = strUpd & ",H200403 =  ''"
+                    strUpd = strUpd & ",H200404 =  ''"
+                    strUpd = strUpd & ",H200405 =  ''"
+                    strUpd = strUpd & ",H200406 =  ''"
+                    strUpd = strUpd & ",H200407 =  ''"
+                    strUpd = strUpd & ",H200408 =  ''"
+                    strUpd = strUpd & ",H200409 =  ''"
+                    strUpd = strUpd & ",H200410 =  ''"
+                    strUpd = strUpd & ",H200411 =  ''"
+                    strUpd = strUpd & ",H200412 =  ''"
+                    strUpd = strUpd & ",H200413 =  ''"
+                    strUpd = strUpd & ",H200414 =  ''"
+                    strUpd = strUpd & ",H200415 =  ''"
+                    strUpd = strUpd & ",H204001 =  ''"
+                    strUpd = strUpd & ",H204002 =  ''"
+                    strUpd = strUpd & ",H204003 =  ''"
+                    strUpd = strUpd & ",H204004 =  ''"
+                    strUpd = strUpd & ",H204005 =  ''"
+                    strUpd = strUpd & ",H204006 =  ''"
+                    strUpd = strUpd & ",H204007 =  ''"
+                    strUpd = strUpd & ",H204008 =  ''"
+                    strUpd = strUpd & ",H204009 =  ''"
+                    strUpd = strUpd & ",H204010 =  ''"
+                    strUpd = strUpd & ",H204011 =  ''"
+                    strUpd = strUpd & ",H204012 =  ''"
+                    strUpd = strUpd & ",H204013 =  ''"
+                    strUpd = strUpd & ",H204014 =  ''"
+                    strUpd = strUpd & ",H204015 =  ''"
                     ' The H2041 to H2043 groups are numeric and are set to 0, not to an empty
                     ' string. That is 45 columns, 15 per group.
-                    strun = strun & ",H204101 =  " & 0
-                    strun = strun & ",H204102 =  " & 0
-                    strun = strun & ",H204103 =  " & 0
-                    strun = strun & ",H204104 =  " & 0
-                    strun = strun & ",H204105 =  " & 0
-                    strun = strun & ",H204106 =  " & 0
-                    strun = strun & ",H204107 =  " & 0
-                    strun = strun & ",H204108 =  " & 0
-                    strun = strun & ",H204109 =  " & 0
-                    strun = strun & ",H204110 =  " & 0
-                    strun = strun & ",H204111 =  " & 0
-                    strun = strun & ",H204112 =  " & 0
-                    strun = strun & ",H204113 =  " & 0
-                    strun = strun & ",H204114 =  " & 0
-                    strun = strun & ",H204115 =  " & 0
-                    strun = strun & ",H204201 =  " & 0
-                    strun = strun & ",H204202 =  " & 0
-                    strun = strun & ",H204203 =  " & 0
-                    strun = strun & ",H204204 =  " & 0
-                    strun = strun & ",H204205 =  " & 0
-                    strun = strun & ",H204206 =  " & 0
-                    strun = strun & ",H204207 =  " & 0
-                    strun = strun & ",H204208 =  " & 0
-                    strun = strun & ",H204209 =  " & 0
-                    strun = strun & ",H204210 =  " & 0
-                    strun = strun & ",H204211 =  " & 0
-                    strun = strun & ",H204212 =  " & 0
-                    strun = strun & ",H204213 =  " & 0
-                    strun = strun & ",H204214 =  " & 0
-                    strun = strun & ",H204215 =  " & 0
-                    strun = strun & ",H204301 =  " & 0
-                    strun = strun & ",H204302 =  " & 0
-                    strun = strun & ",H204303 =  " & 0
-                    strun = strun & ",H204304 =  " & 0
-                    strun = strun & ",H204305 =  " & 0
-                    strun = strun & ",H204306 =  " & 0
-                    strun = strun & ",H204307 =  " & 0
-                    strun = strun & ",H204308 =  " & 0
-                    strun = strun & ",H204309 =  " & 0
-                    strun = strun & ",H204310 =  " & 0
-                    strun = strun & ",H204311 =  " & 0
-                    strun = strun & ",H204312 =  " & 0
-                    strun = strun & ",H204313 =  " & 0
-                    strun = strun & ",H204314 =  " & 0
-                    strun = strun & ",H204315 =  " & 0
+                    strUpd = strUpd & ",H204101 =  " & 0
+                    strUpd = strUpd & ",H204102 =  " & 0
+                    strUpd = strUpd & ",H204103 =  " & 0
+                    strUpd = strUpd & ",H204104 =  " & 0
+                    strUpd = strUpd & ",H204105 =  " & 0
+                    strUpd = strUpd & ",H204106 =  " & 0
+                    strUpd = strUpd & ",H204107 =  " & 0
+                    strUpd = strUpd & ",H204108 =  " & 0
+                    strUpd = strUpd & ",H204109 =  " & 0
+                    strUpd = strUpd & ",H204110 =  " & 0
+                    strUpd = strUpd & ",H204111 =  " & 0
+                    strUpd = strUpd & ",H204112 =  " & 0
+                    strUpd = strUpd & ",H204113 =  " & 0
+                    strUpd = strUpd & ",H204114 =  " & 0
+                    strUpd = strUpd & ",H204115 =  " & 0
+                    strUpd = strUpd & ",H204201 =  " & 0
+                    strUpd = strUpd & ",H204202 =  " & 0
+                    strUpd = strUpd & ",H204203 =  " & 0
+                    strUpd = strUpd & ",H204204 =  " & 0
+                    strUpd = strUpd & ",H204205 =  " & 0
+                    strUpd = strUpd & ",H204206 =  " & 0
+                    strUpd = strUpd & ",H204207 =  " & 0
+                    strUpd = strUpd & ",H204208 =  " & 0
+                    strUpd = strUpd & ",H204209 =  " & 0
+                    strUpd = strUpd & ",H204210 =  " & 0
+                    strUpd = strUpd & ",H204211 =  " & 0
+                    strUpd = strUpd & ",H204212 =  " & 0
+                    strUpd = strUpd & ",H204213 =  " & 0
+                    strUpd = strUpd & ",H204214 =  " & 0
+                    strUpd = strUpd & ",H204215 =  " & 0
+                    strUpd = strUpd & ",H204301 =  " & 0
+                    strUpd = strUpd & ",H204302 =  " & 0
+                    strUpd = strUpd & ",H204303 =  " & 0
+                    strUpd = strUpd & ",H204304 =  " & 0
+                    strUpd = strUpd & ",H204305 =  " & 0
+                    strUpd = strUpd & ",H204306 =  " & 0
+                    strUpd = strUpd & ",H204307 =  " & 0
+                    strUpd = strUpd & ",H204308 =  " & 0
+                    strUpd = strUpd & ",H204309 =  " & 0
+                    strUpd = strUpd & ",H204310 =  " & 0
+                    strUpd = strUpd & ",H204311 =  " & 0
+                    strUpd = strUpd & ",H204312 =  " & 0
+                    strUpd = strUpd & ",H204313 =  " & 0
+                    strUpd = strUpd & ",H204314 =  " & 0
+                    strUpd = strUpd & ",H204315 =  " & 0
                     ' The H2044 group is written back with the value just read, so it keeps its
                     ' current amount. The value is placed unquoted, so the column must hold a
                     ' non-NULL number whose text form the database accepts as a numeric literal.
-                    strun = strun & ",H204401 =  " & Rs.Item("tb1_H204401")
-                    strun = strun & ",H204402 =  " & Rs.Item("tb1_H204402")
-                    strun = strun & ",H204403 =  " & Rs.Item("tb1_H204403")
-                    strun = strun & ",H204404 =  " & Rs.Item("tb1_H204404")
-                    strun = strun & ",H204405 =  " & Rs.Item("tb1_H204405")
-                    strun = strun & ",H204406 =  " & Rs.Item("tb1_H204406")
-                    strun = strun & ",H204407 =  " & Rs.Item("tb1_H204407")
-                    strun = strun & ",H204408 =  " & Rs.Item("tb1_H204408")
-                    strun = strun & ",H204409 =  " & Rs.Item("tb1_H204409")
-                    strun = strun & ",H204410 =  " & Rs.Item("tb1_H204410")
-                    strun = strun & ",H204411 =  " & Rs.Item("tb1_H204411")
-                    strun = strun & ",H204412 =  " & Rs.Item("tb1_H204412")
-                    strun = strun & ",H204413 =  " & Rs.Item("tb1_H204413")
-                    strun = strun & ",H204414 =  " & Rs.Item("tb1_H204414")
-                    strun = strun & ",H204415 =  " & Rs.Item("tb1_H204415")
+                    strUpd = strUpd & ",H204401 =  " & Rs.Item("tb1_H204401")
+                    strUpd = strUpd & ",H204402 =  " & Rs.Item("tb1_H204402")
+                    strUpd = strUpd & ",H204403 =  " & Rs.Item("tb1_H204403")
+                    strUpd = strUpd & ",H204404 =  " & Rs.Item("tb1_H204404")
+                    strUpd = strUpd & ",H204405 =  " & Rs.Item("tb1_H204405")
+                    strUpd = strUpd & ",H204406 =  " & Rs.Item("tb1_H204406")
+                    strUpd = strUpd & ",H204407 =  " & Rs.Item("tb1_H204407")
+                    strUpd = strUpd & ",H204408 =  " & Rs.Item("tb1_H204408")
+                    strUpd = strUpd & ",H204409 =  " & Rs.Item("tb1_H204409")
+                    strUpd = strUpd & ",H204410 =  " & Rs.Item("tb1_H204410")
+                    strUpd = strUpd & ",H204411 =  " & Rs.Item("tb1_H204411")
+                    strUpd = strUpd & ",H204412 =  " & Rs.Item("tb1_H204412")
+                    strUpd = strUpd & ",H204413 =  " & Rs.Item("tb1_H204413")
+                    strUpd = strUpd & ",H204414 =  " & Rs.Item("tb1_H204414")
+                    strUpd = strUpd & ",H204415 =  " & Rs.Item("tb1_H204415")
                     ' The H2046 and H2047 groups are zeroed as well. Together with H2041 to H2043,
                     ' five groups of 15 are cleared and three groups of 15 are kept.
-                    strun = strun & ",H204601 =  " & 0
-                    strun = strun & ",H204602 =  " & 0
-                    strun = strun & ",H204603 =  " & 0
-                    strun = strun & ",H204604 =  " & 0
-                    strun = strun & ",H204605 =  " & 0
-                    strun = strun & ",H204606 =  " & 0
-                    strun = strun & ",H204607 =  " & 0
-                    strun = strun & ",H204608 =  " & 0
-                    strun = strun & ",H204609 =  " & 0
-                    strun = strun & ",H204610 =  " & 0
-                    strun = strun & ",H204611 =  " & 0
-                    strun = strun & ",H204612 =  " & 0
-                    strun = strun & ",H204613 =  " & 0
-                    strun = strun & ",H204614 =  " & 0
-                    strun = strun & ",H204615 =  " & 0
-                    strun = strun & ",H204701 =  " & 0
-                    strun = strun & ",H204702 =  " & 0
-                    strun = strun & ",H204703 =  " & 0
-                    strun = strun & ",H204704 =  " & 0
-                    strun = strun & ",H204705 =  " & 0
-                    strun = strun & ",H204706 =  " & 0
-                    strun = strun & ",H204707 =  " & 0
-                    strun = strun & ",H204708 =  " & 0
-                    strun = strun & ",H204709 =  " & 0
-                    strun = strun & ",H204710 =  " & 0
-                    strun = strun & ",H204711 =  " & 0
-                    strun = strun & ",H204712 =  " & 0
-                    strun = strun & ",H204713 =  " & 0
-                    strun = strun & ",H204714 =  " & 0
-                    strun = strun & ",H204715 =  " & 0
+                    strUpd = strUpd & ",H204601 =  " & 0
+                    strUpd = strUpd & ",H204602 =  " & 0
+                    strUpd = strUpd & ",H204603 =  " & 0
+                    strUpd = strUpd & ",H204604 =  " & 0
+                    strUpd = strUpd & ",H204605 =  " & 0
+                    strUpd = strUpd & ",H204606 =  " & 0
+                    strUpd = strUpd & ",H204607 =  " & 0
+                    strUpd = strUpd & ",H204608 =  " & 0
+                    strUpd = strUpd & ",H204609 =  " & 0
+                    strUpd = strUpd & ",H204610 =  " & 0
+                    strUpd = strUpd & ",H204611 =  " & 0
+                    strUpd = strUpd & ",H204612 =  " & 0
+                    strUpd = strUpd & ",H204613 =  " & 0
+                    strUpd = strUpd & ",H204614 =  " & 0
+                    strUpd = strUpd & ",H204615 =  " & 0
+                    strUpd = strUpd & ",H204701 =  " & 0
+                    strUpd = strUpd & ",H204702 =  " & 0
+                    strUpd = strUpd & ",H204703 =  " & 0
+                    strUpd = strUpd & ",H204704 =  " & 0
+                    strUpd = strUpd & ",H204705 =  " & 0
+                    strUpd = strUpd & ",H204706 =  " & 0
+                    strUpd = strUpd & ",H204707 =  " & 0
+                    strUpd = strUpd & ",H204708 =  " & 0
+                    strUpd = strUpd & ",H204709 =  " & 0
+                    strUpd = strUpd & ",H204710 =  " & 0
+                    strUpd = strUpd & ",H204711 =  " & 0
+                    strUpd = strUpd & ",H204712 =  " & 0
+                    strUpd = strUpd & ",H204713 =  " & 0
+                    strUpd = strUpd & ",H204714 =  " & 0
+                    strUpd = strUpd & ",H204715 =  " & 0
                     ' The H2048 and H2049 groups are kept unchanged in the same way as H2044. The
                     ' same non-NULL numeric rule applies to all 30 columns.
-                    strun = strun & ",H204801 =  " & Rs.Item("tb1_H204801")
-                    strun = strun & ",H204802 =  " & Rs.Item("tb1_H204802")
-                    strun = strun & ",H204803 =  " & Rs.Item("tb1_H204803")
-                    strun = strun & ",H204804 =  " & Rs.Item("tb1_H204804")
-                    strun = strun & ",H204805 =  " & Rs.Item("tb1_H204805")
-                    strun = strun & ",H204806 =  " & Rs.Item("tb1_H204806")
-                    strun = strun & ",H204807 =  " & Rs.Item("tb1_H204807")
-                    strun = strun & ",H204808 =  " & Rs.Item("tb1_H204808")
-                    strun = strun & ",H204809 =  " & Rs.Item("tb1_H204809")
-                    strun = strun & ",H204810 =  " & Rs.Item("tb1_H204810")
-                    strun = strun & ",H204811 =  " & Rs.Item("tb1_H204811")
-                    strun = strun & ",H204812 =  " & Rs.Item("tb1_H204812")
-                    strun = strun & ",H204813 =  " & Rs.Item("tb1_H204813")
-                    strun = strun & ",H204814 =  " & Rs.Item("tb1_H204814")
-                    strun = strun & ",H204815 =  " & Rs.Item("tb1_H204815")
-                    strun = strun & ",H204901 =  " & Rs.Item("tb1_H204901")
-                    strun = strun & ",H204902 =  " & Rs.Item("tb1_H204902")
-                    strun = strun & ",H204903 =  " & Rs.Item("tb1_H204903")
-                    strun = strun & ",H204904 =  " & Rs.Item("tb1_H204904")
-                    strun = strun & ",H204905 =  " & Rs.Item("tb1_H204905")
-                    strun = strun & ",H204906 =  " & Rs.Item("tb1_H204906")
-                    strun = strun & ",H204907 =  " & Rs.Item("tb1_H204907")
-                    strun = strun & ",H204908 =  " & Rs.Item("tb1_H204908")
-                    strun = strun & ",H204909 =  " & Rs.Item("tb1_H204909")
-                    strun = strun & ",H204910 =  " & Rs.Item("tb1_H204910")
-                    strun = strun & ",H204911 =  " & Rs.Item("tb1_H204911")
-                    strun = strun & ",H204912 =  " & Rs.Item("tb1_H204912")
-                    strun = strun & ",H204913 =  " & Rs.Item("tb1_H204913")
-                    strun = strun & ",H204914 =  " & Rs.Item("tb1_H204914")
-                    strun = strun & ",H204915 =  " & Rs.Item("tb1_H204915")
+                    strUpd = strUpd & ",H204801 =  " & Rs.Item("tb1_H204801")
+                    strUpd = strUpd & ",H204802 =  " & Rs.Item("tb1_H204802")
+                    strUpd = strUpd & ",H204803 =  " & Rs.Item("tb1_H204803")
+                    strUpd = strUpd & ",H204804 =  " & Rs.Item("tb1_H204804")
+                    strUpd = strUpd & ",H204805 =  " & Rs.Item("tb1_H204805")
+                    strUpd = strUpd & ",H204806 =  " & Rs.Item("tb1_H204806")
+                    strUpd = strUpd & ",H204807 =  " & Rs.Item("tb1_H204807")
+                    strUpd = strUpd & ",H204808 =  " & Rs.Item("tb1_H204808")
+                    strUpd = strUpd & ",H204809 =  " & Rs.Item("tb1_H204809")
+                    strUpd = strUpd & ",H204810 =  " & Rs.Item("tb1_H204810")
+                    strUpd = strUpd & ",H204811 =  " & Rs.Item("tb1_H204811")
+                    strUpd = strUpd & ",H204812 =  " & Rs.Item("tb1_H204812")
+                    strUpd = strUpd & ",H204813 =  " & Rs.Item("tb1_H204813")
+                    strUpd = strUpd & ",H204814 =  " & Rs.Item("tb1_H204814")
+                    strUpd = strUpd & ",H204815 =  " & Rs.Item("tb1_H204815")
+                    strUpd = strUpd & ",H204901 =  " & Rs.Item("tb1_H204901")
+                    strUpd = strUpd & ",H204902 =  " & Rs.Item("tb1_H204902")
+                    strUpd = strUpd & ",H204903 =  " & Rs.Item("tb1_H204903")
+                    strUpd = strUpd & ",H204904 =  " & Rs.Item("tb1_H204904")
+                    strUpd = strUpd & ",H204905 =  " & Rs.Item("tb1_H204905")
+                    strUpd = strUpd & ",H204906 =  " & Rs.Item("tb1_H204906")
+                    strUpd = strUpd & ",H204907 =  " & Rs.Item("tb1_H204907")
+                    strUpd = strUpd & ",H204908 =  " & Rs.Item("tb1_H204908")
+                    strUpd = strUpd & ",H204909 =  " & Rs.Item("tb1_H204909")
+                    strUpd = strUpd & ",H204910 =  " & Rs.Item("tb1_H204910")
+                    strUpd = strUpd & ",H204911 =  " & Rs.Item("tb1_H204911")
+                    strUpd = strUpd & ",H204912 =  " & Rs.Item("tb1_H204912")
+                    strUpd = strUpd & ",H204913 =  " & Rs.Item("tb1_H204913")
+                    strUpd = strUpd & ",H204914 =  " & Rs.Item("tb1_H204914")
+                    strUpd = strUpd & ",H204915 =  " & Rs.Item("tb1_H204915")
                     ' Each statement touches only the row read, matched by its PKSEQ. One UPDATE
                     ' is sent per row, and this method does not undo rows already updated when a
                     ' later row fails.
-                    strun = strun & " where PKSEQ = " & Rs.Item("tb1_PKSEQ") & ";"
-                    _database.ExecuteSql(strun)
+                    strUpd = strUpd & " where PKSEQ = " & Rs.Item("tb1_PKSEQ") & ";"
+                    _database.ExecuteSql(strUpd)
                 Loop
             End If
             ' This is reached only after the last UPDATE has run without an exception.
