@@ -432,7 +432,7 @@ Partial Public Class ClsKousinC
                     If sy11y104_6 = 1 Or sy11y104_6 = 3 Then
                         ' This is the same arithmetic as rows 1 to 5, done in two statements: the
                         ' product first, then the rounding.
-                        sy11y805_6 = CDec((tb1_Y807_Y203 - tb1_Y810_Y110) * sy11y804_6)
+                        sy11y805_6 = (tb1_Y807_Y203 - tb1_Y810_Y110) * sy11y804_6
                         sy11y805_6 = _commonHelper.Round(sy11y805_6, 0, 1)
                     ElseIf sy11y104_6 = 2 Or sy11y104_6 = 4 Then
                         sy11y805_6 = tb1_Y807_Y203 - tb1_Y810_Y110
@@ -460,7 +460,7 @@ Partial Public Class ClsKousinC
                     If sy11y104_7 = 1 Or sy11y104_7 = 3 Then
                         ' This is the same arithmetic as rows 1 to 5, done in two statements: the
                         ' product first, then the rounding.
-                        sy11y905_7 = CDec((tb1_Y907_Y203 - tb1_Y910_Y110) * sy11y904_7)
+                        sy11y905_7 = (tb1_Y907_Y203 - tb1_Y910_Y110) * sy11y904_7
                         sy11y905_7 = _commonHelper.Round(sy11y905_7, 0, 1)
                     ElseIf sy11y104_7 = 2 Or sy11y104_7 = 4 Then
                         sy11y905_7 = tb1_Y907_Y203 - tb1_Y910_Y110

@@ -103,7 +103,7 @@ Partial Public Class ClsKousinC
                     ' minus half of X674 in thousands; the second is Y055. Example: Y056 1000,
                     ' D052B 200, X674 100000 gives (1000 + 200 - 50) * 0.41 = 471.5 before
                     ' rounding.
-                    Dim W_D053 As Decimal = _commonHelper.Round((W_Y056 + W_D052B - CDec(_commonHelper.Round(W_X674 / 1000, 0, 0) / 2)) * 0.41, 0, 0) + _commonHelper.Round(W_Y055 * 0.41, 0, 0)
+                    Dim W_D053 As Decimal = _commonHelper.Round((W_Y056 + W_D052B - _commonHelper.Round(W_X674 / 1000, 0, 0) / 2) * 0.41, 0, 0) + _commonHelper.Round(W_Y055 * 0.41, 0, 0)
                     ' D053 is floored at zero before D054 and D063 use it.
                     If W_D053 < 0 Then W_D053 = 0
                     ' D058 is the same rounded X674 thousands that D053 halves. D054 subtracts it
@@ -253,7 +253,7 @@ Partial Public Class ClsKousinC
                     Dim w_A085 As Decimal = w_A075 + w_A089
                     ' X674B is looked up again with the same criteria as w_X674B. Unlike D053,
                     ' A092 has no floor at zero.
-                    Dim w_A092 As Decimal = _commonHelper.Round((w_A085 - (CDec(_commonHelper.Round(Refer2("様式X3", "X674B", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, 0) / 2))) * 0.41, 0, 0)
+                    Dim w_A092 As Decimal = _commonHelper.Round((w_A085 - (_commonHelper.Round(Refer2("様式X3", "X674B", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, 0) / 2)) * 0.41, 0, 0)
                     Dim w_A093 As Decimal = _commonHelper.Round(w_X674B / 1000, 0, 0)
                     Dim w_A094 As Decimal = w_A085 - w_A092 - w_A093
                     Dim w_X283X As Decimal = Refer2("様式X1", "X283X", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")
@@ -261,7 +261,7 @@ Partial Public Class ClsKousinC
                     Dim w_X284X As Decimal = Refer2("様式X1", "X284X", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")
                     Dim w_A062 As Decimal = w_X283X + w_X284X
                     ' A063 mirrors A092, using X674A in place of X674B.
-                    Dim w_A063 As Decimal = _commonHelper.Round((w_A062 - (CDec(_commonHelper.Round(Refer2("様式X3", "X674A", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, 0) / 2))) * 0.41, 0, 0)
+                    Dim w_A063 As Decimal = _commonHelper.Round((w_A062 - (_commonHelper.Round(Refer2("様式X3", "X674A", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, 0) / 2)) * 0.41, 0, 0)
                     Dim w_A064 As Decimal = _commonHelper.Round(w_X674A / 1000, 0, 0)
                     ' A065 is the only stored value of this row that feeds the calculation, and it
                     ' is not recalculated here.

@@ -64,7 +64,7 @@ Partial Public Class ClsKousin更新
                     updSQL73旧 += ",J0003 =  '" & Replace(rs.Item("tb2_中CD").ToString(), "'", "''") & "'"
                     updSQL73旧 += ",J0004 =  '" & Replace(rs.Item("tb2_小CD").ToString(), "'", "''") & "'"
                     ' Single quotes in the name are doubled so the text stays one SQL literal.
-                    updSQL73旧 += ",J0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & CStr(sDay) & "' And 区分 = 2 And CD = '" & CStr(sCD) & "'", ""), "'", "''") & "'"
+                    updSQL73旧 += ",J0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & CStr(sDay) & "' And 区分 = 2 And CD = '" & sCD & "'", ""), "'", "''") & "'"
 
                     updSQL73旧 += ",J0011 =  " & rs.Item("tb2_F0001")
                     updSQL73旧 += ",J0012 =  " & rs.Item("tb2_F0002")
@@ -73,7 +73,7 @@ Partial Public Class ClsKousin更新
                     updSQL73旧 += ",J0014 =  " & 0
                     updSQL73旧 += ",J0015 =  " & rs.Item("tb2_F0005")
                     updSQL73旧 += ",J0016 =  " & rs.Item("tb2_F0006")
-                    updSQL73旧 += ",J0017 =  " & Refer2("附表事業名", "調整率", "NENDO = '" & CStr(sDay) & "' And 区分 = 2 And CD = '" & CStr(sCD) & "'", "")
+                    updSQL73旧 += ",J0017 =  " & Refer2("附表事業名", "調整率", "NENDO = '" & CStr(sDay) & "' And 区分 = 2 And CD = '" & sCD & "'", "")
                     updSQL73旧 += " where PKSEQ = " & rs.Item("tb1_PKSEQ") & ";"
 
                     ' Each row is updated on its own, so rows already updated stay changed if a
