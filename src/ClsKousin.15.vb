@@ -23,7 +23,7 @@ Partial Public Class ClsKousin算出
     ''' </summary>
     Public Function RebuildCheckTable() As Boolean
         Dim rd As OdbcDataReader = Nothing
-        Dim reｔｒｎ As Boolean = False
+        Dim ret As Boolean = False
         Dim sqlstr1 As String = "delete from ﾁｪｯｸ表A "
         ' FiscalYear is turned into text by string concatenation here and again in the insert
         ' values. Both must produce the same text, or this delete will miss rows written by
@@ -321,7 +321,7 @@ Partial Public Class ClsKousin算出
                 Loop
             End If
 
-            reｔｒｎ = True
+            ret = True
 
         Catch ex As Exception
             ' Prefixes the message so the failing step can be identified, and keeps the original
@@ -333,7 +333,7 @@ Partial Public Class ClsKousin算出
             If rd IsNot Nothing Then rd.Dispose()
         End Try
 
-        Return reｔｒｎ
+        Return ret
     End Function
 
 

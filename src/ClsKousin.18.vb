@@ -41,10 +41,10 @@ Partial Public Class ClsKousin集計
             If reader.HasRows Then
                 Do While reader.Read
                     Dim innersql As String
-                    ' kome is the NO key for the 地単事業設定 lookups below. The literal 8 written to
+                    ' wNo is the NO key for the 地単事業設定 lookups below. The literal 8 written to
                     ' 事業NO must stay equal to it, or the stored 事業NO will not match the row its
                     ' name and CD came from.
-                    Dim kome As Decimal = 8
+                    Dim wNo As Decimal = 8
                     innersql = "insert into 分解ファイル("
                     innersql = innersql & "  NENDO"
                     innersql = innersql & " ,TUKI"
@@ -83,11 +83,11 @@ Partial Public Class ClsKousin集計
                     ' because If() only evaluates the chosen branch. A Nothing g内訳NM equals "" in
                     ' VB, so it also falls through to the lookup.
                     innersql = innersql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"),
-                                            "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & kome & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")) & "'"
+                                            "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & wNo & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")) & "'"
                     innersql = innersql & "," & 8
                     ' Refer2 runs for every row, even when the caller supplied a label. Its result
                     ' goes in without quotes, so the database reads it as a number or expression.
-                    innersql = innersql & "," & Refer2("地単事業設定", "CD", "NO = " & kome & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")
+                    innersql = innersql & "," & Refer2("地単事業設定", "CD", "NO = " & wNo & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")
                     ' T231 to T236 must stay in this order, matching 件数, 日数, 費用額, 保険者負担, 一部負担 and
                     ' 他法負担 in the column list.
                     innersql = innersql & "," & reader.Item("tb1_T231")
@@ -142,9 +142,9 @@ Partial Public Class ClsKousin集計
             If reader.HasRows Then
                 Do While reader.Read
                     Dim innersql As String
-                    ' kome must stay equal to the 9 written to 事業NO below, since both identify the
+                    ' wNo must stay equal to the 9 written to 事業NO below, since both identify the
                     ' same 地単事業設定 row.
-                    Dim kome As Decimal = 9
+                    Dim wNo As Decimal = 9
                     innersql = "insert into 分解ファイル("
                     innersql = innersql & "  NENDO"
                     innersql = innersql & " ,TUKI"
@@ -176,9 +176,9 @@ Partial Public Class ClsKousin集計
                     ' A caller's label replaces the looked-up programme name, but 事業CD is still
                     ' looked up for the row.
                     innersql = innersql & ",'" & If(g内訳NM <> "", Replace(g内訳NM, "'", "''"),
-                                            "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & kome & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")) & "'"    '2018/11/06
+                                            "入院時食事療養費分　－　" & Refer("地単事業設定", "事業名", "NO = " & wNo & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")) & "'"    '2018/11/06
                     innersql = innersql & "," & 9
-                    innersql = innersql & "," & Refer2("地単事業設定", "CD", "NO = " & kome & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")
+                    innersql = innersql & "," & Refer2("地単事業設定", "CD", "NO = " & wNo & " And NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD"), "")
                     ' These six columns must keep the same order as the 件数 to 他法負担 column list.
                     innersql = innersql & "," & reader.Item("tb1_T241")
                     innersql = innersql & "," & reader.Item("tb1_T242")

@@ -10,7 +10,7 @@ Partial Public Class ClsKousinC
     ''' </summary>
     ''' <returns>boolean</returns>
     Public Function 変Y222更(ByVal gikbn1 As Integer) As Boolean
-        Dim dedit As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim myHantei As Boolean = False
         Dim sqlstr As String = "select "
         sqlstr += " tb1.PKSEQ as tb1_PKSEQ"
@@ -70,21 +70,21 @@ Partial Public Class ClsKousinC
         ' Only DIV = 2 rows are read and updated.
         sqlstr += " = 1))  and  tb1.DIV = 2  and  tb1.DIV = tb2.DIV  and  tb1.DIV = tb3.DIV  and  tb1.DIV = tb4.DIV"
         Try
-            dedit = _database.ExecuteSql2(sqlstr)
-            If dedit.HasRows Then
-                Do While dedit.Read
+            reader = _database.ExecuteSql2(sqlstr)
+            If reader.HasRows Then
+                Do While reader.Read
                     ' A NULL in any of these columns makes the Decimal conversion throw, which
                     ' ends the loop.
-                    Dim tb1_Y2207 As Decimal = dedit.Item("tb1_Y2207")
-                    Dim tb1_Y2208 As Decimal = dedit.Item("tb1_Y2208")
-                    Dim tb1_Y2210 As Decimal = dedit.Item("tb1_Y2210")
-                    Dim tb1_Y2211 As Decimal = dedit.Item("tb1_Y2211")
-                    Dim tb1_Y2212 As Decimal = dedit.Item("tb1_Y2212")
-                    Dim tb1_Y2307 As Decimal = dedit.Item("tb1_Y2307")
-                    Dim tb1_Y2308 As Decimal = dedit.Item("tb1_Y2308")
-                    Dim tb1_Y2310 As Decimal = dedit.Item("tb1_Y2310")
-                    Dim tb1_Y2311 As Decimal = dedit.Item("tb1_Y2311")
-                    Dim tb1_Y2312 As Decimal = dedit.Item("tb1_Y2312")
+                    Dim tb1_Y2207 As Decimal = reader.Item("tb1_Y2207")
+                    Dim tb1_Y2208 As Decimal = reader.Item("tb1_Y2208")
+                    Dim tb1_Y2210 As Decimal = reader.Item("tb1_Y2210")
+                    Dim tb1_Y2211 As Decimal = reader.Item("tb1_Y2211")
+                    Dim tb1_Y2212 As Decimal = reader.Item("tb1_Y2212")
+                    Dim tb1_Y2307 As Decimal = reader.Item("tb1_Y2307")
+                    Dim tb1_Y2308 As Decimal = reader.Item("tb1_Y2308")
+                    Dim tb1_Y2310 As Decimal = reader.Item("tb1_Y2310")
+                    Dim tb1_Y2311 As Decimal = reader.Item("tb1_Y2311")
+                    Dim tb1_Y2312 As Decimal = reader.Item("tb1_Y2312")
                     '追加
                     Dim Y2209 As Decimal = tb1_Y2207 - tb1_Y2208 - tb1_Y2210 - tb1_Y2211
                     Dim Y2216 As Decimal = tb1_Y2207 - tb1_Y2210
@@ -112,7 +112,7 @@ Partial Public Class ClsKousinC
                     sqlstr += ",Y2412 =  " & tb1_Y2212 + tb1_Y2312
                     sqlstr += ",Y2416 =  " & Y2216 + Y2316
                     sqlstr += ",Y2417 =  " & Y2217 + Y2317
-                    sqlstr += " where PKSEQ = " & dedit.Item("tb1_PKSEQ") & ";"
+                    sqlstr += " where PKSEQ = " & reader.Item("tb1_PKSEQ") & ";"
                     ' Each row is written with its own statement while the reader is still open.
                     _database.ExecuteSql(sqlstr)
                 Loop
@@ -124,7 +124,7 @@ Partial Public Class ClsKousinC
             ' the inner one.
             Throw New Exception("変Y222更 " & ex.Message, ex)
         Finally
-            If dedit IsNot Nothing Then dedit.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
         Return (myHantei)
     End Function
