@@ -104,8 +104,8 @@ Partial Public Class ClsKousinC
                     Dim A再掲3給付額 As Decimal = rs("tb1_A1074")
                     Dim A再掲4区分数 As Decimal = rs("tb1_A1082")
                     Dim A再掲4給付額 As Decimal = rs("tb1_A1084")
-                    Dim A総費用額 As Decimal = _commonHelper.Round(rs("tb1_A1132"), 2, 0)
-                    Dim A保険者負担額 As Decimal = _commonHelper.Round(rs("tb1_A1134"), 12, 0)
+                    Dim A総費用額 As Decimal = _commonHelper.Round(rs("tb1_A1132"), 2, enmRoundType.ROUND_OFF)
+                    Dim A保険者負担額 As Decimal = _commonHelper.Round(rs("tb1_A1134"), 12, enmRoundType.ROUND_OFF)
                     Dim A総報酬額 As Decimal = rs("tb1_A1142")
                     Dim A一報酬負担限度額 As Decimal = rs("tb1_A1144")
                     Dim A一般総報酬額 As Decimal = rs("tb1_A1152")
@@ -122,18 +122,18 @@ Partial Public Class ClsKousinC
                     Dim A一般給付区分数 As Decimal = A区分数1 + A区分数2 - A区分数3 + A特例点数 + A再掲1区分数 - A再掲2区分数 + A再掲3区分数 - A再掲4区分数
                     Dim A一般国庫負担増額 As Decimal = A給付額1 + A給付額2 - A給付額3 + A特例給付額 + A再掲1給付額 - A再掲2給付額 + A再掲3給付額 - A再掲4給付額
 
-                    Dim A3号該当被保者比 As Decimal = _commonHelper.Round(If(A一般総報酬額 = 0, 0, A一般医保負担額 / A一般総報酬額), 3, 0)
+                    Dim A3号該当被保者比 As Decimal = _commonHelper.Round(If(A一般総報酬額 = 0, 0, A一般医保負担額 / A一般総報酬額), 3, enmRoundType.ROUND_OFF)
                     ' Guarded so a zero insurer burden yields 0. With A総報酬額 2, A一報酬負担限度額 0.5,
                     ' A総費用額 100 and A保険者負担額 3: (380000 - 50) / 3 / 1000 = 126.65 before the final
                     ' rounding.
-                    Dim A一般国庫負担額 As Decimal = If(A保険者負担額 = 0, 0, _commonHelper.Round(((190000 * A総報酬額 - _commonHelper.Round(A一報酬負担限度額 * A総費用額, 0, 1)) / A保険者負担額) / 1000, 0, 1))
+                    Dim A一般国庫負担額 As Decimal = If(A保険者負担額 = 0, 0, _commonHelper.Round(((190000 * A総報酬額 - _commonHelper.Round(A一報酬負担限度額 * A総費用額, 0, enmRoundType.ROUND_DOWN)) / A保険者負担額) / 1000, 0, enmRoundType.ROUND_DOWN))
                     ' Depends on A一般国庫負担額 above, and A一般医保増額 and A定額相当額 depend on this in turn, so
                     ' these lines must stay in this order.
                     Dim A一般医保負担増額 As Decimal = A一般総報酬額 - A一般国庫負担額
-                    Dim A一般医保増額 As Decimal = _commonHelper.Round(A一般医保負担増額 * A3号該当被保者比, 0, 0)
+                    Dim A一般医保増額 As Decimal = _commonHelper.Round(A一般医保負担増額 * A3号該当被保者比, 0, enmRoundType.ROUND_OFF)
                     Dim A定額相当額 As Decimal = A一般国庫負担増額 - A一般医保増額
 
-                    Dim A定額比 As Decimal = _commonHelper.Round(If(A定率定額計1 = 0, 0, (A一般給付区分数 - A一般国庫負担増額) * 1000 / A定率定額計1), 0, 0)
+                    Dim A定額比 As Decimal = _commonHelper.Round(If(A定率定額計1 = 0, 0, (A一般給付区分数 - A一般国庫負担増額) * 1000 / A定率定額計1), 0, enmRoundType.ROUND_OFF)
                     SQL = "UPDATE 様式42 SET "
                     SQL = SQL & " A1092 =  " & A一般給付区分数
                     SQL = SQL & ",A1094 =  " & A一般国庫負担増額
@@ -150,7 +150,7 @@ Partial Public Class ClsKousinC
                     End If
                     SQL = SQL & ",A1202 =  " & A定額比
                     ' Written as 0 when A第3号率 is 0, avoiding division by zero.
-                    SQL = SQL & ",A1203 =  " & If(A第3号率 = 0, 0, _commonHelper.Round(A定額比 / A第3号率, 2, 1))
+                    SQL = SQL & ",A1203 =  " & If(A第3号率 = 0, 0, _commonHelper.Round(A定額比 / A第3号率, 2, enmRoundType.ROUND_DOWN))
                     SQL = SQL & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & pkseq42 & "' And TCD = " & 都道府県 & " And HCD = " & 保険者, ""), "'", "''") & "'"
                     ' Each row is updated by its own PKSEQ while the reader is still open on the
                     ' selected rows.

@@ -313,10 +313,10 @@ Partial Public Class ClsKousinC
                     ' iそれ以外 is the smaller of round(A102 / 1000) and iに半. For example, A102 =
                     ' 2,346,000 gives 2346, and with iに半 = 1500 the result is 1500. When A102 is
                     ' zero or less, iに半 is 0, so iそれ以外 is 0 or the negative rounded A102.
-                    If _commonHelper.Round(A102_1 / 1000, 0, 0) >= iに半 Then
+                    If _commonHelper.Round(A102_1 / 1000, 0, enmRoundType.ROUND_OFF) >= iに半 Then
                         iそれ以外 = iに半
                     Else
-                        iそれ以外 = _commonHelper.Round(A102_1 / 1000, 0, 0)
+                        iそれ以外 = _commonHelper.Round(A102_1 / 1000, 0, enmRoundType.ROUND_OFF)
                     End If
 
                     strsql = "UPDATE 様式AF SET "
@@ -378,7 +378,7 @@ Partial Public Class ClsKousinC
                         ' which becomes 2100; with iそれ以外 = 1500 the result is 3600.
                         strsql = strsql & ",A051 =  " & _commonHelper.Round(
                     (((A041_1 + A042_1 + A045_1 + A048_1) * 3 / 12) +
-                    ((A091_2 + A092_2 + A095_2 + A098_2) * 9 / 12)) / 1000, 0, 0) + iそれ以外
+                    ((A091_2 + A092_2 + A095_2 + A098_2) * 9 / 12)) / 1000, 0, enmRoundType.ROUND_OFF) + iそれ以外
                     Else
                         strsql = strsql & ",A051 =  " & drS("tb1_A051")
                     End If

@@ -99,26 +99,26 @@ Partial Public Class ClsKousinC
                     ' 分子, each part rounded on its own and the sum floored at 0. For example, 分母
                     ' 100, A052B 20 and X674 4000 give (100 + 20 - 2) * 0.41 = 48.38 before
                     ' rounding.
-                    Dim wkA053 As Decimal = If(_commonHelper.Round((wk分母 + wkA052B - (_commonHelper.Round(wkX674 / 1000, 0, 0) / 2)) * 0.41, 0, 0) + _commonHelper.Round(wk分子 * 0.41, 0, 0) < 0, 0, (_commonHelper.Round((wk分母 + wkA052B - (_commonHelper.Round(wkX674 / 1000, 0, 0) / 2)) * 0.41, 0, 0) + _commonHelper.Round(wk分子 * 0.41, 0, 0)))
+                    Dim wkA053 As Decimal = If(_commonHelper.Round((wk分母 + wkA052B - (_commonHelper.Round(wkX674 / 1000, 0, enmRoundType.ROUND_OFF) / 2)) * 0.41, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(wk分子 * 0.41, 0, enmRoundType.ROUND_OFF) < 0, 0, (_commonHelper.Round((wk分母 + wkA052B - (_commonHelper.Round(wkX674 / 1000, 0, enmRoundType.ROUND_OFF) / 2)) * 0.41, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(wk分子 * 0.41, 0, enmRoundType.ROUND_OFF)))
                     ' This is the same thousands figure that is halved inside A053.
-                    Dim wkA058 As Decimal = _commonHelper.Round(wkX674 / 1000, 0, 0)
+                    Dim wkA058 As Decimal = _commonHelper.Round(wkX674 / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim wkA054 As Decimal = wkA052 + wkA052B - wkA053 - wkA058
                     ' Each part is rounded to thousands before adding, so A062 can differ by one
                     ' from rounding the sum once.
-                    Dim wkA062 As Decimal = _commonHelper.Round((wkA012 + wkA022) / 1000, 0, 0) + _commonHelper.Round(wkA032 / 1000, 0, 0)
+                    Dim wkA062 As Decimal = _commonHelper.Round((wkA012 + wkA022) / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(wkA032 / 1000, 0, enmRoundType.ROUND_OFF)
                     ' The A053/A052 ratio is cut to five decimals before it scales A062. A052 = 0
                     ' yields 0 instead of dividing.
-                    Dim wkA063 As Decimal = _commonHelper.Round(If(wkA052 = 0, 0, _commonHelper.Round(wkA053 / wkA052, 5, 0) * wkA062), 0, 0)
-                    Dim wkA066 As Decimal = If(wkA052 = 0, 0, _commonHelper.Round(wkA062 / wkA052, 5, 1))
-                    Dim wkA06B As Decimal = _commonHelper.Round(wkA052B * wkA066, 0, 0)
+                    Dim wkA063 As Decimal = _commonHelper.Round(If(wkA052 = 0, 0, _commonHelper.Round(wkA053 / wkA052, 5, enmRoundType.ROUND_OFF) * wkA062), 0, enmRoundType.ROUND_OFF)
+                    Dim wkA066 As Decimal = If(wkA052 = 0, 0, _commonHelper.Round(wkA062 / wkA052, 5, enmRoundType.ROUND_DOWN))
+                    Dim wkA06B As Decimal = _commonHelper.Round(wkA052B * wkA066, 0, enmRoundType.ROUND_OFF)
                     ' X044 is the divisor, and a zero X044 leaves A067 at 0.
-                    Dim wkA067 As Decimal = If(Refer2("様式X1", "X044", "年度 = '" & wk年度 & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号, "") = 0, 0, _commonHelper.Round(wkA065 / Refer2("様式X1", "X044", "年度 = '" & wk年度 & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号, ""), 5, 1))
-                    Dim wkA068 As Decimal = _commonHelper.Round(wkX674 / 1000 * wkA067, 0, 0)
+                    Dim wkA067 As Decimal = If(Refer2("様式X1", "X044", "年度 = '" & wk年度 & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号, "") = 0, 0, _commonHelper.Round(wkA065 / Refer2("様式X1", "X044", "年度 = '" & wk年度 & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号, ""), 5, enmRoundType.ROUND_DOWN))
+                    Dim wkA068 As Decimal = _commonHelper.Round(wkX674 / 1000 * wkA067, 0, enmRoundType.ROUND_OFF)
                     ' A064 may be negative, and A101 below stores it floored at 0 for the ratio.
                     Dim wkA06A As Decimal = wkA062 + wkA06B - wkA063 - wkA068
                     Dim wkA101 As Decimal = If(wkA06A < 0, 0, wkA06A)
                     Dim wkA102 As Decimal = If(wkA054 < 0, 0, wkA054)
-                    Dim wkA106_wk As Decimal = _commonHelper.Round(wkA105 / 1000, 0, 0)
+                    Dim wkA106_wk As Decimal = _commonHelper.Round(wkA105 / 1000, 0, enmRoundType.ROUND_OFF)
 
                     Dim strSQLu As String = "UPDATE 様式AL SET "
                     strSQLu += " A013 =  " & wkA13
@@ -145,7 +145,7 @@ Partial Public Class ClsKousinC
                     strSQLu += ",A101 =  " & wkA101
                     strSQLu += ",A102 =  " & wkA102
                     ' A103 is A101 as a percentage of A102, and a zero A102 gives 0.
-                    strSQLu += ",A103 =  " & If(wkA102 = 0, 0, _commonHelper.Round((wkA101 / wkA102 * 100), 0, 1))
+                    strSQLu += ",A103 =  " & If(wkA102 = 0, 0, _commonHelper.Round((wkA101 / wkA102 * 100), 0, enmRoundType.ROUND_DOWN))
                     strSQLu += ",A106 =  " & wkA106_wk
                     ' A104 is taken from the unclamped A064, not from A101, and is floored at 0.
                     strSQLu += ",A104 =  " & If(wkA06A - wkA106_wk > 0, wkA06A - wkA106_wk, 0)

@@ -200,33 +200,33 @@ Partial Public Class ClsKousinC
                     WT_A301 = WE_A212 - WE_A102
 
                     ' A zero count gives a zero unit rate instead of a division error.
-                    WE_A424 = _commonHelper.Round(If(WE_A404 = 0, 0, WE_A414 / WE_A404), 0, 0)
-                    WE_A425 = _commonHelper.Round(If(WE_A405 = 0, 0, WE_A415 / WE_A405), 0, 0)
-                    WE_A426 = _commonHelper.Round(If(WE_A406 = 0, 0, WE_A416 / WE_A406), 0, 0)
-                    WE_A427 = _commonHelper.Round(If(WE_A407 = 0, 0, WE_A417 / WE_A407), 0, 0)
+                    WE_A424 = _commonHelper.Round(If(WE_A404 = 0, 0, WE_A414 / WE_A404), 0, enmRoundType.ROUND_OFF)
+                    WE_A425 = _commonHelper.Round(If(WE_A405 = 0, 0, WE_A415 / WE_A405), 0, enmRoundType.ROUND_OFF)
+                    WE_A426 = _commonHelper.Round(If(WE_A406 = 0, 0, WE_A416 / WE_A406), 0, enmRoundType.ROUND_OFF)
+                    WE_A427 = _commonHelper.Round(If(WE_A407 = 0, 0, WE_A417 / WE_A407), 0, enmRoundType.ROUND_OFF)
 
                     ' A434 and A436 are overwritten from A101 and A102 before use. So A454 and
                     ' A456 always divide by the current A101 and A102, never by the stored A434
                     ' and A436.
                     WE_A434 = WE_A101
                     WE_A436 = WE_A102
-                    WE_A454 = _commonHelper.Round(If(WE_A434 = 0, 0, WE_A444 / WE_A434), 0, 0)
-                    WE_A455 = _commonHelper.Round(If(WE_A435 = 0, 0, WE_A445 / WE_A435), 0, 0)
-                    WE_A456 = _commonHelper.Round(If(WE_A436 = 0, 0, WE_A446 / WE_A436), 0, 0)
-                    WE_A457 = _commonHelper.Round(If(WE_A437 = 0, 0, WE_A447 / WE_A437), 0, 0)
+                    WE_A454 = _commonHelper.Round(If(WE_A434 = 0, 0, WE_A444 / WE_A434), 0, enmRoundType.ROUND_OFF)
+                    WE_A455 = _commonHelper.Round(If(WE_A435 = 0, 0, WE_A445 / WE_A435), 0, enmRoundType.ROUND_OFF)
+                    WE_A456 = _commonHelper.Round(If(WE_A436 = 0, 0, WE_A446 / WE_A436), 0, enmRoundType.ROUND_OFF)
+                    WE_A457 = _commonHelper.Round(If(WE_A437 = 0, 0, WE_A447 / WE_A437), 0, enmRoundType.ROUND_OFF)
 
                     ' Summed increase times rate gap, divided by 12 and then by 1000. Example:
                     ' increases 30 + 50 + 40 = 120, A424 = 5000 and A454 = 4000 give 120 × 1000 /
                     ' 12 / 1000 = 10.
-                    WS301 = _commonHelper.Round(((WT_A101 + WT_A102 + WT_A103) * (WE_A424 - WE_A454) * 1 / 12) / 1000, 0, 0)
+                    WS301 = _commonHelper.Round(((WT_A101 + WT_A102 + WT_A103) * (WE_A424 - WE_A454) * 1 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
                     ' Same formula scaled by A405 / A404, and 0 when A404 is 0.
-                    WS302 = _commonHelper.Round(If(WE_A404 = 0, 0, ((WT_A101 + WT_A102 + WT_A103) * WE_A405 / WE_A404 * (WE_A425 - WE_A455) * 1 / 12) / 1000), 0, 0)
+                    WS302 = _commonHelper.Round(If(WE_A404 = 0, 0, ((WT_A101 + WT_A102 + WT_A103) * WE_A405 / WE_A404 * (WE_A425 - WE_A455) * 1 / 12) / 1000), 0, enmRoundType.ROUND_OFF)
                     ' A negative summed increase gives 0. A non-negative one keeps WS301 + WS302
                     ' even when a rate gap makes that sum negative.
-                    WE_A464 = _commonHelper.Round(If(WT_A101 + WT_A102 + WT_A103 >= 0, WS301 + WS302, 0), 0, 0)
-                    WS304 = _commonHelper.Round(((WT_A201 + WT_A202 + WT_A203 + WT_A204 + WT_A205 + WT_A206 + WT_A207 + WT_A208 + WT_A301) * (WE_A426 - WE_A456) * 1 / 12) / 1000, 0, 0)
-                    WS306 = _commonHelper.Round(If(WE_A406 = 0, 0, ((WT_A201 + WT_A202 + WT_A203 + WT_A204 + WT_A205 + WT_A206 + WT_A207 + WT_A208 + WT_A301) * WE_A407 / WE_A406 * (WE_A427 - WE_A457) * 1 / 12) / 1000), 0, 0)
-                    WE_A466 = _commonHelper.Round(If(WT_A201 + WT_A202 + WT_A203 + WT_A204 + WT_A205 + WT_A206 + WT_A207 + WT_A208 + WT_A301 >= 0, WS304 + WS306, 0), 0, 0)
+                    WE_A464 = _commonHelper.Round(If(WT_A101 + WT_A102 + WT_A103 >= 0, WS301 + WS302, 0), 0, enmRoundType.ROUND_OFF)
+                    WS304 = _commonHelper.Round(((WT_A201 + WT_A202 + WT_A203 + WT_A204 + WT_A205 + WT_A206 + WT_A207 + WT_A208 + WT_A301) * (WE_A426 - WE_A456) * 1 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    WS306 = _commonHelper.Round(If(WE_A406 = 0, 0, ((WT_A201 + WT_A202 + WT_A203 + WT_A204 + WT_A205 + WT_A206 + WT_A207 + WT_A208 + WT_A301) * WE_A407 / WE_A406 * (WE_A427 - WE_A457) * 1 / 12) / 1000), 0, enmRoundType.ROUND_OFF)
+                    WE_A466 = _commonHelper.Round(If(WT_A201 + WT_A202 + WT_A203 + WT_A204 + WT_A205 + WT_A206 + WT_A207 + WT_A208 + WT_A301 >= 0, WS304 + WS306, 0), 0, enmRoundType.ROUND_OFF)
 
                     'UPDATEする
 
@@ -342,27 +342,27 @@ Partial Public Class ClsKousinC
                     WE_A012 = myReader("tb1_A012")
                     ' A014 and W_A013 are compared directly below, so both pass through
                     ' _commonHelper.Round before the comparison.
-                    WE_A014 = _commonHelper.Round(myReader("tb1_A014"), 1, 0)
+                    WE_A014 = _commonHelper.Round(myReader("tb1_A014"), 1, enmRoundType.ROUND_OFF)
                     WE_A021 = myReader("tb1_A021")
                     WE_A022 = myReader("tb1_A022")
                     WE_A032 = myReader("tb1_A032")
                     WE_A042 = myReader("tb1_A042")
-                    WE_A043 = _commonHelper.Round(myReader("tb1_A043"), 10, 0)
+                    WE_A043 = _commonHelper.Round(myReader("tb1_A043"), 10, enmRoundType.ROUND_OFF)
 
                     ' A012 as a percentage of A011, or 0 when A011 is 0. Example: A012 = 30 and
                     ' A011 = 200 give 15.
-                    W_A013 = If(WE_A011 = 0, _commonHelper.Round(0, 13, 0), _commonHelper.Round(WE_A012 * 100 / WE_A011, 13, 0))
+                    W_A013 = If(WE_A011 = 0, _commonHelper.Round(0, 13, enmRoundType.ROUND_OFF), _commonHelper.Round(WE_A012 * 100 / WE_A011, 13, enmRoundType.ROUND_OFF))
                     ' Stored as text with 13 decimals, for example 15.0000000000000. The decimal
                     ' separator follows the current culture.
                     WE_A013 = W_A013.ToString("0.0000000000000")
 
                     ' Count in excess of the A014 percentage, or 0 when W_A013 is not above A014.
                     ' Example: W_A013 = 15, A014 = 10 and A011 = 200 give 5 × 200 / 100 = 10.
-                    WT_A031 = _commonHelper.Round(If(WE_A011 = 0, 0, If(W_A013 > WE_A014, (W_A013 - WE_A014) * WE_A011 / 100, 0)), 0, 0)
+                    WT_A031 = _commonHelper.Round(If(WE_A011 = 0, 0, If(W_A013 > WE_A014, (W_A013 - WE_A014) * WE_A011 / 100, 0)), 0, enmRoundType.ROUND_OFF)
 
                     ' Charged only when W_A013 exceeds A014 and A021 < A022. Example: 10 × A032 of
                     ' 500 / 1000 = 5.
-                    WT_A034 = _commonHelper.Round(If(W_A013 > WE_A014 And WE_A021 < WE_A022, WT_A031 * WE_A032 / 1000, 0), 0, 0)
+                    WT_A034 = _commonHelper.Round(If(W_A013 > WE_A014 And WE_A021 < WE_A022, WT_A031 * WE_A032 / 1000, 0), 0, enmRoundType.ROUND_OFF)
 
                     ' The excess is removed from A012 only when W_A013 exceeds A014. Example: 30 −
                     ' 10 = 20.
@@ -370,7 +370,7 @@ Partial Public Class ClsKousinC
 
                     ' Whenever WT_A034 is 0 the full A012 is used rather than WT_A041. This
                     ' includes an excess with A021 >= A022.
-                    WT_A044 = _commonHelper.Round(If(WT_A034 = 0, (WE_A012 * WE_A042 * WE_A043) / 1000, (WT_A041 * WE_A042 * WE_A043) / 1000), 0, 0)
+                    WT_A044 = _commonHelper.Round(If(WT_A034 = 0, (WE_A012 * WE_A042 * WE_A043) / 1000, (WT_A041 * WE_A042 * WE_A043) / 1000), 0, enmRoundType.ROUND_OFF)
 
                     'UPDATEする
                     sSql = "UPDATE 様式AN SET "

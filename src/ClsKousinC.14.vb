@@ -99,8 +99,8 @@ Partial Public Class ClsKousinC
                     vA012 = dr("tb1_A012")
                     vA013 = dr("tb1_A013")
                     vA014 = dr("tb1_A014")
-                    vA181 = _commonHelper.Round(dr("tb1_A181"), 3, 0)
-                    vA182 = _commonHelper.Round(dr("tb1_A182"), 3, 0)
+                    vA181 = _commonHelper.Round(dr("tb1_A181"), 3, enmRoundType.ROUND_OFF)
+                    vA182 = _commonHelper.Round(dr("tb1_A182"), 3, enmRoundType.ROUND_OFF)
                     vA052 = dr("tb1_A052")
                     vA062 = dr("tb1_A062")
                     vA072 = dr("tb1_A072")
@@ -125,33 +125,33 @@ Partial Public Class ClsKousinC
                     ' The national counts are fixed values here, so every row gets the same A171,
                     ' A172, A191 and A192. The tb1_A171 and tb1_A172 values in the select are not
                     ' read.
-                    Dim vA171 As Decimal = _commonHelper.Round(205.571D, 3, 0)   '全国第1号保険者数(千人)  
-                    Dim vA172 As Decimal = _commonHelper.Round(211.46D, 3, 0)   '全国第2号被保険者数(千人)  
-                    Dim vA191 As Decimal = _commonHelper.Round(If(vA171 = 0, 0, vA181 / vA171), 4, 0)    '全国標準第1号交付率  
-                    Dim vA192 As Decimal = _commonHelper.Round(If(vA172 = 0, 0, vA182 / vA172), 4, 0)   '全国標準第2号交付率  
+                    Dim vA171 As Decimal = _commonHelper.Round(205.571D, 3, enmRoundType.ROUND_OFF)   '全国第1号保険者数(千人)  
+                    Dim vA172 As Decimal = _commonHelper.Round(211.46D, 3, enmRoundType.ROUND_OFF)   '全国第2号被保険者数(千人)  
+                    Dim vA191 As Decimal = _commonHelper.Round(If(vA171 = 0, 0, vA181 / vA171), 4, enmRoundType.ROUND_OFF)    '全国標準第1号交付率  
+                    Dim vA192 As Decimal = _commonHelper.Round(If(vA172 = 0, 0, vA182 / vA172), 4, enmRoundType.ROUND_OFF)   '全国標準第2号交付率  
                     ' X044 is the divisor, and the ratio is 0 when X044 is 0. Each Refer2 call is
                     ' a separate lookup keyed on the row's year, prefecture and insurer.
-                    Dim vA193 As Decimal = _commonHelper.Round(If(Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") = 0, 0, Refer2("様式Y3", "Y056", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") / Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "")), 3, 0)  '第1号保険者の割合  
-                    Dim vA194 As Decimal = _commonHelper.Round(vA172 * 1.4292346504384796 * (vA191 + vA192) / 2, 3, 0)   '特別交付金所要見込額  
+                    Dim vA193 As Decimal = _commonHelper.Round(If(Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") = 0, 0, Refer2("様式Y3", "Y056", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") / Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "")), 3, enmRoundType.ROUND_OFF)  '第1号保険者の割合  
+                    Dim vA194 As Decimal = _commonHelper.Round(vA172 * 1.4292346504384796 * (vA191 + vA192) / 2, 3, enmRoundType.ROUND_OFF)   '特別交付金所要見込額  
                     ' The base is the smaller of A014 and X044: X044 when A014 exceeds it,
                     ' otherwise A014. The result is (A193 - A194) times that base, halved.
-                    Dim vA033 As Decimal = If(vA014 > Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, ""), _commonHelper.Round(((vA193 - vA194) * Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "")) / 2, 0, 1), _commonHelper.Round(((vA193 - vA194) * vA014) / 2, 0, 1))     '調整率 地域支援事業費  
+                    Dim vA033 As Decimal = If(vA014 > Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, ""), _commonHelper.Round(((vA193 - vA194) * Refer2("様式X1", "X044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "")) / 2, 0, enmRoundType.ROUND_DOWN), _commonHelper.Round(((vA193 - vA194) * vA014) / 2, 0, enmRoundType.ROUND_DOWN))     '調整率 地域支援事業費  
                     ' A011X is A066 times A012, divided by A011, and 0 when A011 is 0.
-                    Dim vA011X As Decimal = If(vA011 = 0, 0, _commonHelper.Round((Refer2("様式32", "A066", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") * vA012) / vA011, 0, 1))  '第1号保険者の負担額Ⅰ_(A) 
+                    Dim vA011X As Decimal = If(vA011 = 0, 0, _commonHelper.Round((Refer2("様式32", "A066", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") * vA012) / vA011, 0, enmRoundType.ROUND_DOWN))  '第1号保険者の負担額Ⅰ_(A) 
                     ' A034 = A038 - A044 - A045 + A011X + A094.
                     Dim vA034 As Decimal = Refer2("様式3", "A038", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") - Refer2("様式3", "A044", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") - Refer2("様式3", "A045", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "") + vA011X + Refer2("様式32", "A094", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "")  '第1号保険者負担分_計_(A') [円] 
                     ' A035 is A033 as a percentage of A034, and 0 when A034 is 0. For example,
                     ' A033 = 30 and A034 = 1000 give 3.
-                    Dim vA035 As Decimal = If(vA034 = 0, 0, _commonHelper.Round(vA033 / vA034 * 100, 0, 1))      '調整率_①_(B) [円] 
+                    Dim vA035 As Decimal = If(vA034 = 0, 0, _commonHelper.Round(vA033 / vA034 * 100, 0, enmRoundType.ROUND_DOWN))      '調整率_①_(B) [円] 
                     ' The threshold is inclusive. In the example above, A035 = 3 gives A195 = 30 *
                     ' 8 / 10 = 24. Below 3, A195 is 0.
-                    Dim vA195 As Decimal = If(vA035 >= 3, _commonHelper.Round(vA033 * 8 / 10, 0, 1), 0)        '80％に相当する額_①'_(B') [円] 
+                    Dim vA195 As Decimal = If(vA035 >= 3, _commonHelper.Round(vA033 * 8 / 10, 0, enmRoundType.ROUND_DOWN), 0)        '80％に相当する額_①'_(B') [円] 
 
                     ' The adjustment is paid only when A013 is exactly 1.
                     Dim vA036 As Decimal = If(vA013 = 1, vA195, 0)      '調整額(交付額)_①_(C) [円]
                     ' The four counts are summed and then divided by 1000, so 2400 in total
                     ' becomes 2.4 before rounding.
-                    Dim vA041 As Decimal = _commonHelper.Round((vA052 + vA062 + vA072 + vA082) / 1000, 0, 1)     '被保険者総数_計_(D) [人] 
+                    Dim vA041 As Decimal = _commonHelper.Round((vA052 + vA062 + vA072 + vA082) / 1000, 0, enmRoundType.ROUND_DOWN)     '被保険者総数_計_(D) [人] 
                     Dim vA042 As Decimal = Refer2("様式X1", "X024", "年度 = '" & v年度 & "' And 都道府県番号 = " & v都道府県番号 & " And 保険者番号 = " & v保険者番号, "")     '交付基準額_(E) [円] 
                     ' Takes the TBL01 value from the range whose SH..EH contains A042 for the
                     ' row's year. It is 0 when A041 is not positive.
@@ -159,7 +159,7 @@ Partial Public Class ClsKousinC
                     ' A044 is the smaller of A041 and A043.
                     Dim vA044 As Decimal = If(vA041 >= vA043, vA043, vA041)      '予定交付額_(G) [千円] 
                     Dim vA142 As Decimal = _commonHelper.Round((vA097 + vA098 + vA099 + vA100 + vA101 + vA107 + vA108 _
-                                                    + vA109 + vA110 + vA111 + vA137 + vA138 + vA139 + vA140 + vA141) / 1000, 0, 1)   '地域包括支援センター運営費計(G＋H+I)
+                                                    + vA109 + vA110 + vA111 + vA137 + vA138 + vA139 + vA140 + vA141) / 1000, 0, enmRoundType.ROUND_DOWN)   '地域包括支援センター運営費計(G＋H+I)
 
                     ' A DBNull text column becomes an empty string so it can be quoted and written
                     ' back unchanged.

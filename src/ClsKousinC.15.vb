@@ -180,7 +180,7 @@ Partial Public Class ClsKousinC
 					' zero decimals. Example: 1,200,000 + 300,000 + 0 + 0 = 1,500,000, which
 					' becomes 1500. All six limit lookups use the region code from 様式X1.X024,
 					' matched between SH and EH for the same year.
-					Dim WA201 As Decimal = _commonHelper.Round((wservice_1 + wservice_2 + wservice_3 + wservice_4) / 1000, 0, 0)
+					Dim WA201 As Decimal = _commonHelper.Round((wservice_1 + wservice_2 + wservice_3 + wservice_4) / 1000, 0, enmRoundType.ROUND_OFF)
 					' The limit is looked up only for a positive total. Otherwise it is 0.
 					Dim WA291 As Decimal = If(WA201 > 0, Refer2("様式ARTBL01", "TBL03", w地域区分ｺｰﾄﾞ & " >= SH And " & w地域区分ｺｰﾄﾞ & " <= EH And NENDO = '" & wﾈﾝﾄﾞ & "'", ""), 0)
 					' The capped amount is the smaller of total and limit. Total 1500 with limit
@@ -188,23 +188,23 @@ Partial Public Class ClsKousinC
 					' total is kept as is, because it is below the limit of 0.
 					Dim w理上A201 As Decimal = If(WA201 >= WA291, WA291, WA201)
 
-					Dim WA204 As Decimal = _commonHelper.Round((wservice_5 + wservice_6 + wservice_7 + wservice_8) / 1000, 0, 0)
+					Dim WA204 As Decimal = _commonHelper.Round((wservice_5 + wservice_6 + wservice_7 + wservice_8) / 1000, 0, enmRoundType.ROUND_OFF)
 					Dim WA294 As Decimal = If(WA204 > 0, Refer2("様式ARTBL01", "TBL05", w地域区分ｺｰﾄﾞ & " >= SH And " & w地域区分ｺｰﾄﾞ & " <= EH And NENDO = '" & wﾈﾝﾄﾞ & "'", ""), 0)
 					Dim w理上A204 As Decimal = If(WA204 >= WA294, WA294, WA204)
 
-					Dim WA024 As Decimal = _commonHelper.Round((wservice_9 + wservice_10 + wservice_11 + wservice_12) / 1000, 0, 0)
+					Dim WA024 As Decimal = _commonHelper.Round((wservice_9 + wservice_10 + wservice_11 + wservice_12) / 1000, 0, enmRoundType.ROUND_OFF)
 					Dim WA025 As Decimal = If(WA024 > 0, Refer2("様式ARTBL01", "TBL02", w地域区分ｺｰﾄﾞ & " >= SH And " & w地域区分ｺｰﾄﾞ & " <= EH And NENDO = '" & wﾈﾝﾄﾞ & "'", ""), 0)
 					Dim w理上A024 As Decimal = If(WA024 >= WA025, WA025, WA024)
 
-					Dim WA205 As Decimal = _commonHelper.Round((wservice_13 + wservice_14 + wservice_15 + wservice_16) / 1000, 0, 0)
+					Dim WA205 As Decimal = _commonHelper.Round((wservice_13 + wservice_14 + wservice_15 + wservice_16) / 1000, 0, enmRoundType.ROUND_OFF)
 					Dim WA295 As Decimal = If(WA205 > 0, Refer2("様式ARTBL01", "TBL04", w地域区分ｺｰﾄﾞ & " >= SH And " & w地域区分ｺｰﾄﾞ & " <= EH And NENDO = '" & wﾈﾝﾄﾞ & "'", ""), 0)
 					Dim w理上A205 As Decimal = If(WA205 >= WA295, WA295, WA205)
 
-					Dim WA206 As Decimal = _commonHelper.Round((wservice_17 + wservice_18 + wservice_19 + wservice_20) / 1000, 0, 0)
+					Dim WA206 As Decimal = _commonHelper.Round((wservice_17 + wservice_18 + wservice_19 + wservice_20) / 1000, 0, enmRoundType.ROUND_OFF)
 					Dim WA296 As Decimal = If(WA206 > 0, Refer2("様式ARTBL01", "TBL06", w地域区分ｺｰﾄﾞ & " >= SH And " & w地域区分ｺｰﾄﾞ & " <= EH And NENDO = '" & wﾈﾝﾄﾞ & "'", ""), 0)
 					Dim w理上A206 As Decimal = If(WA206 >= WA296, WA296, WA206)
 
-					Dim WA431 As Decimal = _commonHelper.Round((wservice_21 + wservice_22 + wservice_23 + wservice_24) / 1000, 0, 0)
+					Dim WA431 As Decimal = _commonHelper.Round((wservice_21 + wservice_22 + wservice_23 + wservice_24) / 1000, 0, enmRoundType.ROUND_OFF)
 					Dim WA432 As Decimal = If(WA431 > 0, Refer2("様式ARTBL01", "TBL01", w地域区分ｺｰﾄﾞ & " >= SH And " & w地域区分ｺｰﾄﾞ & " <= EH And NENDO = '" & wﾈﾝﾄﾞ & "'", ""), 0)
 					Dim w理上A431 As Decimal = If(WA431 >= WA432, WA432, WA431)
 

@@ -51,7 +51,7 @@ Partial Public Class ClsKousinC
                     Dim A012 As Decimal = dr("tb1_A012")
                     ' A014 is rounded to 2 places first, so a stored value with more places is
                     ' compared in its rounded form.
-                    Dim A014 As Decimal = _commonHelper.Round(CDec(dr("tb1_A014")), 2, 0)
+                    Dim A014 As Decimal = _commonHelper.Round(CDec(dr("tb1_A014")), 2, enmRoundType.ROUND_OFF)
                     Dim A021 As Decimal = dr("tb1_A021")
                     Dim A022 As Decimal = dr("tb1_A022")
                     Dim A032 As Decimal = dr("tb1_A032")
@@ -60,12 +60,12 @@ Partial Public Class ClsKousinC
                     Dim cA013 As String
 
                     If A011 = 0 Then
-                        w_R05 = _commonHelper.Round(0, 15, 0)
+                        w_R05 = _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)
                     Else
                         ' A012 is taken as a percentage of A011, kept to 15 places. Example:
                         ' A012=30, A011=200 gives 15. A zero A011 gives rate 0 instead of a
                         ' division error.
-                        w_R05 = _commonHelper.Round(A012 * 100 / A011, 15, 0)
+                        w_R05 = _commonHelper.Round(A012 * 100 / A011, 15, enmRoundType.ROUND_OFF)
                     End If
                     cA013 = w_R05.ToString(Cn_DigitFormat)
 
@@ -73,7 +73,7 @@ Partial Public Class ClsKousinC
                     ' Example: w_R05=15, A014=10, A011=200 gives (15-10)*200/100 = 10.
                     If w_R05 > A014 Then
                         If A011 <> 0 Then
-                            w_A031 = _commonHelper.Round((w_R05 - A014) * A011 / 100, 0, 0)
+                            w_A031 = _commonHelper.Round((w_R05 - A014) * A011 / 100, 0, enmRoundType.ROUND_OFF)
                         Else
                             w_A031 = 0
                         End If
@@ -94,7 +94,7 @@ Partial Public Class ClsKousinC
                     strSql = strSql & ",A031 =  " & w_A031
                     '2015/8/28 入力フラグを使って更新すべき項目を制御
                     '取り込んだA013がA014よりも大きい、かつA021<A022ならA013とA014との差(15桁目まで)を使って「要介護者に重度加算を加算した加算率」を算定
-                    strSql = strSql & ",A033 =  " & If(dr("tb1_入力フラグ") <> 1, If(w_R05 > A014 And A021 < A022, _commonHelper.Round(w_A031 * A032 * 10 / 10 / 2 / 1000, 0, 0), 0), dr("tb1_A033"))
+                    strSql = strSql & ",A033 =  " & If(dr("tb1_入力フラグ") <> 1, If(w_R05 > A014 And A021 < A022, _commonHelper.Round(w_A031 * A032 * 10 / 10 / 2 / 1000, 0, enmRoundType.ROUND_OFF), 0), dr("tb1_A033"))
                     strSql = strSql & ",省令8条 =  '" & Replace(w_8jyo, "'", "''") & "'"
                     strSql = strSql & " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(strSql)
@@ -179,7 +179,7 @@ Partial Public Class ClsKousinC
                     ' The cap compares the unrounded quotient with A012. Rounding here uses mode
                     ' 1, as for A095 on 様式BK, not mode 0 as elsewhere. Example: w_A011=12,345
                     ' gives 12.345; with A012=10 the result is 10.
-                    strSql = strSql & ",A013 =  " & If(w_A011 / 1000 > A012, A012, _commonHelper.Round(w_A011 / 1000, 0, 1))
+                    strSql = strSql & ",A013 =  " & If(w_A011 / 1000 > A012, A012, _commonHelper.Round(w_A011 / 1000, 0, enmRoundType.ROUND_DOWN))
                     strSql = strSql & ",省令8条 =  '" & Replace(w_8jyo, "'", "''") & "'"
 
                     strSql = strSql & ",A021 = '" & Replace(w_A021, "'", "''") & "'"
@@ -264,7 +264,7 @@ Partial Public Class ClsKousinC
 
                     ' The six unit items are summed and divided by 1,000. Example: a total of
                     ' 6,400 gives 6.4 before rounding.
-                    w_A021 = _commonHelper.Round((A032 + A042 + A052 + A062 + A072 + A082) / 1000, 0, 0)
+                    w_A021 = _commonHelper.Round((A032 + A042 + A052 + A062 + A072 + A082) / 1000, 0, enmRoundType.ROUND_OFF)
 
                     'A022
                     If w_A021 > 0 Then
@@ -398,7 +398,7 @@ Partial Public Class ClsKousinC
                     '【加算率 (A095)】
                     Dim A095 As Decimal
                     ' Example: 1,200+800+0+500 = 2,500 gives 2.5 before rounding with mode 1.
-                    A095 = _commonHelper.Round((A091 + A092 + A093 + A094) / 1000, 0, 1)
+                    A095 = _commonHelper.Round((A091 + A092 + A093 + A094) / 1000, 0, enmRoundType.ROUND_DOWN)
 
                     Dim w_8jyo As String = Refer("算定省令", "変更", "NENDO = '" & KEY年度 & "' And TCD = " & KEY都道府県番号 & " And HCD = " & KEY保険者番号, "")
                     Dim strSql As String = "UPDATE 様式BK SET "

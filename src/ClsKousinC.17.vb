@@ -84,43 +84,43 @@ Partial Public Class ClsKousinC
                     '(1)KEY
                     Dim r1_基礎表2KEY As Decimal = Refer2("様式X1", "X064X", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")
 
-                    Dim r1_小規模多機能の請求件数 As Decimal = _commonHelper.Round(tb1_A071 / 1000, 0, 1)
-                    Dim r1_認知症対応型通所介護の請求件数 As Decimal = _commonHelper.Round(tb1_A081 / 1000, 0, 1)
-                    Dim r1_看護小規模多機能の請求件数 As Decimal = _commonHelper.Round(tb1_A091 / 1000, 0, 1)
+                    Dim r1_小規模多機能の請求件数 As Decimal = _commonHelper.Round(tb1_A071 / 1000, 0, enmRoundType.ROUND_DOWN)
+                    Dim r1_認知症対応型通所介護の請求件数 As Decimal = _commonHelper.Round(tb1_A081 / 1000, 0, enmRoundType.ROUND_DOWN)
+                    Dim r1_看護小規模多機能の請求件数 As Decimal = _commonHelper.Round(tb1_A091 / 1000, 0, enmRoundType.ROUND_DOWN)
                     ' When the key from 様式X1.X064X is 0, the unit price is set to 0 rather than
                     ' dividing by zero.
-                    Dim r1_小規模多機能の単価 As Decimal = If(r1_基礎表2KEY = 0, 0, _commonHelper.Round(Refer2("様式32", "A066", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") * tb1_A062 / r1_基礎表2KEY, 0, 1))
+                    Dim r1_小規模多機能の単価 As Decimal = If(r1_基礎表2KEY = 0, 0, _commonHelper.Round(Refer2("様式32", "A066", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") * tb1_A062 / r1_基礎表2KEY, 0, enmRoundType.ROUND_DOWN))
 
                     ' The three values are summed and then halved, not averaged. For example, 100
                     ' + 200 + 300 gives 300.
-                    Dim r1_看護小規模多機能の単価 As Decimal = _commonHelper.Round((Refer2("様式3", "A056", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") + r1_小規模多機能の単価 + Refer2("様式32", "A094", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")) * 1 / 2, 0, 1)
+                    Dim r1_看護小規模多機能の単価 As Decimal = _commonHelper.Round((Refer2("様式3", "A056", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") + r1_小規模多機能の単価 + Refer2("様式32", "A094", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")) * 1 / 2, 0, enmRoundType.ROUND_DOWN)
 
 
                     ' 計算
-                    Dim r2_訪問介護割合 As Decimal = If(r1_看護小規模多機能の単価 = 0, 0, _commonHelper.Round(_commonHelper.Round(tb1_A101 / 1000, 0, 1) / r1_看護小規模多機能の単価 * 100, 0, 1))
+                    Dim r2_訪問介護割合 As Decimal = If(r1_看護小規模多機能の単価 = 0, 0, _commonHelper.Round(_commonHelper.Round(tb1_A101 / 1000, 0, enmRoundType.ROUND_DOWN) / r1_看護小規模多機能の単価 * 100, 0, enmRoundType.ROUND_DOWN))
 
-                    Dim r2_訪問介護の費用額 As Decimal = _commonHelper.Round(tb1_A101 / 1000, 0, 1)
+                    Dim r2_訪問介護の費用額 As Decimal = _commonHelper.Round(tb1_A101 / 1000, 0, enmRoundType.ROUND_DOWN)
                     ' The tiers are: 30 or more keeps the full amount, 20–29 gives 95%, 10–19
                     ' gives 90%, 3–9 gives 80%, and below 3 gives 0. For example, a ratio of 25 on
                     ' 2500 gives 2375. The thresholds are checked from the top, so their order
                     ' matters.
                     Dim r2_訪問介護３０割合 As Decimal = If(r2_訪問介護割合 >= 30, r2_訪問介護の費用額,
-                                                 If(r2_訪問介護割合 >= 20, _commonHelper.Round(r2_訪問介護の費用額 * 9.5 / 10, 0, 1),
-                                                  If(r2_訪問介護割合 >= 10, _commonHelper.Round(r2_訪問介護の費用額 * 9 / 10, 0, 1),
-                                                   If(r2_訪問介護割合 >= 3, _commonHelper.Round(r2_訪問介護の費用額 * 8 / 10, 0, 1), 0))))
+                                                 If(r2_訪問介護割合 >= 20, _commonHelper.Round(r2_訪問介護の費用額 * 9.5 / 10, 0, enmRoundType.ROUND_DOWN),
+                                                  If(r2_訪問介護割合 >= 10, _commonHelper.Round(r2_訪問介護の費用額 * 9 / 10, 0, enmRoundType.ROUND_DOWN),
+                                                   If(r2_訪問介護割合 >= 3, _commonHelper.Round(r2_訪問介護の費用額 * 8 / 10, 0, enmRoundType.ROUND_DOWN), 0))))
 
-                    Dim r3_訪問看護合計 As Decimal = _commonHelper.Round(tb1_A111 / 1000, 0, 1) + _commonHelper.Round(tb1_A112 / 1000, 0, 1)
+                    Dim r3_訪問看護合計 As Decimal = _commonHelper.Round(tb1_A111 / 1000, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(tb1_A112 / 1000, 0, enmRoundType.ROUND_DOWN)
                     ' A111's share of A111 + A112, using the same rounded thousands as the total.
                     ' For example, A111 = 300,000 and A112 = 700,000 give 300 / 1000 = 30%, so the
                     ' full amount is kept. It is 0 when both are 0.
-                    Dim r3_精神科訪問看護割合 As Decimal = If(r3_訪問看護合計 = 0, 0, _commonHelper.Round(_commonHelper.Round(tb1_A111 / 1000, 0, 1) / r3_訪問看護合計 * 100, 0, 1))
-                    Dim r3_精神科訪問看護の費用額 As Decimal = _commonHelper.Round(tb1_A111 / 1000, 0, 1)
+                    Dim r3_精神科訪問看護割合 As Decimal = If(r3_訪問看護合計 = 0, 0, _commonHelper.Round(_commonHelper.Round(tb1_A111 / 1000, 0, enmRoundType.ROUND_DOWN) / r3_訪問看護合計 * 100, 0, enmRoundType.ROUND_DOWN))
+                    Dim r3_精神科訪問看護の費用額 As Decimal = _commonHelper.Round(tb1_A111 / 1000, 0, enmRoundType.ROUND_DOWN)
                     Dim r3_精神科訪問看護３０割合 As Decimal = If(r3_精神科訪問看護割合 >= 30, r3_精神科訪問看護の費用額,
-                                                 If(r3_精神科訪問看護割合 >= 20, _commonHelper.Round(r3_精神科訪問看護の費用額 * 9.5 / 10, 0, 1),
-                                                  If(r3_精神科訪問看護割合 >= 10, _commonHelper.Round(r3_精神科訪問看護の費用額 * 9 / 10, 0, 1),
-                                                   If(r3_精神科訪問看護割合 >= 3, _commonHelper.Round(r3_精神科訪問看護の費用額 * 8 / 10, 0, 1), 0))))
+                                                 If(r3_精神科訪問看護割合 >= 20, _commonHelper.Round(r3_精神科訪問看護の費用額 * 9.5 / 10, 0, enmRoundType.ROUND_DOWN),
+                                                  If(r3_精神科訪問看護割合 >= 10, _commonHelper.Round(r3_精神科訪問看護の費用額 * 9 / 10, 0, enmRoundType.ROUND_DOWN),
+                                                   If(r3_精神科訪問看護割合 >= 3, _commonHelper.Round(r3_精神科訪問看護の費用額 * 8 / 10, 0, enmRoundType.ROUND_DOWN), 0))))
 
-                    Dim r3_訪問リハビリの費用額 As Decimal = _commonHelper.Round((tb1_A121 + tb1_A122 + tb1_A123) / 1000, 0, 1)
+                    Dim r3_訪問リハビリの費用額 As Decimal = _commonHelper.Round((tb1_A121 + tb1_A122 + tb1_A123) / 1000, 0, enmRoundType.ROUND_DOWN)
 
 
                     '入力フラグが1の場合は入力値のまま
@@ -238,9 +238,9 @@ Partial Public Class ClsKousinC
                     Dim r1_連動基礎表１介護予防支援要支援した新規的中率１４４ As Decimal = Refer2("連動基礎表1", "R144C", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")
 
                     '[283x]=([283]×4/12)÷1000
-                    Dim r283x As Decimal = _commonHelper.Round((tb1_X283 * 4 / 12) / 1000, 0, 0)
+                    Dim r283x As Decimal = _commonHelper.Round((tb1_X283 * 4 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
                     '[284x]=([284]×8/12)÷1000
-                    Dim r284x As Decimal = _commonHelper.Round((tb1_X284 * 8 / 12) / 1000, 0, 0)
+                    Dim r284x As Decimal = _commonHelper.Round((tb1_X284 * 8 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
 
                     ' [283x] and [284x] pass 0 as the third rounding argument, while 様式BL passes
                     ' 1, so keep the two forms distinct. For example, X283 = 6000 gives 6000 ×
@@ -364,18 +364,18 @@ Partial Public Class ClsKousinC
 
                     ' For example, X013 = 3000 gives 3000 × 4/12 / 1000 = 1, and X014 = 3000 gives
                     ' 2. X074 then becomes 3.
-                    Dim r1_要支援１の日数 As Decimal = _commonHelper.Round((tb1_X013 * 4 / 12) / 1000, 0, 0)
-                    Dim r1_要支援２の日数 As Decimal = _commonHelper.Round((tb1_X014 * 8 / 12) / 1000, 0, 0)
-                    Dim r1_要支援１の人数 As Decimal = _commonHelper.Round((tb1_X113 * 4 / 12) / 1000, 0, 0)
-                    Dim r1_要支援２の人数 As Decimal = _commonHelper.Round((tb1_X114 * 8 / 12) / 1000, 0, 0)
+                    Dim r1_要支援１の日数 As Decimal = _commonHelper.Round((tb1_X013 * 4 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim r1_要支援２の日数 As Decimal = _commonHelper.Round((tb1_X014 * 8 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim r1_要支援１の人数 As Decimal = _commonHelper.Round((tb1_X113 * 4 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim r1_要支援２の人数 As Decimal = _commonHelper.Round((tb1_X114 * 8 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
 
-                    Dim r1_要支援１の回数 As Decimal = _commonHelper.Round((tb1_X183 * 4 / 12) / 1000, 0, 0)
-                    Dim r1_要支援２の回数 As Decimal = _commonHelper.Round((tb1_X184 * 8 / 12) / 1000, 0, 0)
-                    Dim r1_要支援１の人数x As Decimal = _commonHelper.Round((tb1_X273 * 4 / 12) / 1000, 0, 0)
-                    Dim r1_要支援２の人数x As Decimal = _commonHelper.Round((tb1_X274 * 8 / 12) / 1000, 0, 0)
+                    Dim r1_要支援１の回数 As Decimal = _commonHelper.Round((tb1_X183 * 4 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim r1_要支援２の回数 As Decimal = _commonHelper.Round((tb1_X184 * 8 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim r1_要支援１の人数x As Decimal = _commonHelper.Round((tb1_X273 * 4 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim r1_要支援２の人数x As Decimal = _commonHelper.Round((tb1_X274 * 8 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
 
-                    Dim r1_要支援１の回数x As Decimal = _commonHelper.Round((tb1_X293 * 4 / 12) / 1000, 0, 0)
-                    Dim r1_要支援２の回数x As Decimal = _commonHelper.Round((tb1_X294 * 8 / 12) / 1000, 0, 0)
+                    Dim r1_要支援１の回数x As Decimal = _commonHelper.Round((tb1_X293 * 4 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim r1_要支援２の回数x As Decimal = _commonHelper.Round((tb1_X294 * 8 / 12) / 1000, 0, enmRoundType.ROUND_OFF)
 
                     Dim wstrsql1 As String = "UPDATE 様式X3 SET "
                     wstrsql1 = wstrsql1 & " X023" & " =  " & r1_要支援１の日数

@@ -197,7 +197,7 @@ Partial Public Class ClsKousinC
                     ' The rounded value of Y306, not the raw column, is the TBL01 key for the
                     ' 様式Y1TBL01 lookup below, so a change to this rounding changes which table row
                     ' matches.
-                    Dim tb1_Y306_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y306"), 1, 0)
+                    Dim tb1_Y306_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y306"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y307_Y203 As Decimal = dr("tb1_Y307")
                     Dim tb1_Y308_Y204 As Decimal = dr("tb1_Y308")
                     Dim tb1_Y318_Y208 As Decimal = dr("tb1_Y318")
@@ -206,7 +206,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y312_Y112 As Decimal = dr("tb1_Y312")
                     Dim tb1_Y402_Y208 As Decimal = dr("tb1_Y402")
                     ' As in row 1, the rounded value is the lookup key for the row 2 coefficient.
-                    Dim tb1_Y406_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y406"), 1, 0)
+                    Dim tb1_Y406_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y406"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y407_Y203 As Decimal = dr("tb1_Y407")
                     Dim tb1_Y408_Y204 As Decimal = dr("tb1_Y408")
                     Dim tb1_Y418_Y208 As Decimal = dr("tb1_Y418")
@@ -214,7 +214,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y411_Y111 As Decimal = dr("tb1_Y411")
                     Dim tb1_Y412_Y112 As Decimal = dr("tb1_Y412")
                     Dim tb1_Y502_Y208 As Decimal = dr("tb1_Y502")
-                    Dim tb1_Y506_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y506"), 1, 0)
+                    Dim tb1_Y506_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y506"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y507_Y203 As Decimal = dr("tb1_Y507")
                     Dim tb1_Y508_Y204 As Decimal = dr("tb1_Y508")
                     Dim tb1_Y518_Y208 As Decimal = dr("tb1_Y518")
@@ -222,7 +222,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y511_Y111 As Decimal = dr("tb1_Y511")
                     Dim tb1_Y512_Y112 As Decimal = dr("tb1_Y512")
                     Dim tb1_Y602_Y208 As Decimal = dr("tb1_Y602")
-                    Dim tb1_Y606_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y606"), 1, 0)
+                    Dim tb1_Y606_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y606"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y607_Y203 As Decimal = dr("tb1_Y607")
                     Dim tb1_Y608_Y204 As Decimal = dr("tb1_Y608")
                     Dim tb1_Y618_Y208 As Decimal = dr("tb1_Y618")
@@ -230,7 +230,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y611_Y111 As Decimal = dr("tb1_Y611")
                     Dim tb1_Y612_Y112 As Decimal = dr("tb1_Y612")
                     Dim tb1_Y702_Y208 As Decimal = dr("tb1_Y702")
-                    Dim tb1_Y706_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y706"), 1, 0)
+                    Dim tb1_Y706_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y706"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y707_Y203 As Decimal = dr("tb1_Y707")
                     Dim tb1_Y708_Y204 As Decimal = dr("tb1_Y708")
                     Dim tb1_Y718_Y208 As Decimal = dr("tb1_Y718")
@@ -238,7 +238,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y711_Y111 As Decimal = dr("tb1_Y711")
                     Dim tb1_Y712_Y112 As Decimal = dr("tb1_Y712")
                     Dim tb1_Y802_Y208 As Decimal = dr("tb1_Y802")
-                    Dim tb1_Y806_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y806"), 1, 0)
+                    Dim tb1_Y806_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y806"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y807_Y203 As Decimal = dr("tb1_Y807")
                     Dim tb1_Y808_Y204 As Decimal = dr("tb1_Y808")
                     Dim tb1_Y818_Y208 As Decimal = dr("tb1_Y818")
@@ -246,7 +246,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y811_Y111 As Decimal = dr("tb1_Y811")
                     Dim tb1_Y812_Y112 As Decimal = dr("tb1_Y812")
                     Dim tb1_Y902_Y208 As Decimal = dr("tb1_Y902")
-                    Dim tb1_Y906_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y906"), 1, 0)
+                    Dim tb1_Y906_Y202 As Decimal = _commonHelper.Round(dr("tb1_Y906"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y907_Y203 As Decimal = dr("tb1_Y907")
                     Dim tb1_Y908_Y204 As Decimal = dr("tb1_Y908")
                     Dim tb1_Y918_Y208 As Decimal = dr("tb1_Y918")
@@ -268,7 +268,7 @@ Partial Public Class ClsKousinC
                     ' times 100. With a sum of 120 and ret2 = 400 it is 120 / 400 * 100 = 30.
                     ' If(...) evaluates only the chosen branch, so when ret2 is 0 the ratio is 0,
                     ' and neither the division nor the sum query runs.
-                    sy12y1601 = _commonHelper.Round(If(ret2 = 0, 0, Refer2("様式Y12", "sum(Y1601)", "年度 = '" & tb1_年度_Y101 & "' And 都道府県番号 = " & tb1_都道府県番号_Y101 & " And 保険者番号 = " & tb1_保険者番号_Y101 & " And  (DIV = 1 Or DIV = 2 Or DIV = 5 Or DIV = 7)", "") / ret2 * 100), 3, 1)
+                    sy12y1601 = _commonHelper.Round(If(ret2 = 0, 0, Refer2("様式Y12", "sum(Y1601)", "年度 = '" & tb1_年度_Y101 & "' And 都道府県番号 = " & tb1_都道府県番号_Y101 & " And 保険者番号 = " & tb1_保険者番号_Y101 & " And  (DIV = 1 Or DIV = 2 Or DIV = 5 Or DIV = 7)", "") / ret2 * 100), 3, enmRoundType.ROUND_DOWN)
 
                     '*******(様式Y11)********************************************************************************************************
                     Dim sy11y104_1 As Decimal = 0
@@ -293,13 +293,13 @@ Partial Public Class ClsKousinC
                     End If
                     ' This rounding is applied after every branch, so a stored value kept under
                     ' ret1 = 1 is rounded again before it is written back.
-                    sy11y304_1 = _commonHelper.Round(sy11y304_1, 4, 0)
+                    sy11y304_1 = _commonHelper.Round(sy11y304_1, 4, enmRoundType.ROUND_OFF)
 
                     Dim sy11y305_1 As Decimal
                     ' For codes 1 and 3 the amount is (Y307 - Y310) times the coefficient,
                     ' rounded. For example, (1000 - 200) * 0.85 = 680.
                     If sy11y104_1 = 1 Or sy11y104_1 = 3 Then
-                        sy11y305_1 = _commonHelper.Round((tb1_Y307_Y203 - tb1_Y310_Y110) * sy11y304_1, 0, 1)
+                        sy11y305_1 = _commonHelper.Round((tb1_Y307_Y203 - tb1_Y310_Y110) * sy11y304_1, 0, enmRoundType.ROUND_DOWN)
                     ElseIf sy11y104_1 = 2 Or sy11y104_1 = 4 Then
                         ' Codes 2 and 4 take the plain difference and do not use the coefficient,
                         ' even when ret1 = 1 keeps a stored coefficient other than 1.
@@ -326,11 +326,11 @@ Partial Public Class ClsKousinC
                     Else
                         sy11y404_2 = 0
                     End If
-                    sy11y404_2 = _commonHelper.Round(sy11y404_2, 4, 0)
+                    sy11y404_2 = _commonHelper.Round(sy11y404_2, 4, enmRoundType.ROUND_OFF)
 
                     Dim sy11y405_2 As Decimal
                     If sy11y104_2 = 1 Or sy11y104_2 = 3 Then
-                        sy11y405_2 = _commonHelper.Round((tb1_Y407_Y203 - tb1_Y410_Y110) * sy11y404_2, 0, 1)
+                        sy11y405_2 = _commonHelper.Round((tb1_Y407_Y203 - tb1_Y410_Y110) * sy11y404_2, 0, enmRoundType.ROUND_DOWN)
                     ElseIf sy11y104_2 = 2 Or sy11y104_2 = 4 Then
                         sy11y405_2 = tb1_Y407_Y203 - tb1_Y410_Y110
                     Else
@@ -351,11 +351,11 @@ Partial Public Class ClsKousinC
                     Else
                         sy11y504_3 = 0
                     End If
-                    sy11y504_3 = _commonHelper.Round(sy11y504_3, 4, 0)
+                    sy11y504_3 = _commonHelper.Round(sy11y504_3, 4, enmRoundType.ROUND_OFF)
 
                     Dim sy11y505_3 As Decimal
                     If sy11y104_3 = 1 Or sy11y104_3 = 3 Then
-                        sy11y505_3 = _commonHelper.Round((tb1_Y507_Y203 - tb1_Y510_Y110) * sy11y504_3, 0, 1)
+                        sy11y505_3 = _commonHelper.Round((tb1_Y507_Y203 - tb1_Y510_Y110) * sy11y504_3, 0, enmRoundType.ROUND_DOWN)
                     ElseIf sy11y104_3 = 2 Or sy11y104_3 = 4 Then
                         sy11y505_3 = tb1_Y507_Y203 - tb1_Y510_Y110
                     Else
@@ -376,11 +376,11 @@ Partial Public Class ClsKousinC
                     Else
                         sy11y604_4 = 0
                     End If
-                    sy11y604_4 = _commonHelper.Round(sy11y604_4, 4, 0)
+                    sy11y604_4 = _commonHelper.Round(sy11y604_4, 4, enmRoundType.ROUND_OFF)
 
                     Dim sy11y605_4 As Decimal
                     If sy11y104_4 = 1 Or sy11y104_4 = 3 Then
-                        sy11y605_4 = _commonHelper.Round((tb1_Y607_Y203 - tb1_Y610_Y110) * sy11y604_4, 0, 1)
+                        sy11y605_4 = _commonHelper.Round((tb1_Y607_Y203 - tb1_Y610_Y110) * sy11y604_4, 0, enmRoundType.ROUND_DOWN)
                     ElseIf sy11y104_4 = 2 Or sy11y104_4 = 4 Then
                         sy11y605_4 = tb1_Y607_Y203 - tb1_Y610_Y110
                     Else
@@ -401,11 +401,11 @@ Partial Public Class ClsKousinC
                     Else
                         sy11y704_5 = 0
                     End If
-                    sy11y704_5 = _commonHelper.Round(sy11y704_5, 4, 0)
+                    sy11y704_5 = _commonHelper.Round(sy11y704_5, 4, enmRoundType.ROUND_OFF)
 
                     Dim sy11y705_5 As Decimal
                     If sy11y104_5 = 1 Or sy11y104_5 = 3 Then
-                        sy11y705_5 = _commonHelper.Round((tb1_Y707_Y203 - tb1_Y710_Y110) * sy11y704_5, 0, 1)
+                        sy11y705_5 = _commonHelper.Round((tb1_Y707_Y203 - tb1_Y710_Y110) * sy11y704_5, 0, enmRoundType.ROUND_DOWN)
                     ElseIf sy11y104_5 = 2 Or sy11y104_5 = 4 Then
                         sy11y705_5 = tb1_Y707_Y203 - tb1_Y710_Y110
                     Else
@@ -426,14 +426,14 @@ Partial Public Class ClsKousinC
                     Else
                         sy11y804_6 = 0
                     End If
-                    sy11y804_6 = _commonHelper.Round(sy11y804_6, 4, 0)
+                    sy11y804_6 = _commonHelper.Round(sy11y804_6, 4, enmRoundType.ROUND_OFF)
 
                     Dim sy11y805_6 As Decimal
                     If sy11y104_6 = 1 Or sy11y104_6 = 3 Then
                         ' This is the same arithmetic as rows 1 to 5, done in two statements: the
                         ' product first, then the rounding.
                         sy11y805_6 = (tb1_Y807_Y203 - tb1_Y810_Y110) * sy11y804_6
-                        sy11y805_6 = _commonHelper.Round(sy11y805_6, 0, 1)
+                        sy11y805_6 = _commonHelper.Round(sy11y805_6, 0, enmRoundType.ROUND_DOWN)
                     ElseIf sy11y104_6 = 2 Or sy11y104_6 = 4 Then
                         sy11y805_6 = tb1_Y807_Y203 - tb1_Y810_Y110
                     Else
@@ -454,14 +454,14 @@ Partial Public Class ClsKousinC
                     Else
                         sy11y904_7 = 0
                     End If
-                    sy11y904_7 = _commonHelper.Round(sy11y904_7, 4, 0)
+                    sy11y904_7 = _commonHelper.Round(sy11y904_7, 4, enmRoundType.ROUND_OFF)
 
                     Dim sy11y905_7 As Decimal
                     If sy11y104_7 = 1 Or sy11y104_7 = 3 Then
                         ' This is the same arithmetic as rows 1 to 5, done in two statements: the
                         ' product first, then the rounding.
                         sy11y905_7 = (tb1_Y907_Y203 - tb1_Y910_Y110) * sy11y904_7
-                        sy11y905_7 = _commonHelper.Round(sy11y905_7, 0, 1)
+                        sy11y905_7 = _commonHelper.Round(sy11y905_7, 0, enmRoundType.ROUND_DOWN)
                     ElseIf sy11y104_7 = 2 Or sy11y104_7 = 4 Then
                         sy11y905_7 = tb1_Y907_Y203 - tb1_Y910_Y110
                     Else

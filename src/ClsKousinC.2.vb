@@ -86,32 +86,32 @@ Partial Public Class ClsKousinC
                     Dim wk前定率 As Double
                     Dim strSQL2 As String
                     '①自己負担額
-                    wkA011 = _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", ""))) / 1000, 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000), 0, 0)
-                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000), 0, 0)
+                    wkA011 = _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") + (Refer2("様式Y12", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") - Refer2("様式Y12", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") + (Refer2("様式Y22", "Y1607", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") - Refer2("様式Y22", "Y1610", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", ""))) / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y11", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000), 0, enmRoundType.ROUND_OFF)
+                    wkA011 += _commonHelper.Round((Refer2("様式Y21", "Y216", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000), 0, enmRoundType.ROUND_OFF)
                     '②調整
-                    wkA012 = _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") / 1000, 0, 0)
+                    wkA012 = _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") / 1000, 0, enmRoundType.ROUND_OFF)
                     ' These are the same ten form and DIV pairs as A011, each rounded to thousands
                     ' separately.
-                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000, 0, 0)
-                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000, 0, 0)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y12", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000, 0, enmRoundType.ROUND_OFF)
+                    wkA012 += _commonHelper.Round(Refer2("様式Y22", "Y2116", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "") / 1000, 0, enmRoundType.ROUND_OFF)
 
                     '③現金給付費
-                    wkA013 = _commonHelper.Round((Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "")) / 1000, 0, 0)
+                    wkA013 = _commonHelper.Round((Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 1", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 2", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 7", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 5", "") + Refer2("様式Y22", "Y2416", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号 & " And DIV = 4", "")) / 1000, 0, enmRoundType.ROUND_OFF)
                     'Second:負担金計－負担金
                     '前期高齢者A
                     wkA025A = Refer2("様式Y3", "Y056", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号, "")
@@ -143,11 +143,11 @@ Partial Public Class ClsKousinC
                     ' Only the rounded X674 thousands are halved, because / binds tighter than -.
                     ' With A031 = 1000 and X674 = 200,000: Round(200) / 2 = 100, so (1000 - 100) *
                     ' 0.41 gives 369 before rounding.
-                    wkA041 = _commonHelper.Round(((wkA031) - _commonHelper.Round((wkA027A) / 1000, 0, 0) / 2) * wk前定率, 0, 0)
+                    wkA041 = _commonHelper.Round(((wkA031) - _commonHelper.Round((wkA027A) / 1000, 0, enmRoundType.ROUND_OFF) / 2) * wk前定率, 0, enmRoundType.ROUND_OFF)
                     '前期高齢者調整額
-                    wkA042A = _commonHelper.Round(((wk前期 - wkA027B) * wk前定率), 0, 0)
+                    wkA042A = _commonHelper.Round(((wk前期 - wkA027B) * wk前定率), 0, enmRoundType.ROUND_OFF)
                     ' A043 applies the same 0.41 rate to Y055 without dividing by 1000.
-                    wkA043 = _commonHelper.Round(wkA026A * wk前定率, 0, 0)
+                    wkA043 = _commonHelper.Round(wkA026A * wk前定率, 0, enmRoundType.ROUND_OFF)
                     wkA044 = wkA041 + wkA042A + wkA043
                     ' The floor applies only to the total. A042A is negative whenever 後期 exceeds
                     ' 前期, and A041 and A043 may also be negative.
@@ -155,13 +155,13 @@ Partial Public Class ClsKousinC
                         wkA044 = 0
                     End If
                     ' A045 is the same rounded X674 thousands used in A041, but not halved.
-                    wkA045 = _commonHelper.Round((wkA027A) / 1000, 0, 0)
+                    wkA045 = _commonHelper.Round((wkA027A) / 1000, 0, enmRoundType.ROUND_OFF)
                     wkA048 = Refer2("様式X1", "X044", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号, "")
                     ' A056 = A038 - A044 - A045. It is not floored and can be negative.
                     wkA056 = (((wkA038) - (wkA044)) - (wkA045))
                     ' The A048 = 0 test keeps the Decimal division from throwing, which would
                     ' abort the whole loop. A056 = 500 and A048 = 2000 give 250.
-                    wkA057 = If(wkA048 = 0, 0, _commonHelper.Round(((wkA056) / (wkA048) * 1000), 0, 0))
+                    wkA057 = If(wkA048 = 0, 0, _commonHelper.Round(((wkA056) / (wkA048) * 1000), 0, enmRoundType.ROUND_OFF))
                     wkA058 = Refer2("様式X1", "X014", "年度 = '" & wkNenndo & "' And 都道府県番号 = " & wk都道府県番号 & " And 保険者番号 = " & wk保険者番号, "")
                     ' Column names and variable names do not line up. A014 gets wkA025B, A025A and
                     ' A026A get X023 and X024, A027A gets wk前期, and A025B and A026B get X123 and

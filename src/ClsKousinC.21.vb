@@ -231,91 +231,91 @@ Partial Public Class ClsKousinC
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI4_1 As Decimal
                     eISI4_1 = _commonHelper.Round(Refer2("様式Y11", "Y414",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI5_1 As Decimal
                     eISI5_1 = _commonHelper.Round(Refer2("様式Y11", "Y514",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI6_1 As Decimal
                     eISI6_1 = _commonHelper.Round(Refer2("様式Y11", "Y614",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI7_1 As Decimal
                     eISI7_1 = _commonHelper.Round(Refer2("様式Y11", "Y714",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI8_1 As Decimal
                     eISI8_1 = _commonHelper.Round(Refer2("様式Y11", "Y814",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI9_1 As Decimal
                     eISI9_1 = _commonHelper.Round(Refer2("様式Y11", "Y914",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI10_1 As Decimal
                     eISI10_1 = _commonHelper.Round(Refer2("様式Y12", "Y1014",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI11_1 As Decimal
                     eISI11_1 = _commonHelper.Round(Refer2("様式Y12", "Y1114",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI12_1 As Decimal
                     eISI12_1 = _commonHelper.Round(Refer2("様式Y12", "Y1214",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI13_1 As Decimal
                     eISI13_1 = _commonHelper.Round(Refer2("様式Y12", "Y1314",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI14_1 As Decimal
                     eISI14_1 = _commonHelper.Round(Refer2("様式Y12", "Y1414",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI15_1 As Decimal
                     eISI15_1 = _commonHelper.Round(Refer2("様式Y12", "Y1514",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI16_1 As Decimal
                     eISI16_1 = _commonHelper.Round(Refer2("様式Y12", "Y3214",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
                     Dim eISI17_1 As Decimal
                     eISI17_1 = _commonHelper.Round(Refer2("様式Y12", "Y3314",
                                  "年度 = '" & dtNendo & "' " _
                                  & "And 都道府県番号 = " & intTCode & " " _
                                  & "And 保険者番号 = " & intHCode & " " _
-                                 & "And DIV = 1", ""), 4, 0)
+                                 & "And DIV = 1", ""), 4, enmRoundType.ROUND_OFF)
 
                     ' 調剤実日数 (様式Y22.Y2418) enters WTotal_1 and WY016. 調剤実日数人 (様式Y11.Y102, rounded
                     ' via Round(…, 3, 0)) serves only as a switch. When it is above 1, the
@@ -333,7 +333,7 @@ Partial Public Class ClsKousinC
                                   "年度 = '" & dtNendo & "' " _
                                 & "And 都道府県番号 = " & intTCode & " " _
                                 & "And 保険者番号 = " & intHCode & " " _
-                                & "And DIV = 1", ""), 3, 0)
+                                & "And DIV = 1", ""), 3, enmRoundType.ROUND_OFF)
 
                     ' WY22_2117_x reads Y2117 from 様式Y22, whereas WY2117_x reads it from 様式Y12.
                     ' The 様式Y22 value feeds Y0x6 and is stored unchanged in Y0x8; the 様式Y12 value
@@ -556,7 +556,7 @@ Partial Public Class ClsKousinC
                     ' clamped to 0, so the stored rate is never below zero. Example: WY012 =
                     ' 1,500,000 over WY011 = 2,000,000 gives 0.75.
                     WRate_1 = If(WY011 = 0, _commonHelper.Round_Over13Digit(0, 15, 0),
-                                 If(_commonHelper.Round(WY012 / WY011, 15, 0) >= 0, _commonHelper.Round(WY012 / WY011, 15, 0), _commonHelper.Round(0, 15, 0)))
+                                 If(_commonHelper.Round(WY012 / WY011, 15, enmRoundType.ROUND_OFF) >= 0, _commonHelper.Round(WY012 / WY011, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)))
                     ' The rate is stored as a formatted string in the quoted Y013B column;
                     ' Cn_DigitFormat sets the stored precision.
                     sY013B = WRate_1.ToString(Cn_DigitFormat)
@@ -597,15 +597,15 @@ Partial Public Class ClsKousinC
                     ' Example: WY011 = 2,000,000 and sY014B = 0.1 give 2,000,000 * 0.1 / 1000 =
                     ' 200.
                     WY015 = If(調剤実日数人 > 1,
-                               If(CDbl(sY014B) > 0, _commonHelper.Round(CDec(CDbl(WY011) * CDbl(sY014B) / 1000), 0, 0), 0),
-                               _commonHelper.Round((WY2112_1 + WY2412_1) / 1000, 0, 0))
+                               If(CDbl(sY014B) > 0, _commonHelper.Round(CDec(CDbl(WY011) * CDbl(sY014B) / 1000), 0, enmRoundType.ROUND_OFF), 0),
+                               _commonHelper.Round((WY2112_1 + WY2412_1) / 1000, 0, enmRoundType.ROUND_OFF))
                     ' Each part is rounded to thousands on its own before they are combined, so
                     ' the result can differ from rounding the whole expression once. The weighted
                     ' sum here repeats WY123_1 plus WSum_1 inline and has to be kept in step with
                     ' WSum_1. Example: WY2116_1 = 1,200,000 and WY2416_1 = 800,000 give (1,200 +
                     ' 800) * 7 / 10 = 1,400. Add a weighted total of 90,000, 調剤実日数 of 10,000 and
                     ' WY22_2117_1 of 50,000, and the result is 1,400 - (90 + 10) + 50 = 1,350.
-                    WY016 = _commonHelper.Round((_commonHelper.Round(WY2116_1 / 1000, 0, 0) + _commonHelper.Round(WY2416_1 / 1000, 0, 0)) * 7 / 10 _
+                    WY016 = _commonHelper.Round((_commonHelper.Round(WY2116_1 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_1 / 1000, 0, enmRoundType.ROUND_OFF)) * 7 / 10 _
                                     - (_commonHelper.Round(_commonHelper.Round(WY123_1 _
                                     + WY123_2 * eISI3_1 _
                                     + WY123_3 * eISI4_1 _
@@ -621,12 +621,12 @@ Partial Public Class ClsKousinC
                                     + WY126_5 * eISI14_1 _
                                     + WY126_6 * eISI15_1 _
                                     + WY136_1 * eISI16_1 _
-                                    + WY136_2 * eISI17_1, 0, 0) / 1000, 0, 0) _
-                                    + _commonHelper.Round(調剤実日数 / 1000, 0, 0)) _
-                                    + WY22_2117_1 / 1000, 0, 0)
+                                    + WY136_2 * eISI17_1, 0, enmRoundType.ROUND_OFF) / 1000, 0, enmRoundType.ROUND_OFF) _
+                                    + _commonHelper.Round(調剤実日数 / 1000, 0, enmRoundType.ROUND_OFF)) _
+                                    + WY22_2117_1 / 1000, 0, enmRoundType.ROUND_OFF)
                     ' This is the sum of the separately rounded thousands, the same base that
                     ' WY016 multiplies by 7/10.
-                    WY017 = _commonHelper.Round(WY2116_1 / 1000, 0, 0) + _commonHelper.Round(WY2416_1 / 1000, 0, 0)
+                    WY017 = _commonHelper.Round(WY2116_1 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_1 / 1000, 0, enmRoundType.ROUND_OFF)
                     ' This value is stored without dividing by 1000, unlike the other figures of
                     ' this group.
                     WY018 = WY22_2117_1
@@ -647,23 +647,23 @@ Partial Public Class ClsKousinC
                     WY022 = WY2117_2 + WY2417_2
                     ' This follows the same zero-denominator and negative-clamp rule as WRate_1,
                     ' but uses Round rather than Round_Over13Digit.
-                    WRate_2 = If(WY021 = 0, _commonHelper.Round(0, 15, 0),
-                                 If(_commonHelper.Round(WY022 / WY021, 15, 0) >= 0, _commonHelper.Round(WY022 / WY021, 15, 0), _commonHelper.Round(0, 15, 0)))
+                    WRate_2 = If(WY021 = 0, _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF),
+                                 If(_commonHelper.Round(WY022 / WY021, 15, enmRoundType.ROUND_OFF) >= 0, _commonHelper.Round(WY022 / WY021, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)))
                     sY023B = WRate_2.ToString(Cn_DigitFormat)
                     ' This subtracts from the unformatted WRate_2; rates at or below 0.9 give 0.
                     ' Example: a rate of 0.95 gives 0.05.
-                    WAdj_2 = If(WRate_2 - 0.9D > 0, _commonHelper.Round(WRate_2 - 0.9D, 15, 0), _commonHelper.Round(0, 15, 0))
+                    WAdj_2 = If(WRate_2 - 0.9D > 0, _commonHelper.Round(WRate_2 - 0.9D, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF))
                     sY024B = WAdj_2.ToString(Cn_DigitFormat)
                     ' This is the same switch as WY015, with the adjustment parsed back from
                     ' sY024B.
                     WY025 = If(調剤実日数人 > 1,
-                               If(CDbl(sY024B) > 0, _commonHelper.Round(CDec(CDbl(WY021) * CDbl(sY024B) / 1000), 0, 0), 0),
-                               _commonHelper.Round((WY2112_2 + WY2412_2) / 1000, 0, 0))
+                               If(CDbl(sY024B) > 0, _commonHelper.Round(CDec(CDbl(WY021) * CDbl(sY024B) / 1000), 0, enmRoundType.ROUND_OFF), 0),
+                               _commonHelper.Round((WY2112_2 + WY2412_2) / 1000, 0, enmRoundType.ROUND_OFF))
                     ' The 9/10 factor matches the 0.9 threshold of WAdj_2. Unlike WY016, nothing
                     ' is subtracted for the weighted totals.
-                    WY026 = _commonHelper.Round((_commonHelper.Round(WY2116_2 / 1000, 0, 0) + _commonHelper.Round(WY2416_2 / 1000, 0, 0)) * 9 / 10 _
-                                    + WY22_2117_2 / 1000, 0, 0)
-                    WY027 = _commonHelper.Round(_commonHelper.Round(WY2116_2 / 1000, 0, 0) + _commonHelper.Round(WY2416_2 / 1000, 0, 0), 0, 0)
+                    WY026 = _commonHelper.Round((_commonHelper.Round(WY2116_2 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_2 / 1000, 0, enmRoundType.ROUND_OFF)) * 9 / 10 _
+                                    + WY22_2117_2 / 1000, 0, enmRoundType.ROUND_OFF)
+                    WY027 = _commonHelper.Round(_commonHelper.Round(WY2116_2 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_2 / 1000, 0, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_OFF)
                     WY028 = WY22_2117_2
 
                     'DIV = 7
@@ -680,24 +680,24 @@ Partial Public Class ClsKousinC
 
                     WY0021 = WY2116_7 + WY2416_7
                     WY0022 = WY2117_7 + WY2417_7
-                    WRate_7 = If(WY0021 = 0, _commonHelper.Round(0, 15, 0),
-                                 If(_commonHelper.Round(WY0022 / WY0021, 15, 0) >= 0, _commonHelper.Round(WY0022 / WY0021, 15, 0), _commonHelper.Round(0, 15, 0)))
+                    WRate_7 = If(WY0021 = 0, _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF),
+                                 If(_commonHelper.Round(WY0022 / WY0021, 15, enmRoundType.ROUND_OFF) >= 0, _commonHelper.Round(WY0022 / WY0021, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)))
                     sY0023B = WRate_7.ToString(Cn_DigitFormat)
                     ' The test uses the unformatted WRate_7, but the subtraction uses the value
                     ' parsed back from sY0023B. The two agree only as far as Cn_DigitFormat keeps
                     ' the digits. Example: a rate of 0.85 gives 0.05; rates of 0.8 or below give
                     ' 0.
-                    WAdj_7 = If(WRate_7 - 0.8D > 0, _commonHelper.Round(CDec(sY0023B) - 0.8D, 15, 0), _commonHelper.Round(0, 15, 0))
+                    WAdj_7 = If(WRate_7 - 0.8D > 0, _commonHelper.Round(CDec(sY0023B) - 0.8D, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF))
                     sY0024B = WAdj_7.ToString(Cn_DigitFormat)
                     ' This is the same switch as WY015, with the adjustment parsed back from
                     ' sY0024B.
                     WY0025 = If(調剤実日数人 > 1,
-                                If(CDbl(sY0024B) > 0, _commonHelper.Round(CDec(CDbl(WY0021) * CDbl(sY0024B) / 1000), 0, 0), 0),
-                                _commonHelper.Round((WY2112_7 + WY2412_7) / 1000, 0, 0))
+                                If(CDbl(sY0024B) > 0, _commonHelper.Round(CDec(CDbl(WY0021) * CDbl(sY0024B) / 1000), 0, enmRoundType.ROUND_OFF), 0),
+                                _commonHelper.Round((WY2112_7 + WY2412_7) / 1000, 0, enmRoundType.ROUND_OFF))
                     ' The 8/10 factor matches the 0.8 threshold of WAdj_7.
-                    WY0026 = _commonHelper.Round((_commonHelper.Round(WY2116_7 / 1000, 0, 0) + _commonHelper.Round(WY2416_7 / 1000, 0, 0)) * 8 / 10 _
-                                    + WY22_2117_7 / 1000, 0, 0)
-                    WY0027 = _commonHelper.Round(_commonHelper.Round(WY2116_7 / 1000, 0, 0) + _commonHelper.Round(WY2416_7 / 1000, 0, 0), 0, 0)
+                    WY0026 = _commonHelper.Round((_commonHelper.Round(WY2116_7 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_7 / 1000, 0, enmRoundType.ROUND_OFF)) * 8 / 10 _
+                                    + WY22_2117_7 / 1000, 0, enmRoundType.ROUND_OFF)
+                    WY0027 = _commonHelper.Round(_commonHelper.Round(WY2116_7 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_7 / 1000, 0, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_OFF)
                     WY0028 = WY22_2117_7
 
                     'DIV = 5
@@ -714,22 +714,22 @@ Partial Public Class ClsKousinC
 
                     WY031 = WY2116_5 + WY2416_5
                     WY032 = WY2117_5 + WY2417_5
-                    WRate_5 = If(WY031 = 0, _commonHelper.Round(0, 15, 0),
-                                 If(_commonHelper.Round(WY032 / WY031, 15, 0) >= 0, _commonHelper.Round(WY032 / WY031, 15, 0), _commonHelper.Round(0, 15, 0)))
+                    WRate_5 = If(WY031 = 0, _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF),
+                                 If(_commonHelper.Round(WY032 / WY031, 15, enmRoundType.ROUND_OFF) >= 0, _commonHelper.Round(WY032 / WY031, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)))
                     sY033A = WRate_5.ToString(Cn_DigitFormat)
                     ' Both the test and the subtraction use the rate parsed back from sY033A, not
                     ' WRate_5. Example: a rate of 0.82 gives 0.12; rates of 0.7 or below give 0.
-                    WAdj_5 = If(CDec(sY033A) - 0.7D > 0, _commonHelper.Round(CDec(sY033A) - 0.7D, 15, 0), _commonHelper.Round(0, 15, 0))
+                    WAdj_5 = If(CDec(sY033A) - 0.7D > 0, _commonHelper.Round(CDec(sY033A) - 0.7D, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF))
                     sY034A = WAdj_5.ToString(Cn_DigitFormat)
                     ' This is the same switch as WY015, with the adjustment parsed back from
                     ' sY034A.
                     WY035 = If(調剤実日数人 > 1,
-                               If(CDbl(sY034A) > 0, _commonHelper.Round(CDec(CDbl(WY031) * CDbl(sY034A) / 1000), 0, 0), 0),
-                               _commonHelper.Round((WY2112_5 + WY2412_5) / 1000, 0, 0))
+                               If(CDbl(sY034A) > 0, _commonHelper.Round(CDec(CDbl(WY031) * CDbl(sY034A) / 1000), 0, enmRoundType.ROUND_OFF), 0),
+                               _commonHelper.Round((WY2112_5 + WY2412_5) / 1000, 0, enmRoundType.ROUND_OFF))
                     ' The 7/10 factor matches the 0.7 threshold of WAdj_5.
-                    WY036 = _commonHelper.Round((_commonHelper.Round(WY2116_5 / 1000, 0, 0) + _commonHelper.Round(WY2416_5 / 1000, 0, 0)) * 7 / 10 _
-                                    + WY22_2117_5 / 1000, 0, 0)
-                    WY037 = _commonHelper.Round(WY2116_5 / 1000, 0, 0) + _commonHelper.Round(WY2416_5 / 1000, 0, 0)
+                    WY036 = _commonHelper.Round((_commonHelper.Round(WY2116_5 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_5 / 1000, 0, enmRoundType.ROUND_OFF)) * 7 / 10 _
+                                    + WY22_2117_5 / 1000, 0, enmRoundType.ROUND_OFF)
+                    WY037 = _commonHelper.Round(WY2116_5 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_5 / 1000, 0, enmRoundType.ROUND_OFF)
                     WY038 = WY22_2117_5
 
                     'DIV = 4
@@ -744,16 +744,16 @@ Partial Public Class ClsKousinC
 
                     WY041 = WY2116_4 + WY2416_4
                     WY042 = WY2117_4 + WY2417_4
-                    WRate_4 = If(WY041 = 0, _commonHelper.Round(0, 15, 0),
-                                 If(_commonHelper.Round(WY042 / WY041, 15, 0) >= 0, _commonHelper.Round(WY042 / WY041, 15, 0), _commonHelper.Round(0, 15, 0)))
+                    WRate_4 = If(WY041 = 0, _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF),
+                                 If(_commonHelper.Round(WY042 / WY041, 15, enmRoundType.ROUND_OFF) >= 0, _commonHelper.Round(WY042 / WY041, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)))
                     sY043B = WRate_4.ToString(Cn_DigitFormat)
                     ' This category has no 調剤実日数人 test and no adjustment variable, so WY045 always
                     ' uses (Y2112 + Y2412) / 1000.
-                    WY045 = _commonHelper.Round((WY2112_4 + WY2412_4) / 1000, 0, 0)
+                    WY045 = _commonHelper.Round((WY2112_4 + WY2412_4) / 1000, 0, enmRoundType.ROUND_OFF)
                     ' The 8/10 factor matches the 0.8 threshold used for Y044B.
-                    WY046 = _commonHelper.Round((_commonHelper.Round(WY2116_4 / 1000, 0, 0) + _commonHelper.Round(WY2416_4 / 1000, 0, 0)) * 8 / 10 _
-                                    + WY22_2117_4 / 1000, 0, 0)
-                    WY047 = _commonHelper.Round(WY2116_4 / 1000, 0, 0) + _commonHelper.Round(WY2416_4 / 1000, 0, 0)
+                    WY046 = _commonHelper.Round((_commonHelper.Round(WY2116_4 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_4 / 1000, 0, enmRoundType.ROUND_OFF)) * 8 / 10 _
+                                    + WY22_2117_4 / 1000, 0, enmRoundType.ROUND_OFF)
+                    WY047 = _commonHelper.Round(WY2116_4 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_4 / 1000, 0, enmRoundType.ROUND_OFF)
                     WY048 = WY22_2117_4
 
                     ' One UPDATE is sent per selected row. Decimals are inserted in their default
@@ -785,9 +785,9 @@ Partial Public Class ClsKousinC
                     strUpdate += ",Y0025B =  " & If(調剤実日数人 > 1,
                                                      If(CDbl(sY0024B) > 0, CDbl(WY0021) * CDbl(sY0024B) / 1000, 0),
                                                      CDbl((WY2112_7 + WY2412_7) / 1000))
-                    strUpdate += ",Y0026B =  " & ((_commonHelper.Round(WY2116_7 / 1000, 0, 0) + _commonHelper.Round(WY2416_7 / 1000, 0, 0)) * 8 / 10 _
+                    strUpdate += ",Y0026B =  " & ((_commonHelper.Round(WY2116_7 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_7 / 1000, 0, enmRoundType.ROUND_OFF)) * 8 / 10 _
                                                      + WY22_2117_7 / 1000)
-                    strUpdate += ",Y0027B =  " & (_commonHelper.Round(WY2116_7 / 1000, 0, 0) + _commonHelper.Round(WY2416_7 / 1000, 0, 0))
+                    strUpdate += ",Y0027B =  " & (_commonHelper.Round(WY2116_7 / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(WY2416_7 / 1000, 0, enmRoundType.ROUND_OFF))
                     strUpdate += ",Y0028B =  " & WY22_2117_7
                     strUpdate += ",Y031A =  " & WY031
                     strUpdate += ",Y032A =  " & WY032
@@ -802,7 +802,7 @@ Partial Public Class ClsKousinC
                     strUpdate += ",Y043B =  '" & sY043B & "'"
                     ' Y044B is built inline from the unformatted WRate_4 minus 0.8, clamped at
                     ' zero. It does not feed WY045.
-                    strUpdate += ",Y044B =  '" & If(WRate_4 - 0.8D > 0, _commonHelper.Round(WRate_4 - 0.8D, 15, 0), _commonHelper.Round(0, 15, 0)).ToString(Cn_DigitFormat) & "'"
+                    strUpdate += ",Y044B =  '" & If(WRate_4 - 0.8D > 0, _commonHelper.Round(WRate_4 - 0.8D, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)).ToString(Cn_DigitFormat) & "'"
                     strUpdate += ",Y045 =  " & WY045
                     strUpdate += ",Y046 =  " & WY046
                     strUpdate += ",Y047 =  " & WY047

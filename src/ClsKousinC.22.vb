@@ -297,17 +297,17 @@ Partial Public Class ClsKousinC
                     ' Averages are taken from the unrounded Decimal totals and rounded only when
                     ' written. Example: a 26合計 of 1,000 gives 83.333…, which is rounded to 0
                     ' places by _commonHelper.Round with a third argument of 0.
-                    SQLSTR1 += ",R141 =  " & _commonHelper.Round(w連01_R141, 0, 0)
+                    SQLSTR1 += ",R141 =  " & _commonHelper.Round(w連01_R141, 0, enmRoundType.ROUND_OFF)
 
-                    SQLSTR1 += ",R142 =  " & _commonHelper.Round(w連01_R142, 0, 0)
+                    SQLSTR1 += ",R142 =  " & _commonHelper.Round(w連01_R142, 0, enmRoundType.ROUND_OFF)
 
-                    SQLSTR1 += ",R144 =  " & _commonHelper.Round(w連01_R144, 0, 0)
+                    SQLSTR1 += ",R144 =  " & _commonHelper.Round(w連01_R144, 0, enmRoundType.ROUND_OFF)
 
-                    SQLSTR1 += ",R144B =  " & _commonHelper.Round(w連01_R144B, 0, 0)
+                    SQLSTR1 += ",R144B =  " & _commonHelper.Round(w連01_R144B, 0, enmRoundType.ROUND_OFF)
 
-                    SQLSTR1 += ",R144C =  " & _commonHelper.Round(w連01_R144C, 0, 0)
+                    SQLSTR1 += ",R144C =  " & _commonHelper.Round(w連01_R144C, 0, enmRoundType.ROUND_OFF)
 
-                    SQLSTR1 += ",R144A =  " & _commonHelper.Round(w連01_R144A, 0, 0)
+                    SQLSTR1 += ",R144A =  " & _commonHelper.Round(w連01_R144A, 0, enmRoundType.ROUND_OFF)
 
                     ' The ordinance value is looked up by each row's own year, prefecture and
                     ' insurer, not by the class fields. This matters when gikbn1 is 1 and several
@@ -376,11 +376,11 @@ Partial Public Class ClsKousinC
             Case 1
                 ' Example: gY0316 = 1,000, gY0318 = 10 and gY0314 = 5 give 700 − 50 + 113 = 763.
                 ' Decimal operands keep 7/10 and 113/1000 exact.
-                Return _commonHelper.Round(gY0316 * 7 / 10 - gY0318 * gY0314 + gY0316 * 113 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 - gY0318 * gY0314 + gY0316 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
                 ' Unlike code 1, gY0318 is subtracted without being multiplied by gY0314, and
                 ' gY0312 takes the place of the 113/1000 share. Code 4 uses the same formula.
-                Return _commonHelper.Round(gY0316 * 7 / 10 - gY0318 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 - gY0318 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 ' A zero difference returns 0 instead of dividing by zero below; a negative
                 ' difference is not caught here and goes into the formula.
@@ -392,9 +392,9 @@ Partial Public Class ClsKousinC
                 ' is multiplied, so the result can differ slightly from rounding only once at the
                 ' end. Example: k3 = 300 and gY0312 = 30 give 240 / 300 = 0.8; with gY0316 =
                 ' 1,000, gY0318 = 10 and gY0314 = 5 the result is 800 − 50 = 750.
-                Return _commonHelper.Round(gY0316 * _commonHelper.Round((k3 * 7 / 10 + gY0312) / k3, 11, 0) - gY0318 * gY0314, 0, 1)
+                Return _commonHelper.Round(gY0316 * _commonHelper.Round((k3 * 7 / 10 + gY0312) / k3, 11, enmRoundType.ROUND_OFF) - gY0318 * gY0314, 0, enmRoundType.ROUND_DOWN)
             Case 4
-                Return _commonHelper.Round(gY0316 * 7 / 10 - gY0318 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 - gY0318 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case Else
                 Return 0
         End Select
@@ -421,9 +421,9 @@ Partial Public Class ClsKousinC
     Public Function CalcY121Remark3(ByVal gY0304 As Decimal, ByVal gY0307 As Decimal, ByVal gY0310 As Decimal, ByVal gY0312 As Decimal, ByVal gY0316 As Decimal) As Decimal
         Select Case gY0304
             Case 1
-                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0316 * 113 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0316 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
-                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 Dim k5 = gY0307 - gY0310
                 If k5 = 0 Then
@@ -431,9 +431,9 @@ Partial Public Class ClsKousinC
                 End If
                 ' As in CalcY112Remark3, the rate is rounded to 11 decimals before it is
                 ' multiplied, and a zero difference returns 0 instead of dividing.
-                Return _commonHelper.Round(gY0316 * _commonHelper.Round((k5 * 9 / 10 + gY0312) / k5, 11, 0), 0, 1)
+                Return _commonHelper.Round(gY0316 * _commonHelper.Round((k5 * 9 / 10 + gY0312) / k5, 11, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_DOWN)
             Case 4
-                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case Else
                 Return 0
         End Select
@@ -459,17 +459,17 @@ Partial Public Class ClsKousinC
     Public Function CalcY122Remark3(ByVal gY0304 As Decimal, ByVal gY0307 As Decimal, ByVal gY0310 As Decimal, ByVal gY0312 As Decimal, ByVal gY0316 As Decimal) As Decimal
         Select Case gY0304
             Case 1
-                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0316 * 113 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0316 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
-                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 Dim k5 = gY0307 - gY0310
                 If k5 = 0 Then
                     Return 0
                 End If
-                Return _commonHelper.Round(gY0316 * _commonHelper.Round((k5 * 9 / 10 + gY0312) / k5, 11, 0), 0, 1)
+                Return _commonHelper.Round(gY0316 * _commonHelper.Round((k5 * 9 / 10 + gY0312) / k5, 11, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_DOWN)
             Case 4
-                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 9 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case Else
                 Return 0
         End Select

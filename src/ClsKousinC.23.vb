@@ -12,9 +12,9 @@ Partial Public Class ClsKousinC
         Select Case gY0304
             Case 1
                 ' With gY0316 = 1000 this is 800 + 113 = 913 before rounding to zero places.
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0316 * 113 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0316 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 ' Guards the division in the next branch: equal gY0307 and gY0310 give 0 instead
                 ' of a divide-by-zero.
@@ -25,11 +25,11 @@ Partial Public Class ClsKousinC
                     ' rounded to 0 places. With gY0307 1000, gY0310 200 and gY0312 40, the ratio
                     ' is (800 * 8/10 + 40) / 800 = 0.85, so gY0316 50 gives 42.5 before the final
                     ' rounding.
-                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 8 / 10 + gY0312) / (gY0307 - gY0310), 11, 0), 0, 1)
+                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 8 / 10 + gY0312) / (gY0307 - gY0310), 11, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_DOWN)
                 End If
             Case 4
                 ' Same formula as case 2.
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
 
             Case Else
                 Return 0
@@ -65,17 +65,17 @@ Partial Public Class ClsKousinC
                         ByVal gY0312 As Decimal, ByVal gY0316 As Decimal) As Decimal
         Select Case gY0304
             Case 1
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0316 * 113 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0316 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 If gY0307 - gY0310 = 0 Then
                     Return 0
                 Else
-                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 8 / 10 + gY0312) / (gY0307 - gY0310), 11, 0), 0, 1)
+                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 8 / 10 + gY0312) / (gY0307 - gY0310), 11, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_DOWN)
                 End If
             Case 4
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
 
             Case Else
                 Return 0
@@ -109,17 +109,17 @@ Partial Public Class ClsKousinC
                             ByVal gY0312 As Decimal, ByVal gY0316 As Decimal) As Decimal
         Select Case gY0304
             Case 1
-                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0316 * 113 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0316 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
-                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 If gY0307 - gY0310 = 0 Then
                     Return 0
                 Else
-                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 7 / 10 + gY0312) / (gY0307 - gY0310), 11, 0), 0, 1)
+                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 7 / 10 + gY0312) / (gY0307 - gY0310), 11, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_DOWN)
                 End If
             Case 4
-                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
 
             Case Else
                 Return 0
@@ -149,17 +149,17 @@ Partial Public Class ClsKousinC
                     ByVal gY0312 As Decimal, ByVal gY0316 As Decimal) As Decimal
         Select Case gY0304
             Case 1
-                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0316 * 113 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0316 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
-                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 If gY0307 - gY0310 = 0 Then
                     Return 0
                 Else
-                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 7 / 10 + gY0312) / (gY0307 - gY0310), 11, 0), 0, 1)
+                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 7 / 10 + gY0312) / (gY0307 - gY0310), 11, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_DOWN)
                 End If
             Case 4
-                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 7 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
 
             Case Else
                 Return 0
@@ -193,17 +193,17 @@ Partial Public Class ClsKousinC
                     ByVal gY0312 As Decimal, ByVal gY0316 As Decimal) As Decimal
         Select Case gY0304
             Case 1
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0316 * 104 / 1000, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0316 * 104 / 1000, 0, enmRoundType.ROUND_DOWN)
             Case 2
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
             Case 3
                 If gY0307 - gY0310 = 0 Then
                     Return 0
                 Else
-                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 8 / 10 + gY0312) / (gY0307 - gY0310), 11, 0), 0, 1)
+                    Return _commonHelper.Round(gY0316 * _commonHelper.Round(((gY0307 - gY0310) * 8 / 10 + gY0312) / (gY0307 - gY0310), 11, enmRoundType.ROUND_OFF), 0, enmRoundType.ROUND_DOWN)
                 End If
             Case 4
-                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, 1)
+                Return _commonHelper.Round(gY0316 * 8 / 10 + gY0312, 0, enmRoundType.ROUND_DOWN)
 
             Case Else
                 Return 0
@@ -366,9 +366,9 @@ Partial Public Class ClsKousinC
                             & " And 保険者番号 = " & hkensyanum, "")
                     'Z049 分母（被保険者数）
                     Dim Z049 As Decimal = _commonHelper.Round(Refer2("様式Z", "Z049", "年度 = '" & nendo & "' And 都道府県番号 = " & tdfknum _
-                            & " And 保険者番号 = " & hkensyanum, ""), 11, 0)
+                            & " And 保険者番号 = " & hkensyanum, ""), 11, enmRoundType.ROUND_OFF)
                     '退職者給付拠出金
-                    A032 = _commonHelper.Round(((A031 - A034 - A033A - A033B) / 1000) * Z049, 0, 0) * 1000
+                    A032 = _commonHelper.Round(((A031 - A034 - A033A - A033B) / 1000) * Z049, 0, enmRoundType.ROUND_OFF) * 1000
 
                     '後期高齢者支援金等 = 後期高齢者支援金等の額 - A032 - A034 - A033A - A033B
                     A033 = A031 - A032 - A034 - A033A - A033B
@@ -393,22 +393,22 @@ Partial Public Class ClsKousinC
                             & " And 保険者番号 = " & hkensyanum, "")
 
                     '30振り替え
-                    A039 = _commonHelper.Round(A031 / 1000, 0, 0) - A035
+                    A039 = _commonHelper.Round(A031 / 1000, 0, enmRoundType.ROUND_OFF) - A035
 
                     '31振り替え
-                    A040 = _commonHelper.Round(A032 / 1000, 0, 0) - A036
+                    A040 = _commonHelper.Round(A032 / 1000, 0, enmRoundType.ROUND_OFF) - A036
 
                     '32振り替え
-                    A041 = _commonHelper.Round(A033 / 1000, 0, 0) - A037
+                    A041 = _commonHelper.Round(A033 / 1000, 0, enmRoundType.ROUND_OFF) - A037
 
                     '33A振り替え
-                    A041A = _commonHelper.Round(A033A / 1000, 0, 0) - A037A
+                    A041A = _commonHelper.Round(A033A / 1000, 0, enmRoundType.ROUND_OFF) - A037A
 
                     '33B振り替え
-                    A041B = _commonHelper.Round(A033B / 1000, 0, 0) - A037B
+                    A041B = _commonHelper.Round(A033B / 1000, 0, enmRoundType.ROUND_OFF) - A037B
 
                     '34振り替え
-                    A042 = _commonHelper.Round(A034 / 1000, 0, 0) - A038
+                    A042 = _commonHelper.Round(A034 / 1000, 0, enmRoundType.ROUND_OFF) - A038
 
                     ' Reads the same Z044 as A031 but unscaled, so A043 equals A031 / 1000.
                     A043 = Refer2("様式Z", "Z044", "年度 = '" & nendo & "' And 都道府県番号 = " & tdfknum _

@@ -113,38 +113,38 @@ Partial Public Class ClsKousinC
                     Dim 計算選択X164 As Decimal = Refer2("様式X4", "X164", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     ' This is rounded once, reused by all three rate calculations, and stored as
                     ' B054.
-                    Dim 内訳率X344 As Decimal = _commonHelper.Round(Refer2("様式X2", "X344", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 5, 0)
+                    Dim 内訳率X344 As Decimal = _commonHelper.Round(Refer2("様式X2", "X344", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 5, enmRoundType.ROUND_OFF)
                     Dim 基準額 As Decimal = Refer2("様式32", "A094", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim Ｃ合計 As Decimal = Refer2("様式42", "A1194", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim 計算選択X072 As Decimal = Refer2("様式X1", "X044", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim 計算選択X001 As Decimal = Refer2("様式X4", "X001", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
-                    Dim 被保険者数X072 As Decimal = _commonHelper.Round(Refer2("様式X4", "X072", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 4, 0)
-                    Dim 負担金率_第2号X082 As Decimal = _commonHelper.Round(Refer2("様式X4", "X082", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, 0)
-                    Dim 負担金率_調整後_第2号X082A As Decimal = _commonHelper.Round(Refer2("様式X4", "X082A", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, 0)
-                    Dim 被保険者率X092 As Decimal = _commonHelper.Round(Refer2("様式X4", "X092", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, 0)
-                    Dim 被保険者負担率_調整前_第2号X102 As Decimal = _commonHelper.Round(Refer2("様式X4", "X102", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 9, 0)
-                    Dim 被保険者負担率_調整後_第2号X112 As Decimal = _commonHelper.Round(Refer2("様式X4", "X112", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 6, 0)
-                    Dim 被保険者負担率_調整後_第2号X112A As Decimal = _commonHelper.Round(Refer2("様式X4", "X112A", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 12, 0)
-                    Dim 国負担率_調整前_第2号X122 As Decimal = _commonHelper.Round(Refer2("様式X4", "X122", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 6, 0)
-                    Dim 負担金率_予防関係X084 As Decimal = _commonHelper.Round(Refer2("様式X4", "X084", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, 0)
-                    Dim 国負担率_調整後_予防関係X114 As Decimal = _commonHelper.Round(Refer2("様式X4", "X114", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 12, 0)
+                    Dim 被保険者数X072 As Decimal = _commonHelper.Round(Refer2("様式X4", "X072", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 4, enmRoundType.ROUND_OFF)
+                    Dim 負担金率_第2号X082 As Decimal = _commonHelper.Round(Refer2("様式X4", "X082", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, enmRoundType.ROUND_OFF)
+                    Dim 負担金率_調整後_第2号X082A As Decimal = _commonHelper.Round(Refer2("様式X4", "X082A", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, enmRoundType.ROUND_OFF)
+                    Dim 被保険者率X092 As Decimal = _commonHelper.Round(Refer2("様式X4", "X092", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, enmRoundType.ROUND_OFF)
+                    Dim 被保険者負担率_調整前_第2号X102 As Decimal = _commonHelper.Round(Refer2("様式X4", "X102", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 9, enmRoundType.ROUND_OFF)
+                    Dim 被保険者負担率_調整後_第2号X112 As Decimal = _commonHelper.Round(Refer2("様式X4", "X112", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 6, enmRoundType.ROUND_OFF)
+                    Dim 被保険者負担率_調整後_第2号X112A As Decimal = _commonHelper.Round(Refer2("様式X4", "X112A", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 12, enmRoundType.ROUND_OFF)
+                    Dim 国負担率_調整前_第2号X122 As Decimal = _commonHelper.Round(Refer2("様式X4", "X122", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 6, enmRoundType.ROUND_OFF)
+                    Dim 負担金率_予防関係X084 As Decimal = _commonHelper.Round(Refer2("様式X4", "X084", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, enmRoundType.ROUND_OFF)
+                    Dim 国負担率_調整後_予防関係X114 As Decimal = _commonHelper.Round(Refer2("様式X4", "X114", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 12, enmRoundType.ROUND_OFF)
                     Dim 基準率A048 As Decimal = Refer2("様式3", "A048", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim 透析分集計除外額A057 As Decimal = Refer2("様式3", "A057", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim 負担金率_合計A067 As Decimal = Refer2("様式32", "A067", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim 全体加算額A1172 As Decimal = Refer2("様式5", "A1172", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim 全体調整額A1182 As Decimal = Refer2("様式5", "A1182", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     Dim A1092 As Decimal = Refer2("様式5", "A1092", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
-                    Dim 透析分集計除外額B As Decimal = _commonHelper.Round(CType(myReader("tb1_B057"), Decimal), 5, 0)
+                    Dim 透析分集計除外額B As Decimal = _commonHelper.Round(CType(myReader("tb1_B057"), Decimal), 5, enmRoundType.ROUND_OFF)
                     ' When 入力フラグ03 is 1, the rate keyed in earlier (B069) is kept. Otherwise it is
                     ' recalculated. B069 is then rewritten with this value and the flag is written
                     ' back unchanged, so a manual rate survives every rerun.
                     Dim 減額率B As Decimal = If(myReader("tb1_入力フラグ03") = 1, myReader("tb1_B069"), 変02更_減額率計算(内訳率X344, 透析分集計除外額B, 計算選択X072))
-                    Dim 割合選択C As Decimal = _commonHelper.Round(被保険者負担率_調整後_第2号X112A, 12, 0)
+                    Dim 割合選択C As Decimal = _commonHelper.Round(被保険者負担率_調整後_第2号X112A, 12, enmRoundType.ROUND_OFF)
                     Dim 対象額Ｃ As Decimal = Ｃ合計 * 割合選択C
                     Dim 負担率差額C As Decimal = Refer2("様式X4", "X162A", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
-                    Dim 割合選択D As Decimal = _commonHelper.Round(If(_commonHelper.Round(被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082, 2, 0) <= 被保険者率X092, 被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082, 被保険者率X092), 2, 0)
+                    Dim 割合選択D As Decimal = _commonHelper.Round(If(_commonHelper.Round(被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082, 2, enmRoundType.ROUND_OFF) <= 被保険者率X092, 被保険者数X072 * 透析分集計除外額A057 + 負担金率_第2号X082, 被保険者率X092), 2, enmRoundType.ROUND_OFF)
                     Dim 対象額D As Decimal = 割合選択D * 基準率A048 / 1000
-                    Dim 割合選択E As Decimal = _commonHelper.Round(If(_commonHelper.Round(被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112, 6, 0) <= 国負担率_調整前_第2号X122, 被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112, 国負担率_調整前_第2号X122), 6, 0)
+                    Dim 割合選択E As Decimal = _commonHelper.Round(If(_commonHelper.Round(被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112, 6, enmRoundType.ROUND_OFF) <= 国負担率_調整前_第2号X122, 被保険者負担率_調整前_第2号X102 * 透析分集計除外額A057 + 被保険者負担率_調整後_第2号X112, 国負担率_調整前_第2号X122), 6, enmRoundType.ROUND_OFF)
                     Dim 加算額E As Decimal = 負担相当額 * 割合選択E
                     Dim 対象額G As Decimal = 対象額D + 加算額E
                     Dim 減額額G As Decimal = 対象額 - 対象額G
@@ -158,10 +158,10 @@ Partial Public Class ClsKousinC
                     ' the next line turns it into 0 for B027 and for the B048 total.
                     Dim 調整前額J1 As Decimal = If(減額額G < 0, 減額額G, 減額額G - 加算額D1)
                     Dim 調整後額K1 As Decimal = If(調整前額J1 > 0, 調整前額J1, 0)
-                    Dim 負担金率_A068 As Decimal = _commonHelper.Round(負担金率_予防関係X084, 2, 0)
+                    Dim 負担金率_A068 As Decimal = _commonHelper.Round(負担金率_予防関係X084, 2, enmRoundType.ROUND_OFF)
                     ' The rate is scaled by 1/1000, e.g. 50 * 200000 / 1000 = 10000.
                     Dim Ｄ合計 As Decimal = 負担金率_A068 * 負担金率_合計A067 / 1000
-                    Dim 負担金率_調整後_A071 As Decimal = _commonHelper.Round(負担金率_調整後_第2号X082A, 2, 0)
+                    Dim 負担金率_調整後_A071 As Decimal = _commonHelper.Round(負担金率_調整後_第2号X082A, 2, enmRoundType.ROUND_OFF)
                     ' Same 1/1000 scale, e.g. 50 * 1200000 / 1000 = 60000.
                     Dim 対象額A072 As Decimal = 負担金率_調整後_A071 * 基準率A048 / 1000
                     Dim 対象額D2 As Decimal = 対象額A072 + 対象額Ｃ
@@ -175,7 +175,7 @@ Partial Public Class ClsKousinC
                     ' A positive 全体加算額A1172 selects 全体調整額A1182. A zero or negative value falls
                     ' back to A1092.
                     Dim 全体係数 As Decimal = If(全体加算額A1172 > 0, 全体調整額A1182, A1092)
-                    Dim 負担率_調整後 As Decimal = _commonHelper.Round(国負担率_調整後_予防関係X114, 12, 0)
+                    Dim 負担率_調整後 As Decimal = _commonHelper.Round(国負担率_調整後_予防関係X114, 12, enmRoundType.ROUND_OFF)
                     Dim 加算額J3 As Decimal = 全体係数 * 負担率_調整後
                     Dim 対象額J3 As Decimal = Ｄ合計 + 加算額J3
                     ' This is negative when the computed amount exceeds 入力選択A063, and in that case
@@ -225,7 +225,7 @@ Partial Public Class ClsKousinC
                     SQL = SQL & ",B054 =  " & 内訳率X344
                     SQL = SQL & ",B058 =  " & Refer2("様式X2", "X376-X380", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
                     SQL = SQL & ",B059 =  " & Refer2("様式X2", "X378", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, "")
-                    SQL = SQL & ",B060 =  " & _commonHelper.Round(Refer2("様式X2", "X382", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, 0)
+                    SQL = SQL & ",B060 =  " & _commonHelper.Round(Refer2("様式X2", "X382", "年度 = '" & dstable_年度 & "' And 都道府県番号 = " & dstable_都道府県番号 & " And 保険者番号 = " & dstable_保険者番号, ""), 2, enmRoundType.ROUND_OFF)
                     SQL = SQL & ",B061 =  " & 基準額
                     SQL = SQL & ",B062 =  " & 負担金率_調整後_A071
                     SQL = SQL & ",B063 =  " & 対象額A072

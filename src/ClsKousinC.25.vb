@@ -78,7 +78,7 @@ Partial Public Class ClsKousinC
                         ' on its own could give a different result.
                         Dim W_Q021 As Decimal = _commonHelper.Round((wq032 + wq042 + wq052 + _
                         wq062 + wq072 + wq082 + _
-                        wq092 + wq102) / 1000, 0, 0)
+                        wq092 + wq102) / 1000, 0, enmRoundType.ROUND_OFF)
                         ' The bracket is looked up only for a positive total. The range check is
                         ' inclusive at both ends (SH <= Q011 <= EH) and is limited to the same 年度.
                         Dim W_Q022 As Decimal = If(W_Q021 > 0, Refer2("様式QTBL01", "TBL01", CStr(W_Q011) & " >= SH And " & CStr(W_Q011) & " <= EH And NENDO = '" & w_年度 & "'", ""), Decimal.Zero)
@@ -191,7 +191,7 @@ Partial Public Class ClsKousinC
                         ' The six amounts are summed, then divided by 1000 and rounded to 0
                         ' places, as in the Q form.
                         Dim W_A021 As Decimal = _commonHelper.Round((wa032 + wa042 + wa052 + _
-                            wa062 + wa072 + wa082) / 1000, 0, 0)
+                            wa062 + wa072 + wa082) / 1000, 0, enmRoundType.ROUND_OFF)
                         ' As in the Q form, the bracket is looked up only for a positive total,
                         ' inclusive at both ends and limited to the same year.
                         Dim W_A022 As Decimal = If(W_A021 > 0, Refer2("様式UTBL01", "TBL01", CStr(W_A011) & " >= SH And " & CStr(W_A011) & " <= EH And NENDO = '" & w_年度 & "'", ""), Decimal.Zero)

@@ -144,11 +144,11 @@ Partial Public Class ClsKousinC
                     Dim 合計_看護職員ではない As Decimal = H025 + H036 + H050 + H062 + H074 + H082 + G094
                     ' The four group totals are divided by 1000 before rounding. Z102 and the Z105
                     ' amount built from it are therefore on that reduced scale.
-                    Dim 合計_計 As Decimal = _commonHelper.Round((合計_入院以外の居宅 + 合計_同一なら看護職員 + 合計_看護職員ではない + H094) / 1000, 0, 1)
+                    Dim 合計_計 As Decimal = _commonHelper.Round((合計_入院以外の居宅 + 合計_同一なら看護職員 + 合計_看護職員ではない + H094) / 1000, 0, enmRoundType.ROUND_DOWN)
                     Dim 合計_同一なら看護職員B As Decimal = Me.Refer2("様式X1", "X064X", "年度 = '" & 年度 & "' And 都道府県番号 = " & TCD7 & " And 保険者番号 = " & HCD7, "")
                     ' When Z103A from 様式X1 is 0, this term is 0, avoiding a division by zero.
                     ' Otherwise it is 様式32.A066 × Z103B / Z103A.
-                    Dim 合計_同一なら看護職員比率 As Decimal = _commonHelper.Round(If(合計_同一なら看護職員B = 0, 0D, (Me.Refer2("様式32", "A066", "年度 = '" & 年度 & "' And 都道府県番号 = " & TCD7 & " And 保険者番号 = " & HCD7, "") * H102) / 合計_同一なら看護職員B), 0, 1)
+                    Dim 合計_同一なら看護職員比率 As Decimal = _commonHelper.Round(If(合計_同一なら看護職員B = 0, 0D, (Me.Refer2("様式32", "A066", "年度 = '" & 年度 & "' And 都道府県番号 = " & TCD7 & " And 保険者番号 = " & HCD7, "") * H102) / 合計_同一なら看護職員B), 0, enmRoundType.ROUND_DOWN)
                     Dim 合計_同一なら看護職員合計 As Decimal = Me.Refer2("様式3", "A056", "年度 = '" & 年度 & "' And 都道府県番号 = " & TCD7 & " And 保険者番号 = " & HCD7, "") + 合計_同一なら看護職員比率 + Me.Refer2("様式32", "A094", "年度 = '" & 年度 & "' And 都道府県番号 = " & TCD7 & " And 保険者番号 = " & HCD7, "")
                     Dim 居宅等_居宅介護支援_看護介助_同一区分比率 As Decimal
                     ' A zero denominator gives a ratio of 0, not an error. Z104 is a percentage:
@@ -157,7 +157,7 @@ Partial Public Class ClsKousinC
                     If 合計_同一なら看護職員合計 = 0 Then
                         居宅等_居宅介護支援_看護介助_同一区分比率 = 0
                     Else
-                        居宅等_居宅介護支援_看護介助_同一区分比率 = _commonHelper.Round(合計_計 / 合計_同一なら看護職員合計 * 100, 0, 1)
+                        居宅等_居宅介護支援_看護介助_同一区分比率 = _commonHelper.Round(合計_計 / 合計_同一なら看護職員合計 * 100, 0, enmRoundType.ROUND_DOWN)
                     End If
                     ' A NULL in these text columns becomes an empty string. Because the update
                     ' rewrites them, NULLs are stored back as empty strings.
@@ -180,7 +180,7 @@ Partial Public Class ClsKousinC
                     ' stored Z105 written back unchanged. Otherwise an amount is set only when
                     ' Z013 and Z014 are both 1 and Z104 is at least 3, as (Z102 - Z161) * 8 / 10.
                     ' For example, 500 and 300 give 160; in every other case the amount is 0.
-                    strsql2 += ",Z105 =  " & If(dr.Item("tb1_入力フラグ") <> 1, If(A021 = 1 And A022 = 1, If(居宅等_居宅介護支援_看護介助_同一区分比率 >= 3, _commonHelper.Round((合計_計 - 集計_点数) * 8 / 10, 0, 1), 0), 0), dr.Item("tb1_Z105"))
+                    strsql2 += ",Z105 =  " & If(dr.Item("tb1_入力フラグ") <> 1, If(A021 = 1 And A022 = 1, If(居宅等_居宅介護支援_看護介助_同一区分比率 >= 3, _commonHelper.Round((合計_計 - 集計_点数) * 8 / 10, 0, enmRoundType.ROUND_DOWN), 0), 0), dr.Item("tb1_Z105"))
                     ' 省令8条 is refreshed on every run from 算定省令.変更 for this row's year, prefecture
                     ' and insurer. Embedded quotes are doubled to keep the literal intact.
                     strsql2 += ",省令8条 =  " & "'" & Replace(Me.Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & TCD7 & " And HCD = " & HCD7, ""), "'", "''") & "'"
@@ -250,7 +250,7 @@ Partial Public Class ClsKousinC
                     Dim H103 As Decimal = dr("tb1_Z061")
                     ' This gives the share of Z041 in Z041 + Z042 as a percentage, and 0 when both
                     ' are zero. For example, 3 and 97 give 3.
-                    Dim E103 As Decimal = If(E083 + E084 = 0, 0, _commonHelper.Round(E083 / (E083 + E084) * 100, 0, 1))
+                    Dim E103 As Decimal = If(E083 + E084 = 0, 0, _commonHelper.Round(E083 / (E083 + E084) * 100, 0, enmRoundType.ROUND_DOWN))
                     Dim strZ011 As String = If(IsDBNull(dr("tb1_Z011")), "", dr("tb1_Z011"))
                     Dim strZ012 As String = If(IsDBNull(dr("tb1_Z012")), "", dr("tb1_Z012"))
                     strsql2 = "UPDATE 様式22 SET "
@@ -258,7 +258,7 @@ Partial Public Class ClsKousinC
                     ' The same 入力フラグ rule as 様式21 applies. When the flag is not 1 and Z043 is at
                     ' least 3, Z051 becomes (Z041 - Z061) * 8 / 10, otherwise 0. For example, Z041
                     ' 400 and Z061 150 give 200.
-                    strsql2 += ",Z051 =  " & If(dr.Item("tb1_入力フラグ") <> 1, If(E103 >= 3, _commonHelper.Round((E083 - H103) * 8 / 10, 0, 1), 0), dr.Item("tb1_Z051"))
+                    strsql2 += ",Z051 =  " & If(dr.Item("tb1_入力フラグ") <> 1, If(E103 >= 3, _commonHelper.Round((E083 - H103) * 8 / 10, 0, enmRoundType.ROUND_DOWN), 0), dr.Item("tb1_Z051"))
                     strsql2 += ",省令8条 =  " & "'" & Replace(Me.Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & TCD7 & " And HCD = " & HCD7, ""), "'", "''") & "'"
                     strsql2 += ",Z011 = '" & Replace(strZ011, "'", "''") & "'"
                     strsql2 += ",Z012 = '" & Replace(strZ012, "'", "''") & "'"
@@ -316,7 +316,7 @@ Partial Public Class ClsKousinC
                     ' Only a positive A022 produces a value. It is halved and divided by 1000, so
                     ' 5000 gives 2.5 before rounding. The helper's third argument here is 0,
                     ' unlike the 1 used by the other forms.
-                    strsql2 += " A023 =  " & If(H3302 > 0, _commonHelper.Round(H3302 / 2 / 1000, 0, 0), 0)
+                    strsql2 += " A023 =  " & If(H3302 > 0, _commonHelper.Round(H3302 / 2 / 1000, 0, enmRoundType.ROUND_OFF), 0)
                     strsql2 += ",省令8条 =  " & "'" & Replace(Me.Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & TCD7 & " And HCD = " & HCD7, ""), "'", "''") & "'"
                     strsql2 += " where PKSEQ = " & dr.Item("tb1_PKSEQ")
                     strsql2 += ";"

@@ -85,10 +85,10 @@ Partial Public Class ClsKousinC
                     ' The five amounts are totalled and converted to thousands before rounding by
                     ' _commonHelper.Round. For example, a total of 2,500,400 becomes 2500.4 before
                     ' rounding.
-                    Dim AD08 = _commonHelper.Round((tb1_AD032 + tb1_AD042 + tb1_AD052 + tb1_AD062 + tb1_AD072) / 1000, 0, 0)
+                    Dim AD08 = _commonHelper.Round((tb1_AD032 + tb1_AD042 + tb1_AD052 + tb1_AD062 + tb1_AD072) / 1000, 0, enmRoundType.ROUND_OFF)
                     ' This uses a separate total of four columns in thousands. It is compared
                     ' against the table limit, not against the 3000 cap.
-                    Dim AD13c = _commonHelper.Round((tb1_AD092 + tb1_AD102 + tb1_AD112 + tb1_AD122) / 1000, 0, 0)
+                    Dim AD13c = _commonHelper.Round((tb1_AD092 + tb1_AD102 + tb1_AD112 + tb1_AD122) / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim AD13j As Decimal
                     ' The bracket table is read only when the rounded total is positive. When
                     ' AD13c is 0, AD13j is 0 and wAD13 becomes 0.
@@ -230,7 +230,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_A021 As Decimal = dr("tb1_A021")
                     ' Guards the division when A021 is 0 by storing 0. For example, A022 = 5000,
                     ' A023 = 2000 and A021 = 1500 give 3000 * 1000 / 1500 = 2000.
-                    Dim AE07 = If(tb1_A021 = 0, 0, _commonHelper.Round((tb1_A022 - tb1_A023) * 1000 / tb1_A021, 0, 0))
+                    Dim AE07 = If(tb1_A021 = 0, 0, _commonHelper.Round((tb1_A022 - tb1_A023) * 1000 / tb1_A021, 0, enmRoundType.ROUND_OFF))
                     Dim tb1_A041 As Decimal = dr("tb1_A041")
                     Dim tb1_A051 As Decimal = dr("tb1_A051")
                     Dim tb1_A052 As Decimal = dr("tb1_A052")
@@ -243,7 +243,7 @@ Partial Public Class ClsKousinC
                     ' written back unchanged. The recalculated value is 40% of wAE10 when A041 >
                     ' 0, AE07 < A025 and wAE10 > 0, otherwise 0. For example, wAE10 = 250 gives
                     ' Round(100) = 100.
-                    strSQL += ",A031 =  " & If(dr("tb1_入力フラグ") <> 1, If(tb1_A041 > 0 And AE07 < tb1_A025 And wAE10 > 0, _commonHelper.Round(wAE10 * 4 / 10, 0, 0), 0), dr("tb1_A031"))
+                    strSQL += ",A031 =  " & If(dr("tb1_入力フラグ") <> 1, If(tb1_A041 > 0 And AE07 < tb1_A025 And wAE10 > 0, _commonHelper.Round(wAE10 * 4 / 10, 0, enmRoundType.ROUND_OFF), 0), dr("tb1_A031"))
                     strSQL += ",A054 =  " & wAE10
                     strSQL += ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & tb1_年度 & "' " _
                               & "And TCD = " & tb1_都道府県番号 & " " _
@@ -361,7 +361,7 @@ Partial Public Class ClsKousinC
 
                     ' Unlike AD08, this total covers six amounts and has no 3000 cap before it is
                     ' stored in A021.
-                    Dim AG08 = _commonHelper.Round((tb1_A032 + tb1_A042 + tb1_A052 + tb1_A062 + tb1_A072 + tb1_A082) / 1000, 0, 0)
+                    Dim AG08 = _commonHelper.Round((tb1_A032 + tb1_A042 + tb1_A052 + tb1_A062 + tb1_A072 + tb1_A082) / 1000, 0, enmRoundType.ROUND_OFF)
                     ' The AGTBL01 bracket value is looked up only when AG08 is positive; otherwise
                     ' the limit is 0.
                     Dim AG13 As Decimal = If(AG08 > 0, Refer2("様式AGTBL01", "TBL01", wボーダーコード & " >= SH " _

@@ -110,7 +110,7 @@ Partial Public Class ClsKousinC
 
 
                     計算区分 = Refer2("様式X1", "X024", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, "")
-                    老人給付費 = _commonHelper.Round((様式AI042 + 様式AI052 + 様式AI062 + 様式AI072) / 1000, 0, 0)
+                    老人給付費 = _commonHelper.Round((様式AI042 + 様式AI052 + 様式AI062 + 様式AI072) / 1000, 0, enmRoundType.ROUND_OFF)
                     老人給付費_算定対象額_単価 = If(老人給付費 > 0, Refer2("様式AITBL01", "TBL01", 計算区分 & " >= SH And " & 計算区分 & " <= EH And NENDO = '" & 年度 & "'", ""), 0)
                     ' The stored figure is the smaller of the total and its rate. Example: a total
                     ' of 1,500 with a rate of 1,200 stores 1,200. When the total is 0 or negative
@@ -124,21 +124,21 @@ Partial Public Class ClsKousinC
                     Dim 退給付費_算定対象額_単価 As Decimal
 
 
-                    退給付費 = _commonHelper.Round((様式AI082 + 様式AI092 + 様式AI102 + 様式AI112) / 1000, 0, 0)
+                    退給付費 = _commonHelper.Round((様式AI082 + 様式AI092 + 様式AI102 + 様式AI112) / 1000, 0, enmRoundType.ROUND_OFF)
                     退給付費_算定対象額_単価 = If(退給付費 > 0, Refer2("様式AITBL01", "TBL02", 計算区分 & " >= SH And " & 計算区分 & " <= EH And NENDO = '" & 年度 & "'", ""), 0)
                     Dim 退給付費_算定対象額_単価_min As Decimal = If(退給付費 >= 退給付費_算定対象額_単価, 退給付費_算定対象額_単価, 退給付費)
 
                     ' Rate column TBL31. The same divide, look up and cap steps apply.
                     Dim 国保連合会負担金 As Decimal
                     Dim 国保連合会負担金_算定対象額_単価 As Decimal
-                    国保連合会負担金 = _commonHelper.Round((様式AI122 + 様式AI132 + 様式AI142 + 様式AI152) / 1000, 0, 0)
+                    国保連合会負担金 = _commonHelper.Round((様式AI122 + 様式AI132 + 様式AI142 + 様式AI152) / 1000, 0, enmRoundType.ROUND_OFF)
                     国保連合会負担金_算定対象額_単価 = If(国保連合会負担金 > 0, Refer2("様式AITBL01", "TBL31", 計算区分 & " >= SH And " & 計算区分 & " <= EH And NENDO = '" & 年度 & "'", ""), 0)
                     Dim 国保連合会負担金_算定対象額_単価_min As Decimal = If(国保連合会負担金 >= 国保連合会負担金_算定対象額_単価, 国保連合会負担金_算定対象額_単価, 国保連合会負担金)
 
                     ' Rate column TBL32. The same divide, look up and cap steps apply.
                     Dim 介護給付費 As Decimal
                     Dim 介護給付費_算定対象額_単価 As Decimal
-                    介護給付費 = _commonHelper.Round((様式AI162 + 様式AI172 + 様式AI182 + 様式AI192) / 1000, 0, 0)
+                    介護給付費 = _commonHelper.Round((様式AI162 + 様式AI172 + 様式AI182 + 様式AI192) / 1000, 0, enmRoundType.ROUND_OFF)
                     介護給付費_算定対象額_単価 = If(介護給付費 > 0, Refer2("様式AITBL01", "TBL32", 計算区分 & " >= SH And " & 計算区分 & " <= EH And NENDO = '" & 年度 & "'", ""), 0)
                     Dim 介護給付費_算定対象額_単価_min As Decimal = If(介護給付費 >= 介護給付費_算定対象額_単価, 介護給付費_算定対象額_単価, 介護給付費)
 
@@ -287,7 +287,7 @@ Partial Public Class ClsKousinC
                     Dim 保内金_算定対象額_単価 As Decimal
 
                     計算区分 = Refer2("様式X1", "X024", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, "")
-                    保内金算定人数 = _commonHelper.Round((様式AJ032 + 様式AJ042 + 様式AJ052 + 様式AJ062 + 様式AJ072 + 様式AJ082) / 1000, 0, 0)
+                    保内金算定人数 = _commonHelper.Round((様式AJ032 + 様式AJ042 + 様式AJ052 + 様式AJ062 + 様式AJ072 + 様式AJ082) / 1000, 0, enmRoundType.ROUND_OFF)
                     保内金_算定対象額_単価 = If(保内金算定人数 > 0, Refer2("様式AJTBL01", "TBL01", 計算区分 & " >= SH And " & 計算区分 & " <= EH And NENDO = '" & 年度 & "'", ""), 0)
 
                     Dim 様式AJ031 As String = If(IsDBNull(dr.Item("tb1_A031")), "", dr.Item("tb1_A031"))

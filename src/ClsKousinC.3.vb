@@ -108,10 +108,10 @@ Partial Public Class ClsKousinC
                     Dim A1074 As Decimal = myReader("tb1_A1074")
                     Dim A1082 As Decimal = myReader("tb1_A1082")
                     Dim A1084 As Decimal = myReader("tb1_A1084")
-                    Dim A1132 As Decimal = _commonHelper.Round(myReader("tb1_A1132"), 2, 0)
+                    Dim A1132 As Decimal = _commonHelper.Round(myReader("tb1_A1132"), 2, enmRoundType.ROUND_OFF)
                     ' A non-numeric A1134A falls back to Cn_DigitFormat, which converts to 0. That
                     ' row then gets A1172 = 0 and A1194 = 0, and A1134A is written back as 0.
-                    Dim A1134A As Decimal = If(IsNumeric(myReader("tb1_A1134A")), _commonHelper.Round(Decimal.Parse(myReader("tb1_A1134A")), 15, 0), Cn_DigitFormat)
+                    Dim A1134A As Decimal = If(IsNumeric(myReader("tb1_A1134A")), _commonHelper.Round(Decimal.Parse(myReader("tb1_A1134A")), 15, enmRoundType.ROUND_OFF), Cn_DigitFormat)
                     Dim A1142 As Decimal = myReader("tb1_A1142")
                     Dim A1144 As Decimal = myReader("tb1_A1144")
                     Dim A1152 As Decimal = myReader("tb1_A1152")
@@ -126,21 +126,21 @@ Partial Public Class ClsKousinC
                     Dim 第一号被保険者数_１号被_小数点以下第一位以下 = A1024 + A1034 - A1044 + A1104 + A1054 + A1064 + A1074 - A1084
                     ' Ratio A1154 ÷ A1152 rounded to 3 places, or 0 when A1152 is 0. For example,
                     ' 1234 ÷ 10 = 123.400.
-                    Dim 第一号被保険者数_１号被_小数点以下第一位以下1 = If(A1152 = 0, 0, _commonHelper.Round(A1154 / A1152, 3, 0))
+                    Dim 第一号被保険者数_１号被_小数点以下第一位以下1 = If(A1152 = 0, 0, _commonHelper.Round(A1154 / A1152, 3, enmRoundType.ROUND_OFF))
                     ' Per-row amount: (630000 × A1142 − A1144 × A1132 rounded to 0 places in mode
                     ' 1) ÷ A1134A ÷ 1000, then rounded to 0 places in mode 1. For example, A1142 =
                     ' 2, A1144 = 0 and A1134A = 1.05 give 1260000 ÷ 1.05 ÷ 1000 = 1200. A zero
                     ' A1134A yields 0 instead of a division error.
                     Dim H31年度上半期の介護報酬の改定率0 = If(A1134A = 0, 0,
-                                     _commonHelper.Round(((630000 * A1142) - _commonHelper.Round(A1144 * A1132, 0, 1)) / A1134A / 1000, 0, 1))
+                                     _commonHelper.Round(((630000 * A1142) - _commonHelper.Round(A1144 * A1132, 0, enmRoundType.ROUND_DOWN)) / A1134A / 1000, 0, enmRoundType.ROUND_DOWN))
                     Dim 最終日在籍者数_要介護度区分別の0 = A1152 - H31年度上半期の介護報酬の改定率0
-                    Dim 最終日在籍者の加重平均要介護度0 = _commonHelper.Round(最終日在籍者数_要介護度区分別の0 * 第一号被保険者数_１号被_小数点以下第一位以下1, 0, 0)
+                    Dim 最終日在籍者の加重平均要介護度0 = _commonHelper.Round(最終日在籍者数_要介護度区分別の0 * 第一号被保険者数_１号被_小数点以下第一位以下1, 0, enmRoundType.ROUND_OFF)
                     Dim 要支援者の加重平均要介護度_４月の加重0 = 第一号被保険者数_１号被_小数点以下第一位以下 - 最終日在籍者の加重平均要介護度0
                     ' Per-area figure: the difference between the two user sums, times 1000,
                     ' divided by 様式3's A048. For example, 500 − 200 = 300, and 300 × 1000 ÷ 3000 =
                     ' 100. A zero area yields 0.
                     Dim 第一号被保険者の加重平均要介護度_小数0 = If(A048_同一建物扣除後延床面積 = 0, 0,
-                                    _commonHelper.Round((高齢者人数_小数点以下第一位以下 - 第一号被保険者数_１号被_小数点以下第一位以下) * 1000 / A048_同一建物扣除後延床面積, 0, 0))
+                                    _commonHelper.Round((高齢者人数_小数点以下第一位以下 - 第一号被保険者数_１号被_小数点以下第一位以下) * 1000 / A048_同一建物扣除後延床面積, 0, enmRoundType.ROUND_OFF))
 
                     ' Besides the derived columns, the statement copies 変更 from 算定省令 for the same
                     ' year, prefecture and insurer into 省令8条 as quoted text.
@@ -163,7 +163,7 @@ Partial Public Class ClsKousinC
 
                     str2 = str2 & ",A1202 =  " & 第一号被保険者の加重平均要介護度_小数0
                     ' A1203 is 0 when A1201 is 0. Otherwise it is rounded to 2 places in mode 1.
-                    str2 = str2 & ",A1203 =  " & If(0 = A1201, 0, _commonHelper.Round(第一号被保険者の加重平均要介護度_小数0 / A1201, 2, 1)) '(その他（要支援者）分　算定額（円）/（利用者人数（認知症自立度Ⅱ以上の8割））)
+                    str2 = str2 & ",A1203 =  " & If(0 = A1201, 0, _commonHelper.Round(第一号被保険者の加重平均要介護度_小数0 / A1201, 2, enmRoundType.ROUND_DOWN)) '(その他（要支援者）分　算定額（円）/（利用者人数（認知症自立度Ⅱ以上の8割））)
                     '制度改正　令和2年10月～　_算定要件　「8条」 1	「要支援」及び「要介護」の利用者（昭和37年４月１日から昭和38年４月１日までの間に生まれた被保険者）の数 	被保険者がその事業所を利用した日数（月途中での要支援度区分等の変更があった場合においては、当該事業所の利用日数が最も多い要支援度区分等を記録することとして差し支えない） 
                     str2 = str2 & ",省令8条 =  '" & (Refer("算定省令", "変更",
                                    "NENDO = '" & w年度 & "' " & "And TCD = " & 都道府県番号 & " " & "And HCD = " & 保険者番号, "") & "").Replace("'", "''") & "'"
@@ -258,9 +258,9 @@ Partial Public Class ClsKousinC
                     Dim A1062 As Decimal = myReader("tb1_A1062")
                     Dim A1072 As Decimal = myReader("tb1_A1072")
                     Dim A1082 As Decimal = myReader("tb1_A1082")
-                    Dim A1132 As Decimal = _commonHelper.Round(myReader("tb1_A1132"), 2, 0)
+                    Dim A1132 As Decimal = _commonHelper.Round(myReader("tb1_A1132"), 2, enmRoundType.ROUND_OFF)
                     ' A1134 is rounded to 12 places with no numeric check, unlike A1134A in 変04更.
-                    Dim A1134 As Decimal = _commonHelper.Round(myReader("tb1_A1134"), 12, 0)
+                    Dim A1134 As Decimal = _commonHelper.Round(myReader("tb1_A1134"), 12, enmRoundType.ROUND_OFF)
                     Dim A1142 As Decimal = myReader("tb1_A1142")
                     Dim A1144 As Decimal = myReader("tb1_A1144")
                     Dim A1152 As Decimal = myReader("tb1_A1152")
@@ -272,11 +272,11 @@ Partial Public Class ClsKousinC
                     Dim 要介護度４及び５の利用者数_1からわり引く_小数点以下第一位以下 = A1022 + A1032 - A1042 + A1102 + A1052 + A1062 + A1072 - A1082
                     ' For example, A1142 = 1, A1144 = 0 and A1134 = 0.85 give 170000 ÷ 0.85 ÷ 1000
                     ' = 200. A zero A1134 yields 0.
-                    Dim 要介護度4及び5の利用者数_1からわり引く_10月以降の算定月数の合計 = If(A1134 = 0, 0, _commonHelper.Round(((170000 * A1142) - _commonHelper.Round(A1144 * A1132, 0, 1)) / A1134 / 1000, 0, 1))
+                    Dim 要介護度4及び5の利用者数_1からわり引く_10月以降の算定月数の合計 = If(A1134 = 0, 0, _commonHelper.Round(((170000 * A1142) - _commonHelper.Round(A1144 * A1132, 0, enmRoundType.ROUND_DOWN)) / A1134 / 1000, 0, enmRoundType.ROUND_DOWN))
                     Dim H31年度上半期の介護報酬の改定率_要介護 = A1152 - 要介護度4及び5の利用者数_1からわり引く_10月以降の算定月数の合計
                     ' The zero-area check sits inside the rounding, so a zero area yields 0. For
                     ' example, 400 × 1000 ÷ 2000 = 200.
-                    Dim 同一建物居住者人数及び算定月数小数点以下第0 = _commonHelper.Round(If(A067_同一建物扣除後延床面積 = 0, 0, 要介護度４及び５の利用者数_1からわり引く_小数点以下第一位以下 * 1000 / A067_同一建物扣除後延床面積), 0, 0)
+                    Dim 同一建物居住者人数及び算定月数小数点以下第0 = _commonHelper.Round(If(A067_同一建物扣除後延床面積 = 0, 0, 要介護度４及び５の利用者数_1からわり引く_小数点以下第一位以下 * 1000 / A067_同一建物扣除後延床面積), 0, enmRoundType.ROUND_OFF)
 
                     str2 = "UPDATE 様式5 SET "
                     str2 = str2 & " A1092 =  " & 要介護度４及び５の利用者数_1からわり引く_小数点以下第一位以下
@@ -291,7 +291,7 @@ Partial Public Class ClsKousinC
 
                     str2 = str2 & ",A1192 =  " & 同一建物居住者人数及び算定月数小数点以下第0
                     ' A1193 is 0 when A1191 is 0. Otherwise it is rounded to 2 places in mode 1.
-                    str2 = str2 & ",A1193 =  " & If(A1191 = 0, 0, _commonHelper.Round(同一建物居住者人数及び算定月数小数点以下第0 / A1191, 2, 1)) '(その他（要介護度４及び５）分　算定額（円）/（利用者人数（認知症自立度Ⅲ以上の6割））)
+                    str2 = str2 & ",A1193 =  " & If(A1191 = 0, 0, _commonHelper.Round(同一建物居住者人数及び算定月数小数点以下第0 / A1191, 2, enmRoundType.ROUND_DOWN)) '(その他（要介護度４及び５）分　算定額（円）/（利用者人数（認知症自立度Ⅲ以上の6割））)
                     '制度改正　令和2年10月～　_算定要件　「8条」 1	「要支援」及び「要介護」の利用者（昭和37年４月１日から昭和38年４月１日までの間に生まれた被保険者）の数 	被保険者がその事業所を利用した日数（月途中での要支援度区分等の変更があった場合においては、当該事業所の利用日数が最も多い要支援度区分等を記録することとして差し支えない） 
                     str2 = str2 & ",省令8条 =  '" & (Refer("算定省令", "変更",
                                 "NENDO = '" & w年度 & "' " & "And TCD = " & 都道府県番号 & " " & "And HCD = " & 保険者番号, "") & "").Replace("'", "''") & "'"

@@ -136,19 +136,19 @@ Partial Public Class ClsKousinC
 
                     ' Each per-capita average is the amount column over its count column. A zero
                     ' count gives 0, because Decimal division by zero would throw.
-                    Dim v424 As Decimal = If(tb1_A404 = 0, 0, _commonHelper.Round(tb1_A414 / tb1_A404, 0, 0))
-                    Dim v425 As Decimal = If(tb1_A405 = 0, 0, _commonHelper.Round(tb1_A415 / tb1_A405, 0, 0))
-                    Dim v426 As Decimal = If(tb1_A406 = 0, 0, _commonHelper.Round(tb1_A416 / tb1_A406, 0, 0))
-                    Dim v427 As Decimal = If(tb1_A407 = 0, 0, _commonHelper.Round(tb1_A417 / tb1_A407, 0, 0))
+                    Dim v424 As Decimal = If(tb1_A404 = 0, 0, _commonHelper.Round(tb1_A414 / tb1_A404, 0, enmRoundType.ROUND_OFF))
+                    Dim v425 As Decimal = If(tb1_A405 = 0, 0, _commonHelper.Round(tb1_A415 / tb1_A405, 0, enmRoundType.ROUND_OFF))
+                    Dim v426 As Decimal = If(tb1_A406 = 0, 0, _commonHelper.Round(tb1_A416 / tb1_A406, 0, enmRoundType.ROUND_OFF))
+                    Dim v427 As Decimal = If(tb1_A407 = 0, 0, _commonHelper.Round(tb1_A417 / tb1_A407, 0, enmRoundType.ROUND_OFF))
 
                     ' The divisors for v454 and v456 are A101 and A102, and these values are also
                     ' written to A434 and A436.
                     Dim v434 As Decimal = tb1_A101
                     Dim v436 As Decimal = tb1_A102
-                    Dim v454 As Decimal = If(v434 = 0, 0, _commonHelper.Round(tb1_A444 / v434, 0, 0))
-                    Dim v455 As Decimal = If(tb1_A435 = 0, 0, _commonHelper.Round(tb1_A445 / tb1_A435, 0, 0))
-                    Dim v456 As Decimal = If(v436 = 0, 0, _commonHelper.Round(tb1_A446 / v436, 0, 0))
-                    Dim v457 As Decimal = If(tb1_A437 = 0, 0, _commonHelper.Round(tb1_A447 / tb1_A437, 0, 0))
+                    Dim v454 As Decimal = If(v434 = 0, 0, _commonHelper.Round(tb1_A444 / v434, 0, enmRoundType.ROUND_OFF))
+                    Dim v455 As Decimal = If(tb1_A435 = 0, 0, _commonHelper.Round(tb1_A445 / tb1_A435, 0, enmRoundType.ROUND_OFF))
+                    Dim v456 As Decimal = If(v436 = 0, 0, _commonHelper.Round(tb1_A446 / v436, 0, enmRoundType.ROUND_OFF))
+                    Dim v457 As Decimal = If(tb1_A437 = 0, 0, _commonHelper.Round(tb1_A447 / tb1_A437, 0, enmRoundType.ROUND_OFF))
 
                     ' mm is the summed count difference and mk the per-capita gap that prices it.
                     Dim mm As Decimal = v301 + v302 + v303
@@ -156,14 +156,14 @@ Partial Public Class ClsKousinC
 
                     ' A yearly figure turned into a monthly one in thousands, e.g. mm 120, mk 500:
                     ' 60000 / 12 = 5000, / 1000 = 5.
-                    Dim v529 As Decimal = _commonHelper.Round((((mm * mk) * 1) / 12) / 1000, 0, 0)
+                    Dim v529 As Decimal = _commonHelper.Round((((mm * mk) * 1) / 12) / 1000, 0, enmRoundType.ROUND_OFF)
 
                     ' Scales mm by A405/A404, e.g. mm 120, A405 30, A404 60 gives 60. A zero A404
                     ' gives 0 instead of a division error.
                     Dim fm As Decimal = If(tb1_A404 = 0, 0, (mm * tb1_A405) / tb1_A404)
                     Dim fk As Decimal = v425 - v455
 
-                    Dim v530 As Decimal = If(tb1_A404 = 0, 0, _commonHelper.Round((((fm * fk) * 1) / 12) / 1000, 0, 0))
+                    Dim v530 As Decimal = If(tb1_A404 = 0, 0, _commonHelper.Round((((fm * fk) * 1) / 12) / 1000, 0, enmRoundType.ROUND_OFF))
 
                     ' Only the sign of the summed differences decides. A negative v529 + v530 is
                     ' still stored when that sum is zero or more.
@@ -172,11 +172,11 @@ Partial Public Class ClsKousinC
                     Dim fm2 = (v304 + v305 + v306 + v307 + v308 + v309 + v310 + v311 + v312)
                     Dim fk2 = v426 - v456
 
-                    Dim v579 As Decimal = _commonHelper.Round((((fm2 * fk2) * 1) / 12) / 1000, 0, 0)
+                    Dim v579 As Decimal = _commonHelper.Round((((fm2 * fk2) * 1) / 12) / 1000, 0, enmRoundType.ROUND_OFF)
 
                     ' fm2 is scaled by A407/A406 and multiplied by the v427 - v457 gap. A zero
                     ' A406 yields 0.
-                    Dim v549 As Decimal = If(tb1_A406 = 0, 0, _commonHelper.Round((((fm2 * tb1_A407) / tb1_A406) * (v427 - v457) * 1) / 12 / 1000, 0, 0))
+                    Dim v549 As Decimal = If(tb1_A406 = 0, 0, _commonHelper.Round((((fm2 * tb1_A407) / tb1_A406) * (v427 - v457) * 1) / 12 / 1000, 0, enmRoundType.ROUND_OFF))
 
                     ' Same rule as v569, applied to the nine differences from A102.
                     Dim v589 As Decimal = If(v304 + v305 + v306 + v307 + v308 + v309 + v310 + v311 + v312 >= 0, v579 + v549, 0)
@@ -283,9 +283,9 @@ Partial Public Class ClsKousinC
 
                     ' This is 8/10 of the amount in thousands, e.g. 125000 / 1000 * 8 / 10 = 100.
                     ' The last Round argument here differs from the 0 used in 変AM更.
-                    Dim v014 As Decimal = _commonHelper.Round((tb1_A011 / 1000 * 8) / 10, 0, 1)
-                    Dim v024 As Decimal = _commonHelper.Round((tb1_A021 / 1000 * 8) / 10, 0, 1)
-                    Dim v054 As Decimal = _commonHelper.Round((tb1_A051 / 1000 * 8) / 10, 0, 1)
+                    Dim v014 As Decimal = _commonHelper.Round((tb1_A011 / 1000 * 8) / 10, 0, enmRoundType.ROUND_DOWN)
+                    Dim v024 As Decimal = _commonHelper.Round((tb1_A021 / 1000 * 8) / 10, 0, enmRoundType.ROUND_DOWN)
+                    Dim v054 As Decimal = _commonHelper.Round((tb1_A051 / 1000 * 8) / 10, 0, enmRoundType.ROUND_DOWN)
 
                     Dim SQL As String = "UPDATE 様式AP2 SET "
                     SQL &= " A014 =  " & v014

@@ -70,7 +70,7 @@ Partial Public Class ClsKousinC
                     ' This value from 様式X1 for the same year and insurer is written to A011. It
                     ' also picks the band, SH to EH, in the cap tables.
                     Dim gA024 As Decimal = Refer2("様式X1", "X024", "年度 = '" & x1_年度 & "' And 都道府県番号 = " & x1_都道府県番号 & " And 保険者番号 = " & x1_保険者番号, "")
-                    Dim w_A21 As Decimal = _commonHelper.Round((y1_A032 + y1_A042 + y1_A052 + y1_A062) / 1000, 0, 0)
+                    Dim w_A21 As Decimal = _commonHelper.Round((y1_A032 + y1_A042 + y1_A052 + y1_A062) / 1000, 0, enmRoundType.ROUND_OFF)
                     ' The cap comes from the band containing gA024 for the same year. It is looked
                     ' up only when the total is positive, otherwise it is 0.
                     Dim w_A22 As Decimal = If(w_A21 > 0, Refer2("様式ATTBL01", "TBL01", gA024 & " >= SH And " & gA024 & " <= EH And NENDO = '" & x1_年度 & "'", ""), 0)
@@ -79,7 +79,7 @@ Partial Public Class ClsKousinC
                     ' gives 1000. When A021 is zero or less the cap is 0, so A023 is 0 or the
                     ' negative total.
                     Dim w_A23 As Decimal = If(w_A21 >= w_A22, w_A22, w_A21)
-                    Dim w_A71 As Decimal = _commonHelper.Round((y1_A082 + y1_A092 + y1_A102 + y1_A112) / 1000, 0, 0)
+                    Dim w_A71 As Decimal = _commonHelper.Round((y1_A082 + y1_A092 + y1_A102 + y1_A112) / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim w_A72 As Decimal = If(w_A71 > 0, Refer2("様式ATTBL01", "TBL02", gA024 & " >= SH And " & gA024 & " <= EH And NENDO = '" & x1_年度 & "'", ""), 0)
                     Dim w_A73 As Decimal = If(w_A71 >= w_A72, w_A72, w_A71)
                     ' Text columns are written back as read, but a null is stored as an empty
@@ -192,11 +192,11 @@ Partial Public Class ClsKousinC
                     Dim y1_A092 As Decimal = dr("tb1_A092")
                     Dim y1_A102 As Decimal = dr("tb1_A102")
                     Dim y1_A112 As Decimal = dr("tb1_A112")
-                    Dim w_A21 As Decimal = _commonHelper.Round((y1_A032 + y1_A042 + y1_A052 + y1_A062) / 1000, 0, 0)
+                    Dim w_A21 As Decimal = _commonHelper.Round((y1_A032 + y1_A042 + y1_A052 + y1_A062) / 1000, 0, enmRoundType.ROUND_OFF)
                     ' Unlike AT, this cap uses the stored A022 without the positive check, so A023
                     ' is capped even when A021 is zero.
                     Dim w_A23 As Decimal = If(w_A21 >= y1_A022, y1_A022, w_A21)
-                    Dim w_A71 As Decimal = _commonHelper.Round((y1_A082 + y1_A092 + y1_A102 + y1_A112) / 1000, 0, 0)
+                    Dim w_A71 As Decimal = _commonHelper.Round((y1_A082 + y1_A092 + y1_A102 + y1_A112) / 1000, 0, enmRoundType.ROUND_OFF)
                     ' The AU band is chosen by the stored A011 rather than a value read from 様式X1.
                     Dim w_A72 As Decimal = If(w_A71 > 0, Refer2("様式AUTBL01", "TBL01", y1_A011 & " >= SH And " & y1_A011 & " <= EH And NENDO = '" & x1_年度 & "'", ""), 0)
                     Dim w_A73 As Decimal = If(w_A71 >= w_A72, w_A72, w_A71)

@@ -89,13 +89,13 @@ Partial Public Class ClsKousinC
                     '値表_Rltn用県併診割合区分
                     Dim wk_県併診割合区分 As Decimal = Refer2("様式X1", "X024", "年度 = '" & h_年度 & "' And 都道府県番号 = " & h_都道府県番号 & " And 保険者番号 = " & h_保険者番号, "")
                     '医科訪問指導割合
-                    Dim 医科訪問指導割合計算値 As Decimal = _commonHelper.Round((w_A032 + w_A042 + w_A052 + w_A062) / 1000, 0, 1)
+                    Dim 医科訪問指導割合計算値 As Decimal = _commonHelper.Round((w_A032 + w_A042 + w_A052 + w_A062) / 1000, 0, enmRoundType.ROUND_DOWN)
                     ' The medical ratio is the four fields summed and divided by 1000. For
                     ' example, 4000+3000+2000+1500 = 10500 gives 10.5 before Round. The result is
                     ' capped at A022, and an equal value takes A022.
                     Dim 医科訪問指導割合 As Decimal = If(医科訪問指導割合計算値 >= w_A022, w_A022, 医科訪問指導割合計算値)
                     '歯科訪問指導割合
-                    Dim 歯科訪問指導割合 As Decimal = _commonHelper.Round((w_A083 + w_A093 + w_A103 + w_A113) / 1000, 0, 1)
+                    Dim 歯科訪問指導割合 As Decimal = _commonHelper.Round((w_A083 + w_A093 + w_A103 + w_A113) / 1000, 0, enmRoundType.ROUND_DOWN)
                     '値表_Rltn用歯科訪問指導割合
                     Dim 値表_Rltn用歯科訪問指導割合 As Decimal = If(歯科訪問指導割合 > 0, Refer2("様式AWTBL01", "TBL01", wk_県併診割合区分 & " >= SH And " & wk_県併診割合区分 & " <= EH And NENDO = '" & h_年度 & "'", ""), 0)
                     '歯科訪問指導割合上限
@@ -243,7 +243,7 @@ Partial Public Class ClsKousinC
                     '値表_Rltn用県併診割合区分
                     Dim wk_県併診割合区分 As Decimal = Refer2("様式X1", "X024", "年度 = '" & h_年度 & "' And 都道府県番号 = " & h_都道府県番号 & " And 保険者番号 = " & h_保険者番号, "")
                     '医科訪問指導割合
-                    Dim 医科訪問指導割合 As Decimal = _commonHelper.Round((A_A033 + A_A043 + A_A053 + A_A063 + A_A073 + A_A083) / 1000, 0, 0)
+                    Dim 医科訪問指導割合 As Decimal = _commonHelper.Round((A_A033 + A_A043 + A_A053 + A_A063 + A_A073 + A_A083) / 1000, 0, enmRoundType.ROUND_OFF)
                     '値表_Rltn用医科訪問指導割合
                     Dim 値表_Rltn用医科訪問指導割合 As Decimal = If(医科訪問指導割合 > 0, Refer2("様式AZTBL01", "TBL01", wk_県併診割合区分 & " >= SH And " & wk_県併診割合区分 & " <= EH And NENDO = '" & h_年度 & "'", ""), 0)
 
@@ -349,7 +349,7 @@ Partial Public Class ClsKousinC
                     SqlStr = "UPDATE 様式BA SET "
                     ' A022 is A021 halved and divided by 1000. For example, A021 = 5000 gives 2.5
                     ' before Round. When 入力フラグ is 1, the stored value is kept.
-                    SqlStr += " A022 =  " & If(dr("tb1_入力フラグ") <> 1, _commonHelper.Round(A_A021 / 2 / 1000, 0, 1), dr("tb1_A022"))
+                    SqlStr += " A022 =  " & If(dr("tb1_入力フラグ") <> 1, _commonHelper.Round(A_A021 / 2 / 1000, 0, enmRoundType.ROUND_DOWN), dr("tb1_A022"))
                     ' 省令8条 is refreshed on every run, as in the other forms.
                     SqlStr += ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & h_年度 & "' And TCD = " & h_都道府県番号 & " And HCD = " & h_保険者番号, ""), "'", "''") & "'"
                     SqlStr += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

@@ -65,7 +65,7 @@ Partial Public Class ClsKousinC
                     ' The four amounts are summed and divided by 1000. For example, 2,400,000
                     ' gives 2400. The third Round argument is 1 here, as in 変BF更, while 変BE更
                     ' passes 0, so the forms may round differently.
-                    Dim tb1_A011s As Decimal = _commonHelper.Round((tb1_A032 + tb1_A042 + tb1_A052 + tb1_A062) / 1000, 0, 1)
+                    Dim tb1_A011s As Decimal = _commonHelper.Round((tb1_A032 + tb1_A042 + tb1_A052 + tb1_A062) / 1000, 0, enmRoundType.ROUND_DOWN)
                     ' The capped value is the smaller of the computed total and A022. For example,
                     ' a total of 2400 with A022 = 2000 gives 2000.
                     Dim tb1_A021s As Decimal = If(tb1_A011s >= tb1_A022, tb1_A022, tb1_A011s)
@@ -170,7 +170,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_A052 As Decimal = dr("tb1_A052")
                     ' Unlike 様式BB, the sum here starts at A022. For example, A022..A052 summing to
                     ' 5,000,000 gives 5000.
-                    Dim tb1_A011as As Decimal = _commonHelper.Round((tb1_A022 + tb1_A032 + tb1_A042 + tb1_A052) / 1000, 0, 0)
+                    Dim tb1_A011as As Decimal = _commonHelper.Round((tb1_A022 + tb1_A032 + tb1_A042 + tb1_A052) / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim tb1_A021 As String = If(IsDBNull(dr("tb1_A021")), "", dr("tb1_A021"))
                     Dim tb1_A031 As String = If(IsDBNull(dr("tb1_A031")), "", dr("tb1_A031"))
                     Dim tb1_A041 As String = If(IsDBNull(dr("tb1_A041")), "", dr("tb1_A041"))
@@ -279,10 +279,10 @@ Partial Public Class ClsKousinC
                     ' The cap test uses the unrounded half, and A012 wins only when that half is
                     ' strictly greater. For example, a sum of 3,000,000 gives 1500, so with A012 =
                     ' 1200 the result is 1200, and with A012 = 1500 the result is Round(1500).
-                    Dim tb1_A021s As Decimal = If((tb1_A011s / 1000) / 2 > tb1_A012, tb1_A012, _commonHelper.Round((tb1_A011s / 1000) / 2, 0, 1))
+                    Dim tb1_A021s As Decimal = If((tb1_A011s / 1000) / 2 > tb1_A012, tb1_A012, _commonHelper.Round((tb1_A011s / 1000) / 2, 0, enmRoundType.ROUND_DOWN))
                     Dim tb1_A061s As Decimal = tb1_A072 + tb1_A082 + tb1_A092 + tb1_A102
                     ' This is the same rule as A013, applied to A072..A102 and capped by A062.
-                    Dim tb1_A063s As Decimal = If((tb1_A061s / 1000) / 2 > tb1_A062, tb1_A062, _commonHelper.Round((tb1_A061s / 1000) / 2, 0, 1))
+                    Dim tb1_A063s As Decimal = If((tb1_A061s / 1000) / 2 > tb1_A062, tb1_A062, _commonHelper.Round((tb1_A061s / 1000) / 2, 0, enmRoundType.ROUND_DOWN))
                     Dim tb1_A021 As String = If(IsDBNull(dr("tb1_A021")), "", dr("tb1_A021"))
                     Dim tb1_A031 As String = If(IsDBNull(dr("tb1_A031")), "", dr("tb1_A031"))
                     Dim tb1_A041 As String = If(IsDBNull(dr("tb1_A041")), "", dr("tb1_A041"))

@@ -248,7 +248,7 @@ Partial Public Class ClsKousinC
                     Dim 受診者数_償還 As Decimal = myReader("tb1_Y1002")
                     ' The rounded 設定率 is the TBL01 key for the 一号 lookup in 様式Y1TBL01. Each
                     ' category's xx06 column is the key for its own lookup.
-                    Dim 設定率 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1006")), 1, 0)
+                    Dim 設定率 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1006")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物計 As Decimal = myReader("tb1_Y1007")
                     Dim 受診者数_現物_他機関分 As Decimal = myReader("tb1_Y1008")
@@ -259,7 +259,7 @@ Partial Public Class ClsKousinC
 
                     Dim 受診者数_現物_過半基礎分 As Decimal = myReader("tb1_Y1101")
                     Dim 受診者数_現物_過半基礎_他機関分 As Decimal = myReader("tb1_Y1102")
-                    Dim 過半設定率 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1106")), 1, 0)
+                    Dim 過半設定率 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1106")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物_過半基礎分_計 As Decimal = myReader("tb1_Y1107")
                     Dim 受診者数_現物_過半基礎分_支払額 As Decimal = myReader("tb1_Y1108")
@@ -271,7 +271,7 @@ Partial Public Class ClsKousinC
 
                     Dim 受診者数_現物_産科分_総数 As Decimal = myReader("tb1_Y1201")
                     Dim 受診者数_現物_産科_他機関分 As Decimal = myReader("tb1_Y1202")
-                    Dim 産科_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1206")), 1, 0)
+                    Dim 産科_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1206")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物_産科分_計 As Decimal = myReader("tb1_Y1207")
                     Dim 受診者数_現物_産科分_支払額 As Decimal = myReader("tb1_Y1208")
@@ -283,7 +283,7 @@ Partial Public Class ClsKousinC
 
                     Dim 受診者数_現物_基準総数 As Decimal = myReader("tb1_Y1301")
                     Dim 受診者数_現物_基準_他機関分 As Decimal = myReader("tb1_Y1302")
-                    Dim 基準額_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1306")), 1, 0)
+                    Dim 基準額_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1306")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物_基準_計 As Decimal = myReader("tb1_Y1307")
                     Dim 受診者数_現物_基準_支払額 As Decimal = myReader("tb1_Y1308")
@@ -295,7 +295,7 @@ Partial Public Class ClsKousinC
 
                     Dim 受診者数_現物_過半基準総数 As Decimal = myReader("tb1_Y1401")
                     Dim 受診者数_現物_過半基準_他機関分 As Decimal = myReader("tb1_Y1402")
-                    Dim 過半基準額_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1406")), 1, 0)
+                    Dim 過半基準額_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1406")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物_過半基準_計 As Decimal = myReader("tb1_Y1407")
                     Dim 受診者数_現物_過半基準_支払額 As Decimal = myReader("tb1_Y1408")
@@ -307,7 +307,7 @@ Partial Public Class ClsKousinC
 
                     Dim 受診者数_現物_特例総数 As Decimal = myReader("tb1_Y1501")
                     Dim 受診者数_現物_特例_他機関分 As Decimal = myReader("tb1_Y1502")
-                    Dim 特例額_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1506")), 1, 0)
+                    Dim 特例額_定額 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y1506")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物_特例_計 As Decimal = myReader("tb1_Y1507")
                     Dim 受診者数_現物_特例_支払額 As Decimal = myReader("tb1_Y1508")
@@ -319,7 +319,7 @@ Partial Public Class ClsKousinC
 
                     Dim 受診者数_現物_産科分_総数_２ As Decimal = myReader("tb1_Y3201")
                     Dim 受診者数_現物_産科_他機関分_２ As Decimal = myReader("tb1_Y3202")
-                    Dim 産科_定額_２ As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y3206")), 1, 0)
+                    Dim 産科_定額_２ As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y3206")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物_産科分_計_２ As Decimal = myReader("tb1_Y3207")
                     Dim 受診者数_現物_産科分_支払額_２ As Decimal = myReader("tb1_Y3208")
@@ -331,7 +331,7 @@ Partial Public Class ClsKousinC
 
                     Dim 受診者数_現物_基準総数_2 As Decimal = myReader("tb1_Y3301")
                     Dim 受診者数_現物_基準_他機関分_2 As Decimal = myReader("tb1_Y3302")
-                    Dim 基準額_定額_2 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y3306")), 1, 0)
+                    Dim 基準額_定額_2 As Decimal = _commonHelper.Round(CDec(myReader("tb1_Y3306")), 1, enmRoundType.ROUND_OFF)
 
                     Dim 受診者数_現物_基準_計_2 As Decimal = myReader("tb1_Y3307")
                     Dim 受診者数_現物_基準_支払額_2 As Decimal = myReader("tb1_Y3308")
@@ -357,7 +357,7 @@ Partial Public Class ClsKousinC
                                         "年度 = '" & wkey1_1 & "'" _
                                         & " And 都道府県番号 = " & wkey1_2 & " And 保険者番号 = " & wkey1_3 _
                                         & " And DIV = 1",
-                                        ""), 3, 0)
+                                        ""), 3, enmRoundType.ROUND_OFF)
 
 
                     ' Every 様式Y11 read uses the same key (year, prefecture, insurer, DIV = 1) and
@@ -681,7 +681,7 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 設定率 & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(一号備考１ = 2 Or 一号備考１ = 4, 1, 0)))), 4, 0)
+                                                    If(一号備考１ = 2 Or 一号備考１ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     ' The target count is Y1007 − Y1008 − Y1010 − Y1011, for example 100 − 10 − 30
                     ' − 5 = 55. Every category uses the same column positions (xx07 − xx08 − xx10
                     ' − xx11), even where its variable names differ. No lower bound is applied, so
@@ -693,12 +693,12 @@ Partial Public Class ClsKousinC
                     ' Any other code gives 0. Only Y1010 is subtracted here, unlike the target
                     ' count above.
                     Dim 一号決定額 As Decimal = If(一号備考１ = 1 Or 一号備考１ = 3,
-                                                    _commonHelper.Round((受診者数_現物計 - 決定者数) * 一号決定時設定率, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物計 - 決定者数) * 一号決定時設定率, 0, enmRoundType.ROUND_DOWN),
                                                     If(一号備考１ = 2 Or 一号備考１ = 4, 受診者数_現物計 - 決定者数, 0))
                     ' CalcY112Remark3 receives the amount computed just above, so 一号決定額 has to be
                     ' worked out before this line. The same order holds in every category.
                     Dim Y1017 As Decimal = _commonHelper.Round(CalcY112Remark3(一号備考１, 受診者数_現物計, 決定者数, 決定者数_重複分,
-                                                    一号決定時設定率, 一号決定額, 受診者数_現物_重複分), 0, 1)
+                                                    一号決定時設定率, 一号決定額, 受診者数_現物_重複分), 0, enmRoundType.ROUND_DOWN)
 
                     '２号処理
                     Dim 二号備考１ As Decimal = CalcY112Remark1(団体設定の支給率等, 受診者数_現物_過半基礎_他機関分)
@@ -712,13 +712,13 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 過半設定率 & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(二号備考１ = 2 Or 二号備考１ = 4, 1, 0)))), 4, 0)
+                                                    If(二号備考１ = 2 Or 二号備考１ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     Dim 二号当初決定対象人数 As Decimal = 受診者数_現物_過半基礎分_計 - 受診者数_現物_過半基礎分_支払額 - 決定者数_過半 - 決定者数_過半_他機関分
                     Dim 二号決定額 As Decimal = If(二号備考１ = 1 Or 二号備考１ = 3,
-                                                    _commonHelper.Round((受診者数_現物_過半基礎分_計 - 決定者数_過半) * 二号決定時設定率, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物_過半基礎分_計 - 決定者数_過半) * 二号決定時設定率, 0, enmRoundType.ROUND_DOWN),
                                                     If(二号備考１ = 2 Or 二号備考１ = 4, 受診者数_現物_過半基礎分_計 - 決定者数_過半, 0))
                     Dim Y1117 As Decimal = _commonHelper.Round(CalcY112Remark3(二号備考１, 受診者数_現物_過半基礎分_計, 決定者数_過半, 決定者数_過半基礎_重複分,
-                                                    二号決定時設定率, 二号決定額, 受診者数_現物_過半基礎_重複分), 0, 1)
+                                                    二号決定時設定率, 二号決定額, 受診者数_現物_過半基礎_重複分), 0, enmRoundType.ROUND_DOWN)
 
                     '３号処理
                     Dim 三号備考１ As Decimal = CalcY112Remark1(団体設定の支給率等, 受診者数_現物_産科_他機関分)
@@ -732,13 +732,13 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 産科_定額 & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(三号備考１ = 2 Or 三号備考１ = 4, 1, 0)))), 4, 0)
+                                                    If(三号備考１ = 2 Or 三号備考１ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     Dim 三号当初決定対象人数 As Decimal = 受診者数_現物_産科分_計 - 受診者数_現物_産科分_支払額 - 決定者数_産科 - 決定者数_産科_他機関分
                     Dim 三号決定額 As Decimal = If(三号備考１ = 1 Or 三号備考１ = 3,
-                                                    _commonHelper.Round((受診者数_現物_産科分_計 - 決定者数_産科) * 三号決定時設定率, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物_産科分_計 - 決定者数_産科) * 三号決定時設定率, 0, enmRoundType.ROUND_DOWN),
                                                     If(三号備考１ = 2 Or 三号備考１ = 4, 受診者数_現物_産科分_計 - 決定者数_産科, 0))
                     Dim Y1217 As Decimal = _commonHelper.Round(CalcY112Remark3(三号備考１, 受診者数_現物_産科分_計, 決定者数_産科, 決定者数_産科_重複分,
-                                                    三号決定時設定率, 三号決定額, 受診者数_現物_産科_重複分), 0, 1)
+                                                    三号決定時設定率, 三号決定額, 受診者数_現物_産科_重複分), 0, enmRoundType.ROUND_DOWN)
 
                     '４号処理
                     Dim 四号備考１ As Decimal = CalcY112Remark1(団体設定の支給率等, 受診者数_現物_基準_他機関分)
@@ -752,13 +752,13 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 基準額_定額 & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(四号備考１ = 2 Or 四号備考１ = 4, 1, 0)))), 4, 0)
+                                                    If(四号備考１ = 2 Or 四号備考１ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     Dim 四号当初決定対象人数 As Decimal = 受診者数_現物_基準_計 - 受診者数_現物_基準_支払額 - 決定者数_基準 - 決定者数_基準_他機関分
                     Dim 四号決定額 As Decimal = If(四号備考１ = 1 Or 四号備考１ = 3,
-                                                    _commonHelper.Round((受診者数_現物_基準_計 - 決定者数_基準) * 四号決定時設定率, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物_基準_計 - 決定者数_基準) * 四号決定時設定率, 0, enmRoundType.ROUND_DOWN),
                                                     If(四号備考１ = 2 Or 四号備考１ = 4, 受診者数_現物_基準_計 - 決定者数_基準, 0))
                     Dim Y1317 As Decimal = _commonHelper.Round(CalcY112Remark3(四号備考１, 受診者数_現物_基準_計, 決定者数_基準, 決定者数_基準_重複分,
-                                                    四号決定時設定率, 四号決定額, 受診者数_現物_基準_重複分), 0, 1)
+                                                    四号決定時設定率, 四号決定額, 受診者数_現物_基準_重複分), 0, enmRoundType.ROUND_DOWN)
 
                     '過半基準処理
                     Dim 過半基準備考１ As Decimal = CalcY112Remark1(団体設定の支給率等, 受診者数_現物_過半基準_他機関分)
@@ -772,13 +772,13 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 過半基準額_定額 & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(過半基準備考１ = 2 Or 過半基準備考１ = 4, 1, 0)))), 4, 0)
+                                                    If(過半基準備考１ = 2 Or 過半基準備考１ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     Dim 過半基準当初決定対象人数 As Decimal = 受診者数_現物_過半基準_計 - 受診者数_現物_過半基準_支払額 - 決定者数_過半基準 - 決定者数_過半基準_他機関分
                     Dim 過半基準決定額 As Decimal = If(過半基準備考１ = 1 Or 過半基準備考１ = 3,
-                                                    _commonHelper.Round((受診者数_現物_過半基準_計 - 決定者数_過半基準) * 過半基準決定時設定率, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物_過半基準_計 - 決定者数_過半基準) * 過半基準決定時設定率, 0, enmRoundType.ROUND_DOWN),
                                                     If(過半基準備考１ = 2 Or 過半基準備考１ = 4, 受診者数_現物_過半基準_計 - 決定者数_過半基準, 0))
                     Dim Y1417 As Decimal = _commonHelper.Round(CalcY112Remark3(過半基準備考１, 受診者数_現物_過半基準_計, 決定者数_過半基準, 決定者数_過半基準_重複分,
-                                                    過半基準決定時設定率, 過半基準決定額, 受診者数_現物_過半基準_重複分), 0, 1)
+                                                    過半基準決定時設定率, 過半基準決定額, 受診者数_現物_過半基準_重複分), 0, enmRoundType.ROUND_DOWN)
 
                     '特例処理
                     Dim 特例備考１ As Decimal = CalcY112Remark1(団体設定の支給率等, 受診者数_現物_特例_他機関分)
@@ -792,13 +792,13 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 特例額_定額 & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(特例備考１ = 2 Or 特例備考１ = 4, 1, 0)))), 4, 0)
+                                                    If(特例備考１ = 2 Or 特例備考１ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     Dim 特例当初決定対象人数 As Decimal = 受診者数_現物_特例_計 - 受診者数_現物_特例_支払額 - 決定者数_特例 - 決定者数_特例_他機関分
                     Dim 特例決定額 As Decimal = If(特例備考１ = 1 Or 特例備考１ = 3,
-                                                    _commonHelper.Round((受診者数_現物_特例_計 - 決定者数_特例) * 特例決定時設定率, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物_特例_計 - 決定者数_特例) * 特例決定時設定率, 0, enmRoundType.ROUND_DOWN),
                                                     If(特例備考１ = 2 Or 特例備考１ = 4, 受診者数_現物_特例_計 - 決定者数_特例, 0))
                     Dim Y1517 As Decimal = _commonHelper.Round(CalcY112Remark3(特例備考１, 受診者数_現物_特例_計, 決定者数_特例, 決定者数_特例_重複分,
-                                                    特例決定時設定率, 特例決定額, 受診者数_現物_特例_重複分), 0, 1)
+                                                    特例決定時設定率, 特例決定額, 受診者数_現物_特例_重複分), 0, enmRoundType.ROUND_DOWN)
 
                     '３号処理（２）
                     Dim 三号備考１_２ As Decimal = CalcY112Remark1(団体設定の支給率等, 受診者数_現物_産科_他機関分_２)
@@ -812,13 +812,13 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 産科_定額_２ & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(三号備考１_２ = 2 Or 三号備考１_２ = 4, 1, 0)))), 4, 0)
+                                                    If(三号備考１_２ = 2 Or 三号備考１_２ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     Dim 三号当初決定対象人数_２ As Decimal = 受診者数_現物_産科分_計_２ - 受診者数_現物_産科分_支払額_２ - 決定者数_産科_２ - 決定者数_産科_他機関分_２
                     Dim 三号決定額_２ As Decimal = If(三号備考１_２ = 1 Or 三号備考１_２ = 3,
-                                                    _commonHelper.Round((受診者数_現物_産科分_計_２ - 決定者数_産科_２) * 三号決定時設定率_２, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物_産科分_計_２ - 決定者数_産科_２) * 三号決定時設定率_２, 0, enmRoundType.ROUND_DOWN),
                                                     If(三号備考１_２ = 2 Or 三号備考１_２ = 4, 受診者数_現物_産科分_計_２ - 決定者数_産科_２, 0))
                     Dim Y3217 As Decimal = _commonHelper.Round(CalcY112Remark3(三号備考１_２, 受診者数_現物_産科分_計_２, 決定者数_産科_２, 決定者数_産科_重複分_２,
-                                                    三号決定時設定率_２, 三号決定額_２, 受診者数_現物_産科_重複分_２), 0, 1)
+                                                    三号決定時設定率_２, 三号決定額_２, 受診者数_現物_産科_重複分_２), 0, enmRoundType.ROUND_DOWN)
 
                     '４号処理（２）
                     Dim 四号備考１_２ As Decimal = CalcY112Remark1(団体設定の支給率等, 受診者数_現物_基準_他機関分_2)
@@ -832,13 +832,13 @@ Partial Public Class ClsKousinC
                                                         "TBL02",
                                                         "TBL01 = " & 基準額_定額_2 & " And NENDO = '" & wkey1_1 & "'",
                                                         ""),
-                                                    If(四号備考１_２ = 2 Or 四号備考１_２ = 4, 1, 0)))), 4, 0)
+                                                    If(四号備考１_２ = 2 Or 四号備考１_２ = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     Dim 四号当初決定対象人数_２ As Decimal = 受診者数_現物_基準_計_2 - 受診者数_現物_基準_支払額_2 - 決定者数_基準_2 - 決定者数_基準_他機関分_2
                     Dim 四号決定額_２ As Decimal = If(四号備考１_２ = 1 Or 四号備考１_２ = 3,
-                                                    _commonHelper.Round((受診者数_現物_基準_計_2 - 決定者数_基準_2) * 四号決定時設定率_２, 0, 1),
+                                                    _commonHelper.Round((受診者数_現物_基準_計_2 - 決定者数_基準_2) * 四号決定時設定率_２, 0, enmRoundType.ROUND_DOWN),
                                                     If(四号備考１_２ = 2 Or 四号備考１_２ = 4, 受診者数_現物_基準_計_2 - 決定者数_基準_2, 0))
                     Dim Y3317 As Decimal = _commonHelper.Round(CalcY112Remark3(四号備考１_２, 受診者数_現物_基準_計_2, 決定者数_基準_2, 決定者数_基準_重複分_2,
-                                                    四号決定時設定率_２, 四号決定額_２, 受診者数_現物_基準_重複分_2), 0, 1)
+                                                    四号決定時設定率_２, 四号決定額_２, 受診者数_現物_基準_重複分_2), 0, enmRoundType.ROUND_DOWN)
 
                     ' The 様式Y11 part is one query that sums Y307…Y907 for this key. The eight xx07
                     ' values of this row are then added. For example, 80 from 様式Y11 plus 40 from

@@ -179,49 +179,49 @@ Partial Public Class ClsKousinC
                     Dim i1_Y302 As Decimal = adoReader("tb1_Y302")
                     ' Y306 is rounded to one place here, and the rate lookup below is keyed on
                     ' this rounded value rather than the raw column.
-                    Dim i1_Y306 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y306")), 1, 0)
+                    Dim i1_Y306 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y306")), 1, enmRoundType.ROUND_OFF)
                     Dim i1_Y307 As Decimal = adoReader("tb1_Y307")
                     Dim i1_Y308 As Decimal = adoReader("tb1_Y308")
                     Dim i1_Y310 As Decimal = adoReader("tb1_Y310")
                     Dim i1_Y311 As Decimal = adoReader("tb1_Y311")
                     Dim i1_Y312 As Decimal = adoReader("tb1_Y312")
                     Dim i1_Y402 As Decimal = adoReader("tb1_Y402")
-                    Dim i1_Y406 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y406")), 1, 0)
+                    Dim i1_Y406 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y406")), 1, enmRoundType.ROUND_OFF)
                     Dim i1_Y407 As Decimal = adoReader("tb1_Y407")
                     Dim i1_Y408 As Decimal = adoReader("tb1_Y408")
                     Dim i1_Y410 As Decimal = adoReader("tb1_Y410")
                     Dim i1_Y411 As Decimal = adoReader("tb1_Y411")
                     Dim i1_Y412 As Decimal = adoReader("tb1_Y412")
                     Dim i1_Y502 As Decimal = adoReader("tb1_Y502")
-                    Dim i1_Y506 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y506")), 1, 0)
+                    Dim i1_Y506 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y506")), 1, enmRoundType.ROUND_OFF)
                     Dim i1_Y507 As Decimal = adoReader("tb1_Y507")
                     Dim i1_Y508 As Decimal = adoReader("tb1_Y508")
                     Dim i1_Y510 As Decimal = adoReader("tb1_Y510")
                     Dim i1_Y511 As Decimal = adoReader("tb1_Y511")
                     Dim i1_Y512 As Decimal = adoReader("tb1_Y512")
                     Dim i1_Y602 As Decimal = adoReader("tb1_Y602")
-                    Dim i1_Y606 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y606")), 1, 0)
+                    Dim i1_Y606 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y606")), 1, enmRoundType.ROUND_OFF)
                     Dim i1_Y607 As Decimal = adoReader("tb1_Y607")
                     Dim i1_Y608 As Decimal = adoReader("tb1_Y608")
                     Dim i1_Y610 As Decimal = adoReader("tb1_Y610")
                     Dim i1_Y611 As Decimal = adoReader("tb1_Y611")
                     Dim i1_Y612 As Decimal = adoReader("tb1_Y612")
                     Dim i1_Y702 As Decimal = adoReader("tb1_Y702")
-                    Dim i1_Y706 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y706")), 1, 0)
+                    Dim i1_Y706 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y706")), 1, enmRoundType.ROUND_OFF)
                     Dim i1_Y707 As Decimal = adoReader("tb1_Y707")
                     Dim i1_Y708 As Decimal = adoReader("tb1_Y708")
                     Dim i1_Y710 As Decimal = adoReader("tb1_Y710")
                     Dim i1_Y711 As Decimal = adoReader("tb1_Y711")
                     Dim i1_Y712 As Decimal = adoReader("tb1_Y712")
                     Dim i1_Y802 As Decimal = adoReader("tb1_Y802")
-                    Dim i1_Y806 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y806")), 1, 0)
+                    Dim i1_Y806 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y806")), 1, enmRoundType.ROUND_OFF)
                     Dim i1_Y807 As Decimal = adoReader("tb1_Y807")
                     Dim i1_Y808 As Decimal = adoReader("tb1_Y808")
                     Dim i1_Y810 As Decimal = adoReader("tb1_Y810")
                     Dim i1_Y811 As Decimal = adoReader("tb1_Y811")
                     Dim i1_Y812 As Decimal = adoReader("tb1_Y812")
                     Dim i1_Y902 As Decimal = adoReader("tb1_Y902")
-                    Dim i1_Y906 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y906")), 1, 0)
+                    Dim i1_Y906 As Decimal = _commonHelper.Round(CDec(adoReader("tb1_Y906")), 1, enmRoundType.ROUND_OFF)
                     Dim i1_Y907 As Decimal = adoReader("tb1_Y907")
                     Dim i1_Y908 As Decimal = adoReader("tb1_Y908")
                     Dim i1_Y910 As Decimal = adoReader("tb1_Y910")
@@ -244,7 +244,7 @@ Partial Public Class ClsKousinC
                                                      "年度 = '" & i1_年度 & "'" &
                                                      " And 都道府県番号 = " & i1_都道府県番号 &
                                                      " And 保険者番号 = " & i1_保険者番号 &
-                                                     " And DIV = 1", ""), 3, 0)
+                                                     " And DIV = 1", ""), 3, enmRoundType.ROUND_OFF)
 
                     ' The category is compared below against 1 to 4 only; any other result yields
                     ' a rate of 0, an amount of 0 and an empty label.
@@ -259,13 +259,13 @@ Partial Public Class ClsKousinC
                                            Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & i1_Y306 & " And NENDO = '" & i1_年度 & "'", ""),
                                            If(w_Y304 = 2 Or w_Y304 = 4, 1, 0)
                                            )
-                                        )), 4, 0)
+                                        )), 4, enmRoundType.ROUND_OFF)
 
                     ' Categories 1 and 3 scale the difference by the rate and round to 0 places,
                     ' e.g. (10000 - 2000) * 0.7 = 5600. Categories 2 and 4 keep the whole
                     ' difference, 8000. Any other category gives 0.
                     Dim w_Y316 As Decimal = If(w_Y304 = 1 Or w_Y304 = 3,
-                        _commonHelper.Round((i1_Y307 - i1_Y310) * w_Y314, 0, 1),
+                        _commonHelper.Round((i1_Y307 - i1_Y310) * w_Y314, 0, enmRoundType.ROUND_DOWN),
                         If(w_Y304 = 2 Or w_Y304 = 4,
                            i1_Y307 - i1_Y310, 0))
 
@@ -278,10 +278,10 @@ Partial Public Class ClsKousinC
                                            Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & i1_Y406 & " And NENDO = '" & i1_年度 & "'", ""),
                                            If(w_Y405 = 2 Or w_Y405 = 4, 1, 0)
                                            )
-                                        )), 4, 0)
+                                        )), 4, enmRoundType.ROUND_OFF)
 
                     Dim w_Y416 As Decimal = If(w_Y405 = 1 Or w_Y405 = 3,
-                        _commonHelper.Round((i1_Y407 - i1_Y410) * w_Y414, 0, 1),
+                        _commonHelper.Round((i1_Y407 - i1_Y410) * w_Y414, 0, enmRoundType.ROUND_DOWN),
                         If(w_Y405 = 2 Or w_Y405 = 4,
                            i1_Y407 - i1_Y410, 0))
 
@@ -291,10 +291,10 @@ Partial Public Class ClsKousinC
                                            Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & i1_Y506 & " And NENDO = '" & i1_年度 & "'", ""),
                                            If(w_Y505 = 2 Or w_Y505 = 4, 1, 0)
                                            )
-                                        )), 4, 0)
+                                        )), 4, enmRoundType.ROUND_OFF)
 
                     Dim w_Y516 As Decimal = If(w_Y505 = 1 Or w_Y505 = 3,
-                           _commonHelper.Round((i1_Y507 - i1_Y510) * w_Y514, 0, 1),
+                           _commonHelper.Round((i1_Y507 - i1_Y510) * w_Y514, 0, enmRoundType.ROUND_DOWN),
                            If(w_Y505 = 2 Or w_Y505 = 4,
                               i1_Y507 - i1_Y510, 0))
 
@@ -304,10 +304,10 @@ Partial Public Class ClsKousinC
                                            Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & i1_Y606 & " And NENDO = '" & i1_年度 & "'", ""),
                                            If(w_Y605 = 2 Or w_Y605 = 4, 1, 0)
                                            )
-                                        )), 4, 0)
+                                        )), 4, enmRoundType.ROUND_OFF)
 
                     Dim w_Y616 As Decimal = If(w_Y605 = 1 Or w_Y605 = 3,
-                          _commonHelper.Round((i1_Y607 - i1_Y610) * w_Y614, 0, 1),
+                          _commonHelper.Round((i1_Y607 - i1_Y610) * w_Y614, 0, enmRoundType.ROUND_DOWN),
                           If(w_Y605 = 2 Or w_Y605 = 4,
                              i1_Y607 - i1_Y610, 0))
 
@@ -317,7 +317,7 @@ Partial Public Class ClsKousinC
                                            Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & i1_Y706 & " And NENDO = '" & i1_年度 & "'", ""),
                                            If(w_Y705 = 2 Or w_Y705 = 4, 1, 0)
                                            )
-                                        )), 4, 0)
+                                        )), 4, enmRoundType.ROUND_OFF)
 
                     ' Unlike the other six blocks, Round wraps the whole expression here. The
                     ' category 2 or 4 difference therefore also goes through the 0-place rounding,
@@ -325,7 +325,7 @@ Partial Public Class ClsKousinC
                     Dim w_Y716 As Decimal = _commonHelper.Round(If(w_Y705 = 1 Or w_Y705 = 3,
                           (i1_Y707 - i1_Y710) * w_Y714,
                           If(w_Y705 = 2 Or w_Y705 = 4,
-                             i1_Y707 - i1_Y710, 0)), 0, 1)
+                             i1_Y707 - i1_Y710, 0)), 0, enmRoundType.ROUND_DOWN)
 
                     Dim w_Y805 As Decimal = CalcY121Remark1(w_Y102, i1_Y802)
                     Dim w_Y814 As Decimal = _commonHelper.Round(CDec(If(w_入力フラグ = 1, adoReader("tb1_Y814"),
@@ -333,10 +333,10 @@ Partial Public Class ClsKousinC
                                            Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & i1_Y806 & " And NENDO = '" & i1_年度 & "'", ""),
                                            If(w_Y805 = 2 Or w_Y805 = 4, 1, 0)
                                            )
-                                        )), 4, 0)
+                                        )), 4, enmRoundType.ROUND_OFF)
 
                     Dim w_Y816 As Decimal = If(w_Y805 = 1 Or w_Y805 = 3,
-                        _commonHelper.Round((i1_Y807 - i1_Y810) * w_Y814, 0, 1),
+                        _commonHelper.Round((i1_Y807 - i1_Y810) * w_Y814, 0, enmRoundType.ROUND_DOWN),
                         If(w_Y805 = 2 Or w_Y805 = 4,
                            i1_Y807 - i1_Y810, 0))
 
@@ -346,10 +346,10 @@ Partial Public Class ClsKousinC
                                            Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & i1_Y906 & " And NENDO = '" & i1_年度 & "'", ""),
                                            If(w_Y905 = 2 Or w_Y905 = 4, 1, 0)
                                            )
-                                        )), 4, 0)
+                                        )), 4, enmRoundType.ROUND_OFF)
 
                     Dim w_Y916 As Decimal = If(w_Y905 = 1 Or w_Y905 = 3,
-                        _commonHelper.Round((i1_Y907 - i1_Y910) * w_Y914, 0, 1),
+                        _commonHelper.Round((i1_Y907 - i1_Y910) * w_Y914, 0, enmRoundType.ROUND_DOWN),
                         If(w_Y905 = 2 Or w_Y905 = 4,
                            i1_Y907 - i1_Y910, 0))
 

@@ -163,7 +163,7 @@ Partial Public Class ClsKousinC
                     ' Y1006 to Y1506 are rounded before use because they become the TBL01 key in
                     ' an equality match against the rate table. An unrounded value could match no
                     ' row.
-                    Dim 先Y1006 As Decimal = _commonHelper.Round(dr("tb1_Y1006"), 1, 0)
+                    Dim 先Y1006 As Decimal = _commonHelper.Round(dr("tb1_Y1006"), 1, enmRoundType.ROUND_OFF)
                     Dim 先Y1007 As Decimal = dr("tb1_Y1007")
                     Dim 先Y1008 As Decimal = dr("tb1_Y1008")
                     Dim 先Y1010 As Decimal = dr("tb1_Y1010")
@@ -171,7 +171,7 @@ Partial Public Class ClsKousinC
                     Dim 先Y1012 As Decimal = dr("tb1_Y1012")
                     Dim 先Y1101 As Decimal = dr("tb1_Y1101")
                     Dim 先Y1102 As Decimal = dr("tb1_Y1102")
-                    Dim 先Y1106 As Decimal = _commonHelper.Round(dr("tb1_Y1106"), 1, 0)
+                    Dim 先Y1106 As Decimal = _commonHelper.Round(dr("tb1_Y1106"), 1, enmRoundType.ROUND_OFF)
                     Dim 先Y1107 As Decimal = dr("tb1_Y1107")
                     Dim 先Y1108 As Decimal = dr("tb1_Y1108")
                     Dim 先Y1110 As Decimal = dr("tb1_Y1110")
@@ -179,7 +179,7 @@ Partial Public Class ClsKousinC
                     Dim 先Y1112 As Decimal = dr("tb1_Y1112")
                     Dim 先Y1201 As Decimal = dr("tb1_Y1201")
                     Dim 先Y1202 As Decimal = dr("tb1_Y1202")
-                    Dim 先Y1206 As Decimal = _commonHelper.Round(dr("tb1_Y1206"), 1, 0)
+                    Dim 先Y1206 As Decimal = _commonHelper.Round(dr("tb1_Y1206"), 1, enmRoundType.ROUND_OFF)
                     Dim 先Y1207 As Decimal = dr("tb1_Y1207")
                     Dim 先Y1208 As Decimal = dr("tb1_Y1208")
                     Dim 先Y1210 As Decimal = dr("tb1_Y1210")
@@ -187,7 +187,7 @@ Partial Public Class ClsKousinC
                     Dim 先Y1212 As Decimal = dr("tb1_Y1212")
                     Dim 先Y1301 As Decimal = dr("tb1_Y1301")
                     Dim 先Y1302 As Decimal = dr("tb1_Y1302")
-                    Dim 先Y1306 As Decimal = _commonHelper.Round(dr("tb1_Y1306"), 1, 0)
+                    Dim 先Y1306 As Decimal = _commonHelper.Round(dr("tb1_Y1306"), 1, enmRoundType.ROUND_OFF)
                     Dim 先Y1307 As Decimal = dr("tb1_Y1307")
                     Dim 先Y1308 As Decimal = dr("tb1_Y1308")
                     Dim 先Y1310 As Decimal = dr("tb1_Y1310")
@@ -195,7 +195,7 @@ Partial Public Class ClsKousinC
                     Dim 先Y1312 As Decimal = dr("tb1_Y1312")
                     Dim 先Y1401 As Decimal = dr("tb1_Y1401")
                     Dim 先Y1402 As Decimal = dr("tb1_Y1402")
-                    Dim 先Y1406 As Decimal = _commonHelper.Round(dr("tb1_Y1406"), 1, 0)
+                    Dim 先Y1406 As Decimal = _commonHelper.Round(dr("tb1_Y1406"), 1, enmRoundType.ROUND_OFF)
                     Dim 先Y1407 As Decimal = dr("tb1_Y1407")
                     Dim 先Y1408 As Decimal = dr("tb1_Y1408")
                     Dim 先Y1410 As Decimal = dr("tb1_Y1410")
@@ -203,7 +203,7 @@ Partial Public Class ClsKousinC
                     Dim 先Y1412 As Decimal = dr("tb1_Y1412")
                     Dim 先Y1501 As Decimal = dr("tb1_Y1501")
                     Dim 先Y1502 As Decimal = dr("tb1_Y1502")
-                    Dim 先Y1506 As Decimal = _commonHelper.Round(dr("tb1_Y1506"), 1, 0)
+                    Dim 先Y1506 As Decimal = _commonHelper.Round(dr("tb1_Y1506"), 1, enmRoundType.ROUND_OFF)
                     Dim 先Y1507 As Decimal = dr("tb1_Y1507")
                     Dim 先Y1508 As Decimal = dr("tb1_Y1508")
                     Dim 先Y1510 As Decimal = dr("tb1_Y1510")
@@ -213,7 +213,7 @@ Partial Public Class ClsKousinC
                     'Y101　食道療養給付費の額
                     Refer2("様式Y11", "Y101", "年度 = '" & tb1_年度 & "' And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号 & " And DIV = 1", "")
                     'Y102　療養病床療養給付費の額
-                    Dim y102 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & tb1_年度 & "' And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号 & " And DIV = 1", ""), 3, 0)
+                    Dim y102 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & tb1_年度 & "' And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号 & " And DIV = 1", ""), 3, enmRoundType.ROUND_OFF)
 
                     '計算省略を決定
                     Dim y301 As Decimal = Refer2("様式Y11", "Y301", "年度 = '" & tb1_年度 & "' And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号 & " And DIV = 2", "")
@@ -301,7 +301,7 @@ Partial Public Class ClsKousinC
                     ' 3 takes the rate from 様式Y1TBL02 for the rounded Y1006 and the year, a code
                     ' of 2 or 4 uses 1, and any other code uses 0. The If operator evaluates only
                     ' the branch it takes, so the table is not read when the input flag is set.
-                    Dim y1014 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1014"), If(y1004 = 1 Or y1004 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1006 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1004 = 2 Or y1004 = 4, 1, 0))), 4, 0)
+                    Dim y1014 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1014"), If(y1004 = 1 Or y1004 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1006 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1004 = 2 Or y1004 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
                     ' Y1009 is not clamped, so it can be negative. Example: 100000 - 30000 - 10000
                     ' - 5000 = 55000.
                     Dim y1009 As Decimal = 先Y1007 - 先Y1008 - 先Y1010 - 先Y1011
@@ -310,7 +310,7 @@ Partial Public Class ClsKousinC
                     ' y1004 has to be known before y1014 and y1016, and y1016 before y1017,
                     ' because each feeds the next.
                     If y1004 = 1 Or y1004 = 3 Then
-                        y1016 = _commonHelper.Round((先Y1007 - 先Y1010) * y1014, 0, 1)
+                        y1016 = _commonHelper.Round((先Y1007 - 先Y1010) * y1014, 0, enmRoundType.ROUND_DOWN)
                     ElseIf y1004 = 2 Or y1004 = 4 Then
                         y1016 = 先Y1007 - 先Y1010
                     Else
@@ -322,12 +322,12 @@ Partial Public Class ClsKousinC
                     ' The Y11 group repeats the Y10 steps with its own columns. Y12 to Y15 below
                     ' do the same.
                     Dim y1104 As Decimal = CalcY122Remark1(y102, 先Y1102)
-                    Dim y1114 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1114"), If(y1104 = 1 Or y1104 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1106 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1104 = 2 Or y1104 = 4, 1, 0))), 4, 0)
+                    Dim y1114 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1114"), If(y1104 = 1 Or y1104 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1106 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1104 = 2 Or y1104 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
                     Dim y1109 As Decimal = 先Y1107 - 先Y1108 - 先Y1110 - 先Y1111
                     'Y1116 合算対象額等の高額療養費の規定の改定 省令第８⑺条適用除外額
                     Dim y1116 As Decimal
                     If y1104 = 1 Or y1104 = 3 Then
-                        y1116 = _commonHelper.Round((先Y1107 - 先Y1110) * y1114, 0, 1)
+                        y1116 = _commonHelper.Round((先Y1107 - 先Y1110) * y1114, 0, enmRoundType.ROUND_DOWN)
                     ElseIf y1104 = 2 Or y1104 = 4 Then
                         y1116 = 先Y1107 - 先Y1110
                     Else
@@ -337,12 +337,12 @@ Partial Public Class ClsKousinC
                     Dim y1117 As Decimal = CalcY122Remark3(y1104, 先Y1107, 先Y1110, 先Y1112, y1116)
 
                     Dim y1204 As Decimal = CalcY122Remark1(y102, 先Y1202)
-                    Dim y1214 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1214"), If(y1204 = 1 Or y1204 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1206 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1204 = 2 Or y1204 = 4, 1, 0))), 4, 0)
+                    Dim y1214 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1214"), If(y1204 = 1 Or y1204 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1206 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1204 = 2 Or y1204 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
                     Dim y1209 As Decimal = 先Y1207 - 先Y1208 - 先Y1210 - 先Y1211
                     'Y1216 合算対象額等の高額療養費の規定の改定 省令第８⑺条適用除外額
                     Dim y1216 As Decimal
                     If y1204 = 1 Or y1204 = 3 Then
-                        y1216 = _commonHelper.Round((先Y1207 - 先Y1210) * y1214, 0, 1)
+                        y1216 = _commonHelper.Round((先Y1207 - 先Y1210) * y1214, 0, enmRoundType.ROUND_DOWN)
                     ElseIf y1204 = 2 Or y1204 = 4 Then
                         y1216 = 先Y1207 - 先Y1210
                     Else
@@ -352,12 +352,12 @@ Partial Public Class ClsKousinC
                     Dim y1217 As Decimal = CalcY122Remark3(y1204, 先Y1207, 先Y1210, 先Y1212, y1216)
 
                     Dim y1304 As Decimal = CalcY122Remark1(y102, 先Y1302)
-                    Dim y1314 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1314"), If(y1304 = 1 Or y1304 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1306 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1304 = 2 Or y1304 = 4, 1, 0))), 4, 0)
+                    Dim y1314 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1314"), If(y1304 = 1 Or y1304 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1306 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1304 = 2 Or y1304 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
                     Dim y1309 As Decimal = 先Y1307 - 先Y1308 - 先Y1310 - 先Y1311
                     'Y1316 合算対象額等の高額療養費の規定の改定 省令第８⑺条適用除外額
                     Dim y1316 As Decimal
                     If y1304 = 1 Or y1304 = 3 Then
-                        y1316 = _commonHelper.Round((先Y1307 - 先Y1310) * y1314, 0, 1)
+                        y1316 = _commonHelper.Round((先Y1307 - 先Y1310) * y1314, 0, enmRoundType.ROUND_DOWN)
                     ElseIf y1304 = 2 Or y1304 = 4 Then
                         y1316 = 先Y1307 - 先Y1310
                     Else
@@ -367,12 +367,12 @@ Partial Public Class ClsKousinC
                     Dim y1317 As Decimal = CalcY122Remark3(y1304, 先Y1307, 先Y1310, 先Y1312, y1316)
 
                     Dim y1404 As Decimal = CalcY122Remark1(y102, 先Y1402)
-                    Dim y1414 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1414"), If(y1404 = 1 Or y1404 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1406 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1404 = 2 Or y1404 = 4, 1, 0))), 4, 0)
+                    Dim y1414 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1414"), If(y1404 = 1 Or y1404 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1406 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1404 = 2 Or y1404 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
                     Dim y1409 As Decimal = 先Y1407 - 先Y1408 - 先Y1410 - 先Y1411
                     'Y1416 合算対象額等の高額療養費の規定の改定 省令第８⑺条適用除外額
                     Dim y1416 As Decimal
                     If y1404 = 1 Or y1404 = 3 Then
-                        y1416 = _commonHelper.Round((先Y1407 - 先Y1410) * y1414, 0, 1)
+                        y1416 = _commonHelper.Round((先Y1407 - 先Y1410) * y1414, 0, enmRoundType.ROUND_DOWN)
                     ElseIf y1404 = 2 Or y1404 = 4 Then
                         y1416 = 先Y1407 - 先Y1410
                     Else
@@ -382,12 +382,12 @@ Partial Public Class ClsKousinC
                     Dim y1417 As Decimal = CalcY122Remark3(y1404, 先Y1407, 先Y1410, 先Y1412, y1416)
 
                     Dim y1504 As Decimal = CalcY122Remark1(y102, 先Y1502)
-                    Dim y1514 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1514"), If(y1504 = 1 Or y1504 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1506 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1504 = 2 Or y1504 = 4, 1, 0))), 4, 0)
+                    Dim y1514 As Decimal = _commonHelper.Round(If(tb1_入力フラグ = 1, dr("tb1_Y1514"), If(y1504 = 1 Or y1504 = 3, Refer2("様式Y1TBL02", "TBL02", "TBL01 = " & 先Y1506 & " And NENDO = '" & tb1_年度 & "'", ""), If(y1504 = 2 Or y1504 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
                     Dim y1509 As Decimal = 先Y1507 - 先Y1508 - 先Y1510 - 先Y1511
                     'Y1516 合算対象額等の高額療養費の規定の改定 省令第８⑺条適用除外額
                     Dim y1516 As Decimal
                     If y1504 = 1 Or y1504 = 3 Then
-                        y1516 = _commonHelper.Round((先Y1507 - 先Y1510) * y1514, 0, 1)
+                        y1516 = _commonHelper.Round((先Y1507 - 先Y1510) * y1514, 0, enmRoundType.ROUND_DOWN)
                     ElseIf y1504 = 2 Or y1504 = 4 Then
                         y1516 = 先Y1507 - 先Y1510
                     Else

@@ -172,49 +172,49 @@ Partial Public Class ClsKousinC
                     Dim wcp1_Y302 As Decimal = dr("tb1_Y302")
                     ' Y306 and its peers in the other channels are rounded here because the
                     ' rounded value is the TBL01 key looked up in 様式Y1TBL023.
-                    Dim wcp1_Y306 As Decimal = _commonHelper.Round(dr("tb1_Y306"), 1, 0)
+                    Dim wcp1_Y306 As Decimal = _commonHelper.Round(dr("tb1_Y306"), 1, enmRoundType.ROUND_OFF)
                     Dim wcp1_Y307 As Decimal = dr("tb1_Y307")
                     Dim wcp1_Y308 As Decimal = dr("tb1_Y308")
                     Dim wcp1_Y310 As Decimal = dr("tb1_Y310")
                     Dim wcp1_Y311 As Decimal = dr("tb1_Y311")
                     Dim wcp1_Y312 As Decimal = dr("tb1_Y312")
                     Dim wcp1_Y402 As Decimal = dr("tb1_Y402")
-                    Dim wcp1_Y406 As Decimal = _commonHelper.Round(dr("tb1_Y406"), 1, 0)
+                    Dim wcp1_Y406 As Decimal = _commonHelper.Round(dr("tb1_Y406"), 1, enmRoundType.ROUND_OFF)
                     Dim wcp1_Y407 As Decimal = dr("tb1_Y407")
                     Dim wcp1_Y408 As Decimal = dr("tb1_Y408")
                     Dim wcp1_Y410 As Decimal = dr("tb1_Y410")
                     Dim wcp1_Y411 As Decimal = dr("tb1_Y411")
                     Dim wcp1_Y412 As Decimal = dr("tb1_Y412")
                     Dim wcp1_Y502 As Decimal = dr("tb1_Y502")
-                    Dim wcp1_Y506 As Decimal = _commonHelper.Round(dr("tb1_Y506"), 1, 0)
+                    Dim wcp1_Y506 As Decimal = _commonHelper.Round(dr("tb1_Y506"), 1, enmRoundType.ROUND_OFF)
                     Dim wcp1_Y507 As Decimal = dr("tb1_Y507")
                     Dim wcp1_Y508 As Decimal = dr("tb1_Y508")
                     Dim wcp1_Y510 As Decimal = dr("tb1_Y510")
                     Dim wcp1_Y511 As Decimal = dr("tb1_Y511")
                     Dim wcp1_Y512 As Decimal = dr("tb1_Y512")
                     Dim wcp1_Y602 As Decimal = dr("tb1_Y602")
-                    Dim wcp1_Y606 As Decimal = _commonHelper.Round(dr("tb1_Y606"), 1, 0)
+                    Dim wcp1_Y606 As Decimal = _commonHelper.Round(dr("tb1_Y606"), 1, enmRoundType.ROUND_OFF)
                     Dim wcp1_Y607 As Decimal = dr("tb1_Y607")
                     Dim wcp1_Y608 As Decimal = dr("tb1_Y608")
                     Dim wcp1_Y610 As Decimal = dr("tb1_Y610")
                     Dim wcp1_Y611 As Decimal = dr("tb1_Y611")
                     Dim wcp1_Y612 As Decimal = dr("tb1_Y612")
                     Dim wcp1_Y702 As Decimal = dr("tb1_Y702")
-                    Dim wcp1_Y706 As Decimal = _commonHelper.Round(dr("tb1_Y706"), 1, 0)
+                    Dim wcp1_Y706 As Decimal = _commonHelper.Round(dr("tb1_Y706"), 1, enmRoundType.ROUND_OFF)
                     Dim wcp1_Y707 As Decimal = dr("tb1_Y707")
                     Dim wcp1_Y708 As Decimal = dr("tb1_Y708")
                     Dim wcp1_Y710 As Decimal = dr("tb1_Y710")
                     Dim wcp1_Y711 As Decimal = dr("tb1_Y711")
                     Dim wcp1_Y712 As Decimal = dr("tb1_Y712")
                     Dim wcp1_Y802 As Decimal = dr("tb1_Y802")
-                    Dim wcp1_Y806 As Decimal = _commonHelper.Round(dr("tb1_Y806"), 1, 0)
+                    Dim wcp1_Y806 As Decimal = _commonHelper.Round(dr("tb1_Y806"), 1, enmRoundType.ROUND_OFF)
                     Dim wcp1_Y807 As Decimal = dr("tb1_Y807")
                     Dim wcp1_Y808 As Decimal = dr("tb1_Y808")
                     Dim wcp1_Y810 As Decimal = dr("tb1_Y810")
                     Dim wcp1_Y811 As Decimal = dr("tb1_Y811")
                     Dim wcp1_Y812 As Decimal = dr("tb1_Y812")
                     Dim wcp1_Y902 As Decimal = dr("tb1_Y902")
-                    Dim wcp1_Y906 As Decimal = _commonHelper.Round(dr("tb1_Y906"), 1, 0)
+                    Dim wcp1_Y906 As Decimal = _commonHelper.Round(dr("tb1_Y906"), 1, enmRoundType.ROUND_OFF)
                     Dim wcp1_Y907 As Decimal = dr("tb1_Y907")
                     Dim wcp1_Y908 As Decimal = dr("tb1_Y908")
                     Dim wcp1_Y910 As Decimal = dr("tb1_Y910")
@@ -230,50 +230,50 @@ Partial Public Class ClsKousinC
                     ' insurer's DIV 1 row in 様式Y11; with each channel's Y*02 code it gives that
                     ' channel's remark 1. Per channel the order is remark, then rate, then amount,
                     ' since each step uses the one before.
-                    Dim wc92 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & wcp1_年度 & "' And 都道府県番号 = " & wcp1_都道府県番号 & " And 保険者番号 = " & wcp1_保険者番号 & " And DIV = 1", ""), 3, 0)
+                    Dim wc92 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & wcp1_年度 & "' And 都道府県番号 = " & wcp1_都道府県番号 & " And 保険者番号 = " & wcp1_保険者番号 & " And DIV = 1", ""), 3, enmRoundType.ROUND_OFF)
 
                     '⑦国保連合会 備考１
                     Dim wc931 As Decimal = CalcY1231Remark1(wc92, wcp1_Y302)
                     '⑦国保連合会 列Y
-                    Dim wc932 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y314"), If(wc931 = 1 Or wc931 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y306 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc931 = 2 Or wc931 = 4, 1, 0)))), 4, 0)
+                    Dim wc932 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y314"), If(wc931 = 1 Or wc931 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y306 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc931 = 2 Or wc931 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     '⑦国保連合会 列Ｗ
-                    Dim wc93 As Decimal = If(wc931 = 1 Or wc931 = 3, _commonHelper.Round((wcp1_Y307 - wcp1_Y310) * wc932, 0, 1), If(wc931 = 2 Or wc931 = 4, wcp1_Y307 - wcp1_Y310, 0))
+                    Dim wc93 As Decimal = If(wc931 = 1 Or wc931 = 3, _commonHelper.Round((wcp1_Y307 - wcp1_Y310) * wc932, 0, enmRoundType.ROUND_DOWN), If(wc931 = 2 Or wc931 = 4, wcp1_Y307 - wcp1_Y310, 0))
                     '⑧審査支払機関 備考１
                     Dim wc941 As Decimal = CalcY1231Remark1(wc92, wcp1_Y402)
                     '⑧審査支払機関 列Ｙ
-                    Dim wc942 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y414"), If(wc941 = 1 Or wc941 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y406 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc941 = 2 Or wc941 = 4, 1, 0)))), 4, 0)
+                    Dim wc942 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y414"), If(wc941 = 1 Or wc941 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y406 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc941 = 2 Or wc941 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     '⑧審査支払機関 列Ｗ
-                    Dim wc94 As Decimal = If(wc941 = 1 Or wc941 = 3, _commonHelper.Round((wcp1_Y407 - wcp1_Y410) * wc942, 0, 1), If(wc941 = 2 Or wc941 = 4, wcp1_Y407 - wcp1_Y410, 0))
+                    Dim wc94 As Decimal = If(wc941 = 1 Or wc941 = 3, _commonHelper.Round((wcp1_Y407 - wcp1_Y410) * wc942, 0, enmRoundType.ROUND_DOWN), If(wc941 = 2 Or wc941 = 4, wcp1_Y407 - wcp1_Y410, 0))
                     '⑨@国保連合会 備考１
                     Dim wc951 As Decimal = CalcY1231Remark1(wc92, wcp1_Y502)
                     '⑨@国保連合会 列Y
-                    Dim wc952 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y514"), If(wc951 = 1 Or wc951 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y506 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc951 = 2 Or wc951 = 4, 1, 0)))), 4, 0)
+                    Dim wc952 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y514"), If(wc951 = 1 Or wc951 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y506 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc951 = 2 Or wc951 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     '⑨@国保連合会 列Ｗ
-                    Dim wc95 As Decimal = If(wc951 = 1 Or wc951 = 3, _commonHelper.Round((wcp1_Y507 - wcp1_Y510) * wc952, 0, 1), If(wc951 = 2 Or wc951 = 4, wcp1_Y507 - wcp1_Y510, 0))
+                    Dim wc95 As Decimal = If(wc951 = 1 Or wc951 = 3, _commonHelper.Round((wcp1_Y507 - wcp1_Y510) * wc952, 0, enmRoundType.ROUND_DOWN), If(wc951 = 2 Or wc951 = 4, wcp1_Y507 - wcp1_Y510, 0))
                     '⑨A審査支払機関 備考１
                     Dim wc961 As Decimal = CalcY1231Remark1(wc92, wcp1_Y602)
                     '⑨A審査支払機関 列Y
-                    Dim wc962 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y614"), If(wc961 = 1 Or wc961 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y606 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc961 = 2 Or wc961 = 4, 1, 0)))), 4, 0)
+                    Dim wc962 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y614"), If(wc961 = 1 Or wc961 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y606 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc961 = 2 Or wc961 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     '⑨A審査支払機関 列Ｗ
-                    Dim wc96 As Decimal = If(wc961 = 1 Or wc961 = 3, _commonHelper.Round((wcp1_Y607 - wcp1_Y610) * wc962, 0, 1), If(wc961 = 2 Or wc961 = 4, wcp1_Y607 - wcp1_Y610, 0))
+                    Dim wc96 As Decimal = If(wc961 = 1 Or wc961 = 3, _commonHelper.Round((wcp1_Y607 - wcp1_Y610) * wc962, 0, enmRoundType.ROUND_DOWN), If(wc961 = 2 Or wc961 = 4, wcp1_Y607 - wcp1_Y610, 0))
                     '⑩国保連合会 備考１
                     Dim wc971 As Decimal = CalcY1231Remark1(wc92, wcp1_Y702)
                     '⑩国保連合会 列Y
-                    Dim wc972 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y714"), If(wc971 = 1 Or wc971 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y706 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc971 = 2 Or wc971 = 4, 1, 0)))), 4, 0)
+                    Dim wc972 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y714"), If(wc971 = 1 Or wc971 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y706 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc971 = 2 Or wc971 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     '⑩国保連合会 列Ｗ
-                    Dim wc97 As Decimal = If(wc971 = 1 Or wc971 = 3, _commonHelper.Round((wcp1_Y707 - wcp1_Y710) * wc972, 0, 1), If(wc971 = 2 Or wc971 = 4, wcp1_Y707 - wcp1_Y710, 0))
+                    Dim wc97 As Decimal = If(wc971 = 1 Or wc971 = 3, _commonHelper.Round((wcp1_Y707 - wcp1_Y710) * wc972, 0, enmRoundType.ROUND_DOWN), If(wc971 = 2 Or wc971 = 4, wcp1_Y707 - wcp1_Y710, 0))
                     '⑩審査支払機関 備考１
                     Dim wc981 As Decimal = CalcY1231Remark1(wc92, wcp1_Y802)
                     '⑩審査支払機関 列Y
-                    Dim wc982 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y814"), If(wc981 = 1 Or wc981 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y806 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc981 = 2 Or wc981 = 4, 1, 0)))), 4, 0)
+                    Dim wc982 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y814"), If(wc981 = 1 Or wc981 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y806 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc981 = 2 Or wc981 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     '⑩審査支払機関 列Ｗ
-                    Dim wc98 As Decimal = If(wc981 = 1 Or wc981 = 3, _commonHelper.Round((wcp1_Y807 - wcp1_Y810) * wc982, 0, 1), If(wc981 = 2 Or wc981 = 4, wcp1_Y807 - wcp1_Y810, 0))
+                    Dim wc98 As Decimal = If(wc981 = 1 Or wc981 = 3, _commonHelper.Round((wcp1_Y807 - wcp1_Y810) * wc982, 0, enmRoundType.ROUND_DOWN), If(wc981 = 2 Or wc981 = 4, wcp1_Y807 - wcp1_Y810, 0))
                     '⑪国保連合会 備考１
                     Dim wc991 As Decimal = CalcY1231Remark1(wc92, wcp1_Y902)
                     '⑪国保連合会 列Y
-                    Dim wc992 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y914"), If(wc991 = 1 Or wc991 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y906 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc991 = 2 Or wc991 = 4, 1, 0)))), 4, 0)
+                    Dim wc992 As Decimal = _commonHelper.Round(If(wc91 = 1, dr("tb1_Y914"), If(wc991 = 1 Or wc991 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & wcp1_Y906 & " And NENDO = '" & wcp1_年度 & "'", ""), CDec(If(wc991 = 2 Or wc991 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
                     '⑪国保連合会 列Ｗ
-                    Dim wc99 As Decimal = If(wc991 = 1 Or wc991 = 3, _commonHelper.Round((wcp1_Y907 - wcp1_Y910) * wc992, 0, 1), If(wc991 = 2 Or wc991 = 4, wcp1_Y907 - wcp1_Y910, 0))
+                    Dim wc99 As Decimal = If(wc991 = 1 Or wc991 = 3, _commonHelper.Round((wcp1_Y907 - wcp1_Y910) * wc992, 0, enmRoundType.ROUND_DOWN), If(wc991 = 2 Or wc991 = 4, wcp1_Y907 - wcp1_Y910, 0))
 
 
                     ' Text remarks are carried over unchanged, except that a null becomes an empty

@@ -181,7 +181,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y1002 As Decimal = dr("tb1_Y1002")
                     ' The rounded value is used only as the equality key against TBL01 in the rate
                     ' lookup.
-                    Dim tb1_Y1006 As Decimal = _commonHelper.Round(dr("tb1_Y1006"), 1, 0)
+                    Dim tb1_Y1006 As Decimal = _commonHelper.Round(dr("tb1_Y1006"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y1007 As Decimal = dr("tb1_Y1007")
                     Dim tb1_Y1008 As Decimal = dr("tb1_Y1008")
                     Dim tb1_Y1010 As Decimal = dr("tb1_Y1010")
@@ -189,7 +189,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y1012 As Decimal = dr("tb1_Y1012")
                     Dim tb1_Y1101 As Decimal = dr("tb1_Y1101")
                     Dim tb1_Y1102 As Decimal = dr("tb1_Y1102")
-                    Dim tb1_Y1106 As Decimal = _commonHelper.Round(dr("tb1_Y1106"), 1, 0)
+                    Dim tb1_Y1106 As Decimal = _commonHelper.Round(dr("tb1_Y1106"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y1107 As Decimal = dr("tb1_Y1107")
                     Dim tb1_Y1108 As Decimal = dr("tb1_Y1108")
                     Dim tb1_Y1110 As Decimal = dr("tb1_Y1110")
@@ -197,7 +197,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y1112 As Decimal = dr("tb1_Y1112")
                     Dim tb1_Y1201 As Decimal = dr("tb1_Y1201")
                     Dim tb1_Y1202 As Decimal = dr("tb1_Y1202")
-                    Dim tb1_Y1206 As Decimal = _commonHelper.Round(dr("tb1_Y1206"), 1, 0)
+                    Dim tb1_Y1206 As Decimal = _commonHelper.Round(dr("tb1_Y1206"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y1207 As Decimal = dr("tb1_Y1207")
                     Dim tb1_Y1208 As Decimal = dr("tb1_Y1208")
                     Dim tb1_Y1210 As Decimal = dr("tb1_Y1210")
@@ -205,7 +205,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y1212 As Decimal = dr("tb1_Y1212")
                     Dim tb1_Y1301 As Decimal = dr("tb1_Y1301")
                     Dim tb1_Y1302 As Decimal = dr("tb1_Y1302")
-                    Dim tb1_Y1306 As Decimal = _commonHelper.Round(dr("tb1_Y1306"), 1, 0)
+                    Dim tb1_Y1306 As Decimal = _commonHelper.Round(dr("tb1_Y1306"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y1307 As Decimal = dr("tb1_Y1307")
                     Dim tb1_Y1308 As Decimal = dr("tb1_Y1308")
                     Dim tb1_Y1310 As Decimal = dr("tb1_Y1310")
@@ -213,7 +213,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y1312 As Decimal = dr("tb1_Y1312")
                     Dim tb1_Y1401 As Decimal = dr("tb1_Y1401")
                     Dim tb1_Y1402 As Decimal = dr("tb1_Y1402")
-                    Dim tb1_Y1406 As Decimal = _commonHelper.Round(dr("tb1_Y1406"), 1, 0)
+                    Dim tb1_Y1406 As Decimal = _commonHelper.Round(dr("tb1_Y1406"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y1407 As Decimal = dr("tb1_Y1407")
                     Dim tb1_Y1408 As Decimal = dr("tb1_Y1408")
                     Dim tb1_Y1410 As Decimal = dr("tb1_Y1410")
@@ -221,7 +221,7 @@ Partial Public Class ClsKousinC
                     Dim tb1_Y1412 As Decimal = dr("tb1_Y1412")
                     Dim tb1_Y1501 As Decimal = dr("tb1_Y1501")
                     Dim tb1_Y1502 As Decimal = dr("tb1_Y1502")
-                    Dim tb1_Y1506 As Decimal = _commonHelper.Round(dr("tb1_Y1506"), 1, 0)
+                    Dim tb1_Y1506 As Decimal = _commonHelper.Round(dr("tb1_Y1506"), 1, enmRoundType.ROUND_OFF)
                     Dim tb1_Y1507 As Decimal = dr("tb1_Y1507")
                     Dim tb1_Y1508 As Decimal = dr("tb1_Y1508")
                     Dim tb1_Y1510 As Decimal = dr("tb1_Y1510")
@@ -231,7 +231,7 @@ Partial Public Class ClsKousinC
                     ' Y102 is read from the DIV 1 row, unlike the other companion figures. It is
                     ' the one input shared by the category calculation of all six lines, so
                     ' changing its source reclassifies every line.
-                    Dim f11_Y102 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & new_tb1_年度 & "' And 都道府県番号 = " & new_tb1_都道府県番号 & " And 保険者番号 = " & new_tb1_保険者番号 & " And DIV = 1", ""), 3, 0)
+                    Dim f11_Y102 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & new_tb1_年度 & "' And 都道府県番号 = " & new_tb1_都道府県番号 & " And 保険者番号 = " & new_tb1_保険者番号 & " And DIV = 1", ""), 3, enmRoundType.ROUND_OFF)
                     ' The remaining companion figures come from the DIV 7 row of 様式Y11 for the
                     ' same year, prefecture and insurer. Each one is a separate query.
                     Dim f11_Y301 As Decimal = Refer2("様式Y11", "Y301", "年度 = '" & new_tb1_年度 & "' And 都道府県番号 = " & new_tb1_都道府県番号 & " And 保険者番号 = " & new_tb1_保険者番号 & " And DIV = 7", "")
@@ -304,13 +304,13 @@ Partial Public Class ClsKousinC
                     ' Otherwise categories 1 and 3 look up TBL02 for the rounded Y1006 and the
                     ' record's year. Categories 2 and 4 use a rate of 1, and any other category
                     ' gets 0.
-                    Dim new_tb1_Y1014 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1014"), If(new_tb1_Y1004 = 1 Or new_tb1_Y1004 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1006 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1004 = 2 Or new_tb1_Y1004 = 4, 1, 0))), 4, 0)
+                    Dim new_tb1_Y1014 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1014"), If(new_tb1_Y1004 = 1 Or new_tb1_Y1004 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1006 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1004 = 2 Or new_tb1_Y1004 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
                     ' The base is Y1007 less Y1010; unlike Y1009, Y1008 and Y1011 are not
                     ' deducted. Categories 1 and 3 apply the rate and round the result. Categories
                     ' 2 and 4 take the base unrounded, and others give 0. Example: Y1007 10000,
                     ' Y1010 1000 and rate 0.85 give 9000 × 0.85 = 7650. This must run after the
                     ' rate is set.
-                    Dim new_tb1_Y1016 As Decimal = If(new_tb1_Y1004 = 1 Or new_tb1_Y1004 = 3, _commonHelper.Round((tb1_Y1007 - tb1_Y1010) * new_tb1_Y1014, 0, 1), If(new_tb1_Y1004 = 2 Or new_tb1_Y1004 = 4, tb1_Y1007 - tb1_Y1010, 0))
+                    Dim new_tb1_Y1016 As Decimal = If(new_tb1_Y1004 = 1 Or new_tb1_Y1004 = 3, _commonHelper.Round((tb1_Y1007 - tb1_Y1010) * new_tb1_Y1014, 0, enmRoundType.ROUND_DOWN), If(new_tb1_Y1004 = 2 Or new_tb1_Y1004 = 4, tb1_Y1007 - tb1_Y1010, 0))
                     ' Receives the finished Y1016, so it must stay after the rate and amount
                     ' steps.
                     Dim new_tb1_Y1017 As Decimal = CalculateRemark3Variant1232(new_tb1_Y1004, tb1_Y1007, tb1_Y1010, tb1_Y1012, new_tb1_Y1016)
@@ -320,36 +320,36 @@ Partial Public Class ClsKousinC
                     Dim new_tb1_Y1104 As Decimal = CalculateRemark1Variant1232(f11_Y102, tb1_Y1102)
                     Dim new_tb1_Y1105 As String = If(new_tb1_Y1104 = 1, "１号該当", If(new_tb1_Y1104 = 2, "１号非該当", If(new_tb1_Y1104 = 3, "２号該当", If(new_tb1_Y1104 = 4, "２号非該当", ""))))
                     Dim new_tb1_Y1109 As Decimal = tb1_Y1107 - tb1_Y1108 - tb1_Y1110 - tb1_Y1111
-                    Dim new_tb1_Y1114 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1114"), If(new_tb1_Y1104 = 1 Or new_tb1_Y1104 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1106 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1104 = 2 Or new_tb1_Y1104 = 4, 1, 0))), 4, 0)
-                    Dim new_tb1_Y1116 As Decimal = If(new_tb1_Y1104 = 1 Or new_tb1_Y1104 = 3, _commonHelper.Round((tb1_Y1107 - tb1_Y1110) * new_tb1_Y1114, 0, 1), If(new_tb1_Y1104 = 2 Or new_tb1_Y1104 = 4, tb1_Y1107 - tb1_Y1110, 0))
+                    Dim new_tb1_Y1114 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1114"), If(new_tb1_Y1104 = 1 Or new_tb1_Y1104 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1106 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1104 = 2 Or new_tb1_Y1104 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
+                    Dim new_tb1_Y1116 As Decimal = If(new_tb1_Y1104 = 1 Or new_tb1_Y1104 = 3, _commonHelper.Round((tb1_Y1107 - tb1_Y1110) * new_tb1_Y1114, 0, enmRoundType.ROUND_DOWN), If(new_tb1_Y1104 = 2 Or new_tb1_Y1104 = 4, tb1_Y1107 - tb1_Y1110, 0))
                     Dim new_tb1_Y1117 As Decimal = CalculateRemark3Variant1232(new_tb1_Y1104, tb1_Y1107, tb1_Y1110, tb1_Y1112, new_tb1_Y1116)
                     Dim new_tb1_Y1203 As String = If(tb1_Y1202 = 1, "１号現物", If(tb1_Y1202 = 2, "１号償還払", If(tb1_Y1202 = 3, "２号現物", If(tb1_Y1202 = 4, "２号償還払", ""))))
                     Dim new_tb1_Y1204 As Decimal = CalculateRemark1Variant1232(f11_Y102, tb1_Y1202)
                     Dim new_tb1_Y1205 As String = If(new_tb1_Y1204 = 1, "１号該当", If(new_tb1_Y1204 = 2, "１号非該当", If(new_tb1_Y1204 = 3, "２号該当", If(new_tb1_Y1204 = 4, "２号非該当", ""))))
                     Dim new_tb1_Y1209 As Decimal = tb1_Y1207 - tb1_Y1208 - tb1_Y1210 - tb1_Y1211
-                    Dim new_tb1_Y1214 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1214"), If(new_tb1_Y1204 = 1 Or new_tb1_Y1204 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1206 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1204 = 2 Or new_tb1_Y1204 = 4, 1, 0))), 4, 0)
-                    Dim new_tb1_Y1216 As Decimal = If(new_tb1_Y1204 = 1 Or new_tb1_Y1204 = 3, _commonHelper.Round((tb1_Y1207 - tb1_Y1210) * new_tb1_Y1214, 0, 1), If(new_tb1_Y1204 = 2 Or new_tb1_Y1204 = 4, tb1_Y1207 - tb1_Y1210, 0))
+                    Dim new_tb1_Y1214 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1214"), If(new_tb1_Y1204 = 1 Or new_tb1_Y1204 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1206 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1204 = 2 Or new_tb1_Y1204 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
+                    Dim new_tb1_Y1216 As Decimal = If(new_tb1_Y1204 = 1 Or new_tb1_Y1204 = 3, _commonHelper.Round((tb1_Y1207 - tb1_Y1210) * new_tb1_Y1214, 0, enmRoundType.ROUND_DOWN), If(new_tb1_Y1204 = 2 Or new_tb1_Y1204 = 4, tb1_Y1207 - tb1_Y1210, 0))
                     Dim new_tb1_Y1217 As Decimal = CalculateRemark3Variant1232(new_tb1_Y1204, tb1_Y1207, tb1_Y1210, tb1_Y1212, new_tb1_Y1216)
                     Dim new_tb1_Y1303 As String = If(tb1_Y1302 = 1, "１号現物", If(tb1_Y1302 = 2, "１号償還払", If(tb1_Y1302 = 3, "２号現物", If(tb1_Y1302 = 4, "２号償還払", ""))))
                     Dim new_tb1_Y1304 As Decimal = CalculateRemark1Variant1232(f11_Y102, tb1_Y1302)
                     Dim new_tb1_Y1305 As String = If(new_tb1_Y1304 = 1, "１号該当", If(new_tb1_Y1304 = 2, "１号非該当", If(new_tb1_Y1304 = 3, "２号該当", If(new_tb1_Y1304 = 4, "２号非該当", ""))))
                     Dim new_tb1_Y1309 As Decimal = tb1_Y1307 - tb1_Y1308 - tb1_Y1310 - tb1_Y1311
-                    Dim new_tb1_Y1314 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1314"), If(new_tb1_Y1304 = 1 Or new_tb1_Y1304 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1306 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1304 = 2 Or new_tb1_Y1304 = 4, 1, 0))), 4, 0)
-                    Dim new_tb1_Y1316 As Decimal = If(new_tb1_Y1304 = 1 Or new_tb1_Y1304 = 3, _commonHelper.Round((tb1_Y1307 - tb1_Y1310) * new_tb1_Y1314, 0, 1), If(new_tb1_Y1304 = 2 Or new_tb1_Y1304 = 4, tb1_Y1307 - tb1_Y1310, 0))
+                    Dim new_tb1_Y1314 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1314"), If(new_tb1_Y1304 = 1 Or new_tb1_Y1304 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1306 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1304 = 2 Or new_tb1_Y1304 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
+                    Dim new_tb1_Y1316 As Decimal = If(new_tb1_Y1304 = 1 Or new_tb1_Y1304 = 3, _commonHelper.Round((tb1_Y1307 - tb1_Y1310) * new_tb1_Y1314, 0, enmRoundType.ROUND_DOWN), If(new_tb1_Y1304 = 2 Or new_tb1_Y1304 = 4, tb1_Y1307 - tb1_Y1310, 0))
                     Dim new_tb1_Y1317 As Decimal = CalculateRemark3Variant1232(new_tb1_Y1304, tb1_Y1307, tb1_Y1310, tb1_Y1312, new_tb1_Y1316)
                     Dim new_tb1_Y1403 As String = If(tb1_Y1402 = 1, "１号現物", If(tb1_Y1402 = 2, "１号償還払", If(tb1_Y1402 = 3, "２号現物", If(tb1_Y1402 = 4, "２号償還払", ""))))
                     Dim new_tb1_Y1404 As Decimal = CalculateRemark1Variant1232(f11_Y102, tb1_Y1402)
                     Dim new_tb1_Y1405 As String = If(new_tb1_Y1404 = 1, "１号該当", If(new_tb1_Y1404 = 2, "１号非該当", If(new_tb1_Y1404 = 3, "２号該当", If(new_tb1_Y1404 = 4, "２号非該当", ""))))
                     Dim new_tb1_Y1409 As Decimal = tb1_Y1407 - tb1_Y1408 - tb1_Y1410 - tb1_Y1411
-                    Dim new_tb1_Y1414 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1414"), If(new_tb1_Y1404 = 1 Or new_tb1_Y1404 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1406 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1404 = 2 Or new_tb1_Y1404 = 4, 1, 0))), 4, 0)
-                    Dim new_tb1_Y1416 As Decimal = If(new_tb1_Y1404 = 1 Or new_tb1_Y1404 = 3, _commonHelper.Round((tb1_Y1407 - tb1_Y1410) * new_tb1_Y1414, 0, 1), If(new_tb1_Y1404 = 2 Or new_tb1_Y1404 = 4, tb1_Y1407 - tb1_Y1410, 0))
+                    Dim new_tb1_Y1414 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1414"), If(new_tb1_Y1404 = 1 Or new_tb1_Y1404 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1406 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1404 = 2 Or new_tb1_Y1404 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
+                    Dim new_tb1_Y1416 As Decimal = If(new_tb1_Y1404 = 1 Or new_tb1_Y1404 = 3, _commonHelper.Round((tb1_Y1407 - tb1_Y1410) * new_tb1_Y1414, 0, enmRoundType.ROUND_DOWN), If(new_tb1_Y1404 = 2 Or new_tb1_Y1404 = 4, tb1_Y1407 - tb1_Y1410, 0))
                     Dim new_tb1_Y1417 As Decimal = CalculateRemark3Variant1232(new_tb1_Y1404, tb1_Y1407, tb1_Y1410, tb1_Y1412, new_tb1_Y1416)
                     Dim new_tb1_Y1503 As String = If(tb1_Y1502 = 1, "１号現物", If(tb1_Y1502 = 2, "１号償還払", If(tb1_Y1502 = 3, "２号現物", If(tb1_Y1502 = 4, "２号償還払", ""))))
                     Dim new_tb1_Y1504 As Decimal = CalculateRemark1Variant1232(f11_Y102, tb1_Y1502)
                     Dim new_tb1_Y1505 As String = If(new_tb1_Y1504 = 1, "１号該当", If(new_tb1_Y1504 = 2, "１号非該当", If(new_tb1_Y1504 = 3, "２号該当", If(new_tb1_Y1504 = 4, "２号非該当", ""))))
                     Dim new_tb1_Y1509 As Decimal = tb1_Y1507 - tb1_Y1508 - tb1_Y1510 - tb1_Y1511
-                    Dim new_tb1_Y1514 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1514"), If(new_tb1_Y1504 = 1 Or new_tb1_Y1504 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1506 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1504 = 2 Or new_tb1_Y1504 = 4, 1, 0))), 4, 0)
-                    Dim new_tb1_Y1516 As Decimal = If(new_tb1_Y1504 = 1 Or new_tb1_Y1504 = 3, _commonHelper.Round((tb1_Y1507 - tb1_Y1510) * new_tb1_Y1514, 0, 1), If(new_tb1_Y1504 = 2 Or new_tb1_Y1504 = 4, tb1_Y1507 - tb1_Y1510, 0))
+                    Dim new_tb1_Y1514 As Decimal = _commonHelper.Round(If(new_tb1_入力フラグ = 1, dr("tb1_Y1514"), If(new_tb1_Y1504 = 1 Or new_tb1_Y1504 = 3, Refer2("様式Y1TBL023", "TBL02", "TBL01 = " & tb1_Y1506 & " And NENDO = '" & new_tb1_年度 & "'", ""), If(new_tb1_Y1504 = 2 Or new_tb1_Y1504 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF)
+                    Dim new_tb1_Y1516 As Decimal = If(new_tb1_Y1504 = 1 Or new_tb1_Y1504 = 3, _commonHelper.Round((tb1_Y1507 - tb1_Y1510) * new_tb1_Y1514, 0, enmRoundType.ROUND_DOWN), If(new_tb1_Y1504 = 2 Or new_tb1_Y1504 = 4, tb1_Y1507 - tb1_Y1510, 0))
                     Dim new_tb1_Y1517 As Decimal = CalculateRemark3Variant1232(new_tb1_Y1504, tb1_Y1507, tb1_Y1510, tb1_Y1512, new_tb1_Y1516)
                     ' Sums all thirteen filtered amounts: seven companion lines and six lines from
                     ' this form.

@@ -122,17 +122,17 @@ Partial Public Class ClsKousinC
 
                     ' Adds F012, F014, F016 and F018 and divides by 1000; 2,500,000 in total gives
                     ' 2,500. The result is written to F023 and caps F024, not to F011.
-                    wF011 = _commonHelper.Round(CDec((rs("tb1_F012") + rs("tb1_F014") + rs("tb1_F016") + rs("tb1_F018")) / 1000), 0, 1)
+                    wF011 = _commonHelper.Round(CDec((rs("tb1_F012") + rs("tb1_F014") + rs("tb1_F016") + rs("tb1_F018")) / 1000), 0, enmRoundType.ROUND_DOWN)
                     ' The O031, O041 and O051 working values hold the O033, O043 and O053 columns.
                     ' The O031, O041 and O051 columns themselves are carried as text below.
                     wO031 = rs("tb1_O033")
-                    wO031_1 = _commonHelper.Round(rs("tb1_O034"), 5, 0)
+                    wO031_1 = _commonHelper.Round(rs("tb1_O034"), 5, enmRoundType.ROUND_OFF)
                     wO041 = rs("tb1_O043")
-                    wO042_1 = _commonHelper.Round(rs("tb1_O044"), 5, 0)
+                    wO042_1 = _commonHelper.Round(rs("tb1_O044"), 5, enmRoundType.ROUND_OFF)
                     wO051 = rs("tb1_O053")
-                    wO052_1 = _commonHelper.Round(rs("tb1_O054"), 5, 0)
+                    wO052_1 = _commonHelper.Round(rs("tb1_O054"), 5, enmRoundType.ROUND_OFF)
                     wO092 = rs("tb1_O092")
-                    wO103 = _commonHelper.Round(rs("tb1_O103"), 8, 0)
+                    wO103 = _commonHelper.Round(rs("tb1_O103"), 8, enmRoundType.ROUND_OFF)
 
                     ' F022 stays 0 unless F011 > 0. Only then is the rate taken from the FTBL01
                     ' band whose SH..EH range holds X024 for the year.
@@ -142,13 +142,13 @@ Partial Public Class ClsKousinC
                         wｗ保険料率 = Refer2("様式FTBL01", "TBL01", wX024 & " >= SH And " & wX024 & " <= EH And NENDO = '" & wｗkNENDO & "'", "")
                         wF022 = wｗ保険料率
                     End If
-                    wO035 = _commonHelper.Round(wO031 * wO031_1, 0, 1)
-                    wO045 = _commonHelper.Round(wO041 * wO042_1, 0, 1)
-                    wO055 = _commonHelper.Round(wO051 * wO052_1, 0, 1)
+                    wO035 = _commonHelper.Round(wO031 * wO031_1, 0, enmRoundType.ROUND_DOWN)
+                    wO045 = _commonHelper.Round(wO041 * wO042_1, 0, enmRoundType.ROUND_DOWN)
+                    wO055 = _commonHelper.Round(wO051 * wO052_1, 0, enmRoundType.ROUND_DOWN)
                     ' O090 is six tenths of X024, using the same lookup as wX024: X024 = 12,345
                     ' gives 7,407.
                     wO090 = Refer2("様式X1", "X024", "年度 = " & "'" & wｗkNENDO & "'" & " And 都道府県番号 = " & wTCD & " And 保険者番号 = " & wHCD, "") * 6 / 10
-                    wO090 = _commonHelper.Round(wO090, 0, 1)
+                    wO090 = _commonHelper.Round(wO090, 0, enmRoundType.ROUND_DOWN)
 
                     ' O091 is the sum of O033, O043 and O053, capped at O090.
                     If (wO031 + wO041 + wO051) < wO090 Then
@@ -159,14 +159,14 @@ Partial Public Class ClsKousinC
                     wO093 = wO091 + wO092
 
                     ' 45/1000 of O090: 7,407 gives 333.315 before rounding.
-                    wO094 = _commonHelper.Round(wO090 * 45 / 1000, 0, 1)
+                    wO094 = _commonHelper.Round(wO090 * 45 / 1000, 0, enmRoundType.ROUND_DOWN)
                     ' Each product is divided by 1000 and rounded on its own before the sum is
                     ' taken. Rounding the total once can give a different O095.
-                    wO095 = _commonHelper.Round(_commonHelper.Round(wO035 / 1000, 0, 1) + _commonHelper.Round(wO045 / 1000, 0, 1) + _commonHelper.Round(wO055 / 1000, 0, 1), 0, 1)
+                    wO095 = _commonHelper.Round(_commonHelper.Round(wO035 / 1000, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(wO045 / 1000, 0, enmRoundType.ROUND_DOWN) + _commonHelper.Round(wO055 / 1000, 0, enmRoundType.ROUND_DOWN), 0, enmRoundType.ROUND_DOWN)
                     ' O100 is the smaller of O094 and O095.
                     wO100 = If(wO094 < wO095, wO094, wO095)
                     ' O101 is 10/1000 of O093: 50,000 gives 500.
-                    wO101 = _commonHelper.Round(wO093 * 10 / 1000, 0, 1)
+                    wO101 = _commonHelper.Round(wO093 * 10 / 1000, 0, enmRoundType.ROUND_DOWN)
                     wO102 = wO100 + wO101
 
                     ' A DBNull text column becomes an empty string, so the UPDATE stores '' where
@@ -203,7 +203,7 @@ Partial Public Class ClsKousinC
                     wSQL &= ",O102 =  " & wO102
                     ' O104 applies the O103 factor only when it is positive. Otherwise O102 is
                     ' stored unchanged.
-                    wSQL &= ",O104 =  " & If(wO103 > 0, _commonHelper.Round(wO102 * wO103, 0, 1), wO102)
+                    wSQL &= ",O104 =  " & If(wO103 > 0, _commonHelper.Round(wO102 * wO103, 0, enmRoundType.ROUND_DOWN), wO102)
                     ' 省令8条 is refreshed from 算定省令.変更 for the same year, prefecture and insurer on
                     ' every run.
                     wSQL &= ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = " & "'" & wｗkNENDO & "' And TCD = " & wTCD & " And HCD = " & wHCD, ""), "'", "''") & "'"
@@ -348,29 +348,29 @@ Partial Public Class ClsKousinC
                     wT041B = rs("tb1_T041B")
                     ' A zero divisor gives 0 instead of a division error. T091 = 9,000 over T081 =
                     ' 30 gives 300.
-                    wT101 = _commonHelper.Round(If(wT081 = 0, 0, wT091 / wT081), 0, 0)
-                    wT102 = _commonHelper.Round(If(wT082 = 0, 0, wT092 / wT082), 0, 0)
-                    wT103 = _commonHelper.Round(If(wT083 = 0, 0, wT093 / wT083), 0, 0)
-                    wT104 = _commonHelper.Round(If(wT084 = 0, 0, wT094 / wT084), 0, 0)
+                    wT101 = _commonHelper.Round(If(wT081 = 0, 0, wT091 / wT081), 0, enmRoundType.ROUND_OFF)
+                    wT102 = _commonHelper.Round(If(wT082 = 0, 0, wT092 / wT082), 0, enmRoundType.ROUND_OFF)
+                    wT103 = _commonHelper.Round(If(wT083 = 0, 0, wT093 / wT083), 0, enmRoundType.ROUND_OFF)
+                    wT104 = _commonHelper.Round(If(wT084 = 0, 0, wT094 / wT084), 0, enmRoundType.ROUND_OFF)
                     ' The two periods are weighted 3/12 and 9/12: 40,000 × 3/12 gives 10,000 for
                     ' T071.
-                    wT071 = _commonHelper.Round(((wT101 * wT111 + wT102 * wT112 - wT062) * 3 / 12), 0, 0)
-                    wT031 = _commonHelper.Round(((wT103 * wT113 + wT104 * wT114 - wT022) * 9 / 12), 0, 0)
-                    wT121 = _commonHelper.Round((wT072 * 3 / 12), 0, 0)
-                    wT122 = _commonHelper.Round((wT032 * 9 / 12), 0, 0)
+                    wT071 = _commonHelper.Round(((wT101 * wT111 + wT102 * wT112 - wT062) * 3 / 12), 0, enmRoundType.ROUND_OFF)
+                    wT031 = _commonHelper.Round(((wT103 * wT113 + wT104 * wT114 - wT022) * 9 / 12), 0, enmRoundType.ROUND_OFF)
+                    wT121 = _commonHelper.Round((wT072 * 3 / 12), 0, enmRoundType.ROUND_OFF)
+                    wT122 = _commonHelper.Round((wT032 * 9 / 12), 0, enmRoundType.ROUND_OFF)
                     ' The result is 0 if either input is negative. Otherwise it is the smaller of
                     ' the two divided by 1000: T071 = 250,000 and T121 = 180,000 give 180.
-                    wT073 = _commonHelper.Round(If(wT071 < 0 Or wT121 < 0, 0, If(wT071 > wT121, wT121 / 1000, wT071 / 1000)), 0, 0)
-                    wT033 = _commonHelper.Round(If(wT031 < 0 Or wT122 < 0, 0, If(wT031 > wT122, wT122 / 1000, wT031 / 1000)), 0, 0)
+                    wT073 = _commonHelper.Round(If(wT071 < 0 Or wT121 < 0, 0, If(wT071 > wT121, wT121 / 1000, wT071 / 1000)), 0, enmRoundType.ROUND_OFF)
+                    wT033 = _commonHelper.Round(If(wT031 < 0 Or wT122 < 0, 0, If(wT031 > wT122, wT122 / 1000, wT031 / 1000)), 0, enmRoundType.ROUND_OFF)
                     wX064 = Refer2("様式X1", "X064X", "年度 = " & "'" & wｗkNENDO & "'" & " And 都道府県番号 = " & wｗkTCD & " And 保険者番号 = " & wｗkHCD, "")
                     ' A066 is prorated by T041B / X064. When X064 is 0 it is 0, which avoids
                     ' dividing by zero.
-                    wA066 = If(wX064 = 0, 0, _commonHelper.Round(Refer2("様式32", "A066", "年度 = " & "'" & wｗkNENDO & "'" & " And 都道府県番号 = " & wｗkTCD & " And 保険者番号 = " & wｗkHCD, "") * wT041B / wX064, 0, 1))
+                    wA066 = If(wX064 = 0, 0, _commonHelper.Round(Refer2("様式32", "A066", "年度 = " & "'" & wｗkNENDO & "'" & " And 都道府県番号 = " & wｗkTCD & " And 保険者番号 = " & wｗkHCD, "") * wT041B / wX064, 0, enmRoundType.ROUND_DOWN))
                     ' A056 is 様式3.A056 plus the prorated A066 plus 様式32.A094.
                     wA056 = Refer2("様式3", "A056", "年度 = " & "'" & wｗkNENDO & "'" & " And 都道府県番号 = " & wｗkTCD & " And 保険者番号 = " & wｗkHCD, "") + wA066 + Refer2("様式32", "A094", "年度 = " & "'" & wｗkNENDO & "'" & " And 都道府県番号 = " & wｗkTCD & " And 保険者番号 = " & wｗkHCD, "")
                     ' This is a percentage: T033 + T073 = 50 over A056 = 100,000 gives 0.05. When
                     ' A056 is 0 the result is 0.
-                    wT042 = If(wA056 = 0, 0, _commonHelper.Round(((wT033 + wT073) / wA056) * 100, 3, 2))
+                    wT042 = If(wA056 = 0, 0, _commonHelper.Round(((wT033 + wT073) / wA056) * 100, 3, enmRoundType.ROUND_UP))
                     ' T033 + T073 is kept only when the percentage reaches 0.031 and the sum is
                     ' not negative.
                     wT043 = If(wT042 >= 0.031, If(wT033 + wT073 >= 0, wT033 + wT073, 0), 0)

@@ -203,49 +203,49 @@ Partial Public Class ClsKousinC
                     Dim w_Y302 As Decimal = URdr("tb1_Y302")
                     ' Y306 is rounded before it is used as the TBL01 lookup key, so the rate table
                     ' is matched on the rounded value. The same applies to Y406 through Y906.
-                    Dim w_Y306 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y306")), 1, 0)
+                    Dim w_Y306 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y306")), 1, enmRoundType.ROUND_OFF)
                     Dim w_Y307 As Decimal = URdr("tb1_Y307")
                     Dim w_Y308 As Decimal = URdr("tb1_Y308")
                     Dim w_Y310 As Decimal = URdr("tb1_Y310")
                     Dim w_Y311 As Decimal = URdr("tb1_Y311")
                     Dim w_Y312 As Decimal = URdr("tb1_Y312")
                     Dim w_Y402 As Decimal = URdr("tb1_Y402")
-                    Dim w_Y406 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y406")), 1, 0)
+                    Dim w_Y406 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y406")), 1, enmRoundType.ROUND_OFF)
                     Dim w_Y407 As Decimal = URdr("tb1_Y407")
                     Dim w_Y408 As Decimal = URdr("tb1_Y408")
                     Dim w_Y410 As Decimal = URdr("tb1_Y410")
                     Dim w_Y411 As Decimal = URdr("tb1_Y411")
                     Dim w_Y412 As Decimal = URdr("tb1_Y412")
                     Dim w_Y502 As Decimal = URdr("tb1_Y502")
-                    Dim w_Y506 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y506")), 1, 0)
+                    Dim w_Y506 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y506")), 1, enmRoundType.ROUND_OFF)
                     Dim w_Y507 As Decimal = URdr("tb1_Y507")
                     Dim w_Y508 As Decimal = URdr("tb1_Y508")
                     Dim w_Y510 As Decimal = URdr("tb1_Y510")
                     Dim w_Y511 As Decimal = URdr("tb1_Y511")
                     Dim w_Y512 As Decimal = URdr("tb1_Y512")
                     Dim w_Y602 As Decimal = URdr("tb1_Y602")
-                    Dim w_Y606 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y606")), 1, 0)
+                    Dim w_Y606 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y606")), 1, enmRoundType.ROUND_OFF)
                     Dim w_Y607 As Decimal = URdr("tb1_Y607")
                     Dim w_Y608 As Decimal = URdr("tb1_Y608")
                     Dim w_Y610 As Decimal = URdr("tb1_Y610")
                     Dim w_Y611 As Decimal = URdr("tb1_Y611")
                     Dim w_Y612 As Decimal = URdr("tb1_Y612")
                     Dim w_Y702 As Decimal = URdr("tb1_Y702")
-                    Dim w_Y706 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y706")), 1, 0)
+                    Dim w_Y706 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y706")), 1, enmRoundType.ROUND_OFF)
                     Dim w_Y707 As Decimal = URdr("tb1_Y707")
                     Dim w_Y708 As Decimal = URdr("tb1_Y708")
                     Dim w_Y710 As Decimal = URdr("tb1_Y710")
                     Dim w_Y711 As Decimal = URdr("tb1_Y711")
                     Dim w_Y712 As Decimal = URdr("tb1_Y712")
                     Dim w_Y802 As Decimal = URdr("tb1_Y802")
-                    Dim w_Y806 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y806")), 1, 0)
+                    Dim w_Y806 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y806")), 1, enmRoundType.ROUND_OFF)
                     Dim w_Y807 As Decimal = URdr("tb1_Y807")
                     Dim w_Y808 As Decimal = URdr("tb1_Y808")
                     Dim w_Y810 As Decimal = URdr("tb1_Y810")
                     Dim w_Y811 As Decimal = URdr("tb1_Y811")
                     Dim w_Y812 As Decimal = URdr("tb1_Y812")
                     Dim w_Y902 As Decimal = URdr("tb1_Y902")
-                    Dim w_Y906 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y906")), 1, 0)
+                    Dim w_Y906 As Decimal = _commonHelper.Round(CDec(URdr("tb1_Y906")), 1, enmRoundType.ROUND_OFF)
                     Dim w_Y907 As Decimal = URdr("tb1_Y907")
                     Dim w_Y908 As Decimal = URdr("tb1_Y908")
                     Dim w_Y910 As Decimal = URdr("tb1_Y910")
@@ -267,7 +267,7 @@ Partial Public Class ClsKousinC
                         "年度 = '" & strNendo & "' And " _
                         & "都道府県番号 = " & intTodoufukenNo & " And " _
                         & "保険者番号 = " & intHokenjyaNo & " And " _
-                        & "DIV = 1", ""), 3, 0)
+                        & "DIV = 1", ""), 3, enmRoundType.ROUND_OFF)
 
                     '-- 自己負担の計算 --
                     'Y304 自己負担区分１
@@ -290,7 +290,7 @@ Partial Public Class ClsKousinC
                                                     "TBL02",
                                                     "TBL01 = " & w_Y306 & " And " _
                                                     & "NENDO = '" & strNendo & "'", ""),
-                                  If(w_Y304Naiyou_1 = 2 Or w_Y304Naiyou_1 = 4, 1, 0)))), 4, 0)
+                                  If(w_Y304Naiyou_1 = 2 Or w_Y304Naiyou_1 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
 
                     'Y316 (Y307－Y310)×Y314
                     Dim w_Y316Naiyou_1 As Decimal
@@ -298,7 +298,7 @@ Partial Public Class ClsKousinC
                     ' in turn takes this Y316 value. For categories 1 and 3 the result is rounded:
                     ' Y307 10000, Y310 2000 and rate 0.7 give 5600. Categories 2 and 4 take the
                     ' plain difference, 8000, with no rate. Any other category gives 0.
-                    w_Y316Naiyou_1 = If(w_Y304Naiyou_1 = 1 Or w_Y304Naiyou_1 = 3, _commonHelper.Round((w_Y307 - w_Y310) * w_Y314Naiyou_1, 0, 1),
+                    w_Y316Naiyou_1 = If(w_Y304Naiyou_1 = 1 Or w_Y304Naiyou_1 = 3, _commonHelper.Round((w_Y307 - w_Y310) * w_Y314Naiyou_1, 0, enmRoundType.ROUND_DOWN),
                                      If(w_Y304Naiyou_1 = 2 Or w_Y304Naiyou_1 = 4, (w_Y307 - w_Y310), 0))
 
                     'Y304 自己負担区分２
@@ -315,11 +315,11 @@ Partial Public Class ClsKousinC
                                                     "TBL02",
                                                     "TBL01 = " & w_Y406 & " And " _
                                                     & "NENDO = '" & strNendo & "'", ""),
-                                  If(w_Y304Naiyou_2 = 2 Or w_Y304Naiyou_2 = 4, 1, 0)))), 4, 0)
+                                  If(w_Y304Naiyou_2 = 2 Or w_Y304Naiyou_2 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
 
                     'Y316 (Y307－Y310)×Y314
                     Dim w_Y316Naiyou_2 As Decimal
-                    w_Y316Naiyou_2 = If(w_Y304Naiyou_2 = 1 Or w_Y304Naiyou_2 = 3, _commonHelper.Round((w_Y407 - w_Y410) * w_Y314Naiyou_2, 0, 1),
+                    w_Y316Naiyou_2 = If(w_Y304Naiyou_2 = 1 Or w_Y304Naiyou_2 = 3, _commonHelper.Round((w_Y407 - w_Y410) * w_Y314Naiyou_2, 0, enmRoundType.ROUND_DOWN),
                                      If(w_Y304Naiyou_2 = 2 Or w_Y304Naiyou_2 = 4, (w_Y407 - w_Y410), 0))
 
                     'Y304 自己負担区分３
@@ -333,11 +333,11 @@ Partial Public Class ClsKousinC
                                                     "TBL02",
                                                     "TBL01 = " & w_Y506 & " And " _
                                                     & "NENDO = '" & strNendo & "'", ""),
-                                  If(w_Y304Naiyou_3 = 2 Or w_Y304Naiyou_3 = 4, 1, 0)))), 4, 0)
+                                  If(w_Y304Naiyou_3 = 2 Or w_Y304Naiyou_3 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
 
                     'Y316 (Y307－Y310)×Y314
                     Dim w_Y316Naiyou_3 As Decimal
-                    w_Y316Naiyou_3 = If(w_Y304Naiyou_3 = 1 Or w_Y304Naiyou_3 = 3, _commonHelper.Round((w_Y507 - w_Y510) * w_Y314Naiyou_3, 0, 1),
+                    w_Y316Naiyou_3 = If(w_Y304Naiyou_3 = 1 Or w_Y304Naiyou_3 = 3, _commonHelper.Round((w_Y507 - w_Y510) * w_Y314Naiyou_3, 0, enmRoundType.ROUND_DOWN),
                                      If(w_Y304Naiyou_3 = 2 Or w_Y304Naiyou_3 = 4, (w_Y507 - w_Y510), 0))
 
                     'Y304 自己負担区分４
@@ -351,11 +351,11 @@ Partial Public Class ClsKousinC
                                                     "TBL02",
                                                     "TBL01 = " & w_Y606 & " And " _
                                                     & "NENDO = '" & strNendo & "'", ""),
-                                  If(w_Y304Naiyou_4 = 2 Or w_Y304Naiyou_4 = 4, 1, 0)))), 4, 0)
+                                  If(w_Y304Naiyou_4 = 2 Or w_Y304Naiyou_4 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
 
                     'Y316 (Y307－Y310)×Y314
                     Dim w_Y316Naiyou_4 As Decimal
-                    w_Y316Naiyou_4 = If(w_Y304Naiyou_4 = 1 Or w_Y304Naiyou_4 = 3, _commonHelper.Round((w_Y607 - w_Y610) * w_Y314Naiyou_4, 0, 1),
+                    w_Y316Naiyou_4 = If(w_Y304Naiyou_4 = 1 Or w_Y304Naiyou_4 = 3, _commonHelper.Round((w_Y607 - w_Y610) * w_Y314Naiyou_4, 0, enmRoundType.ROUND_DOWN),
                                      If(w_Y304Naiyou_4 = 2 Or w_Y304Naiyou_4 = 4, (w_Y607 - w_Y610), 0))
 
                     'Y304 自己負担区分5
@@ -369,11 +369,11 @@ Partial Public Class ClsKousinC
                                                     "TBL02",
                                                     "TBL01 = " & w_Y706 & " And " _
                                                     & "NENDO = '" & strNendo & "'", ""),
-                                  If(w_Y304Naiyou_5 = 2 Or w_Y304Naiyou_5 = 4, 1, 0)))), 4, 0)
+                                  If(w_Y304Naiyou_5 = 2 Or w_Y304Naiyou_5 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
 
                     'Y316 (Y307－Y310)×Y314
                     Dim w_Y316Naiyou_5 As Decimal
-                    w_Y316Naiyou_5 = If(w_Y304Naiyou_5 = 1 Or w_Y304Naiyou_5 = 3, _commonHelper.Round((w_Y707 - w_Y710) * w_Y314Naiyou_5, 0, 1),
+                    w_Y316Naiyou_5 = If(w_Y304Naiyou_5 = 1 Or w_Y304Naiyou_5 = 3, _commonHelper.Round((w_Y707 - w_Y710) * w_Y314Naiyou_5, 0, enmRoundType.ROUND_DOWN),
                                      If(w_Y304Naiyou_5 = 2 Or w_Y304Naiyou_5 = 4, (w_Y707 - w_Y710), 0))
 
                     'Y304 自己負担区分6
@@ -387,11 +387,11 @@ Partial Public Class ClsKousinC
                                                     "TBL02",
                                                     "TBL01 = " & w_Y806 & " And " _
                                                     & "NENDO = '" & strNendo & "'", ""),
-                                  If(w_Y304Naiyou_6 = 2 Or w_Y304Naiyou_6 = 4, 1, 0)))), 4, 0)
+                                  If(w_Y304Naiyou_6 = 2 Or w_Y304Naiyou_6 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
 
                     'Y316 (Y307－Y310)×Y314
                     Dim w_Y316Naiyou_6 As Decimal
-                    w_Y316Naiyou_6 = If(w_Y304Naiyou_6 = 1 Or w_Y304Naiyou_6 = 3, _commonHelper.Round((w_Y807 - w_Y810) * w_Y314Naiyou_6, 0, 1),
+                    w_Y316Naiyou_6 = If(w_Y304Naiyou_6 = 1 Or w_Y304Naiyou_6 = 3, _commonHelper.Round((w_Y807 - w_Y810) * w_Y314Naiyou_6, 0, enmRoundType.ROUND_DOWN),
                                      If(w_Y304Naiyou_6 = 2 Or w_Y304Naiyou_6 = 4, (w_Y807 - w_Y810), 0))
 
                     'Y304 自己負担区分7
@@ -405,11 +405,11 @@ Partial Public Class ClsKousinC
                                                     "TBL02",
                                                     "TBL01 = " & w_Y906 & " And " _
                                                     & "NENDO = '" & strNendo & "'", ""),
-                                  If(w_Y304Naiyou_7 = 2 Or w_Y304Naiyou_7 = 4, 1, 0)))), 4, 0)
+                                  If(w_Y304Naiyou_7 = 2 Or w_Y304Naiyou_7 = 4, 1, 0)))), 4, enmRoundType.ROUND_OFF)
 
                     'Y316 (Y307－Y310)×Y314
                     Dim w_Y316Naiyou_7 As Decimal
-                    w_Y316Naiyou_7 = If(w_Y304Naiyou_7 = 1 Or w_Y304Naiyou_7 = 3, _commonHelper.Round((w_Y907 - w_Y910) * w_Y314Naiyou_7, 0, 1),
+                    w_Y316Naiyou_7 = If(w_Y304Naiyou_7 = 1 Or w_Y304Naiyou_7 = 3, _commonHelper.Round((w_Y907 - w_Y910) * w_Y314Naiyou_7, 0, enmRoundType.ROUND_DOWN),
                                      If(w_Y304Naiyou_7 = 2 Or w_Y304Naiyou_7 = 4, (w_Y907 - w_Y910), 0))
 
                     ' A NULL text column becomes an empty string here. When it is written back

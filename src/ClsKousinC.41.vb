@@ -193,7 +193,7 @@ Partial Public Class ClsKousinC
                     Dim SY1_Y1002 As Decimal = dbReader("tb1_Y1002")
                     ' The rate lookup for this block matches TBL01 against this rounded value, so
                     ' the rounding decides which rate row is found.
-                    Dim SY1_Y1006 As Decimal = _commonHelper.Round(dbReader("tb1_Y1006"), 1, 0) 'Y1.0.2 四捨五入桁数変更
+                    Dim SY1_Y1006 As Decimal = _commonHelper.Round(dbReader("tb1_Y1006"), 1, enmRoundType.ROUND_OFF) 'Y1.0.2 四捨五入桁数変更
                     Dim SY1_Y1007 As Decimal = dbReader("tb1_Y1007")
                     Dim SY1_Y1008 As Decimal = dbReader("tb1_Y1008")
                     Dim SY1_Y1010 As Decimal = dbReader("tb1_Y1010")
@@ -201,7 +201,7 @@ Partial Public Class ClsKousinC
                     Dim SY1_Y1012 As Decimal = dbReader("tb1_Y1012")
                     Dim SY1_Y1101 As Decimal = dbReader("tb1_Y1101")
                     Dim SY1_Y1102 As Decimal = dbReader("tb1_Y1102")
-                    Dim SY1_Y1106 As Decimal = _commonHelper.Round(dbReader("tb1_Y1106"), 1, 0) 'Y1.0.2 四捨五入桁数変更
+                    Dim SY1_Y1106 As Decimal = _commonHelper.Round(dbReader("tb1_Y1106"), 1, enmRoundType.ROUND_OFF) 'Y1.0.2 四捨五入桁数変更
                     Dim SY1_Y1107 As Decimal = dbReader("tb1_Y1107")
                     Dim SY1_Y1108 As Decimal = dbReader("tb1_Y1108")
                     Dim SY1_Y1110 As Decimal = dbReader("tb1_Y1110")
@@ -209,7 +209,7 @@ Partial Public Class ClsKousinC
                     Dim SY1_Y1112 As Decimal = dbReader("tb1_Y1112")
                     Dim SY1_Y1201 As Decimal = dbReader("tb1_Y1201")
                     Dim SY1_Y1202 As Decimal = dbReader("tb1_Y1202")
-                    Dim SY1_Y1206 As Decimal = _commonHelper.Round(dbReader("tb1_Y1206"), 1, 0) 'Y1.0.2 四捨五入桁数変更
+                    Dim SY1_Y1206 As Decimal = _commonHelper.Round(dbReader("tb1_Y1206"), 1, enmRoundType.ROUND_OFF) 'Y1.0.2 四捨五入桁数変更
                     Dim SY1_Y1207 As Decimal = dbReader("tb1_Y1207")
                     Dim SY1_Y1208 As Decimal = dbReader("tb1_Y1208")
                     Dim SY1_Y1210 As Decimal = dbReader("tb1_Y1210")
@@ -217,7 +217,7 @@ Partial Public Class ClsKousinC
                     Dim SY1_Y1212 As Decimal = dbReader("tb1_Y1212")
                     Dim SY1_Y1301 As Decimal = dbReader("tb1_Y1301")
                     Dim SY1_Y1302 As Decimal = dbReader("tb1_Y1302")
-                    Dim SY1_Y1306 As Decimal = _commonHelper.Round(dbReader("tb1_Y1306"), 1, 0) 'Y1.0.2 四捨五入桁数変更
+                    Dim SY1_Y1306 As Decimal = _commonHelper.Round(dbReader("tb1_Y1306"), 1, enmRoundType.ROUND_OFF) 'Y1.0.2 四捨五入桁数変更
                     Dim SY1_Y1307 As Decimal = dbReader("tb1_Y1307")
                     Dim SY1_Y1308 As Decimal = dbReader("tb1_Y1308")
                     Dim SY1_Y1310 As Decimal = dbReader("tb1_Y1310")
@@ -225,7 +225,7 @@ Partial Public Class ClsKousinC
                     Dim SY1_Y1312 As Decimal = dbReader("tb1_Y1312")
                     Dim SY1_Y1401 As Decimal = dbReader("tb1_Y1401")
                     Dim SY1_Y1402 As Decimal = dbReader("tb1_Y1402")
-                    Dim SY1_Y1406 As Decimal = _commonHelper.Round(dbReader("tb1_Y1406"), 1, 0) 'Y1.0.2 四捨五入桁数変更
+                    Dim SY1_Y1406 As Decimal = _commonHelper.Round(dbReader("tb1_Y1406"), 1, enmRoundType.ROUND_OFF) 'Y1.0.2 四捨五入桁数変更
                     Dim SY1_Y1407 As Decimal = dbReader("tb1_Y1407")
                     Dim SY1_Y1408 As Decimal = dbReader("tb1_Y1408")
                     Dim SY1_Y1410 As Decimal = dbReader("tb1_Y1410")
@@ -233,7 +233,7 @@ Partial Public Class ClsKousinC
                     Dim SY1_Y1412 As Decimal = dbReader("tb1_Y1412")
                     Dim SY1_Y1501 As Decimal = dbReader("tb1_Y1501")
                     Dim SY1_Y1502 As Decimal = dbReader("tb1_Y1502")
-                    Dim SY1_Y1506 As Decimal = _commonHelper.Round(dbReader("tb1_Y1506"), 1, 0) 'Y1.0.2 四捨五入桁数変更
+                    Dim SY1_Y1506 As Decimal = _commonHelper.Round(dbReader("tb1_Y1506"), 1, enmRoundType.ROUND_OFF) 'Y1.0.2 四捨五入桁数変更
                     Dim SY1_Y1507 As Decimal = dbReader("tb1_Y1507")
                     Dim SY1_Y1508 As Decimal = dbReader("tb1_Y1508")
                     Dim SY1_Y1510 As Decimal = dbReader("tb1_Y1510")
@@ -247,7 +247,7 @@ Partial Public Class ClsKousinC
                     '割合 Y1.1.1
                     Dim S_Y1_Y101 As Decimal = Refer2("様式Y11", "Y101", "年度 = '" & SY1_年度 & "'" & " And 都道府県番号 = " & SY1_都道府県番号 & " And 保険者番号 = " & SY1_保険者番号 & " And DIV = 1", "")
                     '割合 Y1.1.2  'Y1.0.2 四捨五入桁数変更
-                    Dim S_Y1_Y102 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & SY1_年度 & "'" & " And 都道府県番号 = " & SY1_都道府県番号 & " And 保険者番号 = " & SY1_保険者番号 & " And DIV = 1", ""), 3, 0)
+                    Dim S_Y1_Y102 As Decimal = _commonHelper.Round(Refer2("様式Y11", "Y102", "年度 = '" & SY1_年度 & "'" & " And 都道府県番号 = " & SY1_都道府県番号 & " And 保険者番号 = " & SY1_保険者番号 & " And DIV = 1", ""), 3, enmRoundType.ROUND_OFF)
                     'Y1.3.0二-B
                     Dim S_Y1_Y301 As Decimal = Refer2("様式Y11", "Y301", "年度 = '" & SY1_年度 & "'" & " And 都道府県番号 = " & SY1_都道府県番号 & " And 保険者番号 = " & SY1_保険者番号 & " And DIV = 5", "")
                     ' Y101 and Y102 above come from the DIV = 1 row of 様式Y11. This and every later
@@ -320,7 +320,7 @@ Partial Public Class ClsKousinC
                     ' survives recalculation; it is still rounded and written back. Otherwise
                     ' classifications 1 and 3 look up TBL02 in 様式Y1TBL032 by the rounded Y1006 and
                     ' the year, 2 and 4 use a factor of 1, and any other code gives 0.
-                    YF003 = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1014"), If(d備考1A1 = 1 Or d備考1A1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1006 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1A1 = 2 Or d備考1A1 = 4, 1, 0))), 4, 0) '四捨五入桁数変更
+                    YF003 = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1014"), If(d備考1A1 = 1 Or d備考1A1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1006 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1A1 = 2 Or d備考1A1 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF) '四捨五入桁数変更
 
                     '施設予防No.1
                     Dim d備考9A1 As Decimal = SY1_Y1007 - SY1_Y1008 - SY1_Y1010 - SY1_Y1011
@@ -328,7 +328,7 @@ Partial Public Class ClsKousinC
                     ' product; 2 and 4 take the difference as is; anything else gives 0. For
                     ' example, Y1007 = 10000, Y1010 = 2000 and a rate of 0.9 give 7200 under code
                     ' 1, and 8000 under code 2.
-                    Dim d備考3A1 As Decimal = If(d備考1A1 = 1 Or d備考1A1 = 3, _commonHelper.Round((SY1_Y1007 - SY1_Y1010) * YF003, 0, 1), If(d備考1A1 = 2 Or d備考1A1 = 4, SY1_Y1007 - SY1_Y1010, 0))
+                    Dim d備考3A1 As Decimal = If(d備考1A1 = 1 Or d備考1A1 = 3, _commonHelper.Round((SY1_Y1007 - SY1_Y1010) * YF003, 0, enmRoundType.ROUND_DOWN), If(d備考1A1 = 2 Or d備考1A1 = 4, SY1_Y1007 - SY1_Y1010, 0))
                     ' Takes d備考3A1 as an input, so it must stay after that line; the same holds in
                     ' the five blocks below.
                     Dim dY1017 As Decimal = CalculateRemark3Variant132(d備考1A1, SY1_Y1007, SY1_Y1010, SY1_Y1012, d備考3A1)
@@ -336,40 +336,40 @@ Partial Public Class ClsKousinC
                     Dim d備考1B1 As Decimal = CalculateRemark1Variant132(S_Y1_Y102, SY1_Y1102)
                     ' Same rule as YF003, for the Y11xx columns. Each block keys the rate lookup
                     ' on its own rounded Y1x06 and reads its own stored Y1x14 when 入力フラグ = 1.
-                    Dim YF003_2 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1114"), If(d備考1B1 = 1 Or d備考1B1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1106 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1B1 = 2 Or d備考1B1 = 4, 1, 0))), 4, 0) '四捨五入桁数変更
+                    Dim YF003_2 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1114"), If(d備考1B1 = 1 Or d備考1B1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1106 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1B1 = 2 Or d備考1B1 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF) '四捨五入桁数変更
                     '居住系
                     Dim d備考9B1 As Decimal = SY1_Y1107 - SY1_Y1108 - SY1_Y1110 - SY1_Y1111
-                    Dim d備考3B1 As Decimal = If(d備考1B1 = 1 Or d備考1B1 = 3, _commonHelper.Round((SY1_Y1107 - SY1_Y1110) * YF003_2, 0, 1), If(d備考1B1 = 2 Or d備考1B1 = 4, SY1_Y1107 - SY1_Y1110, 0))
+                    Dim d備考3B1 As Decimal = If(d備考1B1 = 1 Or d備考1B1 = 3, _commonHelper.Round((SY1_Y1107 - SY1_Y1110) * YF003_2, 0, enmRoundType.ROUND_DOWN), If(d備考1B1 = 2 Or d備考1B1 = 4, SY1_Y1107 - SY1_Y1110, 0))
                     Dim dY1117 As Decimal = CalculateRemark3Variant132(d備考1B1, SY1_Y1107, SY1_Y1110, SY1_Y1112, d備考3B1)
 
                     Dim d備考1B2 As Decimal = CalculateRemark1Variant132(S_Y1_Y102, SY1_Y1202)
-                    Dim YF003_3 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1214"), If(d備考1B2 = 1 Or d備考1B2 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1206 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1B2 = 2 Or d備考1B2 = 4, 1, 0))), 4, 0) '四捨五入桁数変更
+                    Dim YF003_3 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1214"), If(d備考1B2 = 1 Or d備考1B2 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1206 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1B2 = 2 Or d備考1B2 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF) '四捨五入桁数変更
                     '施設予防No.2
                     Dim d備考9B2 As Decimal = SY1_Y1207 - SY1_Y1208 - SY1_Y1210 - SY1_Y1211
-                    Dim d備考3B2 As Decimal = If(d備考1B2 = 1 Or d備考1B2 = 3, _commonHelper.Round((SY1_Y1207 - SY1_Y1210) * YF003_3, 0, 1), If(d備考1B2 = 2 Or d備考1B2 = 4, SY1_Y1207 - SY1_Y1210, 0))
+                    Dim d備考3B2 As Decimal = If(d備考1B2 = 1 Or d備考1B2 = 3, _commonHelper.Round((SY1_Y1207 - SY1_Y1210) * YF003_3, 0, enmRoundType.ROUND_DOWN), If(d備考1B2 = 2 Or d備考1B2 = 4, SY1_Y1207 - SY1_Y1210, 0))
                     ' Only this block rounds the helper's result before it is stored in Y1217 and
                     ' added into Y1617, the Y17xx to Y20xx buckets and Y2117.
-                    Dim dY1217 As Decimal = _commonHelper.Round(CalculateRemark3Variant132(d備考1B2, SY1_Y1207, SY1_Y1210, SY1_Y1212, d備考3B2), 0, 1)
+                    Dim dY1217 As Decimal = _commonHelper.Round(CalculateRemark3Variant132(d備考1B2, SY1_Y1207, SY1_Y1210, SY1_Y1212, d備考3B2), 0, enmRoundType.ROUND_DOWN)
 
                     Dim d備考1C1 As Decimal = CalculateRemark1Variant132(S_Y1_Y102, SY1_Y1302)
-                    Dim YF003_4 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1314"), If(d備考1C1 = 1 Or d備考1C1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1306 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1C1 = 2 Or d備考1C1 = 4, 1, 0))), 4, 0) '四捨五入桁数変更
+                    Dim YF003_4 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1314"), If(d備考1C1 = 1 Or d備考1C1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1306 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1C1 = 2 Or d備考1C1 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF) '四捨五入桁数変更
                     '居住系
                     Dim d備考9C1 As Decimal = SY1_Y1307 - SY1_Y1308 - SY1_Y1310 - SY1_Y1311
-                    Dim d備考3C1 As Decimal = If(d備考1C1 = 1 Or d備考1C1 = 3, _commonHelper.Round((SY1_Y1307 - SY1_Y1310) * YF003_4, 0, 1), If(d備考1C1 = 2 Or d備考1C1 = 4, SY1_Y1307 - SY1_Y1310, 0))
+                    Dim d備考3C1 As Decimal = If(d備考1C1 = 1 Or d備考1C1 = 3, _commonHelper.Round((SY1_Y1307 - SY1_Y1310) * YF003_4, 0, enmRoundType.ROUND_DOWN), If(d備考1C1 = 2 Or d備考1C1 = 4, SY1_Y1307 - SY1_Y1310, 0))
                     Dim dY1317 As Decimal = CalculateRemark3Variant132(d備考1C1, SY1_Y1307, SY1_Y1310, SY1_Y1312, d備考3C1)
 
                     Dim d備考1D1 As Decimal = CalculateRemark1Variant132(S_Y1_Y102, SY1_Y1402)
-                    Dim YF003_5 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1414"), If(d備考1D1 = 1 Or d備考1D1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1406 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1D1 = 2 Or d備考1D1 = 4, 1, 0))), 4, 0) '四捨五入桁数変更
+                    Dim YF003_5 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1414"), If(d備考1D1 = 1 Or d備考1D1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1406 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1D1 = 2 Or d備考1D1 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF) '四捨五入桁数変更
                     '居住系
                     Dim d備考9D1 As Decimal = SY1_Y1407 - SY1_Y1408 - SY1_Y1410 - SY1_Y1411
-                    Dim d備考3D1 As Decimal = If(d備考1D1 = 1 Or d備考1D1 = 3, _commonHelper.Round((SY1_Y1407 - SY1_Y1410) * YF003_5, 0, 1), If(d備考1D1 = 2 Or d備考1D1 = 4, SY1_Y1407 - SY1_Y1410, 0))
+                    Dim d備考3D1 As Decimal = If(d備考1D1 = 1 Or d備考1D1 = 3, _commonHelper.Round((SY1_Y1407 - SY1_Y1410) * YF003_5, 0, enmRoundType.ROUND_DOWN), If(d備考1D1 = 2 Or d備考1D1 = 4, SY1_Y1407 - SY1_Y1410, 0))
                     Dim dY1417 As Decimal = CalculateRemark3Variant132(d備考1D1, SY1_Y1407, SY1_Y1410, SY1_Y1412, d備考3D1)
 
                     Dim d備考1E1 As Decimal = CalculateRemark1Variant132(S_Y1_Y102, SY1_Y1502)
-                    Dim YF003_6 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1514"), If(d備考1E1 = 1 Or d備考1E1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1506 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1E1 = 2 Or d備考1E1 = 4, 1, 0))), 4, 0) '四捨五入桁数変更
+                    Dim YF003_6 As Decimal = _commonHelper.Round(If(SY1_入力フラグ = 1, dbReader("tb1_Y1514"), If(d備考1E1 = 1 Or d備考1E1 = 3, Refer2("様式Y1TBL032", "TBL02", "TBL01 = " & SY1_Y1506 & " And NENDO = '" & SY1_年度 & "'", ""), If(d備考1E1 = 2 Or d備考1E1 = 4, 1, 0))), 4, enmRoundType.ROUND_OFF) '四捨五入桁数変更
 
                     Dim d備考9E1 As Decimal = SY1_Y1507 - SY1_Y1508 - SY1_Y1510 - SY1_Y1511
-                    Dim d備考3E1 As Decimal = If(d備考1E1 = 1 Or d備考1E1 = 3, _commonHelper.Round((SY1_Y1507 - SY1_Y1510) * YF003_6, 0, 1), If(d備考1E1 = 2 Or d備考1E1 = 4, SY1_Y1507 - SY1_Y1510, 0))
+                    Dim d備考3E1 As Decimal = If(d備考1E1 = 1 Or d備考1E1 = 3, _commonHelper.Round((SY1_Y1507 - SY1_Y1510) * YF003_6, 0, enmRoundType.ROUND_DOWN), If(d備考1E1 = 2 Or d備考1E1 = 4, SY1_Y1507 - SY1_Y1510, 0))
                     Dim dY1517 As Decimal = CalculateRemark3Variant132(d備考1E1, SY1_Y1507, SY1_Y1510, SY1_Y1512, d備考3E1)
 
                     ' The second Refer2 argument is an SQL expression, so the seven 様式Y11 columns

@@ -309,17 +309,17 @@ Partial Public Class ClsKousinC
                     ' The rate is rounded once, and that rounded value is used in both products
                     ' and also written back as Y314. This keeps the stored rate consistent with
                     ' the stored adjusted amounts.
-                    Dim VTb31_Y314 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y314")), 4, 0)
+                    Dim VTb31_Y314 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y314")), 4, enmRoundType.ROUND_OFF)
                     ' Method code Y304 decides the adjusted base amount. Codes 1 and 3 apply the
                     ' rate to (Y307 - Y310). Codes 2 and 4 take (Y307 - Y310) unchanged. Any other
                     ' code, including 0, gives 0. Example: Y307 = 1000, Y310 = 200, rate 0.85,
                     ' code 1 gives 800 × 0.85 = 680, and code 2 gives 800.
-                    Dim VTb3_Y304 As Decimal = If(myReader("tb3_Y304") = 1 Or myReader("tb3_Y304") = 3, _commonHelper.Round((VTb1_Y307 - VTb1_Y310) * VTb31_Y314, 0, 1), If(myReader("tb3_Y304") = 2 Or myReader("tb3_Y304") = 4, VTb1_Y307 - VTb1_Y310, 0))
+                    Dim VTb3_Y304 As Decimal = If(myReader("tb3_Y304") = 1 Or myReader("tb3_Y304") = 3, _commonHelper.Round((VTb1_Y307 - VTb1_Y310) * VTb31_Y314, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y304") = 2 Or myReader("tb3_Y304") = 4, VTb1_Y307 - VTb1_Y310, 0))
                     ' The same code rule applies to the Y308 amount alone, with nothing
                     ' subtracted. Example: Y308 = 300, rate 0.85, code 3 gives 255, and code 4
                     ' gives 300. Both lines must share one rule, or Y316 and Y317 would follow
                     ' different methods.
-                    Dim VTb3_Y305 As Decimal = If(myReader("tb3_Y304") = 1 Or myReader("tb3_Y304") = 3, _commonHelper.Round(VTb1_Y308 * VTb31_Y314, 0, 1), If(myReader("tb3_Y304") = 2 Or myReader("tb3_Y304") = 4, VTb1_Y308, 0))
+                    Dim VTb3_Y305 As Decimal = If(myReader("tb3_Y304") = 1 Or myReader("tb3_Y304") = 3, _commonHelper.Round(VTb1_Y308 * VTb31_Y314, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y304") = 2 Or myReader("tb3_Y304") = 4, VTb1_Y308, 0))
 
                     ' Categories 4 through 9 repeat the category 3 pattern, each with its own rate
                     ' column (x14) and method code column (x04) from Y11.
@@ -327,49 +327,49 @@ Partial Public Class ClsKousinC
                     Dim VTb1_Y408 As Decimal = myReader("tb1_Y408")
                     Dim VTb1_Y410 As Decimal = myReader("tb1_Y410")
                     Dim VTb1_Y411 As Decimal = myReader("tb1_Y411")
-                    Dim VTb3_Y414 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y414")), 4, 0)
-                    Dim VTb3_Y404 As Decimal = If(myReader("tb3_Y404") = 1 Or myReader("tb3_Y404") = 3, _commonHelper.Round((VTb1_Y407 - VTb1_Y410) * VTb3_Y414, 0, 1), If(myReader("tb3_Y404") = 2 Or myReader("tb3_Y404") = 4, VTb1_Y407 - VTb1_Y410, 0))
-                    Dim VTb3_Y405 As Decimal = If(myReader("tb3_Y404") = 1 Or myReader("tb3_Y404") = 3, _commonHelper.Round(VTb1_Y408 * VTb3_Y414, 0, 1), If(myReader("tb3_Y404") = 2 Or myReader("tb3_Y404") = 4, VTb1_Y408, 0))
+                    Dim VTb3_Y414 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y414")), 4, enmRoundType.ROUND_OFF)
+                    Dim VTb3_Y404 As Decimal = If(myReader("tb3_Y404") = 1 Or myReader("tb3_Y404") = 3, _commonHelper.Round((VTb1_Y407 - VTb1_Y410) * VTb3_Y414, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y404") = 2 Or myReader("tb3_Y404") = 4, VTb1_Y407 - VTb1_Y410, 0))
+                    Dim VTb3_Y405 As Decimal = If(myReader("tb3_Y404") = 1 Or myReader("tb3_Y404") = 3, _commonHelper.Round(VTb1_Y408 * VTb3_Y414, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y404") = 2 Or myReader("tb3_Y404") = 4, VTb1_Y408, 0))
 
                     Dim VT51_Y507 As Decimal = myReader("tb1_Y507")
                     Dim VT51_Y508 As Decimal = myReader("tb1_Y508")
                     Dim VT51_Y510 As Decimal = myReader("tb1_Y510")
                     Dim VT51_Y511 As Decimal = myReader("tb1_Y511")
-                    Dim VT53_Y514 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y514")), 4, 0)
-                    Dim VTb3_Y504 As Decimal = If(myReader("tb3_Y504") = 1 Or myReader("tb3_Y504") = 3, _commonHelper.Round((VT51_Y507 - VT51_Y510) * VT53_Y514, 0, 1), If(myReader("tb3_Y504") = 2 Or myReader("tb3_Y504") = 4, VT51_Y507 - VT51_Y510, 0))
-                    Dim VTb3_Y505 As Decimal = If(myReader("tb3_Y504") = 1 Or myReader("tb3_Y504") = 3, _commonHelper.Round(VT51_Y508 * VT53_Y514, 0, 1), If(myReader("tb3_Y504") = 2 Or myReader("tb3_Y504") = 4, VT51_Y508, 0))
+                    Dim VT53_Y514 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y514")), 4, enmRoundType.ROUND_OFF)
+                    Dim VTb3_Y504 As Decimal = If(myReader("tb3_Y504") = 1 Or myReader("tb3_Y504") = 3, _commonHelper.Round((VT51_Y507 - VT51_Y510) * VT53_Y514, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y504") = 2 Or myReader("tb3_Y504") = 4, VT51_Y507 - VT51_Y510, 0))
+                    Dim VTb3_Y505 As Decimal = If(myReader("tb3_Y504") = 1 Or myReader("tb3_Y504") = 3, _commonHelper.Round(VT51_Y508 * VT53_Y514, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y504") = 2 Or myReader("tb3_Y504") = 4, VT51_Y508, 0))
 
                     Dim VT61_Y607 As Decimal = myReader("tb1_Y607")
                     Dim VT61_Y608 As Decimal = myReader("tb1_Y608")
                     Dim VT61_Y610 As Decimal = myReader("tb1_Y610")
                     Dim VT61_Y611 As Decimal = myReader("tb1_Y611")
-                    Dim VT63_Y614 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y614")), 4, 0)
-                    Dim VTb3_Y604 As Decimal = If(myReader("tb3_Y604") = 1 Or myReader("tb3_Y604") = 3, _commonHelper.Round((VT61_Y607 - VT61_Y610) * VT63_Y614, 0, 1), If(myReader("tb3_Y604") = 2 Or myReader("tb3_Y604") = 4, VT61_Y607 - VT61_Y610, 0))
-                    Dim VTb3_Y605 As Decimal = If(myReader("tb3_Y604") = 1 Or myReader("tb3_Y604") = 3, _commonHelper.Round(VT61_Y608 * VT63_Y614, 0, 1), If(myReader("tb3_Y604") = 2 Or myReader("tb3_Y604") = 4, VT61_Y608, 0))
+                    Dim VT63_Y614 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y614")), 4, enmRoundType.ROUND_OFF)
+                    Dim VTb3_Y604 As Decimal = If(myReader("tb3_Y604") = 1 Or myReader("tb3_Y604") = 3, _commonHelper.Round((VT61_Y607 - VT61_Y610) * VT63_Y614, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y604") = 2 Or myReader("tb3_Y604") = 4, VT61_Y607 - VT61_Y610, 0))
+                    Dim VTb3_Y605 As Decimal = If(myReader("tb3_Y604") = 1 Or myReader("tb3_Y604") = 3, _commonHelper.Round(VT61_Y608 * VT63_Y614, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y604") = 2 Or myReader("tb3_Y604") = 4, VT61_Y608, 0))
 
                     Dim VT71_Y707 As Decimal = myReader("tb1_Y707")
                     Dim VT71_Y708 As Decimal = myReader("tb1_Y708")
                     Dim VT71_Y710 As Decimal = myReader("tb1_Y710")
                     Dim VT71_Y711 As Decimal = myReader("tb1_Y711")
-                    Dim VT73_Y714 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y714")), 4, 0)
-                    Dim VTb3_Y704 As Decimal = If(myReader("tb3_Y704") = 1 Or myReader("tb3_Y704") = 3, _commonHelper.Round((VT71_Y707 - VT71_Y710) * VT73_Y714, 0, 1), If(myReader("tb3_Y704") = 2 Or myReader("tb3_Y704") = 4, VT71_Y707 - VT71_Y710, 0))
-                    Dim VTb3_Y705 As Decimal = If(myReader("tb3_Y704") = 1 Or myReader("tb3_Y704") = 3, _commonHelper.Round(VT71_Y708 * VT73_Y714, 0, 1), If(myReader("tb3_Y704") = 2 Or myReader("tb3_Y704") = 4, VT71_Y708, 0))
+                    Dim VT73_Y714 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y714")), 4, enmRoundType.ROUND_OFF)
+                    Dim VTb3_Y704 As Decimal = If(myReader("tb3_Y704") = 1 Or myReader("tb3_Y704") = 3, _commonHelper.Round((VT71_Y707 - VT71_Y710) * VT73_Y714, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y704") = 2 Or myReader("tb3_Y704") = 4, VT71_Y707 - VT71_Y710, 0))
+                    Dim VTb3_Y705 As Decimal = If(myReader("tb3_Y704") = 1 Or myReader("tb3_Y704") = 3, _commonHelper.Round(VT71_Y708 * VT73_Y714, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y704") = 2 Or myReader("tb3_Y704") = 4, VT71_Y708, 0))
 
                     Dim VT81_Y807 As Decimal = myReader("tb1_Y807")
                     Dim VT81_Y808 As Decimal = myReader("tb1_Y808")
                     Dim VT81_Y810 As Decimal = myReader("tb1_Y810")
                     Dim VT81_Y811 As Decimal = myReader("tb1_Y811")
-                    Dim VT83_Y814 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y814")), 4, 0)
-                    Dim VTb3_Y804 As Decimal = If(myReader("tb3_Y804") = 1 Or myReader("tb3_Y804") = 3, _commonHelper.Round((VT81_Y807 - VT81_Y810) * VT83_Y814, 0, 1), If(myReader("tb3_Y804") = 2 Or myReader("tb3_Y804") = 4, VT81_Y807 - VT81_Y810, 0))
-                    Dim VTb3_Y805 As Decimal = If(myReader("tb3_Y804") = 1 Or myReader("tb3_Y804") = 3, _commonHelper.Round(VT81_Y808 * VT83_Y814, 0, 1), If(myReader("tb3_Y804") = 2 Or myReader("tb3_Y804") = 4, VT81_Y808, 0))
+                    Dim VT83_Y814 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y814")), 4, enmRoundType.ROUND_OFF)
+                    Dim VTb3_Y804 As Decimal = If(myReader("tb3_Y804") = 1 Or myReader("tb3_Y804") = 3, _commonHelper.Round((VT81_Y807 - VT81_Y810) * VT83_Y814, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y804") = 2 Or myReader("tb3_Y804") = 4, VT81_Y807 - VT81_Y810, 0))
+                    Dim VTb3_Y805 As Decimal = If(myReader("tb3_Y804") = 1 Or myReader("tb3_Y804") = 3, _commonHelper.Round(VT81_Y808 * VT83_Y814, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y804") = 2 Or myReader("tb3_Y804") = 4, VT81_Y808, 0))
 
                     Dim VT91_Y907 As Decimal = myReader("tb1_Y907")
                     Dim VT91_Y908 As Decimal = myReader("tb1_Y908")
                     Dim VT91_Y910 As Decimal = myReader("tb1_Y910")
                     Dim VT91_Y911 As Decimal = myReader("tb1_Y911")
-                    Dim VT93_Y914 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y914")), 4, 0)
-                    Dim VTb3_Y904 As Decimal = If(myReader("tb3_Y904") = 1 Or myReader("tb3_Y904") = 3, _commonHelper.Round((VT91_Y907 - VT91_Y910) * VT93_Y914, 0, 1), If(myReader("tb3_Y904") = 2 Or myReader("tb3_Y904") = 4, VT91_Y907 - VT91_Y910, 0))
-                    Dim VTb3_Y905 As Decimal = If(myReader("tb3_Y904") = 1 Or myReader("tb3_Y904") = 3, _commonHelper.Round(VT91_Y908 * VT93_Y914, 0, 1), If(myReader("tb3_Y904") = 2 Or myReader("tb3_Y904") = 4, VT91_Y908, 0))
+                    Dim VT93_Y914 As Decimal = _commonHelper.Round(CDec(myReader("tb3_Y914")), 4, enmRoundType.ROUND_OFF)
+                    Dim VTb3_Y904 As Decimal = If(myReader("tb3_Y904") = 1 Or myReader("tb3_Y904") = 3, _commonHelper.Round((VT91_Y907 - VT91_Y910) * VT93_Y914, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y904") = 2 Or myReader("tb3_Y904") = 4, VT91_Y907 - VT91_Y910, 0))
+                    Dim VTb3_Y905 As Decimal = If(myReader("tb3_Y904") = 1 Or myReader("tb3_Y904") = 3, _commonHelper.Round(VT91_Y908 * VT93_Y914, 0, enmRoundType.ROUND_DOWN), If(myReader("tb3_Y904") = 2 Or myReader("tb3_Y904") = 4, VT91_Y908, 0))
 
                     ' Categories 10 to 15, 32 and 33 use the same rule. Their amounts come from
                     ' Y22 (tb2), while the rate and method code come from Y12 (tb4). The local
@@ -379,65 +379,65 @@ Partial Public Class ClsKousinC
                     Dim V21208 As Decimal = myReader("tb2_Y1008")
                     Dim V21210 As Decimal = myReader("tb2_Y1010")
                     Dim V21211 As Decimal = myReader("tb2_Y1011")
-                    Dim V41014 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1014")), 4, 0)
-                    Dim V41004 As Decimal = If(myReader("tb4_Y1004") = 1 Or myReader("tb4_Y1004") = 3, _commonHelper.Round((V21207 - V21210) * V41014, 0, 1), If(myReader("tb4_Y1004") = 2 Or myReader("tb4_Y1004") = 4, (V21207 - V21210), 0))
-                    Dim V41005 As Decimal = If(myReader("tb4_Y1004") = 1 Or myReader("tb4_Y1004") = 3, _commonHelper.Round(V21208 * V41014, 0, 1), If(myReader("tb4_Y1004") = 2 Or myReader("tb4_Y1004") = 4, V21208, 0))
+                    Dim V41014 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1014")), 4, enmRoundType.ROUND_OFF)
+                    Dim V41004 As Decimal = If(myReader("tb4_Y1004") = 1 Or myReader("tb4_Y1004") = 3, _commonHelper.Round((V21207 - V21210) * V41014, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1004") = 2 Or myReader("tb4_Y1004") = 4, (V21207 - V21210), 0))
+                    Dim V41005 As Decimal = If(myReader("tb4_Y1004") = 1 Or myReader("tb4_Y1004") = 3, _commonHelper.Round(V21208 * V41014, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1004") = 2 Or myReader("tb4_Y1004") = 4, V21208, 0))
 
                     Dim V21307 As Decimal = myReader("tb2_Y1107")
                     Dim V21308 As Decimal = myReader("tb2_Y1108")
                     Dim V21310 As Decimal = myReader("tb2_Y1110")
                     Dim V21311 As Decimal = myReader("tb2_Y1111")
-                    Dim V41114 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1114")), 4, 0)
-                    Dim V41104 As Decimal = If(myReader("tb4_Y1104") = 1 Or myReader("tb4_Y1104") = 3, _commonHelper.Round((V21307 - V21310) * V41114, 0, 1), If(myReader("tb4_Y1104") = 2 Or myReader("tb4_Y1104") = 4, (V21307 - V21310), 0))
-                    Dim V41105 As Decimal = If(myReader("tb4_Y1104") = 1 Or myReader("tb4_Y1104") = 3, _commonHelper.Round(V21308 * V41114, 0, 1), If(myReader("tb4_Y1104") = 2 Or myReader("tb4_Y1104") = 4, V21308, 0))
+                    Dim V41114 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1114")), 4, enmRoundType.ROUND_OFF)
+                    Dim V41104 As Decimal = If(myReader("tb4_Y1104") = 1 Or myReader("tb4_Y1104") = 3, _commonHelper.Round((V21307 - V21310) * V41114, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1104") = 2 Or myReader("tb4_Y1104") = 4, (V21307 - V21310), 0))
+                    Dim V41105 As Decimal = If(myReader("tb4_Y1104") = 1 Or myReader("tb4_Y1104") = 3, _commonHelper.Round(V21308 * V41114, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1104") = 2 Or myReader("tb4_Y1104") = 4, V21308, 0))
 
                     Dim V21407 As Decimal = myReader("tb2_Y1207")
                     Dim V21408 As Decimal = myReader("tb2_Y1208")
                     Dim V21410 As Decimal = myReader("tb2_Y1210")
                     Dim V21411 As Decimal = myReader("tb2_Y1211")
-                    Dim V41214 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1214")), 4, 0)
-                    Dim V41204 As Decimal = If(myReader("tb4_Y1204") = 1 Or myReader("tb4_Y1204") = 3, _commonHelper.Round((V21407 - V21410) * V41214, 0, 1), If(myReader("tb4_Y1204") = 2 Or myReader("tb4_Y1204") = 4, (V21407 - V21410), 0))
-                    Dim V41205 As Decimal = If(myReader("tb4_Y1204") = 1 Or myReader("tb4_Y1204") = 3, _commonHelper.Round(V21408 * V41214, 0, 1), If(myReader("tb4_Y1204") = 2 Or myReader("tb4_Y1204") = 4, V21408, 0))
+                    Dim V41214 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1214")), 4, enmRoundType.ROUND_OFF)
+                    Dim V41204 As Decimal = If(myReader("tb4_Y1204") = 1 Or myReader("tb4_Y1204") = 3, _commonHelper.Round((V21407 - V21410) * V41214, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1204") = 2 Or myReader("tb4_Y1204") = 4, (V21407 - V21410), 0))
+                    Dim V41205 As Decimal = If(myReader("tb4_Y1204") = 1 Or myReader("tb4_Y1204") = 3, _commonHelper.Round(V21408 * V41214, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1204") = 2 Or myReader("tb4_Y1204") = 4, V21408, 0))
 
                     Dim V21507 As Decimal = myReader("tb2_Y1307")
                     Dim V21508 As Decimal = myReader("tb2_Y1308")
                     Dim V21510 As Decimal = myReader("tb2_Y1310")
                     Dim V21511 As Decimal = myReader("tb2_Y1311")
-                    Dim V41314 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1314")), 4, 0)
-                    Dim V41304 As Decimal = If(myReader("tb4_Y1304") = 1 Or myReader("tb4_Y1304") = 3, _commonHelper.Round((V21507 - V21510) * V41314, 0, 1), If(myReader("tb4_Y1304") = 2 Or myReader("tb4_Y1304") = 4, (V21507 - V21510), 0))
-                    Dim V41305 As Decimal = If(myReader("tb4_Y1304") = 1 Or myReader("tb4_Y1304") = 3, _commonHelper.Round(V21508 * V41314, 0, 1), If(myReader("tb4_Y1304") = 2 Or myReader("tb4_Y1304") = 4, V21508, 0))
+                    Dim V41314 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1314")), 4, enmRoundType.ROUND_OFF)
+                    Dim V41304 As Decimal = If(myReader("tb4_Y1304") = 1 Or myReader("tb4_Y1304") = 3, _commonHelper.Round((V21507 - V21510) * V41314, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1304") = 2 Or myReader("tb4_Y1304") = 4, (V21507 - V21510), 0))
+                    Dim V41305 As Decimal = If(myReader("tb4_Y1304") = 1 Or myReader("tb4_Y1304") = 3, _commonHelper.Round(V21508 * V41314, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1304") = 2 Or myReader("tb4_Y1304") = 4, V21508, 0))
 
                     Dim V21607 As Decimal = myReader("tb2_Y1407")
                     Dim V21608 As Decimal = myReader("tb2_Y1408")
                     Dim V21610 As Decimal = myReader("tb2_Y1410")
                     Dim V21611 As Decimal = myReader("tb2_Y1411")
-                    Dim V41414 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1414")), 4, 0)
-                    Dim V41404 As Decimal = If(myReader("tb4_Y1404") = 1 Or myReader("tb4_Y1404") = 3, _commonHelper.Round((V21607 - V21610) * V41414, 0, 1), If(myReader("tb4_Y1404") = 2 Or myReader("tb4_Y1404") = 4, (V21607 - V21610), 0))
-                    Dim V41405 As Decimal = If(myReader("tb4_Y1404") = 1 Or myReader("tb4_Y1404") = 3, _commonHelper.Round(V21608 * V41414, 0, 1), If(myReader("tb4_Y1404") = 2 Or myReader("tb4_Y1404") = 4, V21608, 0))
+                    Dim V41414 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1414")), 4, enmRoundType.ROUND_OFF)
+                    Dim V41404 As Decimal = If(myReader("tb4_Y1404") = 1 Or myReader("tb4_Y1404") = 3, _commonHelper.Round((V21607 - V21610) * V41414, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1404") = 2 Or myReader("tb4_Y1404") = 4, (V21607 - V21610), 0))
+                    Dim V41405 As Decimal = If(myReader("tb4_Y1404") = 1 Or myReader("tb4_Y1404") = 3, _commonHelper.Round(V21608 * V41414, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1404") = 2 Or myReader("tb4_Y1404") = 4, V21608, 0))
 
                     Dim V21707 As Decimal = myReader("tb2_Y1507")
                     Dim V21708 As Decimal = myReader("tb2_Y1508")
                     Dim V21710 As Decimal = myReader("tb2_Y1510")
                     Dim V21711 As Decimal = myReader("tb2_Y1511")
-                    Dim V41514 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1514")), 4, 0)
-                    Dim V41504 As Decimal = If(myReader("tb4_Y1504") = 1 Or myReader("tb4_Y1504") = 3, _commonHelper.Round((V21707 - V21710) * V41514, 0, 1), If(myReader("tb4_Y1504") = 2 Or myReader("tb4_Y1504") = 4, (V21707 - V21710), 0))
-                    Dim V41505 As Decimal = If(myReader("tb4_Y1504") = 1 Or myReader("tb4_Y1504") = 3, _commonHelper.Round(V21708 * V41514, 0, 1), If(myReader("tb4_Y1504") = 2 Or myReader("tb4_Y1504") = 4, V21708, 0))
+                    Dim V41514 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y1514")), 4, enmRoundType.ROUND_OFF)
+                    Dim V41504 As Decimal = If(myReader("tb4_Y1504") = 1 Or myReader("tb4_Y1504") = 3, _commonHelper.Round((V21707 - V21710) * V41514, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1504") = 2 Or myReader("tb4_Y1504") = 4, (V21707 - V21710), 0))
+                    Dim V41505 As Decimal = If(myReader("tb4_Y1504") = 1 Or myReader("tb4_Y1504") = 3, _commonHelper.Round(V21708 * V41514, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y1504") = 2 Or myReader("tb4_Y1504") = 4, V21708, 0))
 
                     Dim V23207 As Decimal = myReader("tb2_Y3207")
                     Dim V23208 As Decimal = myReader("tb2_Y3208")
                     Dim V23210 As Decimal = myReader("tb2_Y3210")
                     Dim V23211 As Decimal = myReader("tb2_Y3211")
-                    Dim V43214 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y3214")), 4, 0)
-                    Dim V43204 As Decimal = If(myReader("tb4_Y3204") = 1 Or myReader("tb4_Y3204") = 3, _commonHelper.Round((V23207 - V23210) * V43214, 0, 1), If(myReader("tb4_Y3204") = 2 Or myReader("tb4_Y3204") = 4, (V23207 - V23210), 0))
-                    Dim V43205 As Decimal = If(myReader("tb4_Y3204") = 1 Or myReader("tb4_Y3204") = 3, _commonHelper.Round(V23208 * V43214, 0, 1), If(myReader("tb4_Y3204") = 2 Or myReader("tb4_Y3204") = 4, V23208, 0))
+                    Dim V43214 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y3214")), 4, enmRoundType.ROUND_OFF)
+                    Dim V43204 As Decimal = If(myReader("tb4_Y3204") = 1 Or myReader("tb4_Y3204") = 3, _commonHelper.Round((V23207 - V23210) * V43214, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y3204") = 2 Or myReader("tb4_Y3204") = 4, (V23207 - V23210), 0))
+                    Dim V43205 As Decimal = If(myReader("tb4_Y3204") = 1 Or myReader("tb4_Y3204") = 3, _commonHelper.Round(V23208 * V43214, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y3204") = 2 Or myReader("tb4_Y3204") = 4, V23208, 0))
 
                     Dim V23307 As Decimal = myReader("tb2_Y3307")
                     Dim V23308 As Decimal = myReader("tb2_Y3308")
                     Dim V23310 As Decimal = myReader("tb2_Y3310")
                     Dim V23311 As Decimal = myReader("tb2_Y3311")
-                    Dim V43314 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y3314")), 4, 0)
-                    Dim V43304 As Decimal = If(myReader("tb4_Y3304") = 1 Or myReader("tb4_Y3304") = 3, _commonHelper.Round((V23307 - V23310) * V43314, 0, 1), If(myReader("tb4_Y3304") = 2 Or myReader("tb4_Y3304") = 4, (V23307 - V23310), 0))
-                    Dim V43305 As Decimal = If(myReader("tb4_Y3304") = 1 Or myReader("tb4_Y3304") = 3, _commonHelper.Round(V23308 * V43314, 0, 1), If(myReader("tb4_Y3304") = 2 Or myReader("tb4_Y3304") = 4, V23308, 0))
+                    Dim V43314 As Decimal = _commonHelper.Round(CDec(myReader("tb4_Y3314")), 4, enmRoundType.ROUND_OFF)
+                    Dim V43304 As Decimal = If(myReader("tb4_Y3304") = 1 Or myReader("tb4_Y3304") = 3, _commonHelper.Round((V23307 - V23310) * V43314, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y3304") = 2 Or myReader("tb4_Y3304") = 4, (V23307 - V23310), 0))
+                    Dim V43305 As Decimal = If(myReader("tb4_Y3304") = 1 Or myReader("tb4_Y3304") = 3, _commonHelper.Round(V23308 * V43314, 0, enmRoundType.ROUND_DOWN), If(myReader("tb4_Y3304") = 2 Or myReader("tb4_Y3304") = 4, V23308, 0))
 
                     ' The net for each category is gross minus the three deductions, x07 - x08 -
                     ' x10 - x11. Example: 1000 - 300 - 200 - 100 = 400. Category 2 has no rate or

@@ -90,7 +90,7 @@ Partial Public Class ClsKousinC
                     Dim Y2216 As Decimal = tb1_Y2207 - tb1_Y2210
                     ' Y2217 is 90% of Y2216 plus 11.3% of it, passed through _commonHelper.Round;
                     ' for example, Y2216 = 1000 gives 900 + 113 = 1013.
-                    Dim Y2217 As Decimal = _commonHelper.Round((Y2216 * 9 / 10) + (Y2216 * 113 / 1000), 0, 1)
+                    Dim Y2217 As Decimal = _commonHelper.Round((Y2216 * 9 / 10) + (Y2216 * 113 / 1000), 0, enmRoundType.ROUND_DOWN)
                     Dim Y2309 As Decimal = tb1_Y2307 - tb1_Y2308 - tb1_Y2310 - tb1_Y2311
                     Dim Y2316 As Decimal = tb1_Y2307 - tb1_Y2310
                     Dim Y2317 As Decimal = tb1_Y2308 + tb1_Y2312

@@ -119,7 +119,7 @@ Partial Public Class ClsKousinC
                     wk_Y2216 = wk_Y2207 - wk_Y2210
                     ' The estimate is Y2216 × 0.913 before rounding. For example, 1000 gives 800 +
                     ' 113 = 913, and 7 gives 6.391.
-                    wk_Y2217 = _commonHelper.Round(wk_Y2216 * 8 / 10 + wk_Y2216 * 113 / 1000, 0, 1)
+                    wk_Y2217 = _commonHelper.Round(wk_Y2216 * 8 / 10 + wk_Y2216 * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
                     wk_Y2309 = wk_Y2307 - wk_Y2308 - wk_Y2310 - wk_Y2311
                     wk_Y2316 = wk_Y2307 - wk_Y2310
                     wk_Y2317 = wk_Y2308 + wk_Y2312

@@ -530,7 +530,7 @@ Partial Public Class ClsKousinC
                     ' The rate is passed through the shared Round helper once. This same value is
                     ' both multiplied below and written back to Y314, so the stored rate and the
                     ' stored results always agree.
-                    Y314t1 = _commonHelper.Round(myRd("tb3_Y314"), 4, 0)
+                    Y314t1 = _commonHelper.Round(myRd("tb3_Y314"), 4, enmRoundType.ROUND_OFF)
                     ' With method code 1 or 3, the difference is multiplied by the rate and
                     ' rounded to whole units: (1,000,000 - 200,000) * 0.9 = 720,000. Code 2 or 4
                     ' keeps the difference of 800,000 without the rate. Any other code, including
@@ -538,7 +538,7 @@ Partial Public Class ClsKousinC
                     ' Y316. The same rule repeats for every category below and must stay in step
                     ' with the code split in Y1716 to Y2017.
                     If myRd("tb3_Y304") = 1 Or myRd("tb3_Y304") = 3 Then
-                        Y314f1 = _commonHelper.Round(((Y307 - Y310) * Y314t1), 0, 1) '「④差引（加減）後」の計算 ※四捨五入
+                        Y314f1 = _commonHelper.Round(((Y307 - Y310) * Y314t1), 0, enmRoundType.ROUND_DOWN) '「④差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb3_Y304") = 2 Or myRd("tb3_Y304") = 4 Then
                         Y314f1 = (Y307 - Y310)                            '「④差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -549,7 +549,7 @@ Partial Public Class ClsKousinC
                     ' 50,000 * 0.9 = 45,000 under code 1. It is written to Y317 and counted in
                     ' Y1617 and in one of Y1717 to Y2017.
                     If myRd("tb3_Y304") = 1 Or myRd("tb3_Y304") = 3 Then
-                        decD1 = _commonHelper.Round((Y308 * Y314t1), 0, 1)           '「④指定項目の補正後（再掲）」の計算　※四捨五入
+                        decD1 = _commonHelper.Round((Y308 * Y314t1), 0, enmRoundType.ROUND_DOWN)           '「④指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb3_Y304") = 2 Or myRd("tb3_Y304") = 4 Then
                         decD1 = Y308                                      '「④指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -560,9 +560,9 @@ Partial Public Class ClsKousinC
                     Y408 = myRd("tb1_Y408")
                     Y410 = myRd("tb1_Y410")
                     Y411 = myRd("tb1_Y411")
-                    Y414t1 = _commonHelper.Round(myRd("tb3_Y414"), 4, 0)
+                    Y414t1 = _commonHelper.Round(myRd("tb3_Y414"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb3_Y404") = 1 Or myRd("tb3_Y404") = 3 Then
-                        Y414f1 = _commonHelper.Round(((Y407 - Y410) * Y414t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y414f1 = _commonHelper.Round(((Y407 - Y410) * Y414t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb3_Y404") = 2 Or myRd("tb3_Y404") = 4 Then
                         Y414f1 = (Y407 - Y410)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -571,7 +571,7 @@ Partial Public Class ClsKousinC
 
                     ' decD2 holds the Y417 result in the same way that decD1 holds Y317.
                     If myRd("tb3_Y404") = 1 Or myRd("tb3_Y404") = 3 Then
-                        decD2 = _commonHelper.Round((Y408 * Y414t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        decD2 = _commonHelper.Round((Y408 * Y414t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb3_Y404") = 2 Or myRd("tb3_Y404") = 4 Then
                         decD2 = Y408                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -583,9 +583,9 @@ Partial Public Class ClsKousinC
                     Y508 = myRd("tb1_Y508")
                     Y510 = myRd("tb1_Y510")
                     Y511 = myRd("tb1_Y511")
-                    Y514t1 = _commonHelper.Round(myRd("tb3_Y514"), 4, 0)
+                    Y514t1 = _commonHelper.Round(myRd("tb3_Y514"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb3_Y504") = 1 Or myRd("tb3_Y504") = 3 Then
-                        Y514f1 = _commonHelper.Round(((Y507 - Y510) * Y514t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y514f1 = _commonHelper.Round(((Y507 - Y510) * Y514t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb3_Y504") = 2 Or myRd("tb3_Y504") = 4 Then
                         Y514f1 = (Y507 - Y510)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -593,7 +593,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb3_Y504") = 1 Or myRd("tb3_Y504") = 3 Then
-                        Y517 = _commonHelper.Round((Y508 * Y514t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y517 = _commonHelper.Round((Y508 * Y514t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb3_Y504") = 2 Or myRd("tb3_Y504") = 4 Then
                         Y517 = Y508                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -605,9 +605,9 @@ Partial Public Class ClsKousinC
                     Y608 = myRd("tb1_Y608")
                     Y610 = myRd("tb1_Y610")
                     Y611 = myRd("tb1_Y611")
-                    Y614t1 = _commonHelper.Round(myRd("tb3_Y614"), 4, 0)
+                    Y614t1 = _commonHelper.Round(myRd("tb3_Y614"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb3_Y604") = 1 Or myRd("tb3_Y604") = 3 Then
-                        Y614f1 = _commonHelper.Round(((Y607 - Y610) * Y614t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y614f1 = _commonHelper.Round(((Y607 - Y610) * Y614t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb3_Y604") = 2 Or myRd("tb3_Y604") = 4 Then
                         Y614f1 = (Y607 - Y610)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -615,7 +615,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb3_Y604") = 1 Or myRd("tb3_Y604") = 3 Then
-                        Y617 = _commonHelper.Round((Y608 * Y614t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y617 = _commonHelper.Round((Y608 * Y614t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb3_Y604") = 2 Or myRd("tb3_Y604") = 4 Then
                         Y617 = Y608                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -627,9 +627,9 @@ Partial Public Class ClsKousinC
                     Y708 = myRd("tb1_Y708")
                     Y710 = myRd("tb1_Y710")
                     Y711 = myRd("tb1_Y711")
-                    Y714t1 = _commonHelper.Round(myRd("tb3_Y714"), 4, 0)
+                    Y714t1 = _commonHelper.Round(myRd("tb3_Y714"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb3_Y704") = 1 Or myRd("tb3_Y704") = 3 Then
-                        Y714f1 = _commonHelper.Round(((Y707 - Y710) * Y714t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y714f1 = _commonHelper.Round(((Y707 - Y710) * Y714t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb3_Y704") = 2 Or myRd("tb3_Y704") = 4 Then
                         Y714f1 = (Y707 - Y710)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -637,7 +637,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb3_Y704") = 1 Or myRd("tb3_Y704") = 3 Then
-                        Y717 = _commonHelper.Round((Y708 * Y714t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y717 = _commonHelper.Round((Y708 * Y714t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb3_Y704") = 2 Or myRd("tb3_Y704") = 4 Then
                         Y717 = Y708                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -649,9 +649,9 @@ Partial Public Class ClsKousinC
                     Y808 = myRd("tb1_Y808")
                     Y810 = myRd("tb1_Y810")
                     Y811 = myRd("tb1_Y811")
-                    Y814t1 = _commonHelper.Round(myRd("tb3_Y814"), 4, 0)
+                    Y814t1 = _commonHelper.Round(myRd("tb3_Y814"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb3_Y804") = 1 Or myRd("tb3_Y804") = 3 Then
-                        Y814f1 = _commonHelper.Round(((Y807 - Y810) * Y814t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y814f1 = _commonHelper.Round(((Y807 - Y810) * Y814t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb3_Y804") = 2 Or myRd("tb3_Y804") = 4 Then
                         Y814f1 = (Y807 - Y810)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -659,7 +659,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb3_Y804") = 1 Or myRd("tb3_Y804") = 3 Then
-                        Y817 = _commonHelper.Round((Y808 * Y814t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y817 = _commonHelper.Round((Y808 * Y814t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb3_Y804") = 2 Or myRd("tb3_Y804") = 4 Then
                         Y817 = Y808                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -671,9 +671,9 @@ Partial Public Class ClsKousinC
                     Y908 = myRd("tb1_Y908")
                     Y910 = myRd("tb1_Y910")
                     Y911 = myRd("tb1_Y911")
-                    Y914t1 = _commonHelper.Round(myRd("tb3_Y914"), 4, 0)
+                    Y914t1 = _commonHelper.Round(myRd("tb3_Y914"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb3_Y904") = 1 Or myRd("tb3_Y904") = 3 Then
-                        Y914f1 = _commonHelper.Round(((Y907 - Y910) * Y914t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y914f1 = _commonHelper.Round(((Y907 - Y910) * Y914t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb3_Y904") = 2 Or myRd("tb3_Y904") = 4 Then
                         Y914f1 = (Y907 - Y910)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -681,7 +681,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb3_Y904") = 1 Or myRd("tb3_Y904") = 3 Then
-                        Y917 = _commonHelper.Round((Y908 * Y914t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y917 = _commonHelper.Round((Y908 * Y914t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb3_Y904") = 2 Or myRd("tb3_Y904") = 4 Then
                         Y917 = Y908                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -696,9 +696,9 @@ Partial Public Class ClsKousinC
                     Y1008 = myRd("tb2_Y1008")
                     Y1010 = myRd("tb2_Y1010")
                     Y1011 = myRd("tb2_Y1011")
-                    Y1014t1 = _commonHelper.Round(myRd("tb4_Y1014"), 4, 0)
+                    Y1014t1 = _commonHelper.Round(myRd("tb4_Y1014"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb4_Y1004") = 1 Or myRd("tb4_Y1004") = 3 Then
-                        Y1014f1 = _commonHelper.Round(((Y1007 - Y1010) * Y1014t1), 0, 1) '「④差引（加減）後」の計算 ※四捨五入
+                        Y1014f1 = _commonHelper.Round(((Y1007 - Y1010) * Y1014t1), 0, enmRoundType.ROUND_DOWN) '「④差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb4_Y1004") = 2 Or myRd("tb4_Y1004") = 4 Then
                         Y1014f1 = (Y1007 - Y1010)                            '「④差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -706,7 +706,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb4_Y1004") = 1 Or myRd("tb4_Y1004") = 3 Then
-                        Y1017 = _commonHelper.Round((Y1008 * Y1014t1), 0, 1)           '「④指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y1017 = _commonHelper.Round((Y1008 * Y1014t1), 0, enmRoundType.ROUND_DOWN)           '「④指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb4_Y1004") = 2 Or myRd("tb4_Y1004") = 4 Then
                         Y1017 = Y1008                                      '「④指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -718,9 +718,9 @@ Partial Public Class ClsKousinC
                     Y1108 = myRd("tb2_Y1108")
                     Y1110 = myRd("tb2_Y1110")
                     Y1111 = myRd("tb2_Y1111")
-                    Y1114t1 = _commonHelper.Round(myRd("tb4_Y1114"), 4, 0)
+                    Y1114t1 = _commonHelper.Round(myRd("tb4_Y1114"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb4_Y1104") = 1 Or myRd("tb4_Y1104") = 3 Then
-                        Y1114f1 = _commonHelper.Round(((Y1107 - Y1110) * Y1114t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y1114f1 = _commonHelper.Round(((Y1107 - Y1110) * Y1114t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb4_Y1104") = 2 Or myRd("tb4_Y1104") = 4 Then
                         Y1114f1 = (Y1107 - Y1110)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -728,7 +728,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb4_Y1104") = 1 Or myRd("tb4_Y1104") = 3 Then
-                        Y1117 = _commonHelper.Round((Y1108 * Y1114t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y1117 = _commonHelper.Round((Y1108 * Y1114t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb4_Y1104") = 2 Or myRd("tb4_Y1104") = 4 Then
                         Y1117 = Y1108                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -740,9 +740,9 @@ Partial Public Class ClsKousinC
                     Y1208 = myRd("tb2_Y1208")
                     Y1210 = myRd("tb2_Y1210")
                     Y1211 = myRd("tb2_Y1211")
-                    Y1214t1 = _commonHelper.Round(myRd("tb4_Y1214"), 4, 0)
+                    Y1214t1 = _commonHelper.Round(myRd("tb4_Y1214"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb4_Y1204") = 1 Or myRd("tb4_Y1204") = 3 Then
-                        Y1214f1 = _commonHelper.Round(((Y1207 - Y1210) * Y1214t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y1214f1 = _commonHelper.Round(((Y1207 - Y1210) * Y1214t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb4_Y1204") = 2 Or myRd("tb4_Y1204") = 4 Then
                         Y1214f1 = (Y1207 - Y1210)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -750,7 +750,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb4_Y1204") = 1 Or myRd("tb4_Y1204") = 3 Then
-                        Y1217 = _commonHelper.Round((Y1208 * Y1214t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y1217 = _commonHelper.Round((Y1208 * Y1214t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb4_Y1204") = 2 Or myRd("tb4_Y1204") = 4 Then
                         Y1217 = Y1208                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -762,9 +762,9 @@ Partial Public Class ClsKousinC
                     Y1308 = myRd("tb2_Y1308")
                     Y1310 = myRd("tb2_Y1310")
                     Y1311 = myRd("tb2_Y1311")
-                    Y1314t1 = _commonHelper.Round(myRd("tb4_Y1314"), 4, 0)
+                    Y1314t1 = _commonHelper.Round(myRd("tb4_Y1314"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb4_Y1304") = 1 Or myRd("tb4_Y1304") = 3 Then
-                        Y1314f1 = _commonHelper.Round(((Y1307 - Y1310) * Y1314t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y1314f1 = _commonHelper.Round(((Y1307 - Y1310) * Y1314t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb4_Y1304") = 2 Or myRd("tb4_Y1304") = 4 Then
                         Y1314f1 = (Y1307 - Y1310)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -772,7 +772,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb4_Y1304") = 1 Or myRd("tb4_Y1304") = 3 Then
-                        Y1317 = _commonHelper.Round((Y1308 * Y1314t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y1317 = _commonHelper.Round((Y1308 * Y1314t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb4_Y1304") = 2 Or myRd("tb4_Y1304") = 4 Then
                         Y1317 = Y1308                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -784,9 +784,9 @@ Partial Public Class ClsKousinC
                     Y1408 = myRd("tb2_Y1408")
                     Y1410 = myRd("tb2_Y1410")
                     Y1411 = myRd("tb2_Y1411")
-                    Y1414t1 = _commonHelper.Round(myRd("tb4_Y1414"), 4, 0)
+                    Y1414t1 = _commonHelper.Round(myRd("tb4_Y1414"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb4_Y1404") = 1 Or myRd("tb4_Y1404") = 3 Then
-                        Y1414f1 = _commonHelper.Round(((Y1407 - Y1410) * Y1414t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y1414f1 = _commonHelper.Round(((Y1407 - Y1410) * Y1414t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb4_Y1404") = 2 Or myRd("tb4_Y1404") = 4 Then
                         Y1414f1 = (Y1407 - Y1410)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -794,7 +794,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb4_Y1404") = 1 Or myRd("tb4_Y1404") = 3 Then
-                        Y1417 = _commonHelper.Round((Y1408 * Y1414t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y1417 = _commonHelper.Round((Y1408 * Y1414t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb4_Y1404") = 2 Or myRd("tb4_Y1404") = 4 Then
                         Y1417 = Y1408                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else
@@ -806,9 +806,9 @@ Partial Public Class ClsKousinC
                     Y1508 = myRd("tb2_Y1508")
                     Y1510 = myRd("tb2_Y1510")
                     Y1511 = myRd("tb2_Y1511")
-                    Y1514t1 = _commonHelper.Round(myRd("tb4_Y1514"), 4, 0)
+                    Y1514t1 = _commonHelper.Round(myRd("tb4_Y1514"), 4, enmRoundType.ROUND_OFF)
                     If myRd("tb4_Y1504") = 1 Or myRd("tb4_Y1504") = 3 Then
-                        Y1514f1 = _commonHelper.Round(((Y1507 - Y1510) * Y1514t1), 0, 1) '「⑤差引（加減）後」の計算 ※四捨五入
+                        Y1514f1 = _commonHelper.Round(((Y1507 - Y1510) * Y1514t1), 0, enmRoundType.ROUND_DOWN) '「⑤差引（加減）後」の計算 ※四捨五入
                     ElseIf myRd("tb4_Y1504") = 2 Or myRd("tb4_Y1504") = 4 Then
                         Y1514f1 = (Y1507 - Y1510)                            '「⑤差引（加減）後」の計算　※簡単な小数計算
                     Else
@@ -816,7 +816,7 @@ Partial Public Class ClsKousinC
                     End If
 
                     If myRd("tb4_Y1504") = 1 Or myRd("tb4_Y1504") = 3 Then
-                        Y1517 = _commonHelper.Round((Y1508 * Y1514t1), 0, 1)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
+                        Y1517 = _commonHelper.Round((Y1508 * Y1514t1), 0, enmRoundType.ROUND_DOWN)           '「⑤指定項目の補正後（再掲）」の計算　※四捨五入
                     ElseIf myRd("tb4_Y1504") = 2 Or myRd("tb4_Y1504") = 4 Then
                         Y1517 = Y1508                                      '「⑤指定項目の補正後（再掲）」の計算　※簡単な小数計算
                     Else

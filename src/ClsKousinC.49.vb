@@ -108,7 +108,7 @@ Partial Public Class ClsKousinC
                     B = rY2207 - rY2210
 
                     '【Y2217】 ＝ ROUND(  (【Y2216】*7/10) + (【Y2216】*113/1000) ,0)  
-                    C = _commonHelper.Round(((B * 7 / 10) + (B * 113 / 1000)), 0, 1)
+                    C = _commonHelper.Round(((B * 7 / 10) + (B * 113 / 1000)), 0, enmRoundType.ROUND_DOWN)
 
                     '【Y2309】 ＝ 【Y2307】－【Y2308】－【Y2310】－【Y2311】
                     D = rY2307 - rY2308 - rY2310 - rY2311
@@ -256,7 +256,7 @@ Partial Public Class ClsKousinC
                     B = rY2207 - rY2210
 
                     '【Y2217】 ＝ ROUND(  (【Y2216】*8/10) + (【Y2216】*113/1000) ,0)  
-                    C = _commonHelper.Round(((B * 8 / 10) + (B * 113 / 1000)), 0, 1)
+                    C = _commonHelper.Round(((B * 8 / 10) + (B * 113 / 1000)), 0, enmRoundType.ROUND_DOWN)
 
                     '【Y2309】 ＝ 【Y2307】－【Y2308】－【Y2310】－【Y2311】
                     D = rY2307 - rY2308 - rY2310 - rY2311

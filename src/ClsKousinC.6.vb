@@ -144,7 +144,7 @@ Partial Public Class ClsKousinC
                     C055 = dr("tb1_C055")
                     C065 = dr("tb1_C065")
                     '
-                    C111 = _commonHelper.Round(0.8D, 2, 0)
+                    C111 = _commonHelper.Round(0.8D, 2, enmRoundType.ROUND_OFF)
                     高齢受給者 = Refer2("様式Y3", "Y055", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, "")
                     総患者 = Refer2("様式Y3", "Y056", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, "")
                     X674 = Refer2("様式X3", "X674", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, "")
@@ -160,20 +160,20 @@ Partial Public Class ClsKousinC
                     ' 0.41), floored at 0. Only the half of X674 in thousands is taken off here,
                     ' and only from the first term. For example, 総患者 = 1000, C052B = 210, X674 =
                     ' 20000 and 高齢受給者 = 100 give 1200 * 0.41 = 492 plus 41, so C053 = 533.
-                    C053 = If(_commonHelper.Round((総患者 + C052B - _commonHelper.Round(X674 / 1000, 0, 0) / 2) * 0.41, 0, 0) + _commonHelper.Round(高齢受給者 * 0.41, 0, 0) < 0, 0, _commonHelper.Round((総患者 + C052B - _commonHelper.Round(X674 / 1000, 0, 0) / 2) * 0.41, 0, 0) + _commonHelper.Round(高齢受給者 * 0.41, 0, 0))
-                    C058 = _commonHelper.Round(X674 / 1000, 0, 0)
+                    C053 = If(_commonHelper.Round((総患者 + C052B - _commonHelper.Round(X674 / 1000, 0, enmRoundType.ROUND_OFF) / 2) * 0.41, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(高齢受給者 * 0.41, 0, enmRoundType.ROUND_OFF) < 0, 0, _commonHelper.Round((総患者 + C052B - _commonHelper.Round(X674 / 1000, 0, enmRoundType.ROUND_OFF) / 2) * 0.41, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(高齢受給者 * 0.41, 0, enmRoundType.ROUND_OFF))
+                    C058 = _commonHelper.Round(X674 / 1000, 0, enmRoundType.ROUND_OFF)
                     C054 = C052A + C052B - C053 - C058
-                    C062 = _commonHelper.Round((C012 + C022) / 1000, 0, 0) + _commonHelper.Round(C032 / 1000, 0, 0)
+                    C062 = _commonHelper.Round((C012 + C022) / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(C032 / 1000, 0, enmRoundType.ROUND_OFF)
                     ' When C052A is 0, C063 and C066 are set to 0 rather than dividing.
-                    C063 = If(C052A = 0, 0, _commonHelper.Round(_commonHelper.Round(C053 / C052A, 5, 0) * C062, 0, 0))
-                    C066 = If(C052A = 0, 0, _commonHelper.Round(C062 / C052A, 5, 1))
-                    C062B = _commonHelper.Round(C052B * C066, 0, 0)
+                    C063 = If(C052A = 0, 0, _commonHelper.Round(_commonHelper.Round(C053 / C052A, 5, enmRoundType.ROUND_OFF) * C062, 0, enmRoundType.ROUND_OFF))
+                    C066 = If(C052A = 0, 0, _commonHelper.Round(C062 / C052A, 5, enmRoundType.ROUND_DOWN))
+                    C062B = _commonHelper.Round(C052B * C066, 0, enmRoundType.ROUND_OFF)
                     ' X044 is fetched twice, once for the zero test and once as the divisor. When
                     ' it is 0, C067 is 0 instead of a division by zero.
-                    C067 = If(Refer2("様式X1", "X044", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, "") = 0, 0, _commonHelper.Round((C055 + C065) / Refer2("様式X1", "X044", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, ""), 5, 1))
+                    C067 = If(Refer2("様式X1", "X044", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, "") = 0, 0, _commonHelper.Round((C055 + C065) / Refer2("様式X1", "X044", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県番号 & " And 保険者番号 = " & 保険者番号, ""), 5, enmRoundType.ROUND_DOWN))
                     ' C067 is applied to the unrounded X674 / 1000, while C058 and C053 use its
                     ' rounded value.
-                    C068 = _commonHelper.Round(X674 / 1000 * C067, 0, 0)
+                    C068 = _commonHelper.Round(X674 / 1000 * C067, 0, enmRoundType.ROUND_OFF)
                     C064 = C062 + C062B - C063 - C068
                     ' Negative C064 and C054 are clamped to 0 before the ratio, so C103 is never
                     ' negative.
@@ -181,18 +181,18 @@ Partial Public Class ClsKousinC
                     C102 = If(C054 < 0, 0, C054)
                     ' When C102 is 0, C103 is 0, so C104, C107 and every amount derived from them
                     ' are 0.
-                    C103 = If(C102 <> 0, _commonHelper.Round(C101 / C102, 5, 1), 0)
-                    C104 = _commonHelper.Round(If(C103 < 0.15, 0, C103 - 0.15), 5, 0)
+                    C103 = If(C102 <> 0, _commonHelper.Round(C101 / C102, 5, enmRoundType.ROUND_DOWN), 0)
+                    C104 = _commonHelper.Round(If(C103 < 0.15, 0, C103 - 0.15), 5, enmRoundType.ROUND_OFF)
                     ' This must run after C104. At C103 of 0.15 or more, C107 is C103 - 0.14 -
                     ' (C103 - 0.15), so 0.01. Between 0.14 and 0.15 it is C103 - 0.14, and C104 is
                     ' 0. For example, C103 = 0.3 gives C104 = 0.15 and C107 = 0.01.
-                    C107 = _commonHelper.Round(If(C103 < 0.14, 0, C103 - 0.14 - C104), 5, 0)
-                    C108 = _commonHelper.Round(C102 * C107, 0, 1)
-                    C105 = _commonHelper.Round(C102 * C104, 0, 1)
+                    C107 = _commonHelper.Round(If(C103 < 0.14, 0, C103 - 0.14 - C104), 5, enmRoundType.ROUND_OFF)
+                    C108 = _commonHelper.Round(C102 * C107, 0, enmRoundType.ROUND_DOWN)
+                    C105 = _commonHelper.Round(C102 * C104, 0, enmRoundType.ROUND_DOWN)
                     ' C108 is scaled by the stored factor C111, and C105 by the literal 0.8. Both
                     ' feed C106 = C109 + C110.
-                    C109 = _commonHelper.Round(C108 * C111, 0, 1)
-                    C110 = _commonHelper.Round(C105 * 0.8, 0, 1)
+                    C109 = _commonHelper.Round(C108 * C111, 0, enmRoundType.ROUND_DOWN)
+                    C110 = _commonHelper.Round(C105 * 0.8, 0, enmRoundType.ROUND_DOWN)
 
                     sqlU = "UPDATE 様式24 SET "
                     sqlU = sqlU & " C013 =  " & C013 & ""
@@ -210,7 +210,7 @@ Partial Public Class ClsKousinC
                     sqlU = sqlU & ",C058 =  " & C058 & ""
                     sqlU = sqlU & ",C054 =  " & C054 & ""
                     ' C061 is C041 in thousands, rounded.
-                    sqlU = sqlU & ",C061 =  " & _commonHelper.Round(C041 / 1000, 0, 0) & ""
+                    sqlU = sqlU & ",C061 =  " & _commonHelper.Round(C041 / 1000, 0, enmRoundType.ROUND_OFF) & ""
                     sqlU = sqlU & ",C062 =  " & C062 & ""
                     sqlU = sqlU & ",C062B =  " & C062B & ""
                     sqlU = sqlU & ",C063 =  " & C063 & ""

@@ -109,29 +109,29 @@ Partial Public Class ClsKousinC
                     ' D053 is 41% of Y056 plus X074-X174 less half of the rounded X674/1000, plus
                     ' 41% of Y055, floored at 0. Example: Y055=1000, Y056=2000, X074-X174=5,
                     ' X674=10000 gives (2000+5-5)*0.41=820, plus 410, so 1230.
-                    Dim xD053 As Decimal = If(Me._commonHelper.Round((Ry3_Y056 + Rx3_X074_X174 - Me._commonHelper.Round(Rx3_X674 / 1000, 0, 0) / 2) * 0.41, 0, 0) + Me._commonHelper.Round(Ry3_Y055 * 0.41, 0, 0) < 0, 0, Me._commonHelper.Round((Ry3_Y056 + Rx3_X074_X174 - Me._commonHelper.Round(Rx3_X674 / 1000, 0, 0) / 2) * 0.41, 0, 0) + Me._commonHelper.Round(Ry3_Y055 * 0.41, 0, 0)) 'D053
+                    Dim xD053 As Decimal = If(Me._commonHelper.Round((Ry3_Y056 + Rx3_X074_X174 - Me._commonHelper.Round(Rx3_X674 / 1000, 0, enmRoundType.ROUND_OFF) / 2) * 0.41, 0, enmRoundType.ROUND_OFF) + Me._commonHelper.Round(Ry3_Y055 * 0.41, 0, enmRoundType.ROUND_OFF) < 0, 0, Me._commonHelper.Round((Ry3_Y056 + Rx3_X074_X174 - Me._commonHelper.Round(Rx3_X674 / 1000, 0, enmRoundType.ROUND_OFF) / 2) * 0.41, 0, enmRoundType.ROUND_OFF) + Me._commonHelper.Round(Ry3_Y055 * 0.41, 0, enmRoundType.ROUND_OFF)) 'D053
 
                     ' This is the same rounded figure that is halved inside D053, so D054
                     ' subtracts it in full.
-                    Dim xD058 As Decimal = Me._commonHelper.Round(Rx3_X674 / 1000, 0, 0) 'D058
+                    Dim xD058 As Decimal = Me._commonHelper.Round(Rx3_X674 / 1000, 0, enmRoundType.ROUND_OFF) 'D058
                     ' This can be negative. Only D102 is floored.
                     Dim xD054 As Decimal = xD052 + Rx3_X074_X174 - xD053 - xD058 'D054
-                    Dim xD062 As Decimal = Me._commonHelper.Round((tb1_D012 + tb1_D022) / 1000, 0, 0) + Me._commonHelper.Round((tb1_D032) / 1000, 0, 0) 'D062
+                    Dim xD062 As Decimal = Me._commonHelper.Round((tb1_D012 + tb1_D022) / 1000, 0, enmRoundType.ROUND_OFF) + Me._commonHelper.Round((tb1_D032) / 1000, 0, enmRoundType.ROUND_OFF) 'D062
                     ' This is zero when D052 is 0, which avoids dividing by zero. Otherwise the
                     ' ratio is rounded to 5 places before it is multiplied by D062.
-                    Dim xD063 As Decimal = Me._commonHelper.Round(If(xD052 = 0, 0, Me._commonHelper.Round(xD053 / xD052, 5, 0) * xD062), 0, 0) 'D063
-                    Dim xD066 As Decimal = If(xD052 = 0, 0, Me._commonHelper.Round(xD062 / xD052, 5, 1)) 'D066
-                    Dim xD062B As Decimal = Me._commonHelper.Round(Rx3_X074_X174 * xD066, 0, 0)
+                    Dim xD063 As Decimal = Me._commonHelper.Round(If(xD052 = 0, 0, Me._commonHelper.Round(xD053 / xD052, 5, enmRoundType.ROUND_OFF) * xD062), 0, enmRoundType.ROUND_OFF) 'D063
+                    Dim xD066 As Decimal = If(xD052 = 0, 0, Me._commonHelper.Round(xD062 / xD052, 5, enmRoundType.ROUND_DOWN)) 'D066
+                    Dim xD062B As Decimal = Me._commonHelper.Round(Rx3_X074_X174 * xD066, 0, enmRoundType.ROUND_OFF)
                     ' X044 is read twice, once for the zero test and once as the divisor.
-                    Dim xD067 As Decimal = If(Me.Refer2("様式X1", "X044", "年度 = '" & tb1_年度 & "'" & " And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号, "") = 0, 0, Me._commonHelper.Round(tb1_D065 / Me.Refer2("様式X1", "X044", "年度 = '" & tb1_年度 & "'" & " And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号, ""), 5, 1)) 'D067
+                    Dim xD067 As Decimal = If(Me.Refer2("様式X1", "X044", "年度 = '" & tb1_年度 & "'" & " And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号, "") = 0, 0, Me._commonHelper.Round(tb1_D065 / Me.Refer2("様式X1", "X044", "年度 = '" & tb1_年度 & "'" & " And 都道府県番号 = " & tb1_都道府県番号 & " And 保険者番号 = " & tb1_保険者番号, ""), 5, enmRoundType.ROUND_DOWN)) 'D067
 
                     ' This uses the unrounded X674/1000, unlike D058 and D053.
-                    Dim xD068 As Decimal = Me._commonHelper.Round(Rx3_X674 / 1000 * xD067, 0, 0)
+                    Dim xD068 As Decimal = Me._commonHelper.Round(Rx3_X674 / 1000 * xD067, 0, enmRoundType.ROUND_OFF)
                     Dim xD064 As Decimal = xD062 + xD062B - xD063 - xD068 'D064
 
                     Dim xD101 As Decimal = If(xD064 < 0, 0, xD064) 'D101
                     Dim xD102 As Decimal = If(xD054 < 0, 0, xD054) 'D102
-                    Dim xD103 As Decimal = If(xD102 = 0, 0, Me._commonHelper.Round(xD101 / xD102 * 100, 0, 1)) 'D103
+                    Dim xD103 As Decimal = If(xD102 = 0, 0, Me._commonHelper.Round(xD101 / xD102 * 100, 0, enmRoundType.ROUND_DOWN)) 'D103
                     SQL_U = "UPDATE 様式26 SET "
                     SQL_U &= " D013 =  " & xD013 ' 様式マスタ（様式26）の修正 2020/02/28
                     SQL_U &= ",D023 =  " & xD023
@@ -147,7 +147,7 @@ Partial Public Class ClsKousinC
                     SQL_U &= ",D053 =  " & xD053
                     SQL_U &= ",D058 =  " & xD058
                     SQL_U &= ",D054 =  " & xD054
-                    SQL_U &= ",D061 =  " & Me._commonHelper.Round(xD041 / 1000, 0, 0)
+                    SQL_U &= ",D061 =  " & Me._commonHelper.Round(xD041 / 1000, 0, enmRoundType.ROUND_OFF)
                     SQL_U &= ",D062 =  " & xD062
                     SQL_U &= ",D062B =  " & xD062B
                     SQL_U &= ",D063 =  " & xD063
@@ -160,7 +160,7 @@ Partial Public Class ClsKousinC
                     SQL_U &= ",D103 =  " & xD103
                     ' D104 is 80% of D101 only when D103 reaches 3, otherwise 0. Example: D101=30
                     ' and D102=1000 give D103=3 and D104=24.
-                    SQL_U &= ",D104 =  " & If(xD103 >= 3, Me._commonHelper.Round(xD101 * 0.8, 0, 1), 0)
+                    SQL_U &= ",D104 =  " & If(xD103 >= 3, Me._commonHelper.Round(xD101 * 0.8, 0, enmRoundType.ROUND_DOWN), 0)
                     ' 省令8条 is copied as text from 算定省令.変更 for the same year, prefecture and
                     ' insurer.
                     SQL_U &= ",省令8条 =  '" & Replace(Me.Refer("算定省令", "変更", "NENDO = '" & tb1_年度 & "'" & " And TCD = " & tb1_都道府県番号 & " And HCD = " & tb1_保険者番号, ""), "'", "''") & "'"

@@ -103,35 +103,35 @@ Partial Public Class ClsKousinC
                     ' minus half of X674 in thousands; the second is Y055. Example: Y056 1000,
                     ' D052B 200, X674 100000 gives (1000 + 200 - 50) * 0.41 = 471.5 before
                     ' rounding.
-                    Dim W_D053 As Decimal = _commonHelper.Round((W_Y056 + W_D052B - _commonHelper.Round(W_X674 / 1000, 0, 0) / 2) * 0.41, 0, 0) + _commonHelper.Round(W_Y055 * 0.41, 0, 0)
+                    Dim W_D053 As Decimal = _commonHelper.Round((W_Y056 + W_D052B - _commonHelper.Round(W_X674 / 1000, 0, enmRoundType.ROUND_OFF) / 2) * 0.41, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(W_Y055 * 0.41, 0, enmRoundType.ROUND_OFF)
                     ' D053 is floored at zero before D054 and D063 use it.
                     If W_D053 < 0 Then W_D053 = 0
                     ' D058 is the same rounded X674 thousands that D053 halves. D054 subtracts it
                     ' in full.
-                    Dim W_D058 As Decimal = _commonHelper.Round(W_X674 / 1000, 0, 0)
+                    Dim W_D058 As Decimal = _commonHelper.Round(W_X674 / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim W_D054 As Decimal = W_D052 + W_D052B - W_D053 - W_D058
                     ' Each part is rounded to thousands separately, so the total can differ from
                     ' rounding the sum once.
-                    Dim W_D062 As Decimal = _commonHelper.Round((W_D012 + W_D022) / 1000, 0, 0) + _commonHelper.Round(W_D032 / 1000, 0, 0)
+                    Dim W_D062 As Decimal = _commonHelper.Round((W_D012 + W_D022) / 1000, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(W_D032 / 1000, 0, enmRoundType.ROUND_OFF)
                     ' The share D053 / D052 is kept to 5 places before it scales D062. Example:
                     ' 471 / 1200 gives 0.3925. It is zero when D052 is zero.
-                    Dim W_D063 As Decimal = _commonHelper.Round((If(W_D052 = 0, 0, _commonHelper.Round(W_D053 / W_D052, 5, 0) * W_D062)), 0, 0)
+                    Dim W_D063 As Decimal = _commonHelper.Round((If(W_D052 = 0, 0, _commonHelper.Round(W_D053 / W_D052, 5, enmRoundType.ROUND_OFF) * W_D062)), 0, enmRoundType.ROUND_OFF)
                     ' The ratio uses rounding mode 1 at 5 places and is zero when D052 is zero.
                     ' D062B applies it to D052B.
-                    Dim W_D066 As Decimal = If(W_D052 = 0, 0, _commonHelper.Round(W_D062 / W_D052, 5, 1))
-                    Dim W_D062B As Decimal = _commonHelper.Round(W_D052B * W_D066, 0, 0)
+                    Dim W_D066 As Decimal = If(W_D052 = 0, 0, _commonHelper.Round(W_D062 / W_D052, 5, enmRoundType.ROUND_DOWN))
+                    Dim W_D062B As Decimal = _commonHelper.Round(W_D052B * W_D066, 0, enmRoundType.ROUND_OFF)
                     ' D067 is D065 over X044 of 様式X1, looked up twice with the same criteria. A
                     ' zero X044 gives 0 instead of dividing.
-                    Dim W_D067 As Decimal = If(Refer2("様式X1", "X044", "年度 = '" & W_年度 & "' And 都道府県番号 = " & W_都道府県番号 & " And 保険者番号 = " & W_保険者番号, "") = 0, 0, _commonHelper.Round(W_D065 / Refer2("様式X1", "X044", "年度 = '" & W_年度 & "' And 都道府県番号 = " & W_都道府県番号 & " And 保険者番号 = " & W_保険者番号, ""), 5, 1))
+                    Dim W_D067 As Decimal = If(Refer2("様式X1", "X044", "年度 = '" & W_年度 & "' And 都道府県番号 = " & W_都道府県番号 & " And 保険者番号 = " & W_保険者番号, "") = 0, 0, _commonHelper.Round(W_D065 / Refer2("様式X1", "X044", "年度 = '" & W_年度 & "' And 都道府県番号 = " & W_都道府県番号 & " And 保険者番号 = " & W_保険者番号, ""), 5, enmRoundType.ROUND_DOWN))
                     ' Here X674 / 1000 is multiplied before any rounding, unlike D058.
-                    Dim W_D068 As Decimal = _commonHelper.Round((W_X674 / 1000) * W_D067, 0, 0)
+                    Dim W_D068 As Decimal = _commonHelper.Round((W_X674 / 1000) * W_D067, 0, enmRoundType.ROUND_OFF)
                     Dim W_D064 As Decimal = W_D062 + W_D062B - W_D063 - W_D068
                     ' Only D101 and D102 are floored at zero. D064 and D054 are stored as
                     ' computed, negative or not.
                     Dim W_D101 As Decimal = If(W_D064 < 0, 0, W_D064)
                     Dim W_D102 As Decimal = If(W_D054 < 0, 0, W_D054)
                     ' Example: D101 30, D102 1000 gives 3 (percent). A zero D102 gives 0.
-                    Dim W_D103 As Decimal = If(W_D102 = 0, 0, _commonHelper.Round(W_D101 / W_D102 * 100, 0, 1))
+                    Dim W_D103 As Decimal = If(W_D102 = 0, 0, _commonHelper.Round(W_D101 / W_D102 * 100, 0, enmRoundType.ROUND_DOWN))
                     SelectSQL = "UPDATE 様式31 SET "
                     SelectSQL += " D013 = " & W_D013
                     SelectSQL += ",D023 = " & W_D023
@@ -148,7 +148,7 @@ Partial Public Class ClsKousinC
                     SelectSQL += ",D058 = " & W_D058
                     SelectSQL += ",D054 = " & W_D054
                     ' D061 is D041 rounded to thousands.
-                    SelectSQL += ",D061 = " & _commonHelper.Round(W_D041 / 1000, 0, 0)
+                    SelectSQL += ",D061 = " & _commonHelper.Round(W_D041 / 1000, 0, enmRoundType.ROUND_OFF)
                     SelectSQL += ",D062 = " & W_D062
                     SelectSQL += ",D062B = " & W_D062B
                     SelectSQL += ",D063 = " & W_D063
@@ -160,7 +160,7 @@ Partial Public Class ClsKousinC
                     SelectSQL += ",D102 = " & W_D102
                     SelectSQL += ",D103 = " & W_D103
                     ' D104 is half of D101 only when D103 is 3 or more, otherwise 0.
-                    SelectSQL += ",D104 = " & If(W_D103 < 3, 0, _commonHelper.Round(W_D101 * 0.5, 0, 1))
+                    SelectSQL += ",D104 = " & If(W_D103 < 3, 0, _commonHelper.Round(W_D101 * 0.5, 0, enmRoundType.ROUND_DOWN))
                     ' 省令8条 is copied as text from 算定省令.変更 for the same year, prefecture and
                     ' insurer.
                     SelectSQL += ",省令8条 = " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & W_年度 & "'" & " And TCD = " & W_都道府県番号 & " And HCD = " & W_保険者番号, ""), "'", "''") & "'"
@@ -253,16 +253,16 @@ Partial Public Class ClsKousinC
                     Dim w_A085 As Decimal = w_A075 + w_A089
                     ' X674B is looked up again with the same criteria as w_X674B. Unlike D053,
                     ' A092 has no floor at zero.
-                    Dim w_A092 As Decimal = _commonHelper.Round((w_A085 - (_commonHelper.Round(Refer2("様式X3", "X674B", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, 0) / 2)) * 0.41, 0, 0)
-                    Dim w_A093 As Decimal = _commonHelper.Round(w_X674B / 1000, 0, 0)
+                    Dim w_A092 As Decimal = _commonHelper.Round((w_A085 - (_commonHelper.Round(Refer2("様式X3", "X674B", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, enmRoundType.ROUND_OFF) / 2)) * 0.41, 0, enmRoundType.ROUND_OFF)
+                    Dim w_A093 As Decimal = _commonHelper.Round(w_X674B / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim w_A094 As Decimal = w_A085 - w_A092 - w_A093
                     Dim w_X283X As Decimal = Refer2("様式X1", "X283X", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")
 
                     Dim w_X284X As Decimal = Refer2("様式X1", "X284X", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "")
                     Dim w_A062 As Decimal = w_X283X + w_X284X
                     ' A063 mirrors A092, using X674A in place of X674B.
-                    Dim w_A063 As Decimal = _commonHelper.Round((w_A062 - (_commonHelper.Round(Refer2("様式X3", "X674A", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, 0) / 2)) * 0.41, 0, 0)
-                    Dim w_A064 As Decimal = _commonHelper.Round(w_X674A / 1000, 0, 0)
+                    Dim w_A063 As Decimal = _commonHelper.Round((w_A062 - (_commonHelper.Round(Refer2("様式X3", "X674A", "年度 = '" & w_年度 & "' And 都道府県番号 = " & w_都道府県番号 & " And 保険者番号 = " & w_保険者番号, "") / 1000, 0, enmRoundType.ROUND_OFF) / 2)) * 0.41, 0, enmRoundType.ROUND_OFF)
+                    Dim w_A064 As Decimal = _commonHelper.Round(w_X674A / 1000, 0, enmRoundType.ROUND_OFF)
                     ' A065 is the only stored value of this row that feeds the calculation, and it
                     ' is not recalculated here.
                     Dim w_A066 As Decimal = w_A062 - w_A063 - w_A064 - w_A065
@@ -284,7 +284,7 @@ Partial Public Class ClsKousinC
                     SelectSQL += ",A093 = " & w_A093
                     SelectSQL += ",A094 = " & w_A094
                     ' A095 is per mille of A048, so 500 over 2000 gives 250. A zero A048 gives 0.
-                    SelectSQL += ",A095 = " & _commonHelper.Round(If(w_A048 = 0, 0, w_A094 / w_A048 * 1000), 0, 0)
+                    SelectSQL += ",A095 = " & _commonHelper.Round(If(w_A048 = 0, 0, w_A094 / w_A048 * 1000), 0, enmRoundType.ROUND_OFF)
                     SelectSQL += ",A061D = " & w_X283X
                     SelectSQL += ",A061E = " & w_X284X
                     SelectSQL += ",A062 = " & w_A062
@@ -293,7 +293,7 @@ Partial Public Class ClsKousinC
                     SelectSQL += ",A066 = " & w_A066
                     SelectSQL += ",A067 = " & w_A067
                     ' A068 is per mille of A067 the same way, 0 when A067 is zero.
-                    SelectSQL += ",A068 = " & _commonHelper.Round(If(w_A067 = 0, 0, w_A066 / w_A067 * 1000), 0, 0)
+                    SelectSQL += ",A068 = " & _commonHelper.Round(If(w_A067 = 0, 0, w_A066 / w_A067 * 1000), 0, enmRoundType.ROUND_OFF)
                     SelectSQL += ",省令8条 = " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & w_年度 & "'" & " And TCD = " & w_都道府県番号 & " And HCD = " & w_保険者番号, ""), "'", "''") & "'"
                     SelectSQL += " where PKSEQ = " & r("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(SelectSQL)

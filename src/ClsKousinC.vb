@@ -152,9 +152,9 @@ Partial Public Class ClsKousinC
             Case 1
                 ' For example, Y0316 = 1000, Y0318 = 2 and Y0314 = 50 give 700 - 100 + 113 = 713,
                 ' rounded to whole units.
-                CalculateRevision111Remark3 = _commonHelper.Round(((gY0316 * 7 / 10) - (gY0318 * gY0314) + (gY0316 * 113 / 1000)), 0, 1)
+                CalculateRevision111Remark3 = _commonHelper.Round(((gY0316 * 7 / 10) - (gY0318 * gY0314) + (gY0316 * 113 / 1000)), 0, enmRoundType.ROUND_DOWN)
             Case 2
-                CalculateRevision111Remark3 = _commonHelper.Round(((gY0316 * 7 / 10) - gY0318 + gY0312), 0, 1)
+                CalculateRevision111Remark3 = _commonHelper.Round(((gY0316 * 7 / 10) - gY0318 + gY0312), 0, enmRoundType.ROUND_DOWN)
             Case 3
                 gKeika = gY0307 - gY0310
                 ' A zero gap between Y0307 and Y0310 returns 0 instead of dividing by zero.
@@ -165,12 +165,12 @@ Partial Public Class ClsKousinC
                     ' changing that precision changes results. For example, a gap of 10 with Y0312
                     ' = 3 gives (7 + 3) / 10 = 1.0, so the result is Y0316 - Y0318 * Y0314.
                     CalculateRevision111Remark3 = _commonHelper.Round(
-                    (gY0316 * (_commonHelper.Round((((((gY0307 - gY0310) * 7) / 10) + gY0312) / (gY0307 - gY0310)), 11, 0))) - (gY0318 * gY0314), 0, 1)
+                    (gY0316 * (_commonHelper.Round((((((gY0307 - gY0310) * 7) / 10) + gY0312) / (gY0307 - gY0310)), 11, enmRoundType.ROUND_OFF))) - (gY0318 * gY0314), 0, enmRoundType.ROUND_DOWN)
                 End If
             ' Case 4 uses the same formula as case 2.
             Case 4
                 '             (E)
-                CalculateRevision111Remark3 = _commonHelper.Round(((gY0316 * 7 / 10) - gY0318 + gY0312), 0, 1)    'add 2023/04/30
+                CalculateRevision111Remark3 = _commonHelper.Round(((gY0316 * 7 / 10) - gY0318 + gY0312), 0, enmRoundType.ROUND_DOWN)    'add 2023/04/30
             ' Any Y0304 outside 1 to 4 yields 0.
             Case Else
                 '             (E)
@@ -228,9 +228,9 @@ Partial Public Class ClsKousinC
             Case 1
                 ' This form uses 8/10 and 104/1000 and has no Y0318 * Y0314 deduction. For
                 ' example, Y0316 = 1000 gives 800 + 104 = 904.
-                CalculateRevision142Remark3 = _commonHelper.Round(((gY0316 * 8 / 10) + (gY0316 * 104 / 1000)), 0, 1)
+                CalculateRevision142Remark3 = _commonHelper.Round(((gY0316 * 8 / 10) + (gY0316 * 104 / 1000)), 0, enmRoundType.ROUND_DOWN)
             Case 2
-                CalculateRevision142Remark3 = _commonHelper.Round(((gY0316 * 8 / 10) + gY0312), 0, 1)
+                CalculateRevision142Remark3 = _commonHelper.Round(((gY0316 * 8 / 10) + gY0312), 0, enmRoundType.ROUND_DOWN)
             Case 3
                 gKeika = gY0307 - gY0310
                 ' A zero gap returns 0 instead of dividing by zero.
@@ -241,11 +241,11 @@ Partial Public Class ClsKousinC
                     ' multiplication. For example, a gap of 10 with Y0312 = 2 gives (8 + 2) / 10 =
                     ' 1.0.
                     CalculateRevision142Remark3 = _commonHelper.Round(
-                    gY0316 * (_commonHelper.Round((((((gY0307 - gY0310) * 8) / 10) + gY0312) / (gY0307 - gY0310)), 11, 0)), 0, 1)
+                    gY0316 * (_commonHelper.Round((((((gY0307 - gY0310) * 8) / 10) + gY0312) / (gY0307 - gY0310)), 11, enmRoundType.ROUND_OFF)), 0, enmRoundType.ROUND_DOWN)
                 End If
             ' Case 4 uses the same formula as case 2.
             Case 4
-                CalculateRevision142Remark3 = _commonHelper.Round(((gY0316 * 8 / 10) + gY0312), 0, 1)
+                CalculateRevision142Remark3 = _commonHelper.Round(((gY0316 * 8 / 10) + gY0312), 0, enmRoundType.ROUND_DOWN)
             Case Else
                 CalculateRevision142Remark3 = 0 '2023/04/30
         End Select
@@ -431,28 +431,28 @@ Partial Public Class ClsKousinC
                     If f_A011 = 0 Then
                         w_A031 = 0
                     Else
-                        w_A031 = _commonHelper.Round(f_A021 / f_A011, 0, 0)
+                        w_A031 = _commonHelper.Round(f_A021 / f_A011, 0, enmRoundType.ROUND_OFF)
                     End If
 
 
                     If f_A012 = 0 Then
                         w_A032 = 0
                     Else
-                        w_A032 = _commonHelper.Round(f_A022 / f_A012, 0, 0)
+                        w_A032 = _commonHelper.Round(f_A022 / f_A012, 0, enmRoundType.ROUND_OFF)
                     End If
 
 
                     If f_A013 = 0 Then
                         w_A033 = 0
                     Else
-                        w_A033 = _commonHelper.Round(f_A023 / f_A013, 0, 0)
+                        w_A033 = _commonHelper.Round(f_A023 / f_A013, 0, enmRoundType.ROUND_OFF)
                     End If
 
 
                     If f_A014 = 0 Then
                         w_A034 = 0
                     Else
-                        w_A034 = _commonHelper.Round(f_A024 / f_A014, 0, 0)
+                        w_A034 = _commonHelper.Round(f_A024 / f_A014, 0, enmRoundType.ROUND_OFF)
                     End If
 
                     ' The unit values computed above feed both the A05x and A12x products, so they
@@ -472,14 +472,14 @@ Partial Public Class ClsKousinC
                     ' Column pair 1–2 (A081) is weighted by 3 of 12 months and pair 3–4 (A082) by
                     ' 9 of 12, then scaled by 1/1000. For example, A081 = 1,200,000 gives
                     ' 1,200,000 * 3 / 12 / 1000 = 300 before rounding.
-                    K_Wk1 = _commonHelper.Round(((w_A081 * 3 / 12) / 1000), 0, 0)
-                    K_Wk2 = _commonHelper.Round(((w_A082 * 9 / 12) / 1000), 0, 0)
+                    K_Wk1 = _commonHelper.Round(((w_A081 * 3 / 12) / 1000), 0, enmRoundType.ROUND_OFF)
+                    K_Wk2 = _commonHelper.Round(((w_A082 * 9 / 12) / 1000), 0, enmRoundType.ROUND_OFF)
 
                     w_A141 = w_A121 + w_A122 - f_A131
                     w_A142 = w_A123 + w_A124 - f_A132
 
-                    K_Wk13 = _commonHelper.Round(((w_A141 * 3 / 12) / 1000), 0, 0)
-                    K_Wk14 = _commonHelper.Round(((w_A142 * 9 / 12) / 1000), 0, 0)
+                    K_Wk13 = _commonHelper.Round(((w_A141 * 3 / 12) / 1000), 0, enmRoundType.ROUND_OFF)
+                    K_Wk14 = _commonHelper.Round(((w_A142 * 9 / 12) / 1000), 0, enmRoundType.ROUND_OFF)
 
                     w_A161 = K_Wk1 + K_Wk2
                     w_A171 = K_Wk13 + K_Wk14

@@ -151,7 +151,7 @@ Partial Public Class ClsKousinC
                     A031 = A042 + A052 + A062 + A072
                     ' Example: 1,200 + 800 + 500 + 0 = 2,500, which becomes 2.5 before being
                     ' rounded to a whole number by _commonHelper.Round.
-                    A031 = _commonHelper.Round(A031 / 1000, 0, 0)
+                    A031 = _commonHelper.Round(A031 / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim KyufuS As Decimal
                     ' The band table is read only for a positive count. A zero or negative rounded
                     ' count gets a cap of 0 and is carried into the capped value unchanged.
@@ -170,7 +170,7 @@ Partial Public Class ClsKousinC
                     End If
                     Dim A032 As Decimal
                     A032 = A082 + A092 + A102 + A112
-                    A032 = _commonHelper.Round(A032 / 1000, 0, 0)
+                    A032 = _commonHelper.Round(A032 / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim ChousonS As Decimal
                     If A032 > 0 Then
                         ChousonS = Refer2("様式AR2TBL01", "TBL02", st & " >= SH And " & st & " <= EH And NENDO = '" & 年度 & "'", "")                                'ver.5.1.1 高優先度改修 83  人数マスタ参照
@@ -185,7 +185,7 @@ Partial Public Class ClsKousinC
                     End If
                     Dim A033 As Decimal
                     A033 = A122 + A132 + A142 + A152
-                    A033 = _commonHelper.Round(A033 / 1000, 0, 0)
+                    A033 = _commonHelper.Round(A033 / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim KangoS As Decimal
                     If A033 > 0 Then
                         KangoS = Refer2("様式AR2TBL01", "TBL03", st & " >= SH And " & st & " <= EH And NENDO = '" & 年度 & "'", "")                               'ver.5.1.1 高優先度改修 84  人数マスタ参照
@@ -200,7 +200,7 @@ Partial Public Class ClsKousinC
                     End If
                     Dim A034 As Decimal
                     A034 = A162 + A172 + A182 + A192
-                    A034 = _commonHelper.Round(A034 / 1000, 0, 0)
+                    A034 = _commonHelper.Round(A034 / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim KaigoS As Decimal
                     If A034 > 0 Then
                         KaigoS = Refer2("様式AR2TBL01", "TBL04", st & " >= SH And " & st & " <= EH And NENDO = '" & 年度 & "'", "")                              'ver.5.1.1 高優先度改修 85  人数マスタ参照
@@ -215,7 +215,7 @@ Partial Public Class ClsKousinC
                     End If
                     Dim A035 As Decimal
                     A035 = A202 + A212 + A222 + A232
-                    A035 = _commonHelper.Round(A035 / 1000, 0, 0)
+                    A035 = _commonHelper.Round(A035 / 1000, 0, enmRoundType.ROUND_OFF)
                     Dim SyuyubiS As Decimal
                     If A035 > 0 Then
                         SyuyubiS = Refer2("様式AR2TBL01", "TBL05", st & " >= SH And " & st & " <= EH And NENDO = '" & 年度 & "'", "")                             'ver.5.1.1 高優先度改修 86  人数マスタ参照
@@ -368,12 +368,12 @@ Partial Public Class ClsKousinC
                     Dim 保険者番号 As Decimal = dr("tb1_保険者番号")
                     ' A012 is rounded to 15 decimal places and held as a String. It is converted
                     ' back to a number in the multiplication below and written back quoted.
-                    Dim A012 As String = _commonHelper.Round(dr("tb1_A012"), 15, 0)
+                    Dim A012 As String = _commonHelper.Round(dr("tb1_A012"), 15, enmRoundType.ROUND_OFF)
                     Dim A032 As Decimal = dr("tb1_A032")
                     ' Example: A032 = 5 and A012 = 0.5 give 5 × 0.5 × 8 / 10 = 2.0, rounded to a
                     ' whole number. Rounding mode 1 is passed here, unlike the mode 0 used
                     ' elsewhere.
-                    Dim A015 As Decimal = _commonHelper.Round(A032 * A012 * 8 / 10, 0, 1)
+                    Dim A015 As Decimal = _commonHelper.Round(A032 * A012 * 8 / 10, 0, enmRoundType.ROUND_DOWN)
                     Dim a34_n As String                '注２
                     ' Note column A034 is written back as read, with NULL turned into an empty
                     ' string.
@@ -383,7 +383,7 @@ Partial Public Class ClsKousinC
                     ' A011 always receives the freshly computed value, even when 入力フラグ = 1 keeps
                     ' the stored A015.
                     syou = syou + " A011 =  " & A015
-                    syou = syou + "," & "A012 =  '" & _commonHelper.Round(dr("tb1_A012"), 15, 0) & "'"
+                    syou = syou + "," & "A012 =  '" & _commonHelper.Round(dr("tb1_A012"), 15, enmRoundType.ROUND_OFF) & "'"
                     ' With 入力フラグ = 1 the stored A015 is written back, so a manual entry is kept.
                     syou = syou + ("," & "A015 =  " & If(dr("tb1_入力フラグ") <> 1, A015, dr("tb1_A015")))
                     syou = syou + "," & "A021 =  " & A032

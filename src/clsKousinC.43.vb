@@ -128,7 +128,7 @@ Partial Public Class ClsKousinC
 
                     ' Dｳ休業1日目D=(A-Fｲ)*0.7-H+(A-Fｲ)*0.113
                     ｳ = tb1_Y2207 - tb1_Y2210
-                    ｴ = _commonHelper.Round(ｳ * 7 / 10 - tb1_Y2218 + ｳ * 113 / 1000, 0, 1)
+                    ｴ = _commonHelper.Round(ｳ * 7 / 10 - tb1_Y2218 + ｳ * 113 / 1000, 0, enmRoundType.ROUND_DOWN)
 
                     ' Dｴ任意継続D=G-I-Fｲ2-Fｳ2
                     ｲ2 = tb1_Y2307 - tb1_Y2308 - tb1_Y2310 - tb1_Y2311

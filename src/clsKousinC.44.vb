@@ -274,118 +274,118 @@ Partial Public Class ClsKousinC
                     ' The rate is rounded to four places before use. This rounded value is the
                     ' multiplier below and also the value written back to Y314, so the stored rate
                     ' always matches the one the amounts were computed with.
-                    Dim v314 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y314")), 4, 0)
+                    Dim v314 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y314")), 4, enmRoundType.ROUND_OFF)
                     ' The kind code in tb3_Y304 decides how this category is carried. Codes 1 and
                     ' 3 scale by the rounded rate v314. Codes 2 and 4 take the amount unscaled.
                     ' Any other code, including 0, gives 0. With v307 = 1000, v310 = 100 and v314
                     ' = 0.2500, codes 1 or 3 give 225 and codes 2 or 4 give 900. The same rule
                     ' repeats for every category through Y15xx, each reading its own kind column.
                     Dim v316 As Decimal = If(MyReader("tb3_Y304") = 1 Or MyReader("tb3_Y304") = 3,
-_commonHelper.Round((v307 - v310) * v314, 0, 1), If(MyReader("tb3_Y304") = 2 Or MyReader("tb3_Y304") = 4, (v307 - v310), 0))
+_commonHelper.Round((v307 - v310) * v314, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y304") = 2 Or MyReader("tb3_Y304") = 4, (v307 - v310), 0))
                     ' Unlike v316, the x17 amount scales v308 alone, with nothing subtracted. With
                     ' v308 = 200 and v314 = 0.2500, codes 1 or 3 give 50 and codes 2 or 4 give
                     ' 200.
-                    Dim v317 As Decimal = If(MyReader("tb3_Y304") = 1 Or MyReader("tb3_Y304") = 3, _commonHelper.Round(v308 * v314, 0, 1), If(MyReader("tb3_Y304") = 2 Or MyReader("tb3_Y304") = 4, v308, 0))
+                    Dim v317 As Decimal = If(MyReader("tb3_Y304") = 1 Or MyReader("tb3_Y304") = 3, _commonHelper.Round(v308 * v314, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y304") = 2 Or MyReader("tb3_Y304") = 4, v308, 0))
                     Dim v407 As Decimal = CDec(MyReader("tb1_Y407"))
                     Dim v408 As Decimal = CDec(MyReader("tb1_Y408"))
                     Dim v410 As Decimal = CDec(MyReader("tb1_Y410"))
                     Dim v411 As Decimal = CDec(MyReader("tb1_Y411"))
-                    Dim v414 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y414")), 4, 0)
+                    Dim v414 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y414")), 4, enmRoundType.ROUND_OFF)
                     Dim v416 As Decimal = If(MyReader("tb3_Y404") = 1 Or MyReader("tb3_Y404") = 3,
-_commonHelper.Round((v407 - v410) * v414, 0, 1), If(MyReader("tb3_Y404") = 2 Or MyReader("tb3_Y404") = 4, (v407 - v410), 0))
-                    Dim v417 As Decimal = If(MyReader("tb3_Y404") = 1 Or MyReader("tb3_Y404") = 3, _commonHelper.Round(v408 * v414, 0, 1), If(MyReader("tb3_Y404") = 2 Or MyReader("tb3_Y404") = 4, v408, 0))
+_commonHelper.Round((v407 - v410) * v414, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y404") = 2 Or MyReader("tb3_Y404") = 4, (v407 - v410), 0))
+                    Dim v417 As Decimal = If(MyReader("tb3_Y404") = 1 Or MyReader("tb3_Y404") = 3, _commonHelper.Round(v408 * v414, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y404") = 2 Or MyReader("tb3_Y404") = 4, v408, 0))
                     Dim v507 As Decimal = CDec(MyReader("tb1_Y507"))
                     Dim v508 As Decimal = CDec(MyReader("tb1_Y508"))
                     Dim v510 As Decimal = CDec(MyReader("tb1_Y510"))
                     Dim v511 As Decimal = CDec(MyReader("tb1_Y511"))
-                    Dim v514 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y514")), 4, 0)
+                    Dim v514 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y514")), 4, enmRoundType.ROUND_OFF)
                     Dim v516 As Decimal = If(MyReader("tb3_Y504") = 1 Or MyReader("tb3_Y504") = 3,
-_commonHelper.Round((v507 - v510) * v514, 0, 1), If(MyReader("tb3_Y504") = 2 Or MyReader("tb3_Y504") = 4, (v507 - v510), 0))
-                    Dim v517 As Decimal = If(MyReader("tb3_Y504") = 1 Or MyReader("tb3_Y504") = 3, _commonHelper.Round(v508 * v514, 0, 1), If(MyReader("tb3_Y504") = 2 Or MyReader("tb3_Y504") = 4, v508, 0))
+_commonHelper.Round((v507 - v510) * v514, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y504") = 2 Or MyReader("tb3_Y504") = 4, (v507 - v510), 0))
+                    Dim v517 As Decimal = If(MyReader("tb3_Y504") = 1 Or MyReader("tb3_Y504") = 3, _commonHelper.Round(v508 * v514, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y504") = 2 Or MyReader("tb3_Y504") = 4, v508, 0))
                     Dim v607 As Decimal = CDec(MyReader("tb1_Y607"))
                     Dim v608 As Decimal = CDec(MyReader("tb1_Y608"))
                     Dim v610 As Decimal = CDec(MyReader("tb1_Y610"))
                     Dim v611 As Decimal = CDec(MyReader("tb1_Y611"))
-                    Dim v614 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y614")), 4, 0)
+                    Dim v614 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y614")), 4, enmRoundType.ROUND_OFF)
                     Dim v616 As Decimal = If(MyReader("tb3_Y604") = 1 Or MyReader("tb3_Y604") = 3,
-_commonHelper.Round((v607 - v610) * v614, 0, 1), If(MyReader("tb3_Y604") = 2 Or MyReader("tb3_Y604") = 4, (v607 - v610), 0))
-                    Dim v617 As Decimal = If(MyReader("tb3_Y604") = 1 Or MyReader("tb3_Y604") = 3, _commonHelper.Round(v608 * v614, 0, 1), If(MyReader("tb3_Y604") = 2 Or MyReader("tb3_Y604") = 4, v608, 0))
+_commonHelper.Round((v607 - v610) * v614, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y604") = 2 Or MyReader("tb3_Y604") = 4, (v607 - v610), 0))
+                    Dim v617 As Decimal = If(MyReader("tb3_Y604") = 1 Or MyReader("tb3_Y604") = 3, _commonHelper.Round(v608 * v614, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y604") = 2 Or MyReader("tb3_Y604") = 4, v608, 0))
                     Dim v707 As Decimal = CDec(MyReader("tb1_Y707"))
                     Dim v708 As Decimal = CDec(MyReader("tb1_Y708"))
                     Dim v710 As Decimal = CDec(MyReader("tb1_Y710"))
                     Dim v711 As Decimal = CDec(MyReader("tb1_Y711"))
-                    Dim v714 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y714")), 4, 0)
+                    Dim v714 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y714")), 4, enmRoundType.ROUND_OFF)
                     Dim v716 As Decimal = If(MyReader("tb3_Y704") = 1 Or MyReader("tb3_Y704") = 3,
-_commonHelper.Round((v707 - v710) * v714, 0, 1), If(MyReader("tb3_Y704") = 2 Or MyReader("tb3_Y704") = 4, (v707 - v710), 0))
-                    Dim v717 As Decimal = If(MyReader("tb3_Y704") = 1 Or MyReader("tb3_Y704") = 3, _commonHelper.Round(v708 * v714, 0, 1), If(MyReader("tb3_Y704") = 2 Or MyReader("tb3_Y704") = 4, v708, 0))
+_commonHelper.Round((v707 - v710) * v714, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y704") = 2 Or MyReader("tb3_Y704") = 4, (v707 - v710), 0))
+                    Dim v717 As Decimal = If(MyReader("tb3_Y704") = 1 Or MyReader("tb3_Y704") = 3, _commonHelper.Round(v708 * v714, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y704") = 2 Or MyReader("tb3_Y704") = 4, v708, 0))
                     Dim v807 As Decimal = CDec(MyReader("tb1_Y807"))
                     Dim v808 As Decimal = CDec(MyReader("tb1_Y808"))
                     Dim v810 As Decimal = CDec(MyReader("tb1_Y810"))
                     Dim v811 As Decimal = CDec(MyReader("tb1_Y811"))
-                    Dim v814 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y814")), 4, 0)
+                    Dim v814 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y814")), 4, enmRoundType.ROUND_OFF)
                     Dim v816 As Decimal = If(MyReader("tb3_Y804") = 1 Or MyReader("tb3_Y804") = 3,
-_commonHelper.Round((v807 - v810) * v814, 0, 1), If(MyReader("tb3_Y804") = 2 Or MyReader("tb3_Y804") = 4, (v807 - v810), 0))
-                    Dim v817 As Decimal = If(MyReader("tb3_Y804") = 1 Or MyReader("tb3_Y804") = 3, _commonHelper.Round(v808 * v814, 0, 1), If(MyReader("tb3_Y804") = 2 Or MyReader("tb3_Y804") = 4, v808, 0))
+_commonHelper.Round((v807 - v810) * v814, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y804") = 2 Or MyReader("tb3_Y804") = 4, (v807 - v810), 0))
+                    Dim v817 As Decimal = If(MyReader("tb3_Y804") = 1 Or MyReader("tb3_Y804") = 3, _commonHelper.Round(v808 * v814, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y804") = 2 Or MyReader("tb3_Y804") = 4, v808, 0))
                     Dim v907 As Decimal = CDec(MyReader("tb1_Y907"))
                     Dim v908 As Decimal = CDec(MyReader("tb1_Y908"))
                     Dim v910 As Decimal = CDec(MyReader("tb1_Y910"))
                     Dim v911 As Decimal = CDec(MyReader("tb1_Y911"))
-                    Dim v914 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y914")), 4, 0)
+                    Dim v914 As Decimal = _commonHelper.Round(CDec(MyReader("tb3_Y914")), 4, enmRoundType.ROUND_OFF)
                     Dim v916 As Decimal = If(MyReader("tb3_Y904") = 1 Or MyReader("tb3_Y904") = 3,
-                        _commonHelper.Round((v907 - v910) * v914, 0, 1), If(MyReader("tb3_Y904") = 2 Or MyReader("tb3_Y904") = 4, (v907 - v910), 0))
-                    Dim v917 As Decimal = If(MyReader("tb3_Y904") = 1 Or MyReader("tb3_Y904") = 3, _commonHelper.Round(v908 * v914, 0, 1), If(MyReader("tb3_Y904") = 2 Or MyReader("tb3_Y904") = 4, v908, 0))
+                        _commonHelper.Round((v907 - v910) * v914, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y904") = 2 Or MyReader("tb3_Y904") = 4, (v907 - v910), 0))
+                    Dim v917 As Decimal = If(MyReader("tb3_Y904") = 1 Or MyReader("tb3_Y904") = 3, _commonHelper.Round(v908 * v914, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb3_Y904") = 2 Or MyReader("tb3_Y904") = 4, v908, 0))
                     Dim v1007 As Decimal = CDec(MyReader("tb2_Y1007"))
                     Dim v1008 As Decimal = CDec(MyReader("tb2_Y1008"))
                     Dim v1010 As Decimal = CDec(MyReader("tb2_Y1010"))
                     Dim v1011 As Decimal = CDec(MyReader("tb2_Y1011"))
                     ' Categories Y10xx to Y15xx take their rate and kind code from Y12 (tb4) and
                     ' their amounts from Y22 (tb2). Y3xx to Y9xx likewise pair Y21 with Y11.
-                    Dim v1014 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1014")), 4, 0)
+                    Dim v1014 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1014")), 4, enmRoundType.ROUND_OFF)
                     Dim v1016 As Decimal = If(MyReader("tb4_Y1004") = 1 Or MyReader("tb4_Y1004") = 3,
-_commonHelper.Round((v1007 - v1010) * v1014, 0, 1), If(MyReader("tb4_Y1004") = 2 Or MyReader("tb4_Y1004") = 4, (v1007 - v1010), 0))
-                    Dim v1017 As Decimal = If(MyReader("tb4_Y1004") = 1 Or MyReader("tb4_Y1004") = 3, _commonHelper.Round(v1008 * v1014, 0, 1), If(MyReader("tb4_Y1004") = 2 Or MyReader("tb4_Y1004") = 4, v1008, 0))
+_commonHelper.Round((v1007 - v1010) * v1014, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1004") = 2 Or MyReader("tb4_Y1004") = 4, (v1007 - v1010), 0))
+                    Dim v1017 As Decimal = If(MyReader("tb4_Y1004") = 1 Or MyReader("tb4_Y1004") = 3, _commonHelper.Round(v1008 * v1014, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1004") = 2 Or MyReader("tb4_Y1004") = 4, v1008, 0))
 
                     Dim v1107 As Decimal = CDec(MyReader("tb2_Y1107"))
                     Dim v1108 As Decimal = CDec(MyReader("tb2_Y1108"))
                     Dim v1110 As Decimal = CDec(MyReader("tb2_Y1110"))
                     Dim v1111 As Decimal = CDec(MyReader("tb2_Y1111"))
-                    Dim v1114 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1114")), 4, 0)
+                    Dim v1114 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1114")), 4, enmRoundType.ROUND_OFF)
                     Dim v1116 As Decimal = If(MyReader("tb4_Y1104") = 1 Or MyReader("tb4_Y1104") = 3,
-_commonHelper.Round((v1107 - v1110) * v1114, 0, 1), If(MyReader("tb4_Y1104") = 2 Or MyReader("tb4_Y1104") = 4, (v1107 - v1110), 0))
-                    Dim v1117 As Decimal = If(MyReader("tb4_Y1104") = 1 Or MyReader("tb4_Y1104") = 3, _commonHelper.Round(v1108 * v1114, 0, 1), If(MyReader("tb4_Y1104") = 2 Or MyReader("tb4_Y1104") = 4, v1108, 0))
+_commonHelper.Round((v1107 - v1110) * v1114, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1104") = 2 Or MyReader("tb4_Y1104") = 4, (v1107 - v1110), 0))
+                    Dim v1117 As Decimal = If(MyReader("tb4_Y1104") = 1 Or MyReader("tb4_Y1104") = 3, _commonHelper.Round(v1108 * v1114, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1104") = 2 Or MyReader("tb4_Y1104") = 4, v1108, 0))
                     Dim v1207 As Decimal = CDec(MyReader("tb2_Y1207"))
                     Dim v1208 As Decimal = CDec(MyReader("tb2_Y1208"))
                     Dim v1210 As Decimal = CDec(MyReader("tb2_Y1210"))
                     Dim v1211 As Decimal = CDec(MyReader("tb2_Y1211"))
-                    Dim v1214 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1214")), 4, 0)
+                    Dim v1214 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1214")), 4, enmRoundType.ROUND_OFF)
                     Dim v1216 As Decimal = If(MyReader("tb4_Y1204") = 1 Or MyReader("tb4_Y1204") = 3,
-_commonHelper.Round((v1207 - v1210) * v1214, 0, 1), If(MyReader("tb4_Y1204") = 2 Or MyReader("tb4_Y1204") = 4, (v1207 - v1210), 0))
-                    Dim v1217 As Decimal = If(MyReader("tb4_Y1204") = 1 Or MyReader("tb4_Y1204") = 3, _commonHelper.Round(v1208 * v1214, 0, 1), If(MyReader("tb4_Y1204") = 2 Or MyReader("tb4_Y1204") = 4, v1208, 0))
+_commonHelper.Round((v1207 - v1210) * v1214, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1204") = 2 Or MyReader("tb4_Y1204") = 4, (v1207 - v1210), 0))
+                    Dim v1217 As Decimal = If(MyReader("tb4_Y1204") = 1 Or MyReader("tb4_Y1204") = 3, _commonHelper.Round(v1208 * v1214, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1204") = 2 Or MyReader("tb4_Y1204") = 4, v1208, 0))
                     Dim v1307 As Decimal = CDec(MyReader("tb2_Y1307"))
                     Dim v1308 As Decimal = CDec(MyReader("tb2_Y1308"))
                     Dim v1310 As Decimal = CDec(MyReader("tb2_Y1310"))
                     Dim v1311 As Decimal = CDec(MyReader("tb2_Y1311"))
-                    Dim v1314 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1314")), 4, 0)
+                    Dim v1314 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1314")), 4, enmRoundType.ROUND_OFF)
                     Dim v1316 As Decimal = If(MyReader("tb4_Y1304") = 1 Or MyReader("tb4_Y1304") = 3,
-_commonHelper.Round((v1307 - v1310) * v1314, 0, 1), If(MyReader("tb4_Y1304") = 2 Or MyReader("tb4_Y1304") = 4, (v1307 - v1310), 0))
-                    Dim v1317 As Decimal = If(MyReader("tb4_Y1304") = 1 Or MyReader("tb4_Y1304") = 3, _commonHelper.Round(v1308 * v1314, 0, 1), If(MyReader("tb4_Y1304") = 2 Or MyReader("tb4_Y1304") = 4, v1308, 0))
+_commonHelper.Round((v1307 - v1310) * v1314, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1304") = 2 Or MyReader("tb4_Y1304") = 4, (v1307 - v1310), 0))
+                    Dim v1317 As Decimal = If(MyReader("tb4_Y1304") = 1 Or MyReader("tb4_Y1304") = 3, _commonHelper.Round(v1308 * v1314, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1304") = 2 Or MyReader("tb4_Y1304") = 4, v1308, 0))
                     Dim v1407 As Decimal = CDec(MyReader("tb2_Y1407"))
                     Dim v1408 As Decimal = CDec(MyReader("tb2_Y1408"))
                     Dim v1410 As Decimal = CDec(MyReader("tb2_Y1410"))
                     Dim v1411 As Decimal = CDec(MyReader("tb2_Y1411"))
-                    Dim v1414 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1414")), 4, 0)
+                    Dim v1414 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1414")), 4, enmRoundType.ROUND_OFF)
                     Dim v1416 As Decimal = If(MyReader("tb4_Y1404") = 1 Or MyReader("tb4_Y1404") = 3,
-_commonHelper.Round((v1407 - v1410) * v1414, 0, 1), If(MyReader("tb4_Y1404") = 2 Or MyReader("tb4_Y1404") = 4, (v1407 - v1410), 0))
-                    Dim v1417 As Decimal = If(MyReader("tb4_Y1404") = 1 Or MyReader("tb4_Y1404") = 3, _commonHelper.Round(v1408 * v1414, 0, 1), If(MyReader("tb4_Y1404") = 2 Or MyReader("tb4_Y1404") = 4, v1408, 0))
+_commonHelper.Round((v1407 - v1410) * v1414, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1404") = 2 Or MyReader("tb4_Y1404") = 4, (v1407 - v1410), 0))
+                    Dim v1417 As Decimal = If(MyReader("tb4_Y1404") = 1 Or MyReader("tb4_Y1404") = 3, _commonHelper.Round(v1408 * v1414, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1404") = 2 Or MyReader("tb4_Y1404") = 4, v1408, 0))
                     Dim v1507 As Decimal = CDec(MyReader("tb2_Y1507"))
                     Dim v1508 As Decimal = CDec(MyReader("tb2_Y1508"))
                     Dim v1510 As Decimal = CDec(MyReader("tb2_Y1510"))
                     Dim v1511 As Decimal = CDec(MyReader("tb2_Y1511"))
-                    Dim v1514 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1514")), 4, 0)
+                    Dim v1514 As Decimal = _commonHelper.Round(CDec(MyReader("tb4_Y1514")), 4, enmRoundType.ROUND_OFF)
                     Dim v1516 As Decimal = If(MyReader("tb4_Y1504") = 1 Or MyReader("tb4_Y1504") = 3,
-                        _commonHelper.Round((v1507 - v1510) * v1514, 0, 1), If(MyReader("tb4_Y1504") = 2 Or MyReader("tb4_Y1504") = 4, (v1507 - v1510), 0))
+                        _commonHelper.Round((v1507 - v1510) * v1514, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1504") = 2 Or MyReader("tb4_Y1504") = 4, (v1507 - v1510), 0))
                     Dim v1517 As Decimal = If(MyReader("tb4_Y1504") = 1 Or MyReader("tb4_Y1504") = 3,
-                        _commonHelper.Round(v1508 * v1514, 0, 1), If(MyReader("tb4_Y1504") = 2 Or MyReader("tb4_Y1504") = 4, v1508, 0))
+                        _commonHelper.Round(v1508 * v1514, 0, enmRoundType.ROUND_DOWN), If(MyReader("tb4_Y1504") = 2 Or MyReader("tb4_Y1504") = 4, v1508, 0))
 
                     ' The Y2xx row has no rate or kind code. Y216 and Y217 are always the unscaled
                     ' Y207 - Y210 and Y208. These values are recomputed from the raw columns and

@@ -132,17 +132,17 @@ Partial Public Class ClsKousinC
                     ' 保険料, with a floor of 0. The half is not rounded again. Example: 100, 200 and
                     ' 収入総額 200000 give (300 − 100) × 0.41 = 82. Adding 保険料 100 × 0.41 = 41 gives
                     ' 123.
-                    Dim E113 As Decimal = If(_commonHelper.Round((後期納付金 + 拠出金 - _commonHelper.Round(収入総額 / 1000, 0, 0) / 2) * 0.41, 0, 0) + _commonHelper.Round(保険料 * 0.41, 0, 0) < 0, 0, _commonHelper.Round((後期納付金 + 拠出金 - _commonHelper.Round(収入総額 / 1000, 0, 0) / 2) * 0.41, 0, 0) + _commonHelper.Round(保険料 * 0.41, 0, 0))
-                    Dim 収入総額1000 As Decimal = _commonHelper.Round(収入総額 / 1000, 0, 0)
-                    Dim 保健事業費E102 As Decimal = _commonHelper.Round(dec_E102 / 1000, 0, 0)
+                    Dim E113 As Decimal = If(_commonHelper.Round((後期納付金 + 拠出金 - _commonHelper.Round(収入総額 / 1000, 0, enmRoundType.ROUND_OFF) / 2) * 0.41, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(保険料 * 0.41, 0, enmRoundType.ROUND_OFF) < 0, 0, _commonHelper.Round((後期納付金 + 拠出金 - _commonHelper.Round(収入総額 / 1000, 0, enmRoundType.ROUND_OFF) / 2) * 0.41, 0, enmRoundType.ROUND_OFF) + _commonHelper.Round(保険料 * 0.41, 0, enmRoundType.ROUND_OFF))
+                    Dim 収入総額1000 As Decimal = _commonHelper.Round(収入総額 / 1000, 0, enmRoundType.ROUND_OFF)
+                    Dim 保健事業費E102 As Decimal = _commonHelper.Round(dec_E102 / 1000, 0, enmRoundType.ROUND_OFF)
                     ' Both ratios against 保険料収入額 become 0 when it is 0, which avoids a division by
                     ' zero.
-                    Dim 後期高齢者事業交付対象額E123 As Decimal = _commonHelper.Round(If(保険料収入額 = 0, 0, _commonHelper.Round(E113 / 保険料収入額, 5, 0) * 保健事業費E102), 0, 0)
-                    Dim 後期高齢者事業交付対象額E123B As Decimal = If(保険料収入額 = 0, 0, _commonHelper.Round(保健事業費E102 / 保険料収入額, 5, 1))
+                    Dim 後期高齢者事業交付対象額E123 As Decimal = _commonHelper.Round(If(保険料収入額 = 0, 0, _commonHelper.Round(E113 / 保険料収入額, 5, enmRoundType.ROUND_OFF) * 保健事業費E102), 0, enmRoundType.ROUND_OFF)
+                    Dim 後期高齢者事業交付対象額E123B As Decimal = If(保険料収入額 = 0, 0, _commonHelper.Round(保健事業費E102 / 保険料収入額, 5, enmRoundType.ROUND_DOWN))
                     ' This uses the unrounded 収入総額/1000, not 収入総額1000, so it can differ from the
                     ' value stored in E115.
-                    Dim 被保険者数E125 As Decimal = _commonHelper.Round(収入総額 / 1000 * 後期高齢者事業交付対象額E123B, 0, 0)
-                    Dim 徴収保険料相当額E122B As Decimal = _commonHelper.Round(拠出金 * 後期高齢者事業交付対象額E123B, 0, 0)
+                    Dim 被保険者数E125 As Decimal = _commonHelper.Round(収入総額 / 1000 * 後期高齢者事業交付対象額E123B, 0, enmRoundType.ROUND_OFF)
+                    Dim 徴収保険料相当額E122B As Decimal = _commonHelper.Round(拠出金 * 後期高齢者事業交付対象額E123B, 0, enmRoundType.ROUND_OFF)
                     Dim E124 As Decimal = 保健事業費E102 + 徴収保険料相当額E122B - 後期高齢者事業交付対象額E123 - 被保険者数E125
                     ' E124 is stored as computed and may be negative. Only E161 is clamped to 0.
                     Dim E161 As Decimal = If(E124 < 0, 0, E124)
@@ -170,7 +170,7 @@ Partial Public Class ClsKousinC
                     ' E114 is the remainder after E113 and the rounded revenue. Example: 500 + 200
                     ' − 123 − 200 = 377.
                     sql = sql & ",E114 =  " & 保険料収入額 + 拠出金 - E113 - 収入総額1000
-                    sql = sql & ",E121 =  " & _commonHelper.Round(E101 / 1000, 0, 0)
+                    sql = sql & ",E121 =  " & _commonHelper.Round(E101 / 1000, 0, enmRoundType.ROUND_OFF)
                     sql = sql & ",E122 =  " & 保健事業費E102
                     sql = sql & ",E122B =  " & 徴収保険料相当額E122B
                     sql = sql & ",E123 =  " & 後期高齢者事業交付対象額E123
@@ -179,7 +179,7 @@ Partial Public Class ClsKousinC
                     sql = sql & ",E124 =  " & E124
                     sql = sql & ",E161 =  " & E161
                     ' E162 is three quarters of E161, for example 400 → 300.
-                    sql = sql & ",E162 =  " & _commonHelper.Round(E161 * 3 / 4, 0, 1)
+                    sql = sql & ",E162 =  " & _commonHelper.Round(E161 * 3 / 4, 0, enmRoundType.ROUND_DOWN)
                     sql = sql & ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & int_年度 & "' And TCD = " & int_都道府県番号 & " And HCD = " & int_保険者番号, ""), "'", "''") & "'"
                     ' PKSEQ identifies the row being read, so each update touches exactly that row
                     ' while the reader stays open.
