@@ -83,9 +83,7 @@ Partial Public Class ClsKousinC
 
             If rs.HasRows = True Then
                 While rs.Read
-                    ' Holds the fiscal year, not PKSEQ; it keys the 様式3 and 算定省令 lookups for this
-                    ' row.
-                    Dim pkseq42 As Date = rs("tb1_年度")
+                    Dim 年度 As Date = rs("tb1_年度")
                     Dim 都道府県 As Decimal = rs("tb1_都道府県番号")
                     Dim 保険者 As Decimal = rs("tb1_保険者番号")
                     Dim A区分数1 As Decimal = rs("tb1_A1022")
@@ -114,7 +112,7 @@ Partial Public Class ClsKousinC
 
                     ' Read per row, because gikbn1 = 1 can return many insurers. A zero result
                     ' makes A定額比 0 instead of dividing by zero.
-                    Dim A定率定額計1 As Decimal = Refer2("様式3", "A048", "年度 = '" & pkseq42 & "' And 都道府県番号 = " & 都道府県 &
+                    Dim A定率定額計1 As Decimal = Refer2("様式3", "A048", "年度 = '" & 年度 & "' And 都道府県番号 = " & 都道府県 &
                                                           " And 保険者番号 = " & 保険者, "")
 
                     ' Signed sum, not a plain total: sections 3, 再掲2 and 再掲4 are subtracted. With
@@ -151,7 +149,7 @@ Partial Public Class ClsKousinC
                     SQL = SQL & ",A1202 =  " & A定額比
                     ' Written as 0 when A第3号率 is 0, avoiding division by zero.
                     SQL = SQL & ",A1203 =  " & If(A第3号率 = 0, 0, _commonHelper.Round(A定額比 / A第3号率, 2, enmRoundType.ROUND_DOWN))
-                    SQL = SQL & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & pkseq42 & "' And TCD = " & 都道府県 & " And HCD = " & 保険者, ""), "'", "''") & "'"
+                    SQL = SQL & ",省令8条 =  " & "'" & Replace(Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県 & " And HCD = " & 保険者, ""), "'", "''") & "'"
                     ' Each row is updated by its own PKSEQ while the reader is still open on the
                     ' selected rows.
                     SQL += " where PKSEQ = " & rs("tb1_PKSEQ") & ";"

@@ -318,11 +318,11 @@ Partial Public Class ClsKousinC
         Dim tbl As DataTable = New DataTable
         Dim rows As Integer
         Dim wType As String
-        Dim isKati As Boolean = False
+        Dim isNum As Boolean = False
 
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 Or pItem.IndexOf("*") >= 0 Or pItem.IndexOf("/") >= 0 Then
             flg3 = True
-            isKati = True
+            isNum = True
             pItem = pItem & " as item"
         End If
 
@@ -345,9 +345,9 @@ Partial Public Class ClsKousinC
                         Or wType.IndexOf("date", StringComparison.OrdinalIgnoreCase) >= 0 _
                         Or wType.IndexOf("time", StringComparison.OrdinalIgnoreCase) >= 0 _
                         Or wType.IndexOf("timestamp", StringComparison.OrdinalIgnoreCase) >= 0 Then
-                            isKati = False
+                            isNum = False
                         Else
-                            isKati = True
+                            isNum = True
                         End If
                         Exit For
                     End If
@@ -359,12 +359,12 @@ Partial Public Class ClsKousinC
             If sqlda.HasRows = True Then
                 sqlda.Read()
                 If flg3 = True Then
-                    retValue = GetValue(sqlda, "item", isKati)
+                    retValue = GetValue(sqlda, "item", isNum)
                 Else
-                    retValue = GetValue(sqlda, pItem, isKati)
+                    retValue = GetValue(sqlda, pItem, isNum)
                 End If
             Else
-                If isKati Then
+                If isNum Then
                     retValue = "0"
                 Else
                     retValue = ""

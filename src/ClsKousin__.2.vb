@@ -41,21 +41,21 @@ Partial Public Class ClsKousin更新
                 Dim sdynamic As String = ""
                 While resul.Read
                     Dim 年度yyyy As DateTime = resul("tb1_NENDO")
-                    Dim suka As String = resul("tb2_大CD") & resul("tb2_中CD") & resul("tb2_小CD")
+                    Dim sCD As String = resul("tb2_大CD") & resul("tb2_中CD") & resul("tb2_小CD")
 
                     sdynamic = "UPDATE HENY09F11 SET "
                     sdynamic += " H0001 =  '" & Replace(resul("tb2_大CD") & resul("tb2_中CD") & resul("tb2_小CD"), "'", "''") & "'"  '事業名②(DIV=①の大CDNo)
                     sdynamic += ",H0002 =  '" & Replace(resul("tb2_大CD").ToString(), "'", "''") & "'"    '事業名②(DIV=①の中CDNo)
                     sdynamic += ",H0003 =  '" & Replace(resul("tb2_中CD").ToString(), "'", "''") & "'"    '事業名②(DIV=①の小CDNo)
                     sdynamic += ",H0004 =  '" & Replace(resul("tb2_小CD").ToString(), "'", "''") & "'"    '事業名②(DIV=①の小CDNo)
-                    sdynamic += ",H0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & 年度yyyy & "' And 区分 = 1 And CD = '" & suka & "'", ""), "'", "''") & "'"    '仮"事業名②(DIV=①の中小名称)
+                    sdynamic += ",H0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & 年度yyyy & "' And 区分 = 1 And CD = '" & sCD & "'", ""), "'", "''") & "'"    '仮"事業名②(DIV=①の中小名称)
                     sdynamic += ",H0011 =  " & resul("tb2_F0001")   '"前年度　完成金額(DIV=①の対象年度前年度末出来高累計額)
                     sdynamic += ",H0012 =  " & resul("tb2_F0002")   '"当該年度　完成金額(DIV=①の当該年度中完成金額)
                     sdynamic += ",H0013 =  " & resul("tb2_F0003")   '"事業費
                     sdynamic += ",H0014 =  " & 0   '"出来高率A
                     sdynamic += ",H0015 =  " & resul("tb2_F0005")    '"出来高額A(DIV=①の総事業費)
                     sdynamic += ",H0016 =  " & resul("tb2_F0006")   '"出来高額B(DIV=①の対象年度前年度末現在出来高累計額)
-                    sdynamic += ",H0017 =  " & Refer2("附表事業名", "調整率", "NENDO = '" & 年度yyyy & "' And 区分 = 1 And CD = '" & suka & "'", "")   '"調整率B
+                    sdynamic += ",H0017 =  " & Refer2("附表事業名", "調整率", "NENDO = '" & 年度yyyy & "' And 区分 = 1 And CD = '" & sCD & "'", "")   '"調整率B
                     sdynamic += ",H0161 =  " & 0     '"中計速算用種目CD
                     sdynamic += " where PKSEQ = " & resul("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sdynamic, -1)

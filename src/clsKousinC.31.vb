@@ -251,61 +251,61 @@ Partial Public Class ClsKousinC
                     a221_n = If(IsDBNull(dr("tb1_A221")), "", dr("tb1_A221"))
                     a231_n = If(IsDBNull(dr("tb1_A231")), "", dr("tb1_A231"))
                     ' ------<mt4.1> -----------------
-                    Dim syou As String					'ver.4.0.0 ADD
+                    Dim sqlUpdate As String					'ver.4.0.0 ADD
                     ' The local names do not match the target columns. Local A031..A035 are the
                     ' group counts and go to columns A021, A024, A031, A034 and A037. The band
                     ' caps go to A022, A025, A032, A035 and A038, and the capped counts to A023,
                     ' A026, A033, A036 and A039. The A031..A039 values read by the select are
                     ' never used in the calculation.
-                    syou = "UPDATE 様式AR2 SET "       'ver.4.0.0 ADD
-                    syou = syou + " A011 =  " & st
+                    sqlUpdate = "UPDATE 様式AR2 SET "       'ver.4.0.0 ADD
+                    sqlUpdate = sqlUpdate + " A011 =  " & st
                     ' A row with 入力フラグ = 1 keeps its stored A012, so a manual entry survives
                     ' recalculation. Otherwise A012 is the sum of the five capped counts, e.g. 2 +
                     ' 1 + 0 + 3 + 1 = 7.
-                    syou = syou + ("," & "A012 =  " & If(dr("tb1_入力フラグ") <> 1, Kyufu_Snintei + Chouson_Snintei + Kango_Snintei + Kaigo_Snintei + Syuyubi_Snintei, dr("tb1_A012")))
-                    syou = syou + "," & "A021 =  " & A031
-                    syou = syou + "," & "A022 =  " & KyufuS                             '20150710　追加ここから
-                    syou = syou + "," & "A023 =  " & Kyufu_Snintei
-                    syou = syou + "," & "A024 =  " & A032
-                    syou = syou + "," & "A025 =  " & ChousonS
-                    syou = syou + "," & "A026 =  " & Chouson_Snintei
-                    syou = syou + "," & "A031 =  " & A033
-                    syou = syou + "," & "A032 =  " & KangoS
-                    syou = syou + "," & "A033 =  " & Kango_Snintei
-                    syou = syou + "," & "A034 =  " & A034
-                    syou = syou + "," & "A035 =  " & KaigoS
-                    syou = syou + "," & "A036 =  " & Kaigo_Snintei
-                    syou = syou + "," & "A037 =  " & A035
-                    syou = syou + "," & "A038 =  " & SyuyubiS
-                    syou = syou + "," & "A039 =  " & Syuyubi_Snintei		'20150710　追加ここまで
+                    sqlUpdate = sqlUpdate + ("," & "A012 =  " & If(dr("tb1_入力フラグ") <> 1, Kyufu_Snintei + Chouson_Snintei + Kango_Snintei + Kaigo_Snintei + Syuyubi_Snintei, dr("tb1_A012")))
+                    sqlUpdate = sqlUpdate + "," & "A021 =  " & A031
+                    sqlUpdate = sqlUpdate + "," & "A022 =  " & KyufuS                             '20150710　追加ここから
+                    sqlUpdate = sqlUpdate + "," & "A023 =  " & Kyufu_Snintei
+                    sqlUpdate = sqlUpdate + "," & "A024 =  " & A032
+                    sqlUpdate = sqlUpdate + "," & "A025 =  " & ChousonS
+                    sqlUpdate = sqlUpdate + "," & "A026 =  " & Chouson_Snintei
+                    sqlUpdate = sqlUpdate + "," & "A031 =  " & A033
+                    sqlUpdate = sqlUpdate + "," & "A032 =  " & KangoS
+                    sqlUpdate = sqlUpdate + "," & "A033 =  " & Kango_Snintei
+                    sqlUpdate = sqlUpdate + "," & "A034 =  " & A034
+                    sqlUpdate = sqlUpdate + "," & "A035 =  " & KaigoS
+                    sqlUpdate = sqlUpdate + "," & "A036 =  " & Kaigo_Snintei
+                    sqlUpdate = sqlUpdate + "," & "A037 =  " & A035
+                    sqlUpdate = sqlUpdate + "," & "A038 =  " & SyuyubiS
+                    sqlUpdate = sqlUpdate + "," & "A039 =  " & Syuyubi_Snintei		'20150710　追加ここまで
                     ' 省令8条 is replaced on every run by 算定省令.変更 for the same year, TCD and HCD.
                     ' Quotes are doubled because the value is embedded in a string literal.
-                    syou = syou + ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県番号 & " And HCD = " & 保険者番号, ""), "'", "''") & "'"            'ver.4.0.0 ADD
+                    sqlUpdate = sqlUpdate + ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県番号 & " And HCD = " & 保険者番号, ""), "'", "''") & "'"            'ver.4.0.0 ADD
                     '20150710　注記子に設定
-                    syou = syou + ",A041 = '" & Replace(a41_n, "'", "''") & "'"    'NO055 ----mt4.1------>
-                    syou = syou + ",A051 = '" & Replace(a51_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A061 = '" & Replace(a61_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A071 = '" & Replace(a71_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A081 = '" & Replace(a81_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A091 = '" & Replace(a91_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A101 = '" & Replace(a101_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A111 = '" & Replace(a111_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A121 = '" & Replace(a121_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A131 = '" & Replace(a131_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A141 = '" & Replace(a141_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A151 = '" & Replace(a151_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A161 = '" & Replace(a161_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A171 = '" & Replace(a171_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A181 = '" & Replace(a181_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A191 = '" & Replace(a191_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A201 = '" & Replace(a201_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A211 = '" & Replace(a211_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A221 = '" & Replace(a221_n, "'", "''") & "'"    'NO055
-                    syou = syou + ",A231 = '" & Replace(a231_n, "'", "''") & "'"    'NO055  'NO055 ----mt4.1------>
+                    sqlUpdate = sqlUpdate + ",A041 = '" & Replace(a41_n, "'", "''") & "'"    'NO055 ----mt4.1------>
+                    sqlUpdate = sqlUpdate + ",A051 = '" & Replace(a51_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A061 = '" & Replace(a61_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A071 = '" & Replace(a71_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A081 = '" & Replace(a81_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A091 = '" & Replace(a91_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A101 = '" & Replace(a101_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A111 = '" & Replace(a111_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A121 = '" & Replace(a121_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A131 = '" & Replace(a131_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A141 = '" & Replace(a141_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A151 = '" & Replace(a151_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A161 = '" & Replace(a161_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A171 = '" & Replace(a171_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A181 = '" & Replace(a181_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A191 = '" & Replace(a191_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A201 = '" & Replace(a201_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A211 = '" & Replace(a211_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A221 = '" & Replace(a221_n, "'", "''") & "'"    'NO055
+                    sqlUpdate = sqlUpdate + ",A231 = '" & Replace(a231_n, "'", "''") & "'"    'NO055  'NO055 ----mt4.1------>
                     ' Each row is updated by its own PKSEQ, so rows sharing year, prefecture and
                     ' insurer are still written separately.
-                    syou = syou + (" where PKSEQ = " & dr("tb1_PKSEQ") & ";")                                                             'ver.4.0.0 ADD
-                    _database.ExecuteSql(syou)
+                    sqlUpdate = sqlUpdate + (" where PKSEQ = " & dr("tb1_PKSEQ") & ";")                                                             'ver.4.0.0 ADD
+                    _database.ExecuteSql(sqlUpdate)
                 End While
             End If
             ' This is reached only after every row is written. An error midway leaves earlier rows
@@ -378,19 +378,19 @@ Partial Public Class ClsKousinC
                     ' Note column A034 is written back as read, with NULL turned into an empty
                     ' string.
                     a34_n = If(IsDBNull(dr("tb1_A034")), "", dr("tb1_A034"))
-                    Dim syou As String					'ver.4.0.0 ADD
-                    syou = "UPDATE 様式AS SET "       'ver.4.0.0 ADD
+                    Dim sqlUpdate As String					'ver.4.0.0 ADD
+                    sqlUpdate = "UPDATE 様式AS SET "       'ver.4.0.0 ADD
                     ' A011 always receives the freshly computed value, even when 入力フラグ = 1 keeps
                     ' the stored A015.
-                    syou = syou + " A011 =  " & A015
-                    syou = syou + "," & "A012 =  '" & _commonHelper.Round(dr("tb1_A012"), 15, enmRoundType.ROUND_OFF) & "'"
+                    sqlUpdate = sqlUpdate + " A011 =  " & A015
+                    sqlUpdate = sqlUpdate + "," & "A012 =  '" & _commonHelper.Round(dr("tb1_A012"), 15, enmRoundType.ROUND_OFF) & "'"
                     ' With 入力フラグ = 1 the stored A015 is written back, so a manual entry is kept.
-                    syou = syou + ("," & "A015 =  " & If(dr("tb1_入力フラグ") <> 1, A015, dr("tb1_A015")))
-                    syou = syou + "," & "A021 =  " & A032
-                    syou = syou + ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県番号 & " And HCD = " & 保険者番号, ""), "'", "''") & "'"            'ver.4.0.0 ADD
-                    syou = syou + ",A034 = '" & Replace(a34_n, "'", "''") & "'"         '注２
-                    syou = syou + (" where PKSEQ = " & dr("tb1_PKSEQ") & ";")                                                             'ver.4.0.0 ADD
-                    _database.ExecuteSql(syou)
+                    sqlUpdate = sqlUpdate + ("," & "A015 =  " & If(dr("tb1_入力フラグ") <> 1, A015, dr("tb1_A015")))
+                    sqlUpdate = sqlUpdate + "," & "A021 =  " & A032
+                    sqlUpdate = sqlUpdate + ",省令8条 =  '" & Replace(Refer("算定省令", "変更", "NENDO = '" & 年度 & "' And TCD = " & 都道府県番号 & " And HCD = " & 保険者番号, ""), "'", "''") & "'"            'ver.4.0.0 ADD
+                    sqlUpdate = sqlUpdate + ",A034 = '" & Replace(a34_n, "'", "''") & "'"         '注２
+                    sqlUpdate = sqlUpdate + (" where PKSEQ = " & dr("tb1_PKSEQ") & ";")                                                             'ver.4.0.0 ADD
+                    _database.ExecuteSql(sqlUpdate)
                 End While
             End If
             flgSnyu = True                                                      'ver.4.0.0 ADD
