@@ -534,7 +534,7 @@ Partial Public Class ClsKousin算出
                 ' Only the first four characters of SDATE are used, as the era start year.
                 yy = yy.Substring(0, 4)
                 yy = CStr(Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(yy) + 1)
-                RefValue = gengo & " " & yy.ToString
+                RefValue = gengo & " " & yy
                 GetWareki = RefValue
             End If
 
@@ -567,7 +567,7 @@ Partial Public Class ClsKousin算出
                 ' A pDate shorter than two characters, or one not starting with digits, throws.
                 ' The error is wrapped with the "GetSeireki" prefix.
                 yy = CStr(Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(yy))
-                GetSeireki = yy.ToString & pDate.Substring(2)
+                GetSeireki = yy & pDate.Substring(2)
             End If
 
             accessor.Dispose()

@@ -417,7 +417,7 @@ Partial Public Class ClsKousin更新
                 pYear = hReader.Item("SDATE")
                 pYear = pYear.Substring(0, 4)
                 pYear = (Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(pYear) + 1)
-                RtnVal = pGengo & " " & pYear.ToString
+                RtnVal = pGengo & " " & pYear
 
             End If
             hReader.Dispose()
@@ -444,7 +444,7 @@ Partial Public Class ClsKousin更新
                 hReader.Read()
                 pAddnen = hReader.Item("ADDNEN")
                 pAddnen = (Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(pAddnen))
-                RtnVal = pAddnen.ToString & pDate.Substring(2)
+                RtnVal = pAddnen & pDate.Substring(2)
 
             End If
             hReader.Dispose()

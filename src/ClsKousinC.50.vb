@@ -65,7 +65,7 @@ Partial Public Class ClsKousinC
                 ' Era year is counted from 1, e.g. 2020 within an era whose SDATE starts 2019
                 ' gives 2020 - 2019 + 1 = 2.
                 mySeireki = (Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(mySeireki) + 1).ToString
-                GetWareki = strGengo + " " + mySeireki.ToString
+                GetWareki = strGengo + " " + mySeireki
             End If
             myReader.Dispose()
         Catch ex As Exception
@@ -94,7 +94,7 @@ Partial Public Class ClsKousinC
                 ' For example, "05" plus ADDNEN 2018 gives 2023, and the rest of pDate is kept
                 ' unchanged.
                 myAddNen = (Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(myAddNen)).ToString
-                GetSeireki = myAddNen.ToString + pDate.Substring(2)
+                GetSeireki = myAddNen + pDate.Substring(2)
             End If
             myReader.Dispose()
         Catch ex As Exception

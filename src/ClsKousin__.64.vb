@@ -470,7 +470,7 @@ Partial Public Class ClsKousin集計
                 Dim myGDATE As String = CStr(myMakeReader("SDATE"))
                 myGDATE = myGDATE.Substring(0, 4)
                 myGDATE = CStr(Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(myGDATE) + 1)
-                Wareki = myGENGO + " " + myGDATE.ToString
+                Wareki = myGENGO + " " + myGDATE
             End If
             myMakeReader.Dispose()
         Catch ex As Exception
@@ -492,7 +492,7 @@ Partial Public Class ClsKousin集計
                 myMakeReader.Read()
                 myADDNEN = CStr(myMakeReader("ADDNEN"))
                 myADDNEN = CStr(Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(myADDNEN))
-                Seireki = myADDNEN.ToString + pDate.Substring(2)
+                Seireki = myADDNEN + pDate.Substring(2)
             End If
             myMakeReader.Dispose()
         Catch ex As Exception

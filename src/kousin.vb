@@ -483,7 +483,7 @@ Partial Public Class ClsKousin月年
                 ' result is 1990 - 1989 + 1 = 2, giving "<GENGO> 2". pDate must begin with a
                 ' four-digit year and compare as text against SDATE and EDATE.
                 strYear = Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(strYear) + 1
-                GetWareki = strGengo & " " & strYear.ToString
+                GetWareki = strGengo & " " & strYear
             End If
 
         Catch ex As Exception
@@ -519,7 +519,7 @@ Partial Public Class ClsKousin月年
                 ' of pDate is kept as is: with ADDNEN 1988, "02/04/01" becomes "1990/04/01". SDATE
                 ' and EDATE in GENGO2 must use the same era-year text format for the range match.
                 strYear = Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(strYear)
-                GetSeireki = strYear.ToString & pDate.Substring(2)
+                GetSeireki = strYear & pDate.Substring(2)
             End If
 
         Catch ex As Exception
