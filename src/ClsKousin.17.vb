@@ -516,7 +516,6 @@ Partial Public Class ClsKousin算出
     ''' </summary>
     Public Function GetWareki(pDate As String) As String
         GetWareki = ""
-        Dim RefValue As String
         Dim yy As String
         Dim accessor As OdbcDataReader = Nothing
         Dim sqlStr As String = ""
@@ -534,8 +533,7 @@ Partial Public Class ClsKousin算出
                 ' Only the first four characters of SDATE are used, as the era start year.
                 yy = yy.Substring(0, 4)
                 yy = CStr(Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(yy) + 1)
-                RefValue = gengo & " " & yy
-                GetWareki = RefValue
+                GetWareki = gengo & " " & yy
             End If
 
             accessor.Dispose()
