@@ -73,7 +73,7 @@ Partial Public Class ClsKousin更新
                     MyUpdateSQL += ",J0004 =  '" & Replace(rs("tb2_小CD").ToString(), "'", "''") & "'"
                     ' The business name is looked up by the record's year, 区分 2 and the full
                     ' business code.
-                    MyUpdateSQL += ",J0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & sub_ﾈﾝﾄﾞ & "' And 区分 = 2 And CD = '" & sub_事業CDSql & "'", "").ToString(), "'", "''") & "'"
+                    MyUpdateSQL += ",J0010 =  '" & Replace(Refer("附表事業名", "中名称", "NENDO = '" & sub_ﾈﾝﾄﾞ & "' And 区分 = 2 And CD = '" & sub_事業CDSql & "'", ""), "'", "''") & "'"
                     MyUpdateSQL += ",J0011 =  " & rs("tb2_F0001")
                     MyUpdateSQL += ",J0012 =  " & rs("tb2_F0002")
                     MyUpdateSQL += ",J0013 =  " & rs("tb2_F0003")
