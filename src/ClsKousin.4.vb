@@ -482,10 +482,10 @@ Partial Public Class ClsKousin更新
     Public Function GetValue(ByVal myReader As OdbcDataReader, ByVal strName As String, ByVal pNum As Boolean) As String
 
         Dim RtnVal As String = ""
-        Dim Kan As Integer = 0
+        Dim iOrdinal As Integer = 0
 
-        Kan = myReader.GetOrdinal(strName)
-        If myReader.IsDBNull(Kan) Then
+        iOrdinal = myReader.GetOrdinal(strName)
+        If myReader.IsDBNull(iOrdinal) Then
             If pNum = True Then
                 RtnVal = "0"
             Else
@@ -493,7 +493,7 @@ Partial Public Class ClsKousin更新
             End If
 
         Else
-            RtnVal = myReader.GetValue(Kan).ToString
+            RtnVal = myReader.GetValue(iOrdinal).ToString
 
         End If
 

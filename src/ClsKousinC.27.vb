@@ -17,7 +17,7 @@ Partial Public Class ClsKousinC
     ''' </summary>
     Public Function 変AC更(gikbn1 As Integer) As Boolean
 
-        Dim tr As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
 
         Dim bRet As Boolean = False
 
@@ -94,40 +94,40 @@ Partial Public Class ClsKousinC
         sql = sql & "  where " & "tb1.年度 = " & " '" & FiscalYear & "' " & " and " & " tb1.都道府県番号 =  " & PrefectureNumber.ToString & "  and " & " (( " & gikbn1.ToString & " = 0 " & " and " & " tb1.保険者番号 =  " & InsurerNumber.ToString & ") " & " or " & " ( " & gikbn1.ToString & "= 1 " & " and " & "  (select SEL from 保険者マスタ where " & " TCD = tb1.都道府県番号 " & " and " & " HCD = tb1.保険者番号" & ") " & " = 1)) "
 
         Try
-            tr = _database.ExecuteSql2(sql)
+            reader = _database.ExecuteSql2(sql)
 
-            If tr.HasRows Then
-                Do Until tr.Read() = False
+            If reader.HasRows Then
+                Do Until reader.Read() = False
                     '年度                
-                    Dim wkNen As DateTime = tr("tb1_年度")
+                    Dim wkNen As DateTime = reader("tb1_年度")
                     '道府県番号                
-                    Dim wkTDFKCD As Decimal = tr("tb1_都道府県番号")
+                    Dim wkTDFKCD As Decimal = reader("tb1_都道府県番号")
                     '保険者番号                
-                    Dim wkHKSCD As Decimal = tr("tb1_保険者番号")
+                    Dim wkHKSCD As Decimal = reader("tb1_保険者番号")
                     ' These numeric columns are converted straight to Decimal, so a NULL in any of
                     ' them raises an exception for the whole call.
-                    Dim wkAC022 As Decimal = tr("tb1_AC022")
+                    Dim wkAC022 As Decimal = reader("tb1_AC022")
                     ' Rates are rounded to 3 places before the products are taken, so AC024 =
                     ' ROUND(AC022 * ROUND(AC023, 3), 0) and not the product of the raw rate.
-                    Dim wkAC023 As Decimal = _commonHelper.Round(tr("tb1_AC023"), 3, enmRoundType.ROUND_OFF)
-                    Dim wkAC032 As Decimal = tr("tb1_AC032")
-                    Dim wkAC033 As Decimal = _commonHelper.Round(tr("tb1_AC033"), 3, enmRoundType.ROUND_OFF)
-                    Dim wkAC042 As Decimal = tr("tb1_AC042")
-                    Dim wkAC043 As Decimal = _commonHelper.Round(tr("tb1_AC043"), 3, enmRoundType.ROUND_OFF)
-                    Dim wkAC052 As Decimal = tr("tb1_AC052")
-                    Dim wkAC053 As Decimal = _commonHelper.Round(tr("tb1_AC053"), 3, enmRoundType.ROUND_OFF)
-                    Dim wkAC062 As Decimal = tr("tb1_AC062")
-                    Dim wkAC063 As Decimal = _commonHelper.Round(tr("tb1_AC063"), 3, enmRoundType.ROUND_OFF)
-                    Dim wkAC072 As Decimal = tr("tb1_AC072")
-                    Dim wkAC073 As Decimal = _commonHelper.Round(tr("tb1_AC073"), 3, enmRoundType.ROUND_OFF)
-                    Dim wkAC092 As Decimal = tr("tb1_AC092")
-                    Dim wkAC102 As Decimal = tr("tb1_AC102")
-                    Dim wkAC112 As Decimal = tr("tb1_AC112")
-                    Dim wkAC122 As Decimal = tr("tb1_AC122")
-                    Dim wkAC143 As Decimal = tr("tb1_AC143")
-                    Dim wkAC153 As Decimal = tr("tb1_AC153")
-                    Dim wkAC163 As Decimal = tr("tb1_AC163")
-                    Dim wkAC173 As Decimal = tr("tb1_AC173")
+                    Dim wkAC023 As Decimal = _commonHelper.Round(reader("tb1_AC023"), 3, enmRoundType.ROUND_OFF)
+                    Dim wkAC032 As Decimal = reader("tb1_AC032")
+                    Dim wkAC033 As Decimal = _commonHelper.Round(reader("tb1_AC033"), 3, enmRoundType.ROUND_OFF)
+                    Dim wkAC042 As Decimal = reader("tb1_AC042")
+                    Dim wkAC043 As Decimal = _commonHelper.Round(reader("tb1_AC043"), 3, enmRoundType.ROUND_OFF)
+                    Dim wkAC052 As Decimal = reader("tb1_AC052")
+                    Dim wkAC053 As Decimal = _commonHelper.Round(reader("tb1_AC053"), 3, enmRoundType.ROUND_OFF)
+                    Dim wkAC062 As Decimal = reader("tb1_AC062")
+                    Dim wkAC063 As Decimal = _commonHelper.Round(reader("tb1_AC063"), 3, enmRoundType.ROUND_OFF)
+                    Dim wkAC072 As Decimal = reader("tb1_AC072")
+                    Dim wkAC073 As Decimal = _commonHelper.Round(reader("tb1_AC073"), 3, enmRoundType.ROUND_OFF)
+                    Dim wkAC092 As Decimal = reader("tb1_AC092")
+                    Dim wkAC102 As Decimal = reader("tb1_AC102")
+                    Dim wkAC112 As Decimal = reader("tb1_AC112")
+                    Dim wkAC122 As Decimal = reader("tb1_AC122")
+                    Dim wkAC143 As Decimal = reader("tb1_AC143")
+                    Dim wkAC153 As Decimal = reader("tb1_AC153")
+                    Dim wkAC163 As Decimal = reader("tb1_AC163")
+                    Dim wkAC173 As Decimal = reader("tb1_AC173")
                     '当年度の総延べ人数を参照する                
                     Dim wkAC131 As Decimal = Me.Refer2("様式X1", "X024", "年度 = '" & wkNen & "' And 都道府県番号 = " & wkTDFKCD & " And 保険者番号 = " & wkHKSCD, "")
                     'AC024=AC022*AC023                
@@ -170,24 +170,24 @@ Partial Public Class ClsKousinC
                     Dim wkAC183 As Decimal = If(wkAC014 >= wkAC182, wkAC182, wkAC014)
                     ' NULL text fields are written back as empty strings. Their single quotes are
                     ' doubled when the UPDATE is built, so the text stays inside its literal.
-                    Dim wkAC021 As String = If(IsDBNull(tr("tb1_AC021")), "", tr("tb1_AC021"))
-                    Dim wkAC031 As String = If(IsDBNull(tr("tb1_AC031")), "", tr("tb1_AC031"))
-                    Dim wkAC041 As String = If(IsDBNull(tr("tb1_AC041")), "", tr("tb1_AC041"))
-                    Dim wkAC051 As String = If(IsDBNull(tr("tb1_AC051")), "", tr("tb1_AC051"))
-                    Dim wkAC061 As String = If(IsDBNull(tr("tb1_AC061")), "", tr("tb1_AC061"))
-                    Dim wkAC071 As String = If(IsDBNull(tr("tb1_AC071")), "", tr("tb1_AC071"))
-                    Dim wkAC091 As String = If(IsDBNull(tr("tb1_AC091")), "", tr("tb1_AC091"))
-                    Dim wkAC101 As String = If(IsDBNull(tr("tb1_AC101")), "", tr("tb1_AC101"))
-                    Dim wkAC111 As String = If(IsDBNull(tr("tb1_AC111")), "", tr("tb1_AC111"))
-                    Dim wkAC121 As String = If(IsDBNull(tr("tb1_AC121")), "", tr("tb1_AC121"))
-                    Dim wkAC141 As String = If(IsDBNull(tr("tb1_AC141")), "", tr("tb1_AC141"))
-                    Dim wkAC142 As String = If(IsDBNull(tr("tb1_AC142")), "", tr("tb1_AC142"))
-                    Dim wkAC151 As String = If(IsDBNull(tr("tb1_AC151")), "", tr("tb1_AC151"))
-                    Dim wkAC152 As String = If(IsDBNull(tr("tb1_AC152")), "", tr("tb1_AC152"))
-                    Dim wkAC161 As String = If(IsDBNull(tr("tb1_AC161")), "", tr("tb1_AC161"))
-                    Dim wkAC162 As String = If(IsDBNull(tr("tb1_AC162")), "", tr("tb1_AC162"))
-                    Dim wkAC171 As String = If(IsDBNull(tr("tb1_AC171")), "", tr("tb1_AC171"))
-                    Dim wkAC172 As String = If(IsDBNull(tr("tb1_AC172")), "", tr("tb1_AC172"))
+                    Dim wkAC021 As String = If(IsDBNull(reader("tb1_AC021")), "", reader("tb1_AC021"))
+                    Dim wkAC031 As String = If(IsDBNull(reader("tb1_AC031")), "", reader("tb1_AC031"))
+                    Dim wkAC041 As String = If(IsDBNull(reader("tb1_AC041")), "", reader("tb1_AC041"))
+                    Dim wkAC051 As String = If(IsDBNull(reader("tb1_AC051")), "", reader("tb1_AC051"))
+                    Dim wkAC061 As String = If(IsDBNull(reader("tb1_AC061")), "", reader("tb1_AC061"))
+                    Dim wkAC071 As String = If(IsDBNull(reader("tb1_AC071")), "", reader("tb1_AC071"))
+                    Dim wkAC091 As String = If(IsDBNull(reader("tb1_AC091")), "", reader("tb1_AC091"))
+                    Dim wkAC101 As String = If(IsDBNull(reader("tb1_AC101")), "", reader("tb1_AC101"))
+                    Dim wkAC111 As String = If(IsDBNull(reader("tb1_AC111")), "", reader("tb1_AC111"))
+                    Dim wkAC121 As String = If(IsDBNull(reader("tb1_AC121")), "", reader("tb1_AC121"))
+                    Dim wkAC141 As String = If(IsDBNull(reader("tb1_AC141")), "", reader("tb1_AC141"))
+                    Dim wkAC142 As String = If(IsDBNull(reader("tb1_AC142")), "", reader("tb1_AC142"))
+                    Dim wkAC151 As String = If(IsDBNull(reader("tb1_AC151")), "", reader("tb1_AC151"))
+                    Dim wkAC152 As String = If(IsDBNull(reader("tb1_AC152")), "", reader("tb1_AC152"))
+                    Dim wkAC161 As String = If(IsDBNull(reader("tb1_AC161")), "", reader("tb1_AC161"))
+                    Dim wkAC162 As String = If(IsDBNull(reader("tb1_AC162")), "", reader("tb1_AC162"))
+                    Dim wkAC171 As String = If(IsDBNull(reader("tb1_AC171")), "", reader("tb1_AC171"))
+                    Dim wkAC172 As String = If(IsDBNull(reader("tb1_AC172")), "", reader("tb1_AC172"))
 
                     sql = "UPDATE 様式AC SET "
                     '生温かい目でご覧下さい
@@ -199,7 +199,7 @@ Partial Public Class ClsKousinC
                     sql = sql & ",AC012 =  " & wkAC133
                     sql = sql & ",AC014 =  " & wkAC183
                     'AC013                    
-                    sql = sql & ",AC013 =  " & If(tr("tb1_入力フラグ") <> 1, wkAC011 + wkAC133 + wkAC183, tr("tb1_AC013"))
+                    sql = sql & ",AC013 =  " & If(reader("tb1_入力フラグ") <> 1, wkAC011 + wkAC133 + wkAC183, reader("tb1_AC013"))
                     sql = sql & ",AC024 =  " & wkAC024
                     sql = sql & ",AC034 =  " & wkAC034
                     sql = sql & ",AC044 =  " & wkAC044
@@ -254,7 +254,7 @@ Partial Public Class ClsKousinC
                     sql = sql & ",AC171 = '" & wkAC171.Replace("'", "''") & "'"
                     sql = sql & ",AC172 = '" & wkAC172.Replace("'", "''") & "'"
                     ' Each UPDATE touches only the one row read, by its PKSEQ.
-                    sql = sql & " where PKSEQ = " & tr("tb1_PKSEQ") & ";"
+                    sql = sql & " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
                     '生温かい目でご覧下さい
                     _database.ExecuteSql(sql)
                 Loop
@@ -268,7 +268,7 @@ Partial Public Class ClsKousinC
             Throw New Exception("変AC更 " & ex.Message, ex)
         Finally
             ' The reader is disposed whether or not an exception occurred.
-            If tr IsNot Nothing Then tr.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
 
         ' Every exception is rethrown, so a return always carries True. A selection with no rows

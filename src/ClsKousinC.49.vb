@@ -465,7 +465,7 @@ Partial Public Class ClsKousinC
 
         Dim strSQL As String
         Dim sqlda As OdbcDataReader = Nothing
-        Dim clsMe As New OdbcDatabase
+        Dim db As New OdbcDatabase
 
         pItem = "max(" & pItem & ") as item"
 
@@ -479,9 +479,9 @@ Partial Public Class ClsKousinC
 
         Try
 
-            clsMe.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho", "kokuho", "kokuho", -1)
 
-            sqlda = clsMe.ExecuteSql2(strSQL, -1)
+            sqlda = db.ExecuteSql2(strSQL, -1)
 
             If sqlda.HasRows = True Then
                 sqlda.Read()
@@ -492,7 +492,7 @@ Partial Public Class ClsKousinC
             Throw New Exception("Refer3 " & ex.Message, ex)
         Finally
             If sqlda IsNot Nothing Then sqlda.Dispose()
-            clsMe.Disconnect()
+            db.Disconnect()
         End Try
 
         Return retValue

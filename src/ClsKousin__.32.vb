@@ -7,7 +7,7 @@ Partial Public Class ClsKousin月年
     Public Function GC0前(ByVal gTBL As String, ByVal gNENDO As Date, ByVal gTUKI As Date,
                            ByVal gTCD As Integer, ByVal gHCD As Integer) As Boolean
 
-        Dim Ocmd As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim sSQL As String
         Dim rtn As Boolean = False
 
@@ -21,11 +21,11 @@ Partial Public Class ClsKousin月年
         sSQL &= ";"
 
         Try
-            Ocmd = _database.ExecuteSql2(sSQL)
+            reader = _database.ExecuteSql2(sSQL)
 
             ' Inserts only when no row exists for this month, TCD and HCD. An existing row is left
             ' unchanged, whatever its NENDO is.
-            If Ocmd.HasRows = False Then
+            If reader.HasRows = False Then
 
                 ' The check key is the fiscal year ("yyyy"), the month ("yyyyMM"), TCD padded to
                 ' two digits, HCD padded to three, then "00". For example, TCD 5 and HCD 12 add
@@ -89,7 +89,7 @@ Partial Public Class ClsKousin月年
         Catch ex As Exception
             Throw New Exception("GC0前 " & ex.Message, ex)
         Finally
-            If Ocmd IsNot Nothing Then Ocmd.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
 
         Return rtn

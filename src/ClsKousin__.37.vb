@@ -8,7 +8,7 @@ Partial Public Class ClsKousin月年
         ' Refills the current month's report rows for one prefecture and insurer from other stored
         ' tables. Returns True when it finishes, including when no row matches. On any failure it
         ' throws instead, so it never returns False.
-        Dim LP1 As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim Retbool As Boolean = False
         Dim sSQLCMD As String = "select "
         sSQLCMD += " tb1.NENDO as tb1_NENDO"               '年度
@@ -79,78 +79,78 @@ Partial Public Class ClsKousin月年
         sSQLCMD += "tb1.HCD = " & InsurerNumber.ToString & ";"
         Try
             'ＳＱＬ実行
-            LP1 = _database.ExecuteSql2(sSQLCMD)
+            reader = _database.ExecuteSql2(sSQLCMD)
             ' When no row matches, the loop is skipped and nothing is updated, but the method
             ' still reports success.
-            If LP1.HasRows Then
+            If reader.HasRows Then
                 Dim sSQLUPDATE As String
                 ' Each fetched row builds and runs one UPDATE, so the number of statements equals
                 ' the number of matching rows.
-                Do Until LP1.Read = False
+                Do Until reader.Read = False
                     '更新SQL文の作成
                     sSQLUPDATE = "UPDATE GETUC0_AK SET "
                     ' Every source lookup filters on DIV = 0, whatever DIV the report row has.
                     ' Each value Refer2 returns is spliced into the SQL as it stands, so it must
                     ' already be a literal the column accepts.
-                    sSQLUPDATE += " G0C001 =  " & Refer2("保険給付", "T281", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C002 =  " & Refer2("保険給付", "T283", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C003 =  " & Refer2("保険給付", "T284", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C004 =  " & Refer2("保険給付", "T285", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C006 =  " & Refer2("保険給付", "T286", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += " G0C001 =  " & Refer2("保険給付", "T281", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C002 =  " & Refer2("保険給付", "T283", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C003 =  " & Refer2("保険給付", "T284", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C004 =  " & Refer2("保険給付", "T285", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C006 =  " & Refer2("保険給付", "T286", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
                     ' T261 feeds both G0C181 and G0C107, and T263 feeds both G0C182 and G0C109.
                     ' Changing one of these mappings leaves the other target as it is.
-                    sSQLUPDATE += ",G0C181 =  " & Refer2("保険給付", "T261", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C182 =  " & Refer2("保険給付", "T263", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C183 =  " & Refer2("保険給付", "T264", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C184 =  " & Refer2("保険給付", "T265", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C186 =  " & Refer2("保険給付", "T266", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C181 =  " & Refer2("保険給付", "T261", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C182 =  " & Refer2("保険給付", "T263", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C183 =  " & Refer2("保険給付", "T264", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C184 =  " & Refer2("保険給付", "T265", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C186 =  " & Refer2("保険給付", "T266", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
                     ' These four columns come from the 食事差額 table rather than 保険給付, using the same
                     ' month, prefecture and insurer key.
-                    sSQLUPDATE += ",G0C094 =  " & Refer2("食事差額", "T111", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C095 =  " & Refer2("食事差額", "T114", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C096 =  " & Refer2("食事差額", "T115", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C098 =  " & Refer2("食事差額", "T116", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C094 =  " & Refer2("食事差額", "T111", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C095 =  " & Refer2("食事差額", "T114", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C096 =  " & Refer2("食事差額", "T115", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C098 =  " & Refer2("食事差額", "T116", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
                     ' These nine columns come from the 秋田療養費 table. The RK codes are not in target
                     ' order: for example, RK215 goes to G0C012 and RK261 goes to G0C013.
-                    sSQLUPDATE += ",G0C007 =  " & Refer2("秋田療養費", "RK211", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C008 =  " & Refer2("秋田療養費", "RK212", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C009 =  " & Refer2("秋田療養費", "RK213", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C010 =  " & Refer2("秋田療養費", "RK214", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C012 =  " & Refer2("秋田療養費", "RK215", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C013 =  " & Refer2("秋田療養費", "RK261", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C014 =  " & Refer2("秋田療養費", "RK262", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C015 =  " & Refer2("秋田療養費", "RK263", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C016 =  " & Refer2("秋田療養費", "RK264", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C018 =  " & Refer2("秋田療養費", "RK265", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C007 =  " & Refer2("秋田療養費", "RK211", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C008 =  " & Refer2("秋田療養費", "RK212", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C009 =  " & Refer2("秋田療養費", "RK213", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C010 =  " & Refer2("秋田療養費", "RK214", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C012 =  " & Refer2("秋田療養費", "RK215", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C013 =  " & Refer2("秋田療養費", "RK261", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C014 =  " & Refer2("秋田療養費", "RK262", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C015 =  " & Refer2("秋田療養費", "RK263", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C016 =  " & Refer2("秋田療養費", "RK264", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C018 =  " & Refer2("秋田療養費", "RK265", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
                     ' G0C103 is skipped, so IK35 lands in G0C104.
-                    sSQLUPDATE += ",G0C099 =  " & Refer2("秋田移送費", "IK31", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C100 =  " & Refer2("秋田移送費", "IK32", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C101 =  " & Refer2("秋田移送費", "IK33", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C102 =  " & Refer2("秋田移送費", "IK34", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C104 =  " & Refer2("秋田移送費", "IK35", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C099 =  " & Refer2("秋田移送費", "IK31", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C100 =  " & Refer2("秋田移送費", "IK32", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C101 =  " & Refer2("秋田移送費", "IK33", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C102 =  " & Refer2("秋田移送費", "IK34", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C104 =  " & Refer2("秋田移送費", "IK35", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
 
                     ' The codes follow a tens-and-units pattern. The tens digit selects the group:
                     ' 1 and 2 for the 鍼灸 rows, 3 and 4 for the あんま・マッサージ rows. The units digit
                     ' selects the column in that group, from 1 to 3.
-                    sSQLUPDATE += ",G0C075 =  " & Refer2("保険給付", "T11", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C076 =  " & Refer2("保険給付", "T12", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C077 =  " & Refer2("保険給付", "T13", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C078 =  " & Refer2("保険給付", "T21", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C079 =  " & Refer2("保険給付", "T22", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C080 =  " & Refer2("保険給付", "T23", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C081 =  " & Refer2("保険給付", "T31", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C082 =  " & Refer2("保険給付", "T32", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C083 =  " & Refer2("保険給付", "T33", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C087 =  " & Refer2("保険給付", "T41", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C088 =  " & Refer2("保険給付", "T42", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C089 =  " & Refer2("保険給付", "T43", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C075 =  " & Refer2("保険給付", "T11", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C076 =  " & Refer2("保険給付", "T12", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C077 =  " & Refer2("保険給付", "T13", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C078 =  " & Refer2("保険給付", "T21", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C079 =  " & Refer2("保険給付", "T22", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C080 =  " & Refer2("保険給付", "T23", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C081 =  " & Refer2("保険給付", "T31", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C082 =  " & Refer2("保険給付", "T32", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C083 =  " & Refer2("保険給付", "T33", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C087 =  " & Refer2("保険給付", "T41", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C088 =  " & Refer2("保険給付", "T42", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C089 =  " & Refer2("保険給付", "T43", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
 
-                    sSQLUPDATE += ",G0C107 =  " & Refer2("保険給付", "T261", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C108 =  " & Refer2("保険給付", "T262", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C109 =  " & Refer2("保険給付", "T263", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C110 =  " & Refer2("保険給付", "T271", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C111 =  " & Refer2("保険給付", "T272", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
-                    sSQLUPDATE += ",G0C112 =  " & Refer2("保険給付", "T273", "TUKI = '" & LP1.Item("tb1_TUKI") & "' And TCD = " & LP1.Item("tb1_TCD") & " And HCD = " & LP1.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C107 =  " & Refer2("保険給付", "T261", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C108 =  " & Refer2("保険給付", "T262", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C109 =  " & Refer2("保険給付", "T263", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C110 =  " & Refer2("保険給付", "T271", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C111 =  " & Refer2("保険給付", "T272", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
+                    sSQLUPDATE += ",G0C112 =  " & Refer2("保険給付", "T273", "TUKI = '" & reader.Item("tb1_TUKI") & "' And TCD = " & reader.Item("tb1_TCD") & " And HCD = " & reader.Item("tb1_HCD") & " And DIV = 0")
 
 
                     ' These adjustment and count columns are always reset to 0, not recomputed.
@@ -165,7 +165,7 @@ Partial Public Class ClsKousin月年
                     ' that key whatever its DIV or NENDO. When several fetched rows share the key,
                     ' the same set of rows is written once per fetched row. The values come out
                     ' the same each time because the lookups depend only on that key.
-                    sSQLUPDATE += " where TUKI = '" & LP1.Item("tb1_TUKI") & "' and TCD = " & LP1.Item("tb1_TCD") & " and HCD = " & LP1.Item("tb1_HCD") & ";"
+                    sSQLUPDATE += " where TUKI = '" & reader.Item("tb1_TUKI") & "' and TCD = " & reader.Item("tb1_TCD") & " and HCD = " & reader.Item("tb1_HCD") & ";"
                     ' Each row's UPDATE is sent on its own as soon as it is built, and this method
                     ' opens no transaction. If a later row fails, the updates already sent stay
                     ' applied.
@@ -180,7 +180,7 @@ Partial Public Class ClsKousin月年
         Finally
             ' The reader is disposed on both the success path and the exception path, because it
             ' stays open for the whole loop while the updates run.
-            If LP1 IsNot Nothing Then LP1.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
         Return Retbool
     End Function

@@ -13,7 +13,7 @@ Partial Public Class ClsKousin更新
     ''' each block is zeroed.
     ''' </summary>
     Public Function 変更83転() As Boolean
-        Dim psData As OdbcDataReader = Nothing
+        Dim reader As OdbcDataReader = Nothing
         Dim strSQL As String
         Dim retBool As Boolean = False
         strSQL = "select "
@@ -145,10 +145,10 @@ Partial Public Class ClsKousin更新
         ' per-row filters below follow the same forms.
         strSQL += " where tb1.NENDO = '" & FiscalYear & "' and tb1.TCD = " & PrefectureNumber.ToString & " and tb1.HCD = " & InsurerNumber.ToString & ";"
         Try
-            psData = _database.ExecuteSql2(strSQL, -1)
+            reader = _database.ExecuteSql2(strSQL, -1)
             ' When no row matches, nothing is updated and the method still returns True.
-            If psData.HasRows Then
-                Do While psData.Read()
+            If reader.HasRows Then
+                Do While reader.Read()
                     ' One UPDATE is built per stored row. Every lookup is filtered by that row's
                     ' own NENDO, TCD and HCD plus DIV = 03, so each report row is refilled only
                     ' from its own insurer's data. Each row costs about thirty Refer2 calls.
@@ -156,55 +156,55 @@ Partial Public Class ClsKousin更新
                     ' 算出表A columns do not line up with H numbers one to one. T14 fills H0015 and
                     ' T15 fills H0016, while H0014 is set to zero. The same shift holds for the
                     ' T21x, T41x and T51x groups, so keep that offset when adding fields.
-                    strSQL2 &= " H0011 =  " & Refer2("算出表A", "T11", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0012 =  " & Refer2("算出表A", "T12", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= " H0011 =  " & Refer2("算出表A", "T11", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0012 =  " & Refer2("算出表A", "T12", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
                     ' The fourth field of every block is written as the literal 0, not looked up.
                     ' It is reset on every run, whatever the source tables hold.
                     strSQL2 &= ",H0014 =  " & 0
-                    strSQL2 &= ",H0015 =  " & Refer2("算出表A", "T14", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0016 =  " & Refer2("算出表A", "T15", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0015 =  " & Refer2("算出表A", "T14", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0016 =  " & Refer2("算出表A", "T15", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
                     ' Each 附表分解F block is picked by 療食区分 and 該当１号２号区分, and rows with 給付割合 = 0 are
                     ' left out of every sum. The combinations are 1/2 for H003x, 1/4 for H005x,
                     ' 2/2 for H009x and 2/4 for H011x. F0001, F0002, F0005 and F0006 feed the
                     ' fields ending in 1, 2, 5 and 6.
-                    strSQL2 &= ",H0031 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
-                    strSQL2 &= ",H0032 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
+                    strSQL2 &= ",H0031 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
+                    strSQL2 &= ",H0032 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
                     strSQL2 &= ",H0034 =  " & 0
-                    strSQL2 &= ",H0035 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
-                    strSQL2 &= ",H0036 =  " & Refer2("附表分解F", "sum(F0006)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
-                    strSQL2 &= ",H0051 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
-                    strSQL2 &= ",H0052 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
+                    strSQL2 &= ",H0035 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
+                    strSQL2 &= ",H0036 =  " & Refer2("附表分解F", "sum(F0006)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 2 And 給付割合<>0", "")
+                    strSQL2 &= ",H0051 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
+                    strSQL2 &= ",H0052 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
                     strSQL2 &= ",H0054 =  " & 0
-                    strSQL2 &= ",H0055 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
-                    strSQL2 &= ",H0056 =  " & Refer2("附表分解F", "sum(F0006)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
-                    strSQL2 &= ",H0071 =  " & Refer2("算出表A", "T211", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0072 =  " & Refer2("算出表A", "T212", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0055 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
+                    strSQL2 &= ",H0056 =  " & Refer2("附表分解F", "sum(F0006)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 1 And 該当１号２号区分 = 4 And 給付割合<>0", "")
+                    strSQL2 &= ",H0071 =  " & Refer2("算出表A", "T211", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0072 =  " & Refer2("算出表A", "T212", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
                     strSQL2 &= ",H0074 =  " & 0
-                    strSQL2 &= ",H0075 =  " & Refer2("算出表A", "T214", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0075 =  " & Refer2("算出表A", "T214", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
                     ' Blocks with 療食区分 = 2 have no sixth field, and the H007x block has none
                     ' either. Columns missing from this SET, such as H0013, H0033 and all of H0017
                     ' to H0028, keep whatever value is already stored.
-                    strSQL2 &= ",H0091 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 2 And 給付割合<>0", "")
-                    strSQL2 &= ",H0092 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 2 And 給付割合<>0", "")
+                    strSQL2 &= ",H0091 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 2 And 給付割合<>0", "")
+                    strSQL2 &= ",H0092 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 2 And 給付割合<>0", "")
                     strSQL2 &= ",H0094 =  " & 0
-                    strSQL2 &= ",H0095 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 2 And 給付割合<>0", "")
-                    strSQL2 &= ",H0111 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 4 And 給付割合<>0", "")
-                    strSQL2 &= ",H0112 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 4 And 給付割合<>0", "")
+                    strSQL2 &= ",H0095 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 2 And 給付割合<>0", "")
+                    strSQL2 &= ",H0111 =  " & Refer2("附表分解F", "sum(F0001)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 4 And 給付割合<>0", "")
+                    strSQL2 &= ",H0112 =  " & Refer2("附表分解F", "sum(F0002)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 4 And 給付割合<>0", "")
                     strSQL2 &= ",H0114 =  " & 0
-                    strSQL2 &= ",H0115 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 4 And 給付割合<>0", "")
-                    strSQL2 &= ",H0141 =  " & Refer2("算出表A", "T411", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0142 =  " & Refer2("算出表A", "T412", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0115 =  " & Refer2("附表分解F", "sum(F0005)", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03 And 療食区分 = 2 And 該当１号２号区分 = 4 And 給付割合<>0", "")
+                    strSQL2 &= ",H0141 =  " & Refer2("算出表A", "T411", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0142 =  " & Refer2("算出表A", "T412", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
                     strSQL2 &= ",H0144 =  " & 0
-                    strSQL2 &= ",H0145 =  " & Refer2("算出表A", "T414", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0146 =  " & Refer2("算出表A", "T415", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0171 =  " & Refer2("算出表A", "T511", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0172 =  " & Refer2("算出表A", "T512", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0145 =  " & Refer2("算出表A", "T414", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0146 =  " & Refer2("算出表A", "T415", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0171 =  " & Refer2("算出表A", "T511", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0172 =  " & Refer2("算出表A", "T512", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
                     strSQL2 &= ",H0174 =  " & 0
-                    strSQL2 &= ",H0175 =  " & Refer2("算出表A", "T514", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
-                    strSQL2 &= ",H0176 =  " & Refer2("算出表A", "T515", "NENDO = '" & psData("tb1_NENDO") & "' And TCD = " & psData("tb1_TCD") & " And HCD = " & psData("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0175 =  " & Refer2("算出表A", "T514", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
+                    strSQL2 &= ",H0176 =  " & Refer2("算出表A", "T515", "NENDO = '" & reader("tb1_NENDO") & "' And TCD = " & reader("tb1_TCD") & " And HCD = " & reader("tb1_HCD") & " And DIV = 03", "")
                     ' PKSEQ limits the UPDATE to the row the reader is on. Without it, the last
                     ' row's values would overwrite every row in the table.
-                    strSQL2 += " where PKSEQ = " & psData("tb1_PKSEQ") & ";"
+                    strSQL2 += " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
                     ' Each row is written as soon as it is built. If a later row fails, nothing in
                     ' this method rolls back rows already written.
                     _database.ExecuteSql(strSQL2, -1)
@@ -221,8 +221,8 @@ Partial Public Class ClsKousin更新
         Finally
             ' This also runs after the Return inside Try, so the reader is released whether the
             ' loop finishes or throws.
-            If psData IsNot Nothing Then
-                psData.Dispose()
+            If reader IsNot Nothing Then
+                reader.Dispose()
             End If
         End Try
     End Function
