@@ -311,7 +311,7 @@ Partial Public Class ClsKousinC
                     Optional ByVal pDsn As String = "") As String
 
         Dim retValue As String = ""
-        Dim flg3 As Boolean = False
+        Dim isComp As Boolean = False
 
         Dim strSQL As String
         Dim sqlda As OdbcDataReader = Nothing
@@ -321,7 +321,7 @@ Partial Public Class ClsKousinC
         Dim isNum As Boolean = False
 
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 Or pItem.IndexOf("*") >= 0 Or pItem.IndexOf("/") >= 0 Then
-            flg3 = True
+            isComp = True
             isNum = True
             pItem = pItem & " as item"
         End If
@@ -335,7 +335,7 @@ Partial Public Class ClsKousinC
         strSQL &= ";"
 
         Try
-            If flg3 = False Then
+            If isComp = False Then
                 tbl = _database.GetSchema(pTable.ToLower)
                 For rows = 0 To tbl.Rows.Count - 1
                     If tbl.Rows(rows).Item("COLUMN_NAME").ToString = pItem.ToLower Then
@@ -358,7 +358,7 @@ Partial Public Class ClsKousinC
 
             If sqlda.HasRows = True Then
                 sqlda.Read()
-                If flg3 = True Then
+                If isComp = True Then
                     retValue = GetValue(sqlda, "item", isNum)
                 Else
                     retValue = GetValue(sqlda, pItem, isNum)
