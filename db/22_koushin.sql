@@ -1,5 +1,5 @@
 -- koushin: tables of the 更新MENU members ClsKousin更新.変更7A転2 / 実更61転1 / 実更61転2 / 変表Y転01,
--- ClsKousinH.H081F更2-H084F更2 and ClsKousinJ.J07011F更2-J07041F更2 (issue 8), with every column the code
+-- ClsKousinH.H081F更2-H084F更2 and ClsKousinJ.J07011F更2-J07041F更2, with every column the code
 -- names on them (so the neighbouring members of the chain find them too). Loaded after schema.sql and
 -- 23_sanshutsu.sql (算出表B, read by 変表Y転01, is there). 保険者マスタ and 地単事業設定 are in schema.sql.
 -- Rows are made by HEN前 / JIS前 (NENDO, TUKI, TCD, HCD, DIV, CHKKEY, SEL, CDATE), so every figure has DEFAULT 0

@@ -1,4 +1,4 @@
--- Monthly input screens (issue 4): 高額療養画 and 高介合算画 read and write these tables.
+-- Monthly input screens: 高額療養画 and 高介合算画 read and write these tables.
 -- Columns as the code names them: the CSV exporters (PelneniaTransferCsvExporter.12/.13) list the
 -- full sets (T11-T157, CHK01-CHK30, SEL, CDATE); 高額療養前/高介合算前 insert only the key, CHKnn = ''
 -- and SEL, so the figures default to 0; the screens read UPDCHK into a String and the first save

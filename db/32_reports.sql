@@ -1,4 +1,4 @@
--- Report pages (issue 5) and the aggregation menu 集計MENU (issue 10).
+-- Report pages and the aggregation menu 集計MENU.
 -- 分解ファイル: the breakdown rows ClsKousin集計 (保険給付分nn, 食事差額分nn, 療養費分nn, 移送費分nn,
 -- 高額療養分nn, 高介合算分nn) insert and the 月印 pages read; 分解削除 empties it. 帳票CD 1 保険給付,
 -- 2 食事差額, 3 療養費, 4 移送費, 5 高額療養, 7 高介合算; 被保CD = DIV; 内訳CD = the 分nn number.
