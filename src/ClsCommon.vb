@@ -1008,21 +1008,21 @@ Public Class ClsCommon
     Public Function Round(ByVal pValue As Decimal, ByVal pDigits As Integer, Optional ByVal pRound As Integer = 0) As Decimal
 
         Round = 0
-        Dim dim1 As Double = Math.Pow(10, pDigits)
+        Dim scale As Double = Math.Pow(10, pDigits)
         Select Case pRound
             Case 1
                 'Math.Floor() は、与えられた小数以下の数を切り捨てる。
                 If pValue > 0 Then
-                    Round = Math.Floor(pValue * dim1) / dim1
+                    Round = Math.Floor(pValue * scale) / scale
                 Else
-                    Round = Math.Ceiling(pValue * dim1) / dim1
+                    Round = Math.Ceiling(pValue * scale) / scale
                 End If
             Case 2
                 '切り上げ｛Math.Ceiling() は数を切り上げて、その値以上の最小の整数を返す。｝
                 If pValue > 0 Then
-                    Round = Math.Ceiling(pValue * dim1) / dim1
+                    Round = Math.Ceiling(pValue * scale) / scale
                 Else
-                    Round = Math.Floor(pValue * dim1) / dim1
+                    Round = Math.Floor(pValue * scale) / scale
                 End If
             Case Else   '四捨五入
                 Round = Math.Round(pValue, pDigits, MidpointRounding.AwayFromZero)
@@ -1034,21 +1034,21 @@ Public Class ClsCommon
     Public Function Round_Over13Digit(ByVal pValue As Decimal, ByVal pDigits As Integer, Optional ByVal pRound As Integer = 0) As Decimal
 
         Round_Over13Digit = 0
-        Dim dim1 As Double = Math.Pow(10, pDigits)
+        Dim scale As Double = Math.Pow(10, pDigits)
         Select Case pRound
             Case 1
                 'Math.Floor() は、与えられた小数以下の数を切り捨てる。
                 If pValue > 0 Then
-                    Round_Over13Digit = Math.Floor(pValue * CDec(dim1)) / CDec(dim1)
+                    Round_Over13Digit = Math.Floor(pValue * CDec(scale)) / CDec(scale)
                 Else
-                    Round_Over13Digit = Math.Ceiling(pValue * CDec(dim1)) / CDec(dim1)
+                    Round_Over13Digit = Math.Ceiling(pValue * CDec(scale)) / CDec(scale)
                 End If
             Case 2
                 '切り上げ｛Math.Ceiling() は数を切り上げて、その値以上の最小の整数を返す。｝
                 If pValue > 0 Then
-                    Round_Over13Digit = Math.Ceiling(pValue * CDec(dim1)) / CDec(dim1)
+                    Round_Over13Digit = Math.Ceiling(pValue * CDec(scale)) / CDec(scale)
                 Else
-                    Round_Over13Digit = Math.Floor(pValue * CDec(dim1)) / CDec(dim1)
+                    Round_Over13Digit = Math.Floor(pValue * CDec(scale)) / CDec(scale)
                 End If
             Case Else   '四捨五入
                 Round_Over13Digit = Math.Round(pValue, pDigits, MidpointRounding.AwayFromZero)

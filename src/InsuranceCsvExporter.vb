@@ -333,14 +333,14 @@ Public Class InsuranceCsvExporter
         Dim mySQL As String = ""
         Dim myDt As New DataTable
         Dim iType As String
-        Dim wb As Boolean = False
+        Dim isNumeric As Boolean = False
 
         ' An item holding +, -, or * or / followed by a space is treated as an expression. It is
         ' read by the alias item and always judged numeric. A * or / with no following space does
         ' not count.
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 Or pItem.IndexOf("* ") >= 0 Or pItem.IndexOf("/ ") >= 0 Then
             AsItem = True
-            wb = True
+            isNumeric = True
             pItem += " As item"
         End If
 
@@ -359,7 +359,7 @@ Public Class InsuranceCsvExporter
                 myDt = Connection.GetSchema(pTable.ToLower())
                 For cnt As Integer = 0 To myDt.Rows.Count - 1
                     ' This matches only when the schema reports the column name in lower case.
-                    ' With no match wb stays False, and the value is handled as text: NULL or no
+                    ' With no match isNumeric stays False, and the value is handled as text: NULL or no
                     ' row gives "".
                     If myDt.Rows(cnt)("COLUMN_NAME").ToString() = pItem.ToLower() Then
                         iType = myDt.Rows(cnt)("TYPE_NAME")
@@ -371,9 +371,9 @@ Public Class InsuranceCsvExporter
                             iType.IndexOf("Date", System.StringComparison.OrdinalIgnoreCase) >= 0 Or
                             iType.IndexOf("time", System.StringComparison.OrdinalIgnoreCase) >= 0 Or
                             iType.IndexOf("timestamp", System.StringComparison.OrdinalIgnoreCase) >= 0 Then
-                            wb = False
+                            isNumeric = False
                         Else
-                            wb = True
+                            isNumeric = True
                         End If
                         Exit For
                     End If
@@ -383,12 +383,12 @@ Public Class InsuranceCsvExporter
             If myReader.HasRows Then
                 myReader.Read()
                 If AsItem Then
-                    retData = GetValue(myReader, "item", wb)
+                    retData = GetValue(myReader, "item", isNumeric)
                 Else
-                    retData = GetValue(myReader, pItem, wb)
+                    retData = GetValue(myReader, pItem, isNumeric)
                 End If
             Else
-                If wb Then
+                If isNumeric Then
                     retData = "0"
                 Else
                     retData = ""

@@ -4,7 +4,7 @@ Imports System.Text
 Partial Public Class PelneniaTransferCsvExporter
     Public Function ExportToCsv(ByVal pPATH As String, ByVal g年度 As String, ByVal gHCD As Integer) As Boolean
         Dim Rtn As Boolean
-        Dim objAdapter As System.Data.Odbc.OdbcDataReader = Nothing
+        Dim reader As System.Data.Odbc.OdbcDataReader = Nothing
         Dim strSELECT As String = ""
         Dim strOUT As String = ""
         Dim blnOPEN As Boolean = False
@@ -52,40 +52,40 @@ Partial Public Class PelneniaTransferCsvExporter
             ' empty file.
             OUTCNT = 0
             '実行SQL取得
-            objAdapter = Database.ExecuteSql2(strSELECT, -1)
-            If objAdapter.HasRows = True Then
-                While objAdapter.Read
+            reader = Database.ExecuteSql2(strSELECT, -1)
+            If reader.HasRows = True Then
+                While reader.Read
                     strOUT = ""
                     ' NENDO and TUKI must parse as dates; a value that does not aborts the whole
                     ' export.
-                    strOUT = strOUT & """" & DateTime.Parse(CStr(objAdapter("tb1_NENDO"))).ToString("yyyyMMdd") & """"
-                    strOUT = strOUT & ",""" & DateTime.Parse(CStr(objAdapter("tb1_TUKI"))).ToString("yyyyMMdd") & """"
-                    strOUT = strOUT & "," & objAdapter("tb1_TCD")
+                    strOUT = strOUT & """" & DateTime.Parse(CStr(reader("tb1_NENDO"))).ToString("yyyyMMdd") & """"
+                    strOUT = strOUT & ",""" & DateTime.Parse(CStr(reader("tb1_TUKI"))).ToString("yyyyMMdd") & """"
+                    strOUT = strOUT & "," & reader("tb1_TCD")
                     ' Zero-padded to three digits, so 7 becomes "007"; DIV below becomes two
                     ' digits, so 3 becomes "03".
-                    strOUT = strOUT & "," & Val(objAdapter("tb1_HCD")).ToString("000")
-                    strOUT = strOUT & "," & Val(objAdapter("tb1_DIV")).ToString("00")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK11")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK12")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK13")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK14")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK15")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK21")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK22")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK23")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK24")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK25")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK31")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK32")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK33")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK34")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK35")
-                    strOUT = strOUT & "," & objAdapter("tb1_IK41")
-                    strOUT = strOUT & "," & objAdapter("tb1_SEL")
-                    If IsDBNull(objAdapter("tb1_CDATE")) Then
+                    strOUT = strOUT & "," & Val(reader("tb1_HCD")).ToString("000")
+                    strOUT = strOUT & "," & Val(reader("tb1_DIV")).ToString("00")
+                    strOUT = strOUT & "," & reader("tb1_IK11")
+                    strOUT = strOUT & "," & reader("tb1_IK12")
+                    strOUT = strOUT & "," & reader("tb1_IK13")
+                    strOUT = strOUT & "," & reader("tb1_IK14")
+                    strOUT = strOUT & "," & reader("tb1_IK15")
+                    strOUT = strOUT & "," & reader("tb1_IK21")
+                    strOUT = strOUT & "," & reader("tb1_IK22")
+                    strOUT = strOUT & "," & reader("tb1_IK23")
+                    strOUT = strOUT & "," & reader("tb1_IK24")
+                    strOUT = strOUT & "," & reader("tb1_IK25")
+                    strOUT = strOUT & "," & reader("tb1_IK31")
+                    strOUT = strOUT & "," & reader("tb1_IK32")
+                    strOUT = strOUT & "," & reader("tb1_IK33")
+                    strOUT = strOUT & "," & reader("tb1_IK34")
+                    strOUT = strOUT & "," & reader("tb1_IK35")
+                    strOUT = strOUT & "," & reader("tb1_IK41")
+                    strOUT = strOUT & "," & reader("tb1_SEL")
+                    If IsDBNull(reader("tb1_CDATE")) Then
                         strOUT += ","
                     Else
-                        strOUT = strOUT & ",""" & DateTime.Parse(CStr(objAdapter("tb1_CDATE"))).ToString("yyyyMMdd") & """"
+                        strOUT = strOUT & ",""" & DateTime.Parse(CStr(reader("tb1_CDATE"))).ToString("yyyyMMdd") & """"
                     End If
                     writer.WriteLine(TrimTrailingComma(strOUT))
                     OUTCNT = OUTCNT + 1
@@ -98,8 +98,8 @@ Partial Public Class PelneniaTransferCsvExporter
         Catch ex As System.Exception
             Throw New Exception("AKI0060OT " + ex.Message, ex)
         Finally
-            If objAdapter IsNot Nothing Then
-                objAdapter.Close()
+            If reader IsNot Nothing Then
+                reader.Close()
             End If
             If blnOPEN = True Then
                 writer.Close()

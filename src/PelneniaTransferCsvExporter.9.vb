@@ -99,7 +99,7 @@ Partial Public Class PelneniaTransferCsvExporter
         ' The writer is opened before the Try and overwrites any existing file. If opening fails,
         ' the error reaches the caller without the AKI0040OT prefix and the Finally block does not
         ' run.
-        Dim SR As New StreamWriter(pPATH, False, System.Text.Encoding.GetEncoding(932))
+        Dim sw As New StreamWriter(pPATH, False, System.Text.Encoding.GetEncoding(932))
 
         'オープン完了フラグ
         CSVFLG = True
@@ -188,13 +188,13 @@ Partial Public Class PelneniaTransferCsvExporter
                     End If
 
 
-                    SR.WriteLine(TrimTrailingComma(strCSV))
+                    sw.WriteLine(TrimTrailingComma(strCSV))
                     OUTCNT = OUTCNT + 1
                 End While
 
             End If
 
-            SR.Close()
+            sw.Close()
 
             'オープン完了フラグを下す
             CSVFLG = False
@@ -209,7 +209,7 @@ Partial Public Class PelneniaTransferCsvExporter
             If objDR IsNot Nothing Then objDR.Close()
             If CSVFLG = True Then
                 'ファイルクローズ
-                SR.Close()
+                sw.Close()
             End If
             ' Deletion depends only on the row count. It therefore also removes the file when an
             ' error happens before any row is written.
