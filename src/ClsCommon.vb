@@ -1010,14 +1010,14 @@ Public Class ClsCommon
         Round = 0
         Dim scale As Double = Math.Pow(10, pDigits)
         Select Case pRound
-            Case 1
+            Case enmRoundType.ROUND_DOWN
                 'Math.Floor() は、与えられた小数以下の数を切り捨てる。
                 If pValue > 0 Then
                     Round = Math.Floor(pValue * scale) / scale
                 Else
                     Round = Math.Ceiling(pValue * scale) / scale
                 End If
-            Case 2
+            Case enmRoundType.ROUND_UP
                 '切り上げ｛Math.Ceiling() は数を切り上げて、その値以上の最小の整数を返す。｝
                 If pValue > 0 Then
                     Round = Math.Ceiling(pValue * scale) / scale
@@ -1036,14 +1036,14 @@ Public Class ClsCommon
         Round_Over13Digit = 0
         Dim scale As Double = Math.Pow(10, pDigits)
         Select Case pRound
-            Case 1
+            Case enmRoundType.ROUND_DOWN
                 'Math.Floor() は、与えられた小数以下の数を切り捨てる。
                 If pValue > 0 Then
                     Round_Over13Digit = Math.Floor(pValue * CDec(scale)) / CDec(scale)
                 Else
                     Round_Over13Digit = Math.Ceiling(pValue * CDec(scale)) / CDec(scale)
                 End If
-            Case 2
+            Case enmRoundType.ROUND_UP
                 '切り上げ｛Math.Ceiling() は数を切り上げて、その値以上の最小の整数を返す。｝
                 If pValue > 0 Then
                     Round_Over13Digit = Math.Ceiling(pValue * CDec(scale)) / CDec(scale)
