@@ -114,7 +114,7 @@ Public Class DatabaseGateway
         SelSql += " Order By HCD"
         SelSql += ";"
         Dim ChkSql As String = ""
-        Dim T As String = ""
+        Dim chkKey As String = ""
         Dim InsSql As String = ""
         Try
             readDr = db.ExecuteSql2(SelSql, -1)
@@ -137,7 +137,7 @@ Public Class DatabaseGateway
                     ' as three and DIV as two. TCD 5, HCD 12, DIV 3 gives the year followed by
                     ' 00000005012 03 without the space, 19 characters. An HCD above 999 or a TCD
                     ' above 99 makes the key longer.
-                    T = gNENDO.ToString("yyyy") & "000000" & _
+                    chkKey = gNENDO.ToString("yyyy") & "000000" & _
                         Format(readDr("TCD"), "00") & _
                         Format(readDr("HCD"), "000") & _
                         gDIV.ToString("d2")
@@ -159,7 +159,7 @@ Public Class DatabaseGateway
                     InsSql &= ", " & readDr("TCD")
                     InsSql &= ", " & readDr("HCD")
                     InsSql += ", " & gDIV
-                    InsSql += ",'" & T & "'"
+                    InsSql += ",'" & chkKey & "'"
                     InsSql += ", 0"
                     InsSql += ", now()"
                     InsSql += ");"
@@ -205,7 +205,7 @@ Public Class DatabaseGateway
         SelSql += " Order By HCD"
         SelSql += ";"
         Dim ChkSql As String = ""
-        Dim T As String = ""
+        Dim chkKey As String = ""
         Dim DIV8 As Integer = 0
         Dim InsSql As String = ""
         Try
@@ -223,7 +223,7 @@ Public Class DatabaseGateway
                 ChkSql += ";"
                 readDr2 = db.ExecuteSql2(ChkSql, -1)
                 If Not readDr2.HasRows Then
-                    T = gNENDO.ToString("yyyy") & "000000" & _
+                    chkKey = gNENDO.ToString("yyyy") & "000000" & _
                         Format(readDr("TCD"), "00") & _
                         Format(readDr("HCD"), "000") & _
                         gDIV.ToString("d2")
@@ -253,7 +253,7 @@ Public Class DatabaseGateway
                     InsSql &= ", " & readDr("HCD")
                     InsSql += ", " & gDIV
                     InsSql += ", " & DIV8
-                    InsSql += ",'" & T & "'"
+                    InsSql += ",'" & chkKey & "'"
                     InsSql += ", 0"
                     InsSql += ", now()"
                     InsSql += ");"
