@@ -500,7 +500,7 @@ Public Class ClsCommon
 
                 sdate = (Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(sdate) + 1)
 
-                rtn = strGENGO & " " & sdate.ToString
+                rtn = strGENGO & " " & sdate
             End If
 
             'クローズ
@@ -553,7 +553,7 @@ Public Class ClsCommon
 
                 sdate = (Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(sdate) + 1)
 
-                wareki = strGENGO & Right(" " & sdate.ToString, 2)
+                wareki = strGENGO & Right(" " & sdate, 2)
                 If pShort Then
                     wareki = wareki.Replace("平成", "H").Replace("令和", "R")
                 End If
@@ -595,7 +595,7 @@ Public Class ClsCommon
 
                 sdate = Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(sdate)
 
-                rtn = sdate.ToString & pDate.Substring(2)
+                rtn = sdate & pDate.Substring(2)
             End If
 
             'クローズ

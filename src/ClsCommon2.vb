@@ -166,7 +166,7 @@ Public Class ClsCommon2
                 wNen = myReader.Item("SDATE")
                 wNen = wNen.Substring(0, 4)
                 wNen = (Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(wNen) + 1)
-                wValue = wGengo + " " + wNen.ToString()
+                wValue = wGengo + " " + wNen
             End If
 
         Catch ex As Exception
@@ -206,7 +206,7 @@ Public Class ClsCommon2
                     wNen = myReader.Item("SDATE")
                     wNen = wNen.Substring(0, 4)
                     wNen = (Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(wNen) + 1)
-                    wValue = wGengo + Right(" " + wNen.ToString(), 2)
+                    wValue = wGengo + Right(" " + wNen, 2)
                     If pShort Then
                         wValue = wValue.Replace("平成", "H").Replace("令和", "R")
                     End If
@@ -241,7 +241,7 @@ Public Class ClsCommon2
 
                 wSeiki = myReader.Item("ADDNEN")
                 wSeiki = (Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(wSeiki))
-                wValue = wSeiki.ToString() + pDate.Substring(2)
+                wValue = wSeiki + pDate.Substring(2)
             End If
 
         Catch ex As Exception

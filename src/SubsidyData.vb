@@ -1429,7 +1429,7 @@ Public Class SubsidyData
                 pNen = myRecordset("SDATE")
                 pNen = pNen.Substring(0, 4)
                 pNen = Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(pNen) + 1
-                GetWareki = pGengo & " " & pNen.ToString
+                GetWareki = pGengo & " " & pNen
 
             End If
 
@@ -1464,7 +1464,7 @@ Public Class SubsidyData
                 myRecordset.Read()
                 pNen = myRecordset("ADDNEN")
                 pNen = Integer.Parse(pDate.Substring(0, 2)) + Integer.Parse(pNen)
-                GetSeireki = pNen.ToString & pDate.Substring(2)
+                GetSeireki = pNen & pDate.Substring(2)
 
             End If
 

@@ -266,7 +266,7 @@ Partial Public Class TanClass
                 wSeireki = dr("SDATE")
                 wSeireki = wSeireki.Substring(0, 4)
                 wSeireki = CStr(Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(wSeireki) + 1)
-                retWareki = "  " & wWareki & " " & wSeireki.ToString()
+                retWareki = "  " & wWareki & " " & wSeireki
             End If
 
             db2.Disconnect()
@@ -305,7 +305,7 @@ Partial Public Class TanClass
                 wSeireki = dr("SDATE")
                 wSeireki = wSeireki.Substring(0, 4)
                 wSeireki = CStr(Integer.Parse(pDate.Substring(0, 4)) - Integer.Parse(wSeireki) + 1)
-                retWareki = "  " & wWareki & " " & wSeireki.ToString() & pDate.Substring(5, 2)
+                retWareki = "  " & wWareki & " " & wSeireki & pDate.Substring(5, 2)
             End If
         Catch ex As Exception
             Throw New Exception("GetWareki" + ex.Message, ex)
