@@ -1128,18 +1128,18 @@ Public Class ClsCommon
 
 #Region "文字列カット"
     Public Function StrCut(ByVal pStr As String, ByVal pLen As Integer) As String
-        Dim DT As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
-        Dim cnt As Integer = DT.GetByteCount(pStr)
+        Dim sjis As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+        Dim cnt As Integer = sjis.GetByteCount(pStr)
         If pLen < 1 Or pStr.Length < 1 Then
             Return pStr
         Else
             If cnt <= pLen Then
                 Return pStr
             Else
-                Dim bytText As Byte() = DT.GetBytes(pStr)
-                Dim ret As String = DT.GetString(bytText, 0, pLen)
+                Dim bytText As Byte() = sjis.GetBytes(pStr)
+                Dim ret As String = sjis.GetString(bytText, 0, pLen)
                 If ret.EndsWith(vbNullChar) Or ret.EndsWith("・") Then
-                    ret = DT.GetString(bytText, 0, pLen - 1)
+                    ret = sjis.GetString(bytText, 0, pLen - 1)
                 End If
                 Return ret
             End If

@@ -124,13 +124,13 @@ Partial Public Class ClsTPrint
         P_SQL &= ", gm3.SDATE as gm3_SDATE"
 
         '処理月
-        Dim strDate As Date = IIf((InsurerNumber >= 1 And InsurerNumber <= 299) Or InsurerNumber = 0 Or InsurerNumber = 999,
+        Dim 処理月 As Date = IIf((InsurerNumber >= 1 And InsurerNumber <= 299) Or InsurerNumber = 0 Or InsurerNumber = 999,
                DateAdd("m", -3, YearMonth),
                DateAdd("m", -2, YearMonth))    '処理月 　※審査支払システム(48)/(49)解決【H29.12】
 
-        ' strDate is inlined with the default Date-to-string conversion, not the yyyyMMdd form
+        ' 処理月 is inlined with the default Date-to-string conversion, not the yyyyMMdd form
         ' used in the GENGO joins.
-        P_SQL &= ",'" & strDate & "' as stuki"
+        P_SQL &= ",'" & 処理月 & "' as stuki"
         P_SQL &= " from ﾁｪｯｸ表C as tb1"
 
         ' Left joins keep the check-table row even when the insurer or prefecture master has no
@@ -144,7 +144,7 @@ Partial Public Class ClsTPrint
         ' columns are null. If ranges overlap, the check row is repeated once per matching era.
         P_SQL &= " left join GENGO as gm1 on gm1.SDATE <= '" & FiscalYear.ToString("yyyyMMdd") & "' AND gm1.EDATE >= '" & FiscalYear.ToString("yyyyMMdd") & "'"
         P_SQL &= " left join GENGO as gm2 on gm2.SDATE <= '" & YearMonth.ToString("yyyyMMdd") & "' AND gm2.EDATE >= '" & YearMonth.ToString("yyyyMMdd") & "'"
-        P_SQL &= " left join GENGO as gm3 on gm3.SDATE <= '" & strDate.ToString("yyyyMMdd") & "' AND gm3.EDATE >= '" & strDate.ToString("yyyyMMdd") & "'"
+        P_SQL &= " left join GENGO as gm3 on gm3.SDATE <= '" & 処理月.ToString("yyyyMMdd") & "' AND gm3.EDATE >= '" & 処理月.ToString("yyyyMMdd") & "'"
 
         ' The filter fixes one fiscal year, prefecture and insurer, so the result holds at most
         ' one check-table row, apart from any repeats from the GENGO joins. NENDO is compared with
@@ -238,12 +238,12 @@ Partial Public Class ClsTPrint
         P_SQL &= ", gm3.SDATE as gm3_SDATE"
 
         '処理月
-        Dim strDate As Date = IIf((InsurerNumber >= 1 And InsurerNumber <= 299) Or InsurerNumber = 0 Or InsurerNumber = 999,
+        Dim 処理月 As Date = IIf((InsurerNumber >= 1 And InsurerNumber <= 299) Or InsurerNumber = 0 Or InsurerNumber = 999,
                DateAdd("m", -3, YearMonth),
                DateAdd("m", -2, YearMonth))    '処理月 　※審査支払システム(48)/(49)解決【H29.12】
 
         ' This uses the same default Date-to-string conversion as in PrintCheckTableC2.
-        P_SQL &= ",'" & strDate & "' as stuki"
+        P_SQL &= ",'" & 処理月 & "' as stuki"
         P_SQL &= " from ﾁｪｯｸ表C as tb1"
 
         P_SQL &= " left join 保険者マスタ as hm1 on hm1.TCD = tb1.TCD and  hm1.HCD = tb1.HCD"
@@ -251,7 +251,7 @@ Partial Public Class ClsTPrint
 
         P_SQL &= " left join GENGO as gm1 on gm1.SDATE <= '" & FiscalYear.ToString("yyyyMMdd") & "' AND gm1.EDATE >= '" & FiscalYear.ToString("yyyyMMdd") & "'"
         P_SQL &= " left join GENGO as gm2 on gm2.SDATE <= '" & YearMonth.ToString("yyyyMMdd") & "' AND gm2.EDATE >= '" & YearMonth.ToString("yyyyMMdd") & "'"
-        P_SQL &= " left join GENGO as gm3 on gm3.SDATE <= '" & strDate.ToString("yyyyMMdd") & "' AND gm3.EDATE >= '" & strDate.ToString("yyyyMMdd") & "'"
+        P_SQL &= " left join GENGO as gm3 on gm3.SDATE <= '" & 処理月.ToString("yyyyMMdd") & "' AND gm3.EDATE >= '" & 処理月.ToString("yyyyMMdd") & "'"
 
         P_SQL &= "  where tb1.NENDO =  '" & FiscalYear & "' " _
                        & "  and   tb1.TCD =  " & PrefectureNumber.ToString _
@@ -375,12 +375,12 @@ Partial Public Class ClsTPrint
         P_SQL &= ", gm3.SDATE as gm3_SDATE"
 
         '処理月
-        Dim strDate As Date = IIf((InsurerNumber >= 1 And InsurerNumber <= 299) Or InsurerNumber = 0 Or InsurerNumber = 999,
+        Dim 処理月 As Date = IIf((InsurerNumber >= 1 And InsurerNumber <= 299) Or InsurerNumber = 0 Or InsurerNumber = 999,
                DateAdd("m", -3, YearMonth),
                DateAdd("m", -2, YearMonth))    '処理月 　※審査支払システム(48)/(49)解決【H29.12】
 
         ' This uses the same default Date-to-string conversion as in PrintCheckTableC2.
-        P_SQL &= ",'" & strDate & "' as stuki"
+        P_SQL &= ",'" & 処理月 & "' as stuki"
         P_SQL &= " from ﾁｪｯｸ表C as tb1"
 
         P_SQL &= " left join 保険者マスタ as hm1 on hm1.TCD = tb1.TCD and  hm1.HCD = tb1.HCD"
@@ -388,7 +388,7 @@ Partial Public Class ClsTPrint
 
         P_SQL &= " left join GENGO as gm1 on gm1.SDATE <= '" & FiscalYear.ToString("yyyyMMdd") & "' AND gm1.EDATE >= '" & FiscalYear.ToString("yyyyMMdd") & "'"
         P_SQL &= " left join GENGO as gm2 on gm2.SDATE <= '" & YearMonth.ToString("yyyyMMdd") & "' AND gm2.EDATE >= '" & YearMonth.ToString("yyyyMMdd") & "'"
-        P_SQL &= " left join GENGO as gm3 on gm3.SDATE <= '" & strDate.ToString("yyyyMMdd") & "' AND gm3.EDATE >= '" & strDate.ToString("yyyyMMdd") & "'"
+        P_SQL &= " left join GENGO as gm3 on gm3.SDATE <= '" & 処理月.ToString("yyyyMMdd") & "' AND gm3.EDATE >= '" & 処理月.ToString("yyyyMMdd") & "'"
 
         P_SQL &= "  where tb1.NENDO =  '" & FiscalYear & "' " _
                        & "  and   tb1.TCD =  " & PrefectureNumber.ToString _

@@ -626,7 +626,7 @@ Public Class InsuranceCsvExporter
         Dim myReader As OdbcDataReader = Nothing
         Dim mySQL As String = ""
         Dim strW As String = ""
-        Dim sw As Boolean = False
+        Dim writerOpen As Boolean = False
 
         '================================================================================================================================================================
         mySQL = "select "
@@ -815,10 +815,10 @@ Public Class InsuranceCsvExporter
         ' by the cleanup in Finally.
         Dim sw1 As New System.IO.StreamWriter(pPATH, False, Sjis)
 
-        ' sw stays True while sw1 is open and the normal path has not closed it yet. Finally
+        ' writerOpen stays True while sw1 is open and the normal path has not closed it yet. Finally
         ' closes the writer only while the flag is set, so it is closed exactly once on both
         ' success and failure.
-        sw = True
+        writerOpen = True
         Try
 
             ' Header row, with every field quoted. Header fields are written in full, and only
@@ -1165,10 +1165,10 @@ Public Class InsuranceCsvExporter
                 End While
             End If
 
-            ' The normal path closes the writer here and clears sw, so Finally does not close it
+            ' The normal path closes the writer here and clears writerOpen, so Finally does not close it
             ' again.
             sw1.Close()
-            sw = False
+            writerOpen = False
 
             ' Exit Try still runs Finally, and then the method returns True. Failures never return
             ' False; they propagate as exceptions.
@@ -1180,7 +1180,7 @@ Public Class InsuranceCsvExporter
             Throw New Exception("算出表ACSV " & ex.Message, ex)
         Finally
 
-            If sw Then
+            If writerOpen Then
                 sw1.Close()
             End If
 
@@ -1211,7 +1211,7 @@ Public Class InsuranceCsvExporter
         Dim myReader As OdbcDataReader = Nothing
         Dim mySQL As String = ""
         Dim strW As String = ""
-        Dim sw As Boolean = False
+        Dim writerOpen As Boolean = False
 
         '================================================================================================================================================================
         mySQL = "select "
@@ -1384,7 +1384,7 @@ Public Class InsuranceCsvExporter
         ' Any existing file at pPATH is truncated here, outside the Try.
         Dim sw1 As New System.IO.StreamWriter(pPATH, False, Sjis)
 
-        sw = True
+        writerOpen = True
         Try
 
             strW = ""
@@ -1698,7 +1698,7 @@ Public Class InsuranceCsvExporter
             End If
 
             sw1.Close()
-            sw = False
+            writerOpen = False
 
             Exit Try
 
@@ -1706,7 +1706,7 @@ Public Class InsuranceCsvExporter
             Throw New Exception("算出表BCSV " & ex.Message, ex)
         Finally
 
-            If sw Then
+            If writerOpen Then
                 sw1.Close()
             End If
 
@@ -1735,7 +1735,7 @@ Public Class InsuranceCsvExporter
         Dim myReader As OdbcDataReader = Nothing
         Dim mySQL As String = ""
         Dim strW As String = ""
-        Dim sw As Boolean = False
+        Dim writerOpen As Boolean = False
 
         '================================================================================================================================================================
         mySQL = "select "
@@ -1911,7 +1911,7 @@ Public Class InsuranceCsvExporter
         ' Any existing file at pPATH is truncated here, outside the Try.
         Dim sw1 As New System.IO.StreamWriter(pPATH, False, Sjis)
 
-        sw = True
+        writerOpen = True
         Try
 
             strW = ""
@@ -2235,7 +2235,7 @@ Public Class InsuranceCsvExporter
             End If
 
             sw1.Close()
-            sw = False
+            writerOpen = False
 
             Exit Try
 
@@ -2243,7 +2243,7 @@ Public Class InsuranceCsvExporter
             Throw New Exception("算出表CCSV " & ex.Message, ex)
         Finally
 
-            If sw Then
+            If writerOpen Then
                 sw1.Close()
             End If
 
