@@ -102,8 +102,7 @@ Partial Public Class ClsTPrint
 
                 Dim reader As New PdfReader(pPdf(i))
                 For n As Integer = 1 To reader.NumberOfPages
-                    Dim importedPage As PdfImportedPage = writer.GetImportedPage(reader, n)
-                    writer.AddPage(importedPage)
+                    writer.AddPage(writer.GetImportedPage(reader, n))
                 Next
 
                 If Not IsNothing(reader.AcroForm) Then

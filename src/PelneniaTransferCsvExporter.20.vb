@@ -363,8 +363,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Dim text As String = value.TrimEnd().Replace("""", "")
         ' NumberStyles.Float accepts a sign, a decimal point, an exponent and surrounding spaces,
         ' but no thousands separators.
-        Dim number As Decimal = Decimal.Parse(text, NumberStyles.Float, CultureInfo.InvariantCulture)
-        Return number.ToString(CultureInfo.InvariantCulture)
+        Return Decimal.Parse(text, NumberStyles.Float, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture)
     End Function
 
 End Class

@@ -200,8 +200,7 @@ Partial Public Class PelneniaTransferCsvExporter
     ''' Always returns "False", whatever the arguments.
     ''' </summary>
     Public Function DisplayFlag(ByVal SRTWK As String(,), ByVal CNT As Integer) As String
-        Dim flag As Boolean = False
-        Return CStr(flag)
+        Return CStr(False)
     End Function
 
     ''' <summary>
@@ -504,8 +503,7 @@ Partial Public Class PelneniaTransferCsvExporter
         Dim length As Integer = inSTR.Length
         For i = inSTR.Length To 1 Step -1
             length = i
-            Dim ch As String = Mid(inSTR, i, 1)
-            If ch <> "," Then
+            If Mid(inSTR, i, 1) <> "," Then
                 Exit For
             End If
         Next
