@@ -19,8 +19,8 @@ Partial Public Class PelneniaTransferCsvExporter
 
             ' Code page 932 is the Japanese Shift_JIS variant; a file saved in any other encoding
             ' reads with garbled text fields.
-            Dim sw_cp932 As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
-            Using myReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, sw_cp932)
+            Dim cp932 As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
+            Using myReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(gFILE, cp932)
 
             Dim strSQL As String = ""
 
