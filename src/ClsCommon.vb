@@ -285,7 +285,6 @@ Public Class ClsCommon
         Dim MyDb As New OdbcDatabase
         Dim sql As String = ""
 
-        Dim tbl_sc As New DataTable
 
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 _
             Or pItem.IndexOf("*") >= 0 Or pItem.IndexOf("/") >= 0 Then
@@ -519,7 +518,6 @@ Public Class ClsCommon
 
     Public Function GetWarekiR(ByVal pDate As String, Optional ByVal pShort As Boolean = False) As String   '追加20190109
 
-        Dim rtn As String = ""
         Dim sdate As String
         Dim wareki As String = ""
 
@@ -716,7 +714,6 @@ Public Class ClsCommon
         Dim hcd As Integer = pHcd
         Dim div As Integer = pDiv
         Dim sChkKey As String = ""
-        Dim sValue As String = ""
 
         Dim strData As String = ""
 
@@ -960,7 +957,6 @@ Public Class ClsCommon
         Dim myReader As OdbcDataReader = Nothing
         Dim MyDb As New OdbcDatabase
         Dim sql As String = ""
-        Dim tbl_sc As New DataTable
 
 
         pItem = "sum(" & pItem & ")"
@@ -1414,7 +1410,6 @@ Public Class ClsCommon
 
         Try
             '対象年度の元号年のみを取得する
-            Dim strYear As String = String.Empty
 
             '引数の妥当性確認
             If year.Length <> 8 Then

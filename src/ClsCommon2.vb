@@ -112,7 +112,6 @@ Public Class ClsCommon2
         Dim myReader As OdbcDataReader = Nothing
         Dim cnDB As New OdbcDatabase2
         Dim wstrSQL As String = ""
-        Dim dt As New DataTable
 
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 Or pItem.IndexOf("*") >= 0 Or pItem.IndexOf("/") >= 0 Then
             pItem = pItem & " as item"

@@ -305,12 +305,6 @@ Public Class InsuranceCsvExporter
 
     Public Function BuildDisplayFlag(SRTWK(,) As String, CNT As Integer) As String
         Dim HIT As Boolean = False
-        Dim SCNT(2) As Integer
-        Dim CitemF(2) As Integer
-        Dim SdataF(2) As Integer
-        Dim FUNCF(2) As Integer
-        Dim CitemT(2) As Integer
-        Dim SdataT(2) As Integer
 
         Return HIT
 
@@ -414,7 +408,6 @@ Public Class InsuranceCsvExporter
         Dim retData As Decimal = 0
         Dim myReader As OdbcDataReader = Nothing
         Dim mySQL As String = ""
-        Dim myDt As New DataTable
 
         ' The alias does not affect reading, because the value is taken by position 0.
         If pItem.IndexOf("+") >= 0 Or pItem.IndexOf("-") >= 0 Or pItem.IndexOf("* ") >= 0 Or pItem.IndexOf("/ ") >= 0 Then

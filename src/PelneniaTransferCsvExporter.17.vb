@@ -51,7 +51,6 @@ Partial Public Class PelneniaTransferCsvExporter
             While (Not tfp.EndOfData)
                 Dim stcsvw() As String
                 Dim stcsv2() As String
-                Dim Work As String
 
                 stcsvw = tfp.ReadFields()
                 ' ReDim with 500 gives indexes 0 to 500, and the loop fills 0 to 499. Fields past
@@ -272,7 +271,6 @@ Partial Public Class PelneniaTransferCsvExporter
                 SQLSTR = SQLSTR & ",T288 = " & stcsv2(184).TrimEnd.Replace("""", "")
                 ' SEL takes field 185, the last field given the "0" default and the numeric check.
                 SQLSTR = SQLSTR & ",SEL = " & stcsv2(185).TrimEnd.Replace("""", "")
-                Work = stcsv2(186).TrimEnd.Replace("""", "")
                 ' A blank field 186 sets CDATE to NULL. Any other value is split as yyyyMMdd, like
                 ' the date keys below.
                 If stcsv2(186).Equals("") Then

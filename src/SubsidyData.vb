@@ -1113,7 +1113,6 @@ Public Class SubsidyData
         Refer2 = 0
         Dim myRecordset As OdbcDataReader = Nothing
         Dim SQL As String = ""
-        Dim myTable As New DataTable()
 
         '項目に演算が含まれていたか判定する
         If (pItem.IndexOf("+") >= 0) Or (pItem.IndexOf("-") >= 0) Or (pItem.IndexOf("*") >= 0) Or (pItem.IndexOf("/") >= 0) Then
@@ -1164,7 +1163,6 @@ Public Class SubsidyData
         Dim db As New OdbcDatabase()
 
         Dim SQL As String = ""
-        Dim myTable As New DataTable()
 
         '項目の合計を取得する
         pItem = "sum(" & pItem & ") as item"
@@ -1210,7 +1208,6 @@ Public Class SubsidyData
         Dim db As New OdbcDatabase()
 
         Dim SQL As String = ""
-        Dim myTable As New DataTable()
 
         '項目の最大値を取得する
         pItem = "max(" & pItem & ") as item"
