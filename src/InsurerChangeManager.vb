@@ -140,7 +140,6 @@ Public Class InsurerChangeManager
                 strSql2 += ";"
                 wReader2 = db.ExecuteSql2(strSql2, -1)
                 If wReader2.HasRows = False Then
-                    Dim kekka As Integer
                     sb.Clear()
                     sb.Append(String.Format("Insert Into {0} (年度, 都道府県番号, 保険者番号", gTBL))
                     If Not gTBL.Equals("様式Y11") And Not gTBL.Equals("様式Y21") Then
@@ -206,7 +205,7 @@ Public Class InsurerChangeManager
                         sb.Append(String.Format(", {0}", "1000"))
                     End If
                     sb.Append(" );")
-                    kekka = db.ExecuteSql(sb.ToString(), -1)
+                    db.ExecuteSql(sb.ToString(), -1)
                 End If
                 wReader2.Dispose()
             End While
@@ -268,7 +267,7 @@ Public Class InsurerChangeManager
                 strsql2 = strsql2 & ", " & wReader1("HCD")
                 strsql2 = strsql2 & ", " & gDIV
                 strsql2 += ");"
-                Dim rec As Integer = db.ExecuteSql(strsql2, -1)
+                db.ExecuteSql(strsql2, -1)
             End While
             wReader1.Dispose()
             Return True
@@ -339,14 +338,14 @@ Public Class InsurerChangeManager
                     strSql3 = strSql3 & "   And HCD   = " & wReader2("HCD")
                     strSql3 = strSql3 & "   And DIV   = '" & wReader2("DIV") & "'"
 
-                    Dim rec As Integer = db.ExecuteSql(strSql3, -1)
+                    db.ExecuteSql(strSql3, -1)
                 End If
                 wReader2.Dispose()
 
             End While
 
             strSql = "Delete From 調log情報 Where NENDO1 ='" & gNENDO & "' And 業務 = '変更決定' And 動作内容 = '県への報告（成功）'" & ";"
-            Dim rec2 As Integer = db.ExecuteSql5(strSql, -1)
+            db.ExecuteSql5(strSql, -1)
 
             wReader1.Dispose()
             Return True

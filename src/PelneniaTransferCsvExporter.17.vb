@@ -23,7 +23,6 @@ Partial Public Class PelneniaTransferCsvExporter
             End If
 
             Dim J As Integer
-            Dim lp As Long
             Dim INTC As Integer
 
             ' -1 means no line has been read yet; see the check after the loop.
@@ -707,7 +706,7 @@ Partial Public Class PelneniaTransferCsvExporter
                     End If
                     SQLSTR = SQLSTR & ")"
 
-                    lp = Database.ExecuteSql5(SQLSTR, -1)
+                    Database.ExecuteSql5(SQLSTR, -1)
                 End If
             End While
             tfp.Close()

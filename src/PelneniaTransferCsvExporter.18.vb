@@ -807,7 +807,7 @@ Partial Public Class PelneniaTransferCsvExporter
 
                     ' Any exception from the insert ends the import through the Catch. Rows
                     ' written earlier in the same file are not undone by this method.
-                    Dim iREC As Long = Database.ExecuteSql5(strSQL, -1)
+                    Database.ExecuteSql5(strSQL, -1)
 
                 End If
 

@@ -162,7 +162,7 @@ Partial Public Class PelneniaTransferCsvExporter
                     SqlCSV(1).Substring(4, 2) & "/" & SqlCSV(1).Substring(6, 2) & "'"
                     End If
                     SQL += ")"
-                    Dim nc As Long = Me.Database.ExecuteSql5(SQL, -1)
+                    Me.Database.ExecuteSql5(SQL, -1)
                 End If
             End While
             CsvReader.Close()

@@ -589,7 +589,7 @@ Partial Public Class PelneniaTransferCsvExporter
 
                     sql = sql & ")"
 
-                    Dim writeCount As Long = Database.ExecuteSql5(sql, -1)
+                    Database.ExecuteSql5(sql, -1)
 
                 End If
 

@@ -267,7 +267,7 @@ Partial Public Class PelneniaTransferCsvExporter
                         SQL = SQL & ",'" & WORK_CSV(1).Substring(0, 4) & "/" & WORK_CSV(1).Substring(4, 2) & "/" & WORK_CSV(1).Substring(6, 2) & "'"  '時点
                     End If
                     SQL = SQL & ")"
-                    Dim intRecCnt As Long = Database.ExecuteSql5(SQL, -1)
+                    Database.ExecuteSql5(SQL, -1)
                 End If
             Loop
             objTextParser.Close()
@@ -413,7 +413,7 @@ Partial Public Class PelneniaTransferCsvExporter
                         SQL = SQL & ",'" & WORK_CSV(1).Substring(0, 4) & "/" & WORK_CSV(1).Substring(4, 2) & "/" & WORK_CSV(1).Substring(6, 2) & "'"  '時点
                     End If
                     SQL = SQL & ")"
-                    Dim intRecCnt As Long = Database.ExecuteSql5(SQL, -1)
+                    Database.ExecuteSql5(SQL, -1)
                 End If
             Loop
             objTextParser.Close()
@@ -527,7 +527,7 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQL = SQL & "," & Val(WORK_CSV(8).TrimEnd.Replace("""", ""))
                     SQL = SQL & "," & Val(WORK_CSV(9).TrimEnd.Replace("""", ""))
                     SQL = SQL & ")"
-                    Dim intRecCnt As Long = Database.ExecuteSql5(SQL, -1)
+                    Database.ExecuteSql5(SQL, -1)
                 End If
             Loop
             objTextParser.Close()

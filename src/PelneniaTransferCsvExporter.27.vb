@@ -563,11 +563,10 @@ Partial Public Class PelneniaTransferCsvExporter
                     End If
                     strSQL = strSQL & ")"
 
-                    Dim xCnt As Long
 
                     ' The result is not checked here. Whether an INSERT failure surfaces
                     ' depends on ExecuteSql5 throwing.
-                    xCnt = Database.ExecuteSql5(strSQL, -1)
+                    Database.ExecuteSql5(strSQL, -1)
 
                 End If
             Loop
