@@ -24,7 +24,6 @@ Partial Public Class TanClass
     Public Function TN更新(ByVal gNENDO As Date, ByVal gTCD As Integer, ByVal gHCD As Integer) As Boolean
         Dim strSQL As String = ""
         Dim odReader As OdbcDataReader = Nothing
-        Dim clsc As New ClsCommon
 
         Try
 

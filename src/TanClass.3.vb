@@ -15,7 +15,6 @@ Partial Public Class TanClass
     Function TN更新削(gSNENDO As Date, gENENDO As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim STRsql As String = ""
         Dim dr1 As OdbcDataReader = Nothing
-        Dim clsCom As New ClsCommon
         Try
             '地単有無表
             STRsql = "select "
@@ -222,7 +221,6 @@ Partial Public Class TanClass
     Function TNSJ作(gNENDO As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim STRsql As String = ""
         Dim dr1 As OdbcDataReader = Nothing
-        Dim clsCom As New ClsCommon
         Try
             STRsql = "select "
             STRsql = STRsql & " tb1.TCD as tb1_TCD"
@@ -367,7 +365,6 @@ Partial Public Class TanClass
     Function TNSJ画(gNENDO As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim STRsql As String = ""
         Dim dr1 As OdbcDataReader = Nothing
-        Dim clsCom As New ClsCommon
         Try
             STRsql = " SELECT * FROM 地単状況F as t1"
             STRsql = STRsql & "  WHERE t1.NENDO ='" & gNENDO & "'"

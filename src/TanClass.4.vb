@@ -6,7 +6,6 @@ Partial Public Class TanClass
     Public Function TNSJ更(gNENDO As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim sql As String = ""
         Dim dr As OdbcDataReader = Nothing
-        Dim cm As New ClsCommon
 
         '地単状況F
         Try
@@ -45,7 +44,6 @@ Partial Public Class TanClass
     Public Function TNSJ印(gNENDO As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim sql As String = ""
         Dim dr As OdbcDataReader = Nothing
-        Dim cm As New ClsCommon
 
         '地単状況F
         Try

@@ -25,7 +25,6 @@ Partial Public Class TanClass
     Public Function TGSJ作(gTUKI As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim STRsql As String = ""
         Dim dr1 As OdbcDataReader = Nothing
-        Dim clsCom As New ClsCommon
         Try
             STRsql = "select "
             STRsql = STRsql & " tb1.TCD as tb1_TCD"
@@ -159,7 +158,6 @@ Partial Public Class TanClass
     Public Function TGSJ画(gTUKI As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim STRsql As String = ""
         Dim dr1 As OdbcDataReader = Nothing
-        Dim clsCom As New ClsCommon
         Try
             STRsql = " SELECT * FROM 地単状況F as t1"
             STRsql = STRsql & "  WHERE t1.TUKI = ?"
@@ -206,7 +204,6 @@ Partial Public Class TanClass
     Public Function TGSJ印(gTUKI As Date, gTCD As Integer, gHCD As Integer) As Boolean
         Dim sql As String = ""
         Dim dr As OdbcDataReader = Nothing
-        Dim cm As New ClsCommon
 
         '地単状況F
         Try

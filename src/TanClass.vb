@@ -13,7 +13,6 @@ Partial Public Class TanClass
     Public Function TG更新削(ByVal gSTUKI As Date, ByVal gETUKI As Date, ByVal gTCD As Integer, ByVal gHCD As Integer) As Boolean
         Dim wSQL As String = ""
         Dim dbReader As OdbcDataReader = Nothing
-        Dim cMeisai As New ClsCommon
 
         Try
 

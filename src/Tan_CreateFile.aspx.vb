@@ -21,7 +21,6 @@ Partial Public Class TanClass
 
         Dim sql As String = ""
         Dim dbReader As OdbcDataReader = Nothing
-        Dim dbCommon As New ClsCommon
         Try
 
             sql = "select "
