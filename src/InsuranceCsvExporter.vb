@@ -468,16 +468,16 @@ Public Class InsuranceCsvExporter
     ''' <summary>
     ''' Removes trailing commas, so "a,b,,," gives "a,b". An empty string stays empty.
     ''' </summary>
-    Private Function CNM_CUT(inSTR As String) As String
+    Private Function TrimTrailingComma(inSTR As String) As String
         Dim i As Integer = 0
         Dim j As Integer = inSTR.Length
-        Dim cnmW As String
+        Dim ch As String
 
         j = inSTR.Length
         For i = j To 1 Step -1
             j = i
-            cnmW = Mid(inSTR, i, 1)
-            If cnmW <> "," Then
+            ch = Mid(inSTR, i, 1)
+            If ch <> "," Then
                 Exit For
             End If
         Next i
@@ -815,7 +815,7 @@ Public Class InsuranceCsvExporter
         Try
 
             ' Header row, with every field quoted. Header fields are written in full, and only
-            ' data lines pass through CNM_CUT.
+            ' data lines pass through TrimTrailingComma.
             strW = ""
             strW = strW & """年度"""
             strW = strW & ",""都道府県番号"""
@@ -1150,9 +1150,9 @@ Public Class InsuranceCsvExporter
                     strW = strW & "," & myReader("tb1_T693")
                     strW = strW & "," & Decimal.Parse(myReader("tb1_T694")).ToString("0.0")
 
-                    ' The last field is the formatted T694, which is never empty, so CNM_CUT
+                    ' The last field is the formatted T694, which is never empty, so TrimTrailingComma
                     ' leaves these lines as built.
-                    sw1.WriteLine(CNM_CUT(strW))
+                    sw1.WriteLine(TrimTrailingComma(strW))
                     ' Incremented only after the line has been written.
                     OUTCNT = OUTCNT + 1
                 End While
@@ -1685,7 +1685,7 @@ Public Class InsuranceCsvExporter
                     strW = strW & "," & myReader("tb1_T693")
                     strW = strW & "," & Decimal.Parse(myReader("tb1_T694")).ToString("0.0")
 
-                    sw1.WriteLine(CNM_CUT(strW))
+                    sw1.WriteLine(TrimTrailingComma(strW))
                     OUTCNT = OUTCNT + 1
                 End While
             End If
@@ -2222,7 +2222,7 @@ Public Class InsuranceCsvExporter
                     strW = strW & "," & myReader("tb1_T693")
                     strW = strW & "," & Decimal.Parse(myReader("tb1_T694")).ToString("0.0")
 
-                    sw1.WriteLine(CNM_CUT(strW))
+                    sw1.WriteLine(TrimTrailingComma(strW))
                     OUTCNT = OUTCNT + 1
                 End While
             End If
