@@ -267,8 +267,8 @@ Partial Public Class PelneniaTransferCsvExporter
                     出力データ = ""
                     出力データ += """" & Date.Parse(reader("tb1_NENDO")).ToString("yyyyMMdd") & """" '年度
                     出力データ += ",""" & Date.Parse(reader("tb1_TUKI")).ToString("yyyyMMdd") & """" '月度
-                    出力データ += "," & reader("tb1_TCD") '取引先コード
-                    出力データ += "," & Val(reader("tb1_HCD")).ToString("000") '費目コード
+                    出力データ += "," & reader("tb1_TCD") '都道府県番号
+                    出力データ += "," & Val(reader("tb1_HCD")).ToString("000") '保険者番号
                     出力データ += "," & Val(reader("tb1_DIV")).ToString("00") '区分コード
                     出力データ += "," & reader("tb1_T11")
                     出力データ += "," & reader("tb1_T12")
