@@ -555,7 +555,7 @@ Partial Public Class ClsKousinC
                     ' A zero denominator yields 0 instead of dividing, and a negative ratio is
                     ' clamped to 0, so the stored rate is never below zero. Example: WY012 =
                     ' 1,500,000 over WY011 = 2,000,000 gives 0.75.
-                    WRate_1 = If(WY011 = 0, _commonHelper.Round_Over13Digit(0, 15, 0),
+                    WRate_1 = If(WY011 = 0, _commonHelper.Round_Over13Digit(0, 15, enmRoundType.ROUND_OFF),
                                  If(_commonHelper.Round(WY012 / WY011, 15, enmRoundType.ROUND_OFF) >= 0, _commonHelper.Round(WY012 / WY011, 15, enmRoundType.ROUND_OFF), _commonHelper.Round(0, 15, enmRoundType.ROUND_OFF)))
                     ' The rate is stored as a formatted string in the quoted Y013B column;
                     ' Cn_DigitFormat sets the stored precision.
@@ -587,8 +587,8 @@ Partial Public Class ClsKousinC
                     ' negative, and WY015 then yields 0. Example: WRate_1 = 0.75, WTotal_1 =
                     ' 100,000 and WY011 = 2,000,000 give 0.75 - (0.7 - 0.05) = 0.10. The WY011 = 0
                     ' test keeps the Decimal division from throwing DivideByZeroException.
-                    WAdj_1 = If(WY011 = 0, _commonHelper.Round_Over13Digit(0, 15, 0),
-                                _commonHelper.Round_Over13Digit(WRate_1 - (0.7D - _commonHelper.Round_Over13Digit(_commonHelper.Round_Over13Digit(WTotal_1, 0, 1) / WY011, 15, 1)), 15, 0))
+                    WAdj_1 = If(WY011 = 0, _commonHelper.Round_Over13Digit(0, 15, enmRoundType.ROUND_OFF),
+                                _commonHelper.Round_Over13Digit(WRate_1 - (0.7D - _commonHelper.Round_Over13Digit(_commonHelper.Round_Over13Digit(WTotal_1, 0, enmRoundType.ROUND_DOWN) / WY011, 15, enmRoundType.ROUND_DOWN)), 15, enmRoundType.ROUND_OFF))
                     sY014B = WAdj_1.ToString(Cn_DigitFormat)
                     ' The rate-based branch applies only when 調剤実日数人 is above 1; otherwise the
                     ' figure falls back to (Y2112 + Y2412) / 1000. The adjustment is parsed back

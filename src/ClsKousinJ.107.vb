@@ -90,29 +90,29 @@ Partial Public Class ClsKousinJ
                                                 "NENDO = '" & tb1_NENDO & "' And 区分 = 2 And CD = '" & tb1_J0001Sql & "'", "")  'J0020	対象事業
 
                     'J0018	加入者数（高齢受給者分）        ：入力フラグ=0:計算（小数点第１位四捨五入） / 入力フラグ=1:取込みデータ
-                    Dim tb1_J0018 As Decimal = If(tb1_入力フラグ = 0, _common.Round((tb1_J0011 - tb1_J0014) * J0020, 0, 1), rc("tb1_J0018"))    '計算
+                    Dim tb1_J0018 As Decimal = If(tb1_入力フラグ = 0, _common.Round((tb1_J0011 - tb1_J0014) * J0020, 0, enmRoundType.ROUND_DOWN), rc("tb1_J0018"))    '計算
                     'J0022	加入者数（被保険者）：被保険者数＊０．７（小数点第２位以下切時）
-                    Dim J0022 = _common.Round(tb1_J0018 * 7 / 10, 0, 1)
+                    Dim J0022 = _common.Round(tb1_J0018 * 7 / 10, 0, enmRoundType.ROUND_DOWN)
                     'J0023	算定対象事業費×対象事業
-                    Dim J0023 = _common.Round(tb1_J0161 * J0020, 0, 1)
+                    Dim J0023 = _common.Round(tb1_J0161 * J0020, 0, enmRoundType.ROUND_DOWN)
                     '保険料率（一般）×加入者数（高齢受給者分）
-                    Dim 保険料額 As Decimal = _common.Round(tb1_J0018 * J0171, 0, 1)
+                    Dim 保険料額 As Decimal = _common.Round(tb1_J0018 * J0171, 0, enmRoundType.ROUND_DOWN)
 
                     'J0024	標準負担額減額：被保険者-国保団体連合会委託共同事業負担金対象医療費　0.7の按分計算
-                    Dim K6025分子 As Decimal = (_common.Round(((tb1_J0011) - tb1_J0014) * 7 / 10, 0, 1) - tb1_J0161) + tb1_J0016
+                    Dim K6025分子 As Decimal = (_common.Round(((tb1_J0011) - tb1_J0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) - tb1_J0161) + tb1_J0016
                     ' This guards against a zero divisor. Example: J0011=100, J0014=20, J0161=30,
                     ' J0016=5 gives 56-30+5=31, and 31/80=0.3875.
-                    Dim K6025 As Decimal = If((tb1_J0011 - tb1_J0014) = 0, 0, _common.Round(K6025分子 / (tb1_J0011 - tb1_J0014), 8, 0))
+                    Dim K6025 As Decimal = If((tb1_J0011 - tb1_J0014) = 0, 0, _common.Round(K6025分子 / (tb1_J0011 - tb1_J0014), 8, enmRoundType.ROUND_OFF))
 
                     'J0024	標準負担額減額：K6025*J0018
-                    Dim J0024 As Decimal = _common.Round(K6025 * tb1_J0018, 0, 1)
+                    Dim J0024 As Decimal = _common.Round(K6025 * tb1_J0018, 0, enmRoundType.ROUND_DOWN)
 
                     'J0019	事業費納付金賦課額（加入者データ）
                     Dim J0019 As Decimal = If(tb1_入力フラグ = 0, J0022 - J0023 + 保険料額, rc("tb1_J0019"))   '計算
                     'J0025	介護納付金賦課額（加入者データ） 
                     Dim J0025 As Decimal = If(tb1_入力フラグ = 0, J0024, rc("tb1_J0019"))   '計算
                     'J0021	出産育児一時金等（３分の１）（小数点第１位四捨五入）
-                    Dim J0021 As Decimal = If(tb1_入力フラグ = 0, _common.Round(tb1_J0012 * J0020, 0, 1), rc("tb1_J0019"))   '計算
+                    Dim J0021 As Decimal = If(tb1_入力フラグ = 0, _common.Round(tb1_J0012 * J0020, 0, enmRoundType.ROUND_DOWN), rc("tb1_J0019"))   '計算
 
                     ' DIV 1–15 stores J0019 and DIV 16–30 stores J0025. Any other DIV value stores
                     ' J0021.

@@ -279,7 +279,7 @@ Partial Public Class ClsKousinJ
                     ' 864.5, which is stored as 865, where rounding to even would give 864. J0034
                     ' is then subtracted and J0037 added. J0059 follows the same rule.
                     Dim wkJ0039 As Decimal = If(dr("tb1_入力フラグ02") = 0,
-                                                _common.Round(wkJ0038 * 7 / 10, 0, MidpointRounding.AwayFromZero) - wkJ0034 + wkJ0037,
+                                                _common.Round(wkJ0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - wkJ0034 + wkJ0037,
                                                 dr("tb1_J0039"))
 
                     Dim wkJ0058 As Decimal = If(dr("tb1_入力フラグ03") = 0,
@@ -287,7 +287,7 @@ Partial Public Class ClsKousinJ
                                                 dr("tb1_J0058"))
 
                     Dim wkJ0059 As Decimal = If(dr("tb1_入力フラグ03") = 0,
-                                                _common.Round(wkJ0058 * 7 / 10, 0, MidpointRounding.AwayFromZero) - wkJ0054 + wkJ0057,
+                                                _common.Round(wkJ0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - wkJ0054 + wkJ0057,
                                                 dr("tb1_J0059"))
 
                     Dim wkJ0061 As Decimal = wkJ0018 +
@@ -340,8 +340,8 @@ Partial Public Class ClsKousinJ
                                                 wkJ0131 - wkJ0135,
                                                 dr("tb1_J0138"))
 
-                    Dim wkJ877用 As Decimal = _common.Round(wkJ0138 * 7 / 10, 0, MidpointRounding.AwayFromZero)
-                    Dim wkJ1501x0_7 As Decimal = _common.Round(wkJ0138 * wkJ1501, 0, MidpointRounding.AwayFromZero)
+                    Dim wkJ877用 As Decimal = _common.Round(wkJ0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN)
+                    Dim wkJ1501x0_7 As Decimal = _common.Round(wkJ0138 * wkJ1501, 0, enmRoundType.ROUND_DOWN)
                     ' The 70% part and the rate part are each rounded before they are added, so
                     ' the result can differ from one rounding of J0138 × (0.7 + rate). With J0138
                     ' = 5 and a rate of 0.1, this gives Round(3.5) + Round(0.5) = 4 + 1 = 5 before
@@ -372,7 +372,7 @@ Partial Public Class ClsKousinJ
                     ' single rounding, whereas J0139 rounds its two parts separately. With J0168 =
                     ' 5 and a rate of 0.1, one rounding of 5 × 0.8 gives 4.
                     Dim wkJ0169 As Decimal = If(dr("tb1_入力フラグ09") = 0,
-                                                _common.Round(wkJ0168 * (0.7 + wkJ1501), 0, MidpointRounding.AwayFromZero),
+                                                _common.Round(wkJ0168 * (0.7 + wkJ1501), 0, enmRoundType.ROUND_DOWN),
                                                 dr("tb1_J0169"))
 
                     Dim wkJ0178 As Decimal = If(dr("tb1_入力フラグ10") = 0,
@@ -555,7 +555,7 @@ Partial Public Class ClsKousinJ
                     ' 0.428571428… is stored as 0.42857143.
                     sql = sql & ",J0193 =  " & If(0 = wkJ0191,
                                                  0,
-                                                 _common.Round(wkJ0192 / wkJ0191, 8, MidpointRounding.ToEven))
+                                                 _common.Round(wkJ0192 / wkJ0191, 8, enmRoundType.ROUND_OFF))
 
                     ' The update targets the row by the PKSEQ read in this same pass, so each
                     ' computed result goes back only to the row it came from.

@@ -82,26 +82,26 @@ Partial Public Class ClsKousinJ
 
                     ' Only rows with flag 0 are recomputed. For example, (1000 - 200) * w17 0.5 =
                     ' 400.
-                    Dim j0018 As Decimal = If(nyuryokuF = 0, _common.Round((j0011 - j0014) * w17, 0, 1), rs("tb1_J0018"))
+                    Dim j0018 As Decimal = If(nyuryokuF = 0, _common.Round((j0011 - j0014) * w17, 0, enmRoundType.ROUND_DOWN), rs("tb1_J0018"))
 
-                    Dim w18 As Decimal = _common.Round(j0018 * 7 / 10, 0, 1)
-                    Dim w21 As Decimal = _common.Round(j0161 * w17, 0, 1)
-                    Dim w22 As Decimal = _common.Round(j0018 * rr, 0, 1)
+                    Dim w18 As Decimal = _common.Round(j0018 * 7 / 10, 0, enmRoundType.ROUND_DOWN)
+                    Dim w21 As Decimal = _common.Round(j0161 * w17, 0, enmRoundType.ROUND_DOWN)
+                    Dim w22 As Decimal = _common.Round(j0018 * rr, 0, enmRoundType.ROUND_DOWN)
 
                     ' For example, 1000 - 200 = 800, times 7/10 gives 560. Then 560 - j0161 100 +
                     ' j0016 40 = 500.
-                    Dim w23 As Decimal = _common.Round((j0011 - j0014) * 7 / 10, 0, 1) - j0161 + j0016
+                    Dim w23 As Decimal = _common.Round((j0011 - j0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) - j0161 + j0016
 
                     ' This guards against dividing by zero. When j0011 equals j0014, w26 is 0 and
                     ' so w29 is 0. Otherwise 500 / 800 = 0.625 is kept to 8 places.
-                    Dim w26 As Decimal = If(j0011 - j0014 = 0, 0, _common.Round(w23 / (j0011 - j0014), 8, 0))
-                    Dim w29 As Decimal = _common.Round(w26 * j0018, 0, 1)
+                    Dim w26 As Decimal = If(j0011 - j0014 = 0, 0, _common.Round(w23 / (j0011 - j0014), 8, enmRoundType.ROUND_OFF))
+                    Dim w29 As Decimal = _common.Round(w26 * j0018, 0, enmRoundType.ROUND_DOWN)
 
                     ' When the flag is nonzero, all three branches keep the stored J0019, whatever
                     ' the DIV.
                     Dim gdiv1 As Decimal = If(nyuryokuF = 0, w18 - w21 + w22, rs("tb1_J0019")) '短期 (DIV : 01～15)
                     Dim gdiv2 As Decimal = If(nyuryokuF = 0, w29, rs("tb1_J0019"))          '長期 (DIV : 16～30)
-                    Dim gdiv3 As Decimal = If(nyuryokuF = 0, _common.Round(j0012 * w17, 0, 1), rs("tb1_J0019"))
+                    Dim gdiv3 As Decimal = If(nyuryokuF = 0, _common.Round(j0012 * w17, 0, enmRoundType.ROUND_DOWN), rs("tb1_J0019"))
 
                     ' DIV 1 to 15 uses gdiv1, 16 to 30 uses gdiv2, and any other DIV uses gdiv3.
                     Dim J0019 As Decimal = If(rs("tb1_DIV") >= 1 And (rs("tb1_DIV") <= 15), gdiv1, If(rs("tb1_DIV") >= 16 And (rs("tb1_DIV") <= 30), gdiv2, gdiv3))

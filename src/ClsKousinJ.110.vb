@@ -301,14 +301,14 @@ Partial Public Class ClsKousinJ
                     ' J0038 = 15 gives 10.5, rounded to 11. With J0034 = 2 and J0037 = 1, J0039 =
                     ' 11 − 2 + 1 = 10.
                     Dim wJ0039 As Decimal = If(rrJISY092("tb1_入力フラグ02") = 0, _
-                                     _common.Round(wJ0038 * 7 / 10, 0, MidpointRounding.AwayFromZero) - wJ0034 + wJ0037, _
+                                     _common.Round(wJ0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - wJ0034 + wJ0037, _
                                      rrJISY092("tb1_J0039"))
                     Dim wJ0058 As Decimal = If(rrJISY092("tb1_入力フラグ03") = 0, _
                                      wJ0051 - wJ0055, _
                                      rrJISY092("tb1_J0058"))
                     ' Same rule as J0039, with flag 03, J0058, J0054 and J0057.
                     Dim wJ0059 As Decimal = If(rrJISY092("tb1_入力フラグ03") = 0, _
-                                     _common.Round(wJ0058 * 7 / 10, 0, MidpointRounding.AwayFromZero) - wJ0054 + wJ0057, _
+                                     _common.Round(wJ0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - wJ0054 + wJ0057, _
                                      rrJISY092("tb1_J0059"))
                     '総計　被　保　険　者　数　計
                     Dim wJ0061 As Decimal = wJ0018 + wJ1508 + wJ0038 + wJ2508 + wJ0058
@@ -345,8 +345,8 @@ Partial Public Class ClsKousinJ
                     ' The 70% share and the rate share are rounded separately, each half away from
                     ' zero. With J0138 = 15 and w率 = 0.1, 10.5 gives 11 and 1.5 gives 2. Both are
                     ' worked out even when 入力フラグ07 keeps the stored J0139, and are then discarded.
-                    Dim wJ0139_1 As Decimal = _common.Round(wJ0138 * 7 / 10, 0, MidpointRounding.AwayFromZero)
-                    Dim wJ0139_2 As Decimal = _common.Round(wJ0138 * w率, 0, MidpointRounding.AwayFromZero)
+                    Dim wJ0139_1 As Decimal = _common.Round(wJ0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN)
+                    Dim wJ0139_2 As Decimal = _common.Round(wJ0138 * w率, 0, enmRoundType.ROUND_DOWN)
                     Dim wJ0139 As Decimal = If(rrJISY092("tb1_入力フラグ07") = 0, _
                                          wJ0139_1 - wJ0134 + wJ0139_2, _
                                          rrJISY092("tb1_J0139"))
@@ -370,7 +370,7 @@ Partial Public Class ClsKousinJ
                     ' With J0168 = 15 and w率 = 0.1, J0169 = round(15 × 0.8) = 12. The J0139 method
                     ' on the same 15 gives 11 + 2 = 13 before J0134 is taken off.
                     Dim wJ0169 As Decimal = If(rrJISY092("tb1_入力フラグ09") = 0, _
-                                         _common.Round((wJ0168 * (7 / 10 + w率)), 0, MidpointRounding.AwayFromZero), _
+                                         _common.Round((wJ0168 * (7 / 10 + w率)), 0, enmRoundType.ROUND_DOWN), _
                                          rrJISY092("tb1_J0169"))
 
                     Dim wJ0178 As Decimal = If(rrJISY092("tb1_入力フラグ10") = 0, _
@@ -593,7 +593,7 @@ Partial Public Class ClsKousinJ
                     '総　計　総　　　　　　計　金　額
                     strSQL += ",J0192 =  " & wJ0062 + wJ0122 + wJ0152 + wJ0182
                     '--  総　計　総　　費　用　額　制　限　後
-                    strSQL += ",J0193 =  " & If(wJ0191 = 0, 0, _common.Round(wJ0192 / wJ0191, 8, MidpointRounding.ToEven))
+                    strSQL += ",J0193 =  " & If(wJ0191 = 0, 0, _common.Round(wJ0192 / wJ0191, 8, enmRoundType.ROUND_OFF))
                     ' Each UPDATE changes only the row it was read from, matched by PKSEQ.
                     strSQL += " where PKSEQ = " & rrJISY092("tb1_PKSEQ") & ";"
 

@@ -62,19 +62,19 @@ Partial Public Class ClsKousinJ
                     Dim j0018entAft As Decimal = Refer2("JISY08F121", "J0017", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "")
                     ' The base is (J0011 - J0014) times J0017 from JISY08F121, rounded to whole
                     ' units. For example, (1000 - 200) * 0.5 = 400.
-                    Dim j0018 As Decimal = If(nyuflg = 0, _common.Round((j0011 - j0014) * j0018entAft, 0, 1), dr("tb1_J0018"))
+                    Dim j0018 As Decimal = If(nyuflg = 0, _common.Round((j0011 - j0014) * j0018entAft, 0, enmRoundType.ROUND_DOWN), dr("tb1_J0018"))
                     ' This is 70% of J0018. For example, 400 * 7 / 10 = 280.
-                    Dim j1 As Decimal = _common.Round((j0018 * 7) / 10, 0, 1)
-                    Dim j0161ent As Decimal = _common.Round((j0161 * j0018entAft), 0, 1)
-                    Dim j16 As Decimal = _common.Round((j0018 * j0017), 0, 1)
-                    Dim j0019Pent As Decimal = _common.Round(((j0011 - j0014) * 7) / 10, 0, 1) - j0161 + j0016
+                    Dim j1 As Decimal = _common.Round((j0018 * 7) / 10, 0, enmRoundType.ROUND_DOWN)
+                    Dim j0161ent As Decimal = _common.Round((j0161 * j0018entAft), 0, enmRoundType.ROUND_DOWN)
+                    Dim j16 As Decimal = _common.Round((j0018 * j0017), 0, enmRoundType.ROUND_DOWN)
+                    Dim j0019Pent As Decimal = _common.Round(((j0011 - j0014) * 7) / 10, 0, enmRoundType.ROUND_DOWN) - j0161 + j0016
                     ' A zero base would divide by zero, so the ratio is 0 there. It keeps 8
                     ' decimal places so that j19 is close to the full-precision result.
-                    Dim j0019pentAft As Decimal = If(j0011 - j0014 = 0, 0, _common.Round(j0019Pent / (j0011 - j0014), 8, 0))
-                    Dim j19 As Decimal = _common.Round(j0019pentAft * j0018, 0, 1)
+                    Dim j0019pentAft As Decimal = If(j0011 - j0014 = 0, 0, _common.Round(j0019Pent / (j0011 - j0014), 8, enmRoundType.ROUND_OFF))
+                    Dim j19 As Decimal = _common.Round(j0019pentAft * j0018, 0, enmRoundType.ROUND_DOWN)
                     Dim j0019 As Decimal = If(nyuflg = 0, j1 - j0161ent + j16, dr("tb1_J0019"))
                     Dim j0019I As Decimal = If(nyuflg = 0, j19, dr("tb1_J0019"))
-                    Dim j0019J As Decimal = If(nyuflg = 0, _common.Round((j0012 * j0018entAft), 0, 1), dr("tb1_J0019"))
+                    Dim j0019J As Decimal = If(nyuflg = 0, _common.Round((j0012 * j0018entAft), 0, enmRoundType.ROUND_DOWN), dr("tb1_J0019"))
                     Dim PKVAL As Decimal
                     ' DIV 1-15 takes j0019 and DIV 16-30 takes j0019I. Every other DIV, including
                     ' 0 and values above 30, takes j0019J.

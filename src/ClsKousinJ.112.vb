@@ -331,12 +331,12 @@ Partial Public Class ClsKousinJ
                     ' mode 1, then subtracts J0034 and adds J0037. For example, 1000, 100 and 50
                     ' give 700 - 100 + 50 = 650. The J0059 line applies the same rule to J0058,
                     ' J0054 and J0057.
-                    Wj0039 = If(OdbcDr.Item("tb1_入力フラグ02") = 0, _common.Round(Wj0038 * 7 / 10, 0, 1) - W34 + W37, OdbcDr.Item("tb1_J0039"))
+                    Wj0039 = If(OdbcDr.Item("tb1_入力フラグ02") = 0, _common.Round(Wj0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - W34 + W37, OdbcDr.Item("tb1_J0039"))
 
                     Dim Wj0058 As Decimal
                     Wj0058 = If(OdbcDr.Item("tb1_入力フラグ03") = 0, W51 - W55, OdbcDr.Item("tb1_J0058"))
                     Dim Wj0059 As Decimal
-                    Wj0059 = If(OdbcDr.Item("tb1_入力フラグ03") = 0, _common.Round(Wj0058 * 7 / 10, 0, 1) - W54 + W57, OdbcDr.Item("tb1_J0059"))
+                    Wj0059 = If(OdbcDr.Item("tb1_入力フラグ03") = 0, _common.Round(Wj0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - W54 + W57, OdbcDr.Item("tb1_J0059"))
 
                     W診療基礎分頭月 = Wj0018 + W1508 + Wj0038 + W2508 + Wj0058
                     W診療基礎分頭月2 = Wj0019 + W1509 + Wj0039 + W2509 + Wj0059
@@ -366,10 +366,10 @@ Partial Public Class ClsKousinJ
                     Dim W単後期納付金 As Decimal
                     ' Both rounded parts are computed for every row but are used only when 入力フラグ07
                     ' is 0.
-                    W単後期納付金 = _common.Round(Wj0138 * 7 / 10, 0, 1)
+                    W単後期納付金 = _common.Round(Wj0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN)
 
                     Dim W単後期再掲額 As Decimal
-                    W単後期再掲額 = _common.Round(Wj0138 * WRate09, 0, 1)
+                    W単後期再掲額 = _common.Round(Wj0138 * WRate09, 0, enmRoundType.ROUND_DOWN)
 
                     Dim Wj0139 As Decimal
                     ' Example: Wj0138 = 2000, WRate09 = 0.05 and W134 = 300 give 1400 - 300 + 100
@@ -390,7 +390,7 @@ Partial Public Class ClsKousinJ
                     ' 0.7 is a Double literal, so this factor and the product are computed in
                     ' Double before rounding. The 7 / 10 steps elsewhere stay in Decimal. With
                     ' Wj0168 = 1000 and WRate09 = 0.05, the result is Round(750).
-                    Wj0169 = If(OdbcDr.Item("tb1_入力フラグ09") = 0, _common.Round(Wj0168 * (0.7 + WRate09), 0, 1), OdbcDr.Item("tb1_J0169"))
+                    Wj0169 = If(OdbcDr.Item("tb1_入力フラグ09") = 0, _common.Round(Wj0168 * (0.7 + WRate09), 0, enmRoundType.ROUND_DOWN), OdbcDr.Item("tb1_J0169"))
 
                     Dim Wj0178 As Decimal
                     Wj0178 = If(OdbcDr.Item("tb1_入力フラグ10") = 0, W171 - W175, OdbcDr.Item("tb1_J0178"))
@@ -491,7 +491,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio is J0192 over J0191, rounded to 8 places with mode 0 of
                     ' _common.Round. A zero denominator writes 0 instead of dividing. For example,
                     ' 1500 / 2000 writes 0.75.
-                    Wsql = Wsql & ",J0193 =  " & If(W分母 = 0, 0, _common.Round(W分子 / W分母, 8, 0))
+                    Wsql = Wsql & ",J0193 =  " & If(W分母 = 0, 0, _common.Round(W分子 / W分母, 8, enmRoundType.ROUND_OFF))
                     ' Each UPDATE targets only the row just read, by its PKSEQ, while the reader
                     ' is still open.
                     Wsql += " where PKSEQ = " & OdbcDr.Item("tb1_PKSEQ") & ";"

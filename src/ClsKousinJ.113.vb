@@ -159,28 +159,28 @@ Partial Public Class ClsKousinJ
 
                     ' Heads exclude J0014. Example: 120 heads minus 20, at a rate of 0.5, gives
                     ' 50.
-                    mk09 = If(事業主健診 = 0, _common.Round((J0011 - J0014) * 基金事仕率, 0, 1), rs("tb1_J0018"))    'mk09　被保険者数＋被扶養者数　概算掛金額(事業主)
+                    mk09 = If(事業主健診 = 0, _common.Round((J0011 - J0014) * 基金事仕率, 0, enmRoundType.ROUND_DOWN), rs("tb1_J0018"))    'mk09　被保険者数＋被扶養者数　概算掛金額(事業主)
 
                     ' js2 is 70% of mk09, rounded. Example: mk09 = 50 gives 35.
-                    js2 = _common.Round((mk09 * 7 / 10), 0, 1)
-                    js3 = _common.Round((J0161 * 基金事仕率), 0, 1)                                            'js3　標準報酬総額　概算掛金額(事業主)
+                    js2 = _common.Round((mk09 * 7 / 10), 0, enmRoundType.ROUND_DOWN)
+                    js3 = _common.Round((J0161 * 基金事仕率), 0, enmRoundType.ROUND_DOWN)                                            'js3　標準報酬総額　概算掛金額(事業主)
 
-                    js4 = _common.Round((mk09 * 基礎率9), 0, 1)                                                  'js4　計算基礎額　計算基礎額　概算掛金額(事業主)
+                    js4 = _common.Round((mk09 * 基礎率9), 0, enmRoundType.ROUND_DOWN)                                                  'js4　計算基礎額　計算基礎額　概算掛金額(事業主)
 
-                    js1 = _common.Round((J0011 - J0014) * 7 / 10, 0, 1)
+                    js1 = _common.Round((J0011 - J0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN)
                     js1 = js1 - J0161
                     js1 = js1 + J0016
                     ' js5 is a per-head rate to 8 places, and is 0 when there are no heads instead
                     ' of dividing by zero. Example: J0011 = 120 and J0014 = 20 give 100 heads, so
                     ' js1 = 70. With J0161 = 50 and J0016 = 10, js1 = 30 and js5 = 0.3. A rate of
                     ' 0.5 gives mk09 = 50, so js100 = 15.
-                    js5 = If(J0011 - J0014 = 0, 0, _common.Round(js1 / (J0011 - J0014), 8, 0))
-                    js100 = _common.Round(js5 * mk09, 0, 1)
+                    js5 = If(J0011 - J0014 = 0, 0, _common.Round(js1 / (J0011 - J0014), 8, enmRoundType.ROUND_OFF))
+                    js100 = _common.Round(js5 * mk09, 0, enmRoundType.ROUND_DOWN)
 
                     'J寄金額
                     J0019a = If(事業主健診 = 0, (js2 - js3) + js4, rs("tb1_J0019"))
                     J0019b = If(事業主健診 = 0, js100, rs("tb1_J0019"))
-                    J0019c = If(事業主健診 = 0, _common.Round(J0012 * 基金事仕率, 0, 1), rs("tb1_J0019"))
+                    J0019c = If(事業主健診 = 0, _common.Round(J0012 * 基金事仕率, 0, enmRoundType.ROUND_DOWN), rs("tb1_J0019"))
 
                     'J寄金額
                     If rs("tb1_DIV") >= 1 And rs("tb1_DIV") <= 15 Then

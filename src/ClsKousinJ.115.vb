@@ -95,18 +95,18 @@ Partial Public Class ClsKousinJ
                     Dim R010 As Decimal = h交付率1 + k交付率1
                     '保険者行政費
                     Dim K010 As Decimal = Refer2("附表事業名", "調整率", "NENDO = '" & DR1 & "'" & " And " & "区分 = 2" & " And " & "CD = " & "'" & SqlText(D000) & "'", "")
-                    Dim R011 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((D012 - D015) * K010, 0, 1)))
-                    Dim 行政費8割 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((R011 * 8 / 10), 0, 1)))
-                    Dim 行政費交付率 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((R011 * R010), 0, 1)))
+                    Dim R011 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((D012 - D015) * K010, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 行政費8割 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((R011 * 8 / 10), 0, enmRoundType.ROUND_DOWN)))
+                    Dim 行政費交付率 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((R011 * R010), 0, enmRoundType.ROUND_DOWN)))
                     ' If R011 is 1000 and R010 is 0.05, the result is 800 + 50 = 850.
                     Dim 行政費 As Decimal = 行政費8割 + 行政費交付率
                     '保険者拠出金
-                    Dim K013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((D012 - D015) * 8 / 10, 0, 1) + D014))
+                    Dim K013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((D012 - D015) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + D014))
                     ' When D012 - D015 is zero, R012 is set to 0 instead of dividing by zero.
-                    Dim R012 As Decimal = CDec(If((D012 - D015) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(K013 / (D012 - D015), 8, 0))))
-                    Dim R013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(R012 * R011, 0, 1)))
+                    Dim R012 As Decimal = CDec(If((D012 - D015) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(K013 / (D012 - D015), 8, enmRoundType.ROUND_OFF))))
+                    Dim R013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(R012 * R011, 0, enmRoundType.ROUND_DOWN)))
                     '保険者特別対策費
-                    Dim 特別対策費 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(D013 * K010, 0, 1)))
+                    Dim 特別対策費 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(D013 * K010, 0, enmRoundType.ROUND_DOWN)))
 
                     ' DIV 1 to 15 stores 行政費 and DIV 16 to 30 stores R013. Every other DIV value
                     ' stores 特別対策費.

@@ -241,9 +241,9 @@ Partial Public Class ClsKousinJ
                     ' separators, parsed back and then J0037 is added. With J0038 = 1,250 and
                     ' J0037 = 30 this gives 1,000 + 30 = 1,030. The format and the CDbl parse both
                     ' use the current culture, so they must agree on the group separator.
-                    Dim outJ0039 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(outJ0038 * 8 / 10, 0, 1))) + CDbl(inJ0037))
+                    Dim outJ0039 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(outJ0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(inJ0037))
                     Dim outJ0058 As Decimal = inJ0051 - inJ0055
-                    Dim outJ0059 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(outJ0058 * 8 / 10, 0, 1))) + CDbl(inJ0057))
+                    Dim outJ0059 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(outJ0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(inJ0057))
                     ' Subtotal J0061 adds the first three adjusted counts and the 08 detail
                     ' columns of the first two detail groups. J0062 below does the same with the
                     ' 19, 39 and 59 results and the 09 detail columns.
@@ -264,8 +264,8 @@ Partial Public Class ClsKousinJ
                     ' J0139 rounds the 8/10 share and the rate share separately, then adds them.
                     ' With J0138 = 1,000 and a rate of 0.25 this gives 800 + 250 = 1,050. Merging
                     ' these into one rounding, as J0169 does, can move the result by one.
-                    Dim baseJ0139 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(outJ0138 * 8 / 10, 0, 1)))
-                    Dim rateJ0139 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(outJ0138 * 基準, 0, 1)))
+                    Dim baseJ0139 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(outJ0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
+                    Dim rateJ0139 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(outJ0138 * 基準, 0, enmRoundType.ROUND_DOWN)))
                     Dim outJ0139 As Decimal = baseJ0139 + rateJ0139
                     ' The J0141 and J0171 groups get no rate: the adjusted count is the 1-column
                     ' figure less the 5-column figure, and the carried value is the 2-column
@@ -280,7 +280,7 @@ Partial Public Class ClsKousinJ
                     ' floating point before CDec, while J0139 stays in Decimal. With a rate of
                     ' 0.25 and J0168 = 1,000 the result is 1,050, but other inputs can differ by
                     ' one from the two-part rounding of J0139.
-                    Dim outJ0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(outJ0168 * (0.8 + 基準)), 0, 1)))
+                    Dim outJ0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(outJ0168 * (0.8 + 基準)), 0, enmRoundType.ROUND_DOWN)))
                     Dim outJ0178 As Decimal = inJ0171 - inJ0175
                     Dim outJ0179 As Decimal = inJ0172 + inJ0177
                     Dim outJ0181 As Decimal = outJ0168 + outJ0178
@@ -450,7 +450,7 @@ Partial Public Class ClsKousinJ
                     ' J0193 is J0192 divided by J0191, rounded to 8 decimal places. When J0191 is
                     ' 0 it is written as 0, because Decimal division by zero would throw and abort
                     ' the run. For example, 1,050 / 1,200 is written as 0.87500000.
-                    strSQL += ",J0193 =  " & If(outJ0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(outJ0192 / outJ0191, 8, 0)))
+                    strSQL += ",J0193 =  " & If(outJ0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(outJ0192 / outJ0191, 8, enmRoundType.ROUND_OFF)))
                     ' Each update changes only the single row read, found by its PKSEQ, and it is
                     ' issued before the next row is read.
                     strSQL += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

@@ -89,31 +89,31 @@ Partial Public Class ClsKousinJ
                             & " And 区分 = 2 And CD = '" & tb1_J0001.Replace("'", "''") & "'", "")
                     ' Each amount is rounded to whole units before it feeds the next step, so
                     ' later figures build on rounded values.
-                    wk_J0018_A = Format(_common.Round(((tb1_J0011 - tb1_J0014) * wk_J0017), 0, 1) _
+                    wk_J0018_A = Format(_common.Round(((tb1_J0011 - tb1_J0014) * wk_J0017), 0, enmRoundType.ROUND_DOWN) _
                             , "###,###,###,##0")
-                    wk_J0018 = Format(_common.Round((wk_J0018_A * 9 / 10), 0, 1) _
+                    wk_J0018 = Format(_common.Round((wk_J0018_A * 9 / 10), 0, enmRoundType.ROUND_DOWN) _
                             , "###,###,###,##0")
-                    wk_J0019_A = Format(_common.Round((wk_J0018_A * wk_J0017_A), 0, 1) _
+                    wk_J0019_A = Format(_common.Round((wk_J0018_A * wk_J0017_A), 0, enmRoundType.ROUND_DOWN) _
                             , "###,###,###,##0")
                     wk_J0019 = wk_J0018 + wk_J0019_A
-                    wk_J0019_B = Format(_common.Round(((tb1_J0011 - tb1_J0014) * 9 / 10), 0, 1) + tb1_J0016 _
+                    wk_J0019_B = Format(_common.Round(((tb1_J0011 - tb1_J0014) * 9 / 10), 0, enmRoundType.ROUND_DOWN) + tb1_J0016 _
                             , "###,###,###,##0")
                     '単価(E) ==> wk_2
                     If (tb1_J0011 - tb1_J0014) = 0 Then
                         wk_2 = 0
                     Else
-                        wk_2 = Format(_common.Round((wk_J0019_B / (tb1_J0011 - tb1_J0014)), 8, 0) _
+                        wk_2 = Format(_common.Round((wk_J0019_B / (tb1_J0011 - tb1_J0014)), 8, enmRoundType.ROUND_OFF) _
                                 , "###,###,###,##0.00000000")
                     End If
                     ' wk_J0019_B is replaced here. Its first value only feeds the unit price.
                     ' Example: J0011−J0014 = 1,000 and J0016 = 50 give 900+50 = 950, a unit price
                     ' of 0.95, and with wk_J0018_A = 800 a result of 760.
-                    wk_J0019_B = Format(_common.Round((wk_2 * wk_J0018_A), 0, 1) _
+                    wk_J0019_B = Format(_common.Round((wk_2 * wk_J0018_A), 0, enmRoundType.ROUND_DOWN) _
                             , "###,###,###,##0")
 
                     Dim tb1_J0017 As Decimal
                     Dim tb1_J0019 As Decimal
-                    tb1_J0017 = Format(_common.Round((tb1_J0012 * wk_J0017), 0, 1) _
+                    tb1_J0017 = Format(_common.Round((tb1_J0012 * wk_J0017), 0, enmRoundType.ROUND_DOWN) _
                             , "###,###,###,##0")
                     ' DIV 1 to 9 stores wk_J0019 and DIV 10 to 18 stores wk_J0019_B. Any other DIV
                     ' stores J0012 times the adjustment rate.

@@ -281,9 +281,9 @@ Partial Public Class ClsKousinJ
                     ' and parsed back through Double before J0037 is added. This relies on CDbl
                     ' accepting the separator the format inserts under the current culture. For
                     ' example, J0038 = 1,000 and J0037 = 50 give 900 + 50 = 950.
-                    w_J0039 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0038 * 9 / 10, 0, 1))) + CDbl(w_J0037)
+                    w_J0039 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0038 * 9 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(w_J0037)
                     w_J0058 = w_J0051 - w_J0055
-                    w_J0059 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0058 * 9 / 10, 0, 1))) + CDbl(w_J0057)
+                    w_J0059 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0058 * 9 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(w_J0057)
                     w_J0061 = w_J0018 + w_J0028 + w_J0038 + w_J0048 + w_J0058
                     w_J0062 = w_J0019 + w_J0029 + w_J0039 + w_J0049 + w_J0059
                     w_J0078 = w_J0071 - w_J0075
@@ -301,8 +301,8 @@ Partial Public Class ClsKousinJ
                     ' before the two are added. For example, J0138 = 1,000 and rate 0.05 give 900
                     ' + 50 = 950. Rounding the parts separately can differ by 1 from rounding
                     ' their sum.
-                    w_J0139a = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * 9 / 10, 0, 1)))
-                    w_J0139b = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * w_Hbritu, 0, 1)))
+                    w_J0139a = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * 9 / 10, 0, enmRoundType.ROUND_DOWN)))
+                    w_J0139b = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * w_Hbritu, 0, enmRoundType.ROUND_DOWN)))
                     w_J0139 = w_J0139a + w_J0139b
                     w_J0148 = w_J0141 - w_J0145
                     w_J0149 = w_J0142 + w_J0147
@@ -311,7 +311,7 @@ Partial Public Class ClsKousinJ
                     w_J0168 = w_J0161 - w_J0165
                     ' J0169 applies 0.9 + rate in a single Double multiplication and rounds once,
                     ' unlike J0139. For example, J0168 = 1,000 and rate 0.05 give 950.
-                    w_J0169 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(CDbl(w_J0168) * (0.9 + CDbl(w_Hbritu))), 0, 1)))
+                    w_J0169 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(CDbl(w_J0168) * (0.9 + CDbl(w_Hbritu))), 0, enmRoundType.ROUND_DOWN)))
                     w_J0178 = w_J0171 - w_J0175
                     w_J0179 = w_J0172 + w_J0177
                     w_J0181 = w_J0168 + w_J0178
@@ -423,7 +423,7 @@ Partial Public Class ClsKousinJ
                     ' J0193 is J0192 / J0191 rounded to 8 decimal places, and it is written as 0
                     ' when J0191 is 0 so there is no division by zero. For example, 950 / 1,000 is
                     ' written as 0.95000000.
-                    w_sql_update &= ",J0193 =  " & If(w_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(w_J0192 / w_J0191, 8, 0)))               'J0193
+                    w_sql_update &= ",J0193 =  " & If(w_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(w_J0192 / w_J0191, 8, enmRoundType.ROUND_OFF)))               'J0193
                     ' Each row is updated by its own PKSEQ, one statement per row. This method
                     ' opens no transaction, so rows already updated stay updated if a later row
                     ' fails.

@@ -75,16 +75,16 @@ Partial Public Class ClsKousinJ
                     ' Each rounded amount is formatted with thousands separators and then
                     ' converted back to Decimal. For example, (1000 - 200) * 0.5 gives 400, and
                     ' 80% of that is 320.
-                    Dim J0019 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0011 - J0014) * J0018, 0, 1))
-                    Dim J0023 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0019 * 8 / 10, 0, 1))
-                    Dim J0021 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0019 * J0017, 0, 1))
+                    Dim J0019 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0011 - J0014) * J0018, 0, enmRoundType.ROUND_DOWN))
+                    Dim J0023 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0019 * 8 / 10, 0, enmRoundType.ROUND_DOWN))
+                    Dim J0021 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0019 * J0017, 0, enmRoundType.ROUND_DOWN))
                     Dim J0022Full As Decimal = J0023 + J0021
-                    Dim J0024 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0011 - J0014) * 8 / 10, 0, 1) + J0016)
+                    Dim J0024 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0011 - J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J0016)
                     ' A zero base gives a ratio of 0 instead of dividing by zero. Otherwise the
                     ' ratio is rounded to eight decimal places.
-                    Dim J0025 As Decimal = If((J0011 - J0014) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(J0024 / (J0011 - J0014), 8, 0)))
-                    Dim J0020Full As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0025 * J0019, 0, 1))
-                    Dim J0022Lt As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0012 * J0018, 0, 1))
+                    Dim J0025 As Decimal = If((J0011 - J0014) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(J0024 / (J0011 - J0014), 8, enmRoundType.ROUND_OFF)))
+                    Dim J0020Full As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0025 * J0019, 0, enmRoundType.ROUND_DOWN))
+                    Dim J0022Lt As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(J0012 * J0018, 0, enmRoundType.ROUND_DOWN))
                     ' DIV 1-9 takes the full amount, 10-18 takes the amount derived from the
                     ' ratio, and every other DIV takes the amount based on J0012.
                     Dim Saisei As Decimal = If(tb1ﾃﾞｰﾀ("tb1_DIV") >= 1 And tb1ﾃﾞｰﾀ("tb1_DIV") <= 9, J0022Full,

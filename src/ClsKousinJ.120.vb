@@ -268,10 +268,10 @@ Partial Public Class ClsKousinJ
                     ' _common.Round, then J0037 is added in Double and the sum is converted back
                     ' with CDec. With J0031 = 10000, J0035 = 1500 and J0037 = 200: J0038 = 8500,
                     ' 8500 × 8 / 10 = 6800, J0039 = 7000.
-                    J0039 = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0038 * 8 / 10, 0, 1))) + CDbl(rJ0037))
+                    J0039 = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(rJ0037))
                     J0058 = rJ0051 - rJ0055
                     ' This is the same 80% rule as J0039, applied to J0058 and J0057.
-                    J0059 = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0058 * 8 / 10, 0, 1))) + CDbl(rJ0057))
+                    J0059 = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(rJ0057))
                     ' This is the subtotal of the first block: its three adjusted amounts plus the
                     ' J1508 and J2508 reference amounts. J0062 adds the matching second columns in
                     ' the same way.
@@ -293,7 +293,7 @@ Partial Public Class ClsKousinJ
                     ' Each part is rounded to whole units on its own and then added, so J0139 can
                     ' differ by one unit from the J0169 method, which rounds the combined rate
                     ' once. With J0138 = 5000 and kjs_ritu = 0.05: 4000 + 250 = 4250.
-                    J0139 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0138 * 8 / 10, 0, 1))) + CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0138 * kjs_ritu, 0, 1)))
+                    J0139 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0138 * kjs_ritu, 0, enmRoundType.ROUND_DOWN)))
                     J0148 = rJ0141 - rJ0145
                     J0149 = rJ0142 + rJ0147
                     ' Unlike the first two blocks, the subtotal of this block takes no reference
@@ -304,7 +304,7 @@ Partial Public Class ClsKousinJ
                     ' 0.8 is a Double literal, so J0168 * (0.8 + kjs_ritu) is evaluated in Double,
                     ' then converted with CDec and rounded once. With J0168 = 5000 and kjs_ritu =
                     ' 0.05: 5000 × 0.85 = 4250.
-                    J0169 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(J0168 * (0.8 + kjs_ritu)), 0, 1)))
+                    J0169 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(J0168 * (0.8 + kjs_ritu)), 0, enmRoundType.ROUND_DOWN)))
                     J0178 = rJ0171 - rJ0175
                     J0179 = rJ0172 + rJ0177
                     J0181 = J0168 + J0178
@@ -395,7 +395,7 @@ Partial Public Class ClsKousinJ
                     ' written with exactly 8 decimals and no group separators. When J0191 is zero
                     ' it writes 0 instead of dividing. With J0192 = 7000 and J0191 = 8500 it
                     ' writes 0.82352941.
-                    jSql += ",J0193 =  " & If(J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(J0192 / J0191, 8, 0)))
+                    jSql += ",J0193 =  " & If(J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(J0192 / J0191, 8, enmRoundType.ROUND_OFF)))
                     ' PKSEQ limits each UPDATE to the row just read.
                     jSql += " where PKSEQ = " & RS.Item("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(jSql)

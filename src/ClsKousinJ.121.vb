@@ -58,17 +58,17 @@ Partial Public Class ClsKousinJ
                     Dim 雑収入_その他の割合 As Decimal = Refer2("JISY08F21C", "J0017", "NENDO = " & "'" & dr!tb1_NENDO & "'" & " And " & "TCD" & " = " & dr!tb1_TCD & " And " & "HCD" & " = " & dr!tb1_HCD & " And " & "DIV" & " = " & dr!tb1_DIV, "")
                     Dim 基礎率 As Decimal = Refer2("基礎率", "率", "年度 = " & "'" & ﾈﾝﾄﾞ & "'" & " And " & "区分コード = 09", "")
                     '計算項目「本体施設分補助対象額（A)」
-                    Dim 本体施設分補助対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((金額 - 施設整備及び大型備品設備費) * 雑収入_その他の割合, 0, 1)))
-                    Dim 計算式1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(本体施設分補助対象額 * 9 / 10, 0, 1)))
-                    Dim 計算式2 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(本体施設分補助対象額 * 基礎率, 0, 1)))
+                    Dim 本体施設分補助対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((金額 - 施設整備及び大型備品設備費) * 雑収入_その他の割合, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 計算式1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(本体施設分補助対象額 * 9 / 10, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 計算式2 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(本体施設分補助対象額 * 基礎率, 0, enmRoundType.ROUND_DOWN)))
                     ' For example, A = 500,000 and 基礎率 0.05 give 450,000 + 25,000 = 475,000.
                     Dim 計算式3 As Decimal = 計算式1 + 計算式2
                     '計算項目「直接経費対象額（B）」
-                    Dim 直接経費対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((金額 - 施設整備及び大型備品設備費) * 9 / 10, 0, 1) + 雑収入_その他))
+                    Dim 直接経費対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((金額 - 施設整備及び大型備品設備費) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + 雑収入_その他))
                     '計算項目「補助対象相当率」
-                    Dim 補助対象相当率 As Decimal = CDec(If(金額 - 施設整備及び大型備品設備費 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(直接経費対象額 / (金額 - 施設整備及び大型備品設備費), 8, 0))))
-                    Dim 計算式5 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(補助対象相当率 * 本体施設分補助対象額, 0, 1)))
-                    Dim 計算式6 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(直接経費計 * 雑収入_その他の割合, 0, 1)))
+                    Dim 補助対象相当率 As Decimal = CDec(If(金額 - 施設整備及び大型備品設備費 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(直接経費対象額 / (金額 - 施設整備及び大型備品設備費), 8, enmRoundType.ROUND_OFF))))
+                    Dim 計算式5 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(補助対象相当率 * 本体施設分補助対象額, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 計算式6 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(直接経費計 * 雑収入_その他の割合, 0, enmRoundType.ROUND_DOWN)))
                     ' DIV 1–9 takes 計算式3, DIV 10–18 takes 計算式5, and every other division takes
                     ' 計算式6.
                     Dim 計算式7 As Decimal = If(dr!tb1_DIV >= 1 And dr!tb1_DIV <= 9, 計算式3, If(dr!tb1_DIV >= 10 And dr!tb1_DIV <= 18, 計算式5, 計算式6))

@@ -65,19 +65,19 @@ Partial Public Class ClsKousinJ
 					' Each amount is rounded to a whole number, formatted with separators and
 					' parsed back by CDec. For example, (J0011 - J0014) = 1,000,000 at rate 0.5
 					' gives 500,000.
-					Dim gJ0013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((gJ0011 - gJ0014) * gJ0017, 0, 1)))
-					Dim gJ0010 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0013 * 9 / 10, 0, 1)))                          '②保険者機能強化推進交付金　交付額
-					Dim gJ0018 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0013 * gRITU, 0, 1)))  '保険者機能強化推進交付金　要望額
+					Dim gJ0013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((gJ0011 - gJ0014) * gJ0017, 0, enmRoundType.ROUND_DOWN)))
+					Dim gJ0010 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0013 * 9 / 10, 0, enmRoundType.ROUND_DOWN)))                          '②保険者機能強化推進交付金　交付額
+					Dim gJ0018 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0013 * gRITU, 0, enmRoundType.ROUND_DOWN)))  '保険者機能強化推進交付金　要望額
 					Dim gJ0010a As Decimal = gJ0010 + gJ0018
 					' This is nine tenths of (J0011 - J0014), rounded, plus J0016. For example,
 					' 1,000,000 with J0016 = 20,000 gives 920,000.
-					Dim gJ0010b As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((gJ0011 - gJ0014) * 9 / 10, 0, 1) + gJ0016))
+					Dim gJ0010b As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((gJ0011 - gJ0014) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + gJ0016))
 					' When J0011 equals J0014 the ratio is 0, so there is no division by zero.
 					' Otherwise the ratio is kept to 8 decimals, e.g. 920,000 / 1,000,000 =
 					' 0.92000000.
-					Dim gJ0010c As Decimal = CDec(If((gJ0011 - gJ0014) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(gJ0010b / (gJ0011 - gJ0014), 8, 0))))
-					Dim gJ0018a As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0010c * gJ0013, 0, 1)))                        '要望額
-					Dim gJ0018b As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0012 * gJ0017, 0, 1)))
+					Dim gJ0010c As Decimal = CDec(If((gJ0011 - gJ0014) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(gJ0010b / (gJ0011 - gJ0014), 8, enmRoundType.ROUND_OFF))))
+					Dim gJ0018a As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0010c * gJ0013, 0, enmRoundType.ROUND_DOWN)))                        '要望額
+					Dim gJ0018b As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(gJ0012 * gJ0017, 0, enmRoundType.ROUND_DOWN)))
 
 					' DIV 1 to 9 takes gJ0010a, DIV 10 to 18 takes gJ0018a, and any other DIV
 					' takes gJ0018b.

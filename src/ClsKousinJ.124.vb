@@ -238,9 +238,9 @@ Partial Public Class ClsKousinJ
                     ' separator. Example: r9C = 12,340 gives 11,106, text "11,106", and with r1B =
                     ' 500 the result is 11,606. Replacing + with & would join the texts instead of
                     ' adding.
-                    Dim r9D As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(r9C * 9 / 10, 0, 1)) + r1B    'R_223財政21
+                    Dim r9D As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(r9C * 9 / 10, 0, enmRoundType.ROUND_DOWN)) + r1B    'R_223財政21
                     Dim r9E As Decimal = r1E - r2A          'R_224財政20
-                    Dim r9F As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(r9E * 9 / 10, 0, 1)) + r2C    'R_224財政21
+                    Dim r9F As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(r9E * 9 / 10, 0, enmRoundType.ROUND_DOWN)) + r2C    'R_224財政21
                     ' The 50 and 51 items from JISY08F22A are added between the group 20 and 21
                     ' values, so these totals include them.
                     Dim r9G As Decimal = r99 + r15 + r9C + r1C + r9E          'R_225財収応当額及び財政２０合計（再掲欄含む)
@@ -260,10 +260,10 @@ Partial Public Class ClsKousinJ
                     ' This is only the rounded 90% of r9O, with no addend. CDec parses the grouped
                     ' text back, so "11,106" becomes 11106 only where the current culture uses a
                     ' comma as its group separator.
-                    Dim r9P As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(r9O * 9 / 10, 0, 1)))          'R_22Ac10財政21
+                    Dim r9P As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(r9O * 9 / 10, 0, enmRoundType.ROUND_DOWN)))          'R_22Ac10財政21
                     ' This is r9O times the rate r73, rounded on its own. Example: r9O = 10,000
                     ' and r73 = 0.05 give 500.
-                    Dim r9Q As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(r9O * r73, 0, 1)))          'R_22Ac10財政21算定基礎
+                    Dim r9Q As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(r9O * r73, 0, enmRoundType.ROUND_DOWN)))          'R_22Ac10財政21算定基礎
                     ' Each share is rounded on its own before adding, so this total can differ by
                     ' one from rounding r9O * (0.9 + r73) once, as r9X does. Example: r9O = 10,000
                     ' and r73 = 0.05 give 9,000 + 500 = 9,500.
@@ -278,7 +278,7 @@ Partial Public Class ClsKousinJ
                     ' Here the 90% share and the rate share are combined and rounded once. 0.9 is
                     ' a Double literal, so this product is worked out in Double rather than
                     ' Decimal. Example: r9W = 1,000 and r73 = 0.05 give 950.
-                    Dim r9X As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(r9W * (0.9 + r73), 0, 1)))          'R_2211財政21
+                    Dim r9X As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(r9W * (0.9 + r73), 0, enmRoundType.ROUND_DOWN)))          'R_2211財政21
                     Dim r9Y As Decimal = r6B - r6F          'R_2212財政20
                     ' 2212 keeps item 21 plus item 40. rA0 and rA1 add it to the 2211 figures.
                     Dim r9Z As Decimal = r6C + r71          'R_2212財政21
@@ -382,7 +382,7 @@ Partial Public Class ClsKousinJ
                     ' is written instead of dividing. The format has no group separators, so the
                     ' literal stays a single SQL number. Example: rA3 = 300 and rA2 = 1,200 give
                     ' 0.25000000.
-                    strSQL += ",J0193 =  " & If(rA2 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(rA3 / rA2, 8, 0)))                                 '単価（加入者１人当たり）
+                    strSQL += ",J0193 =  " & If(rA2 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(rA3 / rA2, 8, enmRoundType.ROUND_OFF)))                                 '単価（加入者１人当たり）
                     ' PKSEQ limits each UPDATE to the single row just read.
                     strSQL += " where PKSEQ = " & dbReader("tb1_PKSEQ") & ";"
 

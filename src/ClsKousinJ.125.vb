@@ -68,24 +68,24 @@ Partial Public Class ClsKousinJ
 
                     ' Each value is rounded, formatted with group separators and parsed back, so
                     ' it is stored as a whole number.
-                    Dim ﾋｮｳｼﾞｭﾝ保険料の費用額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((国保及び後期高齢 - 後期高齢者拠出金等) * J0017, 0, 1)))
+                    Dim ﾋｮｳｼﾞｭﾝ保険料の費用額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((国保及び後期高齢 - 後期高齢者拠出金等) * J0017, 0, enmRoundType.ROUND_DOWN)))
                     ' Revenue is nine tenths of the cost, for example 1,000,000 gives 900,000.
-                    Dim ﾋｮｳｼﾞｭﾝ保険料の收入額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(ﾋｮｳｼﾞｭﾝ保険料の費用額 * 9 / 10, 0, 1)))
+                    Dim ﾋｮｳｼﾞｭﾝ保険料の收入額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(ﾋｮｳｼﾞｭﾝ保険料の費用額 * 9 / 10, 0, enmRoundType.ROUND_DOWN)))
 
-                    Dim 前期分７割 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(ﾋｮｳｼﾞｭﾝ保険料の費用額 * J0018, 0, 1)))
+                    Dim 前期分７割 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(ﾋｮｳｼﾞｭﾝ保険料の費用額 * J0018, 0, enmRoundType.ROUND_DOWN)))
                     Dim 賦課限度額超過額 As Decimal = ﾋｮｳｼﾞｭﾝ保険料の收入額 + 前期分７割
 
                     ' 前期高齢者交付金 is added after the nine-tenths amount is rounded, not before.
-                    Dim 国定額分 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((国保及び後期高齢 - 後期高齢者拠出金等) * 9 / 10, 0, 1) + 前期高齢者交付金))
+                    Dim 国定額分 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((国保及び後期高齢 - 後期高齢者拠出金等) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + 前期高齢者交付金))
 
 
                     ' A zero difference gives a ratio of 0 instead of dividing by zero. Otherwise
                     ' the ratio keeps eight decimal places.
-                    Dim J0009 As Decimal = CDec(If((国保及び後期高齢 - 後期高齢者拠出金等) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(国定額分 / (国保及び後期高齢 - 後期高齢者拠出金等), 8, 0))))
+                    Dim J0009 As Decimal = CDec(If((国保及び後期高齢 - 後期高齢者拠出金等) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(国定額分 / (国保及び後期高齢 - 後期高齢者拠出金等), 8, enmRoundType.ROUND_OFF))))
 
-                    Dim J0013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0009 * ﾋｮｳｼﾞｭﾝ保険料の費用額, 0, 1)))
+                    Dim J0013 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0009 * ﾋｮｳｼﾞｭﾝ保険料の費用額, 0, enmRoundType.ROUND_DOWN)))
 
-                    Dim J0008 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(合計療養給付費 * J0017, 0, 1)))
+                    Dim J0008 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(合計療養給付費 * J0017, 0, enmRoundType.ROUND_DOWN)))
 
                     ' DIV 1 to 9 uses 賦課限度額超過額 and DIV 10 to 18 uses J0013. Every other DIV uses
                     ' J0008.

@@ -411,13 +411,13 @@ Partial Public Class ClsKousinJ
                     Dim w_J0038 As Decimal = w_J0031 - w_J0035
 
                     'J0039 収入金額(調整)	　平成22年度以降	(A')
-                    Dim w_J0039 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0038 * 9 / 10, 0, 1))) + CDbl(w_J0037))
+                    Dim w_J0039 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0038 * 9 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(w_J0037))
 
                     'J0058 収入金額(調整)	　平成23年度以降	　本算定	　算出係数（A）
                     Dim w_J0058 As Decimal = w_J0051 - w_J0055
 
                     'J0059 収入金額(調整)	　平成23年度以降	(A')
-                    Dim w_J0059 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0058 * 9 / 10, 0, 1))) + CDbl(w_J0057))
+                    Dim w_J0059 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0058 * 9 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(w_J0057))
 
                     'J0061
                     Dim w_J0061 As Decimal = w_J0018 + w_J0028 + w_J0038 + w_J0048 + w_J0058
@@ -453,12 +453,12 @@ Partial Public Class ClsKousinJ
                     Dim w_J0138 As Decimal = w_J0131 - w_J0135
 
                     'J0139    収入金額(調整)	　平成27年度以降	(1)-(2)	(B)
-                    Dim w_J0139_1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * 9 / 10, 0, 1)))
+                    Dim w_J0139_1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * 9 / 10, 0, enmRoundType.ROUND_DOWN)))
                     ' J0139 is round(J0138 × 9/10) plus round(J0138 × J0001), where J0001 is the
                     ' 基礎率 looked up for the row's year with 区分コード 09. J0039 and J0059 use the same
                     ' 9/10 rounding but then add J0037 or J0057 unrounded. For example, J0038 =
                     ' 1,000,000 and J0037 = 250 give J0039 = 900,250.
-                    Dim w_J0139_2 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * w_J0001, 0, 1)))
+                    Dim w_J0139_2 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138 * w_J0001, 0, enmRoundType.ROUND_DOWN)))
                     ' J0139 is built from two parts that are rounded to whole amounts separately.
                     ' J0169 rounds J0168 × (0.9 + J0001) only once, so the two methods can differ
                     ' by one unit. For example, 15 with J0001 = 0.1 splits into parts of 13.5 and
@@ -483,7 +483,7 @@ Partial Public Class ClsKousinJ
                     Dim w_J0168 As Decimal = w_J0161 - w_J0165
 
                     'J0169    収入金額(調整)	　平成28年度以降	(1)-(2)	(B')	　本算定	　算出係数（ＢE')
-                    Dim w_J0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(w_J0168 * (0.9 + w_J0001)), 0, 1)))
+                    Dim w_J0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(w_J0168 * (0.9 + w_J0001)), 0, enmRoundType.ROUND_DOWN)))
 
                     'J0178
                     Dim w_J0178 As Decimal = w_J0171 - w_J0175
@@ -788,7 +788,7 @@ Partial Public Class ClsKousinJ
                     strSQLJ = strSQLJ & ",J0192 =  " & (w_J0062 + w_J0122 + w_J0152 + w_J0182)
 
                     'J0193    J0192 / J0191
-                    strSQLJ = strSQLJ & ",J0193 =  " & If(w_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(w_J0192 / w_J0191, 8, 0)))
+                    strSQLJ = strSQLJ & ",J0193 =  " & If(w_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(w_J0192 / w_J0191, 8, enmRoundType.ROUND_OFF)))
 
                     'キー項目
                     strSQLJ = strSQLJ & " where PKSEQ = " & OdrJ("tb1_PKSEQ") & ";"

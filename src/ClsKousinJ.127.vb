@@ -84,17 +84,17 @@ Partial Public Class ClsKousinJ
                     Dim W調整率 As Decimal = Me.Refer2("附表事業名", "調整率", "NENDO = '" & W年度 & "' And 区分 = 2 And CD = '" & W事業CD & "'", "")
                     ' (J0011 − J0014) × adjustment rate, rounded to whole units. For example,
                     ' (1200 − 200) × 0.95 = 950.
-                    Dim W単位数 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((W単位数計 - W補助額) * W調整率, 0, 1)))
+                    Dim W単位数 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((W単位数計 - W補助額) * W調整率, 0, enmRoundType.ROUND_DOWN)))
                     ' The special amount is 70% of the units, so 950 units give 665.
-                    Dim W特例対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W単位数 * 7 / 10, 0, 1)))
-                    Dim W給付対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W単位数 * W単価, 0, 1)))
+                    Dim W特例対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W単位数 * 7 / 10, 0, enmRoundType.ROUND_DOWN)))
+                    Dim W給付対象額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W単位数 * W単価, 0, enmRoundType.ROUND_DOWN)))
                     Dim W回収基準額 As Decimal = W特例対象額 + W給付対象額
-                    Dim W特例対象額_精算 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((W単位数計 - W補助額) * 7 / 10, 0, 1) + W返還金))
+                    Dim W特例対象額_精算 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((W単位数計 - W補助額) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + W返還金))
                     ' Guards against dividing by zero when J0011 equals J0014. The per-unit price
                     ' is kept to 8 decimals.
-                    Dim W単位数単価 As Decimal = CDec(If((W単位数計 - W補助額) = 0, CObj(0), String.Format("{0:###,###,###,##0.00000000}", _common.Round(W特例対象額_精算 / (W単位数計 - W補助額), 8, 0))))
-                    Dim W特例対象額_控除後単価 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W単位数単価 * W単位数, 0, 1)))
-                    Dim W給付対象額_控除後単価 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W請求額負担額参 * W調整率, 0, 1)))
+                    Dim W単位数単価 As Decimal = CDec(If((W単位数計 - W補助額) = 0, CObj(0), String.Format("{0:###,###,###,##0.00000000}", _common.Round(W特例対象額_精算 / (W単位数計 - W補助額), 8, enmRoundType.ROUND_OFF))))
+                    Dim W特例対象額_控除後単価 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W単位数単価 * W単位数, 0, enmRoundType.ROUND_DOWN)))
+                    Dim W給付対象額_控除後単価 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(W請求額負担額参 * W調整率, 0, enmRoundType.ROUND_DOWN)))
                     Dim W回収基準額_控除後単価 As Decimal
                     ' DIV 1–9 stores the full collection base, DIV 10–18 stores only the special
                     ' amount, and any other value stores the rate-adjusted billed amount.

@@ -238,9 +238,9 @@ Partial Public Class ClsKousinJ
                         ' Round 70% of the total to 0 decimals with mode 1. Format the result with
                         ' group separators and parse it back, so a whole number is added to J0037.
                         ' For example, a total of 12,345 gives 8,641.5 before rounding.
-                        Dim Kei施設_当月基本計1 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(Kei施設_当月給付費総額 * 7 / 10, 0, 1))) + CDbl(F31_J0037))
+                        Dim Kei施設_当月基本計1 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(Kei施設_当月給付費総額 * 7 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(F31_J0037))
                         Dim Kei特施_当月給付費総額 As Decimal = F31_J0051 - F31_J0055
-                        Dim Kei特施_当月基本計1 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(Kei特施_当月給付費総額 * 7 / 10, 0, 1))) + CDbl(F31_J0057))
+                        Dim Kei特施_当月基本計1 As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", _common.Round(Kei特施_当月給付費総額 * 7 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(F31_J0057))
 
                         ' The totals combine the three categories with the JISY08F32 amounts J1508
                         ' and J2508. They are written to J0061 and J0062.
@@ -264,8 +264,8 @@ Partial Public Class ClsKousinJ
                         ' then adds them. Because each part is rounded on its own, the sum can
                         ' differ by one from the single rounding the 施設 amount uses. With a base
                         ' of 1,000 and a rate of 0.05, both ways give 700 + 50 = 750.
-                        Dim Kei一般_市町村負担_緩和後 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(Kei一般_市町村負担_基本額 * 7 / 10, 0, 1)))
-                        Dim Kei一般_市町村負担_緩和後1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(Kei一般_市町村負担_基本額 * F31_J0001, 0, 1)))
+                        Dim Kei一般_市町村負担_緩和後 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(Kei一般_市町村負担_基本額 * 7 / 10, 0, enmRoundType.ROUND_DOWN)))
+                        Dim Kei一般_市町村負担_緩和後1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(Kei一般_市町村負担_基本額 * F31_J0001, 0, enmRoundType.ROUND_DOWN)))
                         Dim Kei一般_市町村負担額 As Decimal = Kei一般_市町村負担_緩和後 + Kei一般_市町村負担_緩和後1
 
                         Dim Kei一般_現金収入額 As Decimal = F31_J0141 - F31_J0145
@@ -281,7 +281,7 @@ Partial Public Class ClsKousinJ
                         ' The 施設 amount is rounded once, over the combined rate 0.7 + J0001. 0.7
                         ' is a Double literal, so this product is computed in Double. The 一般 lines
                         ' use 7 / 10 on a Decimal and stay in Decimal.
-                        Dim Kei施設_市町村負担額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(Kei施設_市町村負担_基本額 * (0.7 + F31_J0001), 0, 1)))
+                        Dim Kei施設_市町村負担額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(Kei施設_市町村負担_基本額 * (0.7 + F31_J0001), 0, enmRoundType.ROUND_DOWN)))
                         Dim Kei施設_現金収入額 As Decimal = F31_J0171 - F31_J0175
                         Dim Kei施設_第1号保険者負担相当額 As Decimal = F31_J0172 + F31_J0177
 
@@ -472,7 +472,7 @@ Partial Public Class ClsKousinJ
                         ' decimal places with mode 0 and written with exactly 8 decimals. For
                         ' example, 2,250 / 3,000 = 0.75 is written as 0.75000000. A zero base
                         ' writes 0 instead of dividing, because Decimal division by zero throws.
-                        sSql = sSql & ",J0193 = " & " " & If(Kei計_市町村負担_基本額 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(Kei計_市町村負担額 / Kei計_市町村負担_基本額, 8, 0)))
+                        sSql = sSql & ",J0193 = " & " " & If(Kei計_市町村負担_基本額 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(Kei計_市町村負担額 / Kei計_市町村負担_基本額, 8, enmRoundType.ROUND_OFF)))
                         ' The row is targeted by the PKSEQ it was read with.
                         sSql = sSql & " where PKSEQ = " & read1("tb1_PKSEQ") & ";"
                         _database.ExecuteSql(sSql)

@@ -112,21 +112,21 @@ Partial Public Class ClsKousinJ
 
                     ' Each amount is rounded, formatted with group separators and parsed back by
                     ' CDec. Example: a base of 1000 at rate 0.25 gives 250.
-                    wc8 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wc0 - wc3) * wc7, 0, 1)))
+                    wc8 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wc0 - wc3) * wc7, 0, enmRoundType.ROUND_DOWN)))
                     '20170421 mod is
-                    wc9 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc8 * 8 / 10, 0, 1)))
+                    wc9 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc8 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
                     '20170421 mod ie
 
-                    wc10 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc8 * wc6, 0, 1)))
+                    wc10 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc8 * wc6, 0, enmRoundType.ROUND_DOWN)))
                     wc11 = wc9 + wc10
                     '20170421 mod is
-                    wc12 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wc0 - wc3) * 8 / 10, 0, 1) + wchousei))
+                    wc12 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wc0 - wc3) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + wchousei))
                     '20170421 mod ie
-                    wc13 = CDec(If((wc0 - wc3) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round((wc12 / (wc0 - wc3)), 8, 0))))
+                    wc13 = CDec(If((wc0 - wc3) = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round((wc12 / (wc0 - wc3)), 8, enmRoundType.ROUND_OFF))))
 
-                    wc14 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc13 * wc8, 0, 1)))
+                    wc14 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc13 * wc8, 0, enmRoundType.ROUND_DOWN)))
 
-                    wc15 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc1 * wc7, 0, 1)))
+                    wc15 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wc1 * wc7, 0, enmRoundType.ROUND_DOWN)))
 
                     ' DIV 1 to 9 stores wc11, 10 to 18 stores wc14, and every other value stores
                     ' wc15.

@@ -180,7 +180,7 @@ Partial Public Class ClsKousinJ
                     ' The amount is rounded once, here. The same value is stored and also used as
                     ' the multiplier in the three derived totals, so those totals always agree
                     ' with the stored amount.
-                    Dim 計上金額 As Decimal = _common.Round(dr("tb2_J0044"), 4, 0)
+                    Dim 計上金額 As Decimal = _common.Round(dr("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     Dim 支給額 As Decimal = dr("tb2_J0341")
                     Dim 一部負担額 As Decimal = dr("tb2_J0641")
                     ' The UPDATE is rebuilt from scratch for every record, which reuses the sql
@@ -206,14 +206,14 @@ Partial Public Class ClsKousinJ
                     sql = sql & ",J1044" & I.ToString("d2") & "=" & 計上金額                                '計上金額
                     ' Benefit total = count × amount, for example 3 × 1500 = 4500, passed through
                     ' _common.Round with the arguments 0, 1.
-                    sql = sql & ",J1045" & I.ToString("d2") & "=" & Me._common.Round(計上件数 * 計上金額, 0, 1)  '給付金額
+                    sql = sql & ",J1045" & I.ToString("d2") & "=" & Me._common.Round(計上件数 * 計上金額, 0, enmRoundType.ROUND_DOWN)  '給付金額
                     sql = sql & ",J1341" & I.ToString("d2") & "=" & 支給額                                  '支給額
                     ' Uses the same unit amount as the benefit total, but multiplies the paid
                     ' amount instead of the count.
-                    sql = sql & ",J1345" & I.ToString("d2") & "=" & Me._common.Round(支給額 * 計上金額, 0, 1)    '費用額
+                    sql = sql & ",J1345" & I.ToString("d2") & "=" & Me._common.Round(支給額 * 計上金額, 0, enmRoundType.ROUND_DOWN)    '費用額
                     sql = sql & ",J1641" & I.ToString("d2") & "=" & 一部負担額                              '一部負担額
                     ' Uses the same unit amount, multiplied by the partial payment.
-                    sql = sql & ",J1645" & I.ToString("d2") & "=" & Me._common.Round(一部負担額 * 計上金額, 0, 1) '一部負担額（金額）
+                    sql = sql & ",J1645" & I.ToString("d2") & "=" & Me._common.Round(一部負担額 * 計上金額, 0, enmRoundType.ROUND_DOWN) '一部負担額（金額）
                     ' 2021/12/14 更正データと現データの記録区分マージ時項番違い対応　<<<<<<<<<<<<<<<<<<<<<<<---------------
                     sql = sql & " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
                     ' Each UPDATE runs while the reader is still open. No transaction is opened in

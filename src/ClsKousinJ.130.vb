@@ -289,9 +289,9 @@ Partial Public Class ClsKousinJ
                     ' formatted text is then parsed back with CDbl, so the result is just the
                     ' rounded integer. Example: net 1,234,567 gives 987,653.6, so 987,654, and
                     ' then J0037 is added. A net of -1,234 gives -987.
-                    Dim w_J0039647更 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0038647更 * 8 / 10, 0, MidpointRounding.AwayFromZero))) + CDbl(w_tb1_J0037) '0039
+                    Dim w_J0039647更 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0038647更 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(w_tb1_J0037) '0039
                     Dim w_J0058647更 As Decimal = w_tb1_J0051 - w_tb1_J0055 '0058
-                    Dim w_J0059647更 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0058647更 * 8 / 10, 0, MidpointRounding.AwayFromZero))) + CDbl(w_tb1_J0057) '0059
+                    Dim w_J0059647更 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(w_J0058647更 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(w_tb1_J0057) '0059
                     ' The total of the first three nets plus the 1508 and 2508 detail amounts.
                     Dim w_J0061647更 As Decimal = w_J0012647更 + w1_J1508 + w_J0038647更 + w2_J2508 + w_J0058647更 '0061
                     ' The matching total of split amounts: J0013, J0039 and J0059 plus the 1509
@@ -315,8 +315,8 @@ Partial Public Class ClsKousinJ
                     ' 基礎率). With J0138 = 1,003 and a rate of 0.05 that gives 802 + 50 = 852, while
                     ' rounding 1,003 × 0.85 once would give 853. Keep the two roundings apart to
                     ' match the stored figures.
-                    Dim w_J0139647更 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138647更 * 8 / 10, 0, MidpointRounding.AwayFromZero))) '0139
-                    Dim w2_J2509_139 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138647更 * w_基礎率, 0, MidpointRounding.AwayFromZero))) '0139
+                    Dim w_J0139647更 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138647更 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) '0139
+                    Dim w2_J2509_139 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_J0138647更 * w_基礎率, 0, enmRoundType.ROUND_DOWN))) '0139
                     ' This sum is what goes into J0139 and into J0152. w_J0139647更 alone is only
                     ' the 80% part.
                     Dim w2_J2509xx As Decimal = w_J0139647更 + w2_J2509_139 '0139
@@ -330,7 +330,7 @@ Partial Public Class ClsKousinJ
                     ' Double, so the product is computed in Double and only then passed through
                     ' CDec. A value expected to end in exactly .5 may come out a hair either side
                     ' before it is rounded.
-                    Dim w_J0169647更 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(w_J0168647更 * (0.8 + w_基礎率)), 0, MidpointRounding.AwayFromZero))) '0169
+                    Dim w_J0169647更 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(w_J0168647更 * (0.8 + w_基礎率)), 0, enmRoundType.ROUND_DOWN))) '0169
                     Dim w_J0178647更 As Decimal = w_tb1_J0171 - w_tb1_J0175 '0178
                     Dim w_J0179647更 As Decimal = w_tb1_J0172 + w_tb1_J0177 '0179
                     Dim w_J0181647更 As Decimal = w_J0168647更 + w_J0178647更 '0181
@@ -441,7 +441,7 @@ Partial Public Class ClsKousinJ
                     sql += ",J0192 = " & " " & w_J0192647更 '0192
                     ' J0193 = J0192 / J0191 to 8 places, with halves rounded to even. Example: 2 /
                     ' 3 is written as 0.66666667. When J0191 is 0 it writes 0 instead of dividing.
-                    sql += ",J0193 = " & " " & If(w_J0191647更 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(w_J0192647更 / w_J0191647更, 8, MidpointRounding.ToEven))) '0193
+                    sql += ",J0193 = " & " " & If(w_J0191647更 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(w_J0192647更 / w_J0191647更, 8, enmRoundType.ROUND_OFF))) '0193
                     ' Each row is updated by its own statement as it is read, keyed only on PKSEQ.
                     sql += " where PKSEQ = " & dataReader_tb1("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sql)

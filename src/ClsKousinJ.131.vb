@@ -65,12 +65,12 @@ Partial Public Class ClsKousinJ
                     ' Base amount is (J0011 - J0014) * J0017 rounded to a whole number, e.g.
                     ' (1,000,000 - 200,000) * 0.05 = 40,000. The thousands-separated text is
                     ' parsed back to Decimal.
-                    w_kougakugaku_ = CDec(String.Format("{0:###,###,###,##0}", _common.Round((w_kenposhiharai - w_daisan_netgaku) * gJ0017, 0, 1)))
+                    w_kougakugaku_ = CDec(String.Format("{0:###,###,###,##0}", _common.Round((w_kenposhiharai - w_daisan_netgaku) * gJ0017, 0, enmRoundType.ROUND_DOWN)))
                     '計算式10分の7
-                    Dim 計算式10分の7 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_kougakugaku_ * 7 / 10, 0, 1)))
-                    Dim 計算式率 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_kougakugaku_ * gJ0018, 0, 1)))
+                    Dim 計算式10分の7 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_kougakugaku_ * 7 / 10, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 計算式率 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_kougakugaku_ * gJ0018, 0, enmRoundType.ROUND_DOWN)))
                     Dim 計算式合計 As Decimal = 計算式10分の7 + 計算式率
-                    Dim sk As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((w_kenposhiharai - w_daisan_netgaku) * 7 / 10, 0, 1) + w_hasseigaku))
+                    Dim sk As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((w_kenposhiharai - w_daisan_netgaku) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + w_hasseigaku))
                     Dim ichininatariatari As Decimal
                     ' J0011 equal to J0014 would divide by zero below, so the ratio is forced
                     ' to 0.
@@ -79,10 +79,10 @@ Partial Public Class ClsKousinJ
                     Else
                         ' The ratio keeps 8 decimal places before it is applied to the base
                         ' amount.
-                        ichininatariatari = CDec(String.Format("{0:###,###,###,##0.00000000}", _common.Round(sk / (w_kenposhiharai - w_daisan_netgaku), 8, 0)))
+                        ichininatariatari = CDec(String.Format("{0:###,###,###,##0.00000000}", _common.Round(sk / (w_kenposhiharai - w_daisan_netgaku), 8, enmRoundType.ROUND_OFF)))
                     End If
-                    Dim kx As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(ichininatariatari * w_kougakugaku_, 0, 1)))
-                    Dim kintogaku As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_kintohoken_netgaku * gJ0017, 0, 1)))
+                    Dim kx As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(ichininatariatari * w_kougakugaku_, 0, enmRoundType.ROUND_DOWN)))
+                    Dim kintogaku As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_kintohoken_netgaku * gJ0017, 0, enmRoundType.ROUND_DOWN)))
                     ' DIV 1 to 9 takes the 7/10-plus-rate total, DIV 10 to 18 takes kx, and
                     ' any other DIV, including 0 or 19 and above, takes kintogaku.
                     Dim w_j0019 As Decimal = If(dr("tb1_DIV") >= 1 And dr("tb1_DIV") <= 9, 計算式合計, If(dr("tb1_DIV") >= 10 And dr("tb1_DIV") <= 18, kx, kintogaku))

@@ -354,11 +354,11 @@ Partial Public Class ClsKousinJ
                     ' number, so bb12 is a whole-number share plus J0037. For example, J0031 =
                     ' 1500 and J0035 = 500 give bb11 = 1000 and a share of 700; with J0037 = 25,
                     ' J0039 becomes 725.
-                    bb12 = String.Format("{0:###,###,###,##0}", _common.Round(bb11 * 7 / 10, 0, 1)) + e_オ11
+                    bb12 = String.Format("{0:###,###,###,##0}", _common.Round(bb11 * 7 / 10, 0, enmRoundType.ROUND_DOWN)) + e_オ11
                     c3_ｳ23 = d_I11 - d_I15
                     ' This follows the bb12 pattern. It takes 70% of J0051 minus J0055, rounds it
                     ' to a whole number and adds J0057, and the result is written to J0059.
-                    dd12 = String.Format("{0:###,###,###,##0}", _common.Round(c3_ｳ23 * 7 / 10, 0, 1)) + d_I17
+                    dd12 = String.Format("{0:###,###,###,##0}", _common.Round(c3_ｳ23 * 7 / 10, 0, enmRoundType.ROUND_DOWN)) + d_I17
                     なしA3 = aa3 + c1_ｳ61 + bb11 + c3_ｳ24 + c3_ｳ23
                     なしA4 = aa4 + b_イ11 + bb12 + c3_ｳ29 + dd12
                     ' The prefixes do not match the sources here. b_イ61 and b_イ62 derive from
@@ -377,11 +377,11 @@ Partial Public Class ClsKousinJ
                     a_ア66 = b_イ62 + c4_ｳ37 + c3_ｳ28 + d_I25 + d_I64
 
                     d_I41 = d_I31 - d_I35
-                    d_I42 = String.Format("{0:###,###,###,##0}", _common.Round(d_I41 * 7 / 10, 0, 1))
+                    d_I42 = String.Format("{0:###,###,###,##0}", _common.Round(d_I41 * 7 / 10, 0, enmRoundType.ROUND_DOWN))
                     ' The base rate c1_ｳ22 is applied to the same difference as the 70% share and
                     ' rounded on its own. d_I44 adds the two whole numbers and is written to
                     ' J0139.
-                    d_I43 = String.Format("{0:###,###,###,##0}", _common.Round(d_I41 * c1_ｳ22, 0, 1))
+                    d_I43 = String.Format("{0:###,###,###,##0}", _common.Round(d_I41 * c1_ｳ22, 0, enmRoundType.ROUND_DOWN))
                     d_I44 = d_I42 + d_I43
                     e_オ41 = e_オ31 - e_オ35
                     e_オ42 = e_オ32 + e_オ37
@@ -391,7 +391,7 @@ Partial Public Class ClsKousinJ
                     ' The 0.7 literal is a Double, so this product is worked out in Double rather
                     ' than Decimal. Rounding once over the combined rate can differ by one from
                     ' rounding the 70% and rate parts separately, as d_I44 does.
-                    c_ウ42 = String.Format("{0:###,###,###,##0}", _common.Round(c_ウ41 * (0.7 + c1_ｳ22), 0, 1))
+                    c_ウ42 = String.Format("{0:###,###,###,##0}", _common.Round(c_ウ41 * (0.7 + c1_ｳ22), 0, enmRoundType.ROUND_DOWN))
                     c_ウ43 = c_ウ21 - c_ウ25
                     c_ウ44 = c_ウ22 + c_ウ27
                     c_ウ45 = c_ウ41 + c_ウ43
@@ -528,7 +528,7 @@ Partial Public Class ClsKousinJ
                         ' J0193 is J0192 divided by J0191 (c_ウ計 over bbb_イ計). It is rounded by
                         ' _common.Round to 8 places with mode 0 and written with exactly eight
                         ' decimals. For example, 700 over 1000 is stored as 0.70000000.
-                        Sql = Sql & ",J0193 =  " & String.Format("{0:###########0.00000000}", _common.Round(c_ウ計 / bbb_イ計, 8, 0))
+                        Sql = Sql & ",J0193 =  " & String.Format("{0:###########0.00000000}", _common.Round(c_ウ計 / bbb_イ計, 8, enmRoundType.ROUND_OFF))
                     End If
                     ' Each ledger row is updated by its own PKSEQ key as soon as its values are
                     ' computed, while the reader is still open on the selected rows.

@@ -81,32 +81,32 @@ Partial Public Class ClsKousinJ
                     ' Decimal, so it is stored as a whole number. The formatted text contains
                     ' group separators, so this relies on the string-to-Decimal conversion
                     ' accepting them.
-                    J0014 = CType(String.Format("{0:###,###,###,##0}", _common.Round((DB_J0011 - DB_J0014) * y_J0017, 0, 1)), Decimal)
+                    J0014 = CType(String.Format("{0:###,###,###,##0}", _common.Round((DB_J0011 - DB_J0014) * y_J0017, 0, enmRoundType.ROUND_DOWN)), Decimal)
                     Dim J0015 As Decimal
-                    J0015 = CType(String.Format("{0:###,###,###,##0}", _common.Round((J0014 * 8) / 10, 0, 1)), Decimal)
+                    J0015 = CType(String.Format("{0:###,###,###,##0}", _common.Round((J0014 * 8) / 10, 0, enmRoundType.ROUND_DOWN)), Decimal)
 
                     Dim J0016 As Decimal
-                    J0016 = CType(String.Format("{0:###,###,###,##0}", _common.Round(J0014 * wRitu, 0, 1)), Decimal)
+                    J0016 = CType(String.Format("{0:###,###,###,##0}", _common.Round(J0014 * wRitu, 0, enmRoundType.ROUND_DOWN)), Decimal)
 
                     Dim J0012 As Decimal
                     J0012 = J0015 + J0016
 
                     Dim J0020 As Decimal
-                    J0020 = CType(String.Format("{0:###,###,###,##0}", _common.Round((DB_J0011 - DB_J0014) * 8 / 10, 0, 1) + DB_J0016), Decimal)
+                    J0020 = CType(String.Format("{0:###,###,###,##0}", _common.Round((DB_J0011 - DB_J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + DB_J0016), Decimal)
                     '遡及率
                     Dim J0018 As Decimal
                     ' The difference is checked for zero first so the division cannot fail. In the
                     ' example, J0016=50 gives J0020=640+50=690, and 690/800 gives a rate of
                     ' 0.8625.
-                    J0018 = CType(If(DB_J0011 - DB_J0014 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(J0020 / (DB_J0011 - DB_J0014), 8, 0))), Decimal)
+                    J0018 = CType(If(DB_J0011 - DB_J0014 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(J0020 / (DB_J0011 - DB_J0014), 8, enmRoundType.ROUND_OFF))), Decimal)
                     '遡及額
                     Dim J0011 As Decimal
                     ' In the example, 0.8625 times 400 gives 345. This value feeds J0019 only.
-                    J0011 = CType(String.Format("{0:###,###,###,##0}", _common.Round(J0018 * J0014, 0, 1)), Decimal)
+                    J0011 = CType(String.Format("{0:###,###,###,##0}", _common.Round(J0018 * J0014, 0, enmRoundType.ROUND_DOWN)), Decimal)
 
 
                     Dim J0013 As Decimal
-                    J0013 = CType(String.Format("{0:###,###,###,##0}", _common.Round(DB_J0012 * y_J0017, 0, 1)), Decimal)
+                    J0013 = CType(String.Format("{0:###,###,###,##0}", _common.Round(DB_J0012 * y_J0017, 0, enmRoundType.ROUND_DOWN)), Decimal)
 
                     ' DIV 1 to 9 takes J0012 and DIV 10 to 18 takes J0011. Any other DIV,
                     ' including 0 and anything above 18, takes J0013.

@@ -234,9 +234,9 @@ Partial Public Class ClsKousinJ
                     ' 80% of the difference, rounded to a whole number by _common.Round. It is
                     ' passed through the formatted text and back to a number, then the B
                     ' amount is added unrounded. Example: 12,345 × 8 / 10 = 9,876, then + B.
-                    Dim 給付J0039 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(差引J0038 * 8 / 10, 0, 1))) + うち老人訪問看護療養費_B
+                    Dim 給付J0039 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(差引J0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + うち老人訪問看護療養費_B
                     Dim 差引J0058 As Decimal = 計_A - うち高額療養費_C
-                    Dim 給付J0059 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(差引J0058 * 8 / 10, 0, 1))) + うち老人訪問看護療養費_E
+                    Dim 給付J0059 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(差引J0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + うち老人訪問看護療養費_E
                     ' Totals for the first block: the two row differences, plus the looked-up
                     ' J1508 and J2508. J0062 pairs these with the matching benefit amounts.
                     ' Both feed the denominator and numerator of J0193.
@@ -254,8 +254,8 @@ Partial Public Class ClsKousinJ
                     ' The 80% share and the rate share are rounded separately and then added.
                     ' J0169 instead rounds once on the combined rate, so the two methods can
                     ' differ by one for the same amount.
-                    Dim 八割分 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(差引J0138 * 8 / 10, 0, 1))
-                    Dim 率分 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(差引J0138 * 率, 0, 1))
+                    Dim 八割分 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(差引J0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN))
+                    Dim 率分 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(差引J0138 * 率, 0, enmRoundType.ROUND_DOWN))
                     Dim 給付J0139 As Decimal = 八割分 + 率分
                     Dim 差引J0148 As Decimal = 計_N - うち食事療養標準負担額_O
                     Dim 合計J0149 As Decimal = 前期分_N + うち入院時生活療養費
@@ -264,7 +264,7 @@ Partial Public Class ClsKousinJ
                     Dim 差引J0168 As Decimal = 計_P - うち高額療養費_Q
                     ' 0.8 + 率 is applied in one step and rounded once. Example: 差引 = 10,000
                     ' and 率 = 0.1 give 9,000.
-                    Dim 給付J0169 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(差引J0168 * (0.8 + 率), 0, 1))
+                    Dim 給付J0169 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(差引J0168 * (0.8 + 率), 0, enmRoundType.ROUND_DOWN))
                     Dim 差引J0178 As Decimal = 計_Q - うち食事療養標準負担額_Q
                     Dim 合計J0179 As Decimal = 前期分_R + afterJ6509後期高齢者支援金分
                     Dim 合計J0181 As Decimal = 差引J0168 + 差引J0178
@@ -367,7 +367,7 @@ Partial Public Class ClsKousinJ
                     SQL += ",J0192 =  " & (合計J0062 + 合計J0122 + 合計J0152 + 合計J0182)
 
                     'J0193
-                    SQL += ",J0193 =  " & If(分母 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(分子 / 分母, 8, 0)))
+                    SQL += ",J0193 =  " & If(分母 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(分子 / 分母, 8, enmRoundType.ROUND_OFF)))
 
                     ' PKSEQ identifies the row read, so each UPDATE touches only the record
                     ' just computed.

@@ -65,18 +65,18 @@ Partial Public Class ClsKousinJ
 
                     ' Each amount is rounded to a whole number, then formatted and parsed back to
                     ' Decimal.
-                    Dim w_昨期介護分当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((j0011 - j0014) * j0017, 0, 1)))
+                    Dim w_昨期介護分当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((j0011 - j0014) * j0017, 0, enmRoundType.ROUND_DOWN)))
                     ' Eight tenths of the last-period amount, e.g. 1000 becomes 800.
-                    Dim w_昨期介護分過不足調整当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_昨期介護分当月内保険料額 * 8 / 10, 0, 1)))
-                    Dim w_今期介護分当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_昨期介護分当月内保険料額 * hritu, 0, 1)))
+                    Dim w_昨期介護分過不足調整当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_昨期介護分当月内保険料額 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
+                    Dim w_今期介護分当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_昨期介護分当月内保険料額 * hritu, 0, enmRoundType.ROUND_DOWN)))
                     Dim w_当月分介護当月内保険料額 As Decimal = w_昨期介護分過不足調整当月内保険料額 + w_今期介護分当月内保険料額
-                    Dim w_累計介護分当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((j0011 - j0014) * 8 / 10, 0, 1) + j0016))
+                    Dim w_累計介護分当月内保険料額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((j0011 - j0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + j0016))
                     ' When j0011 - j0014 is zero the rate is 0, so the division never runs. The
                     ' rate keeps 8 decimals, e.g. 800 / 1000 = 0.80000000.
-                    Dim w_変更率 As Decimal = CDec(If(j0011 - j0014 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(w_累計介護分当月内保険料額 / (j0011 - j0014), 8, 0))))
-                    Dim w_過不足賦課額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_変更率 * w_昨期介護分当月内保険料額, 0, 1)))
+                    Dim w_変更率 As Decimal = CDec(If(j0011 - j0014 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(w_累計介護分当月内保険料額 / (j0011 - j0014), 8, enmRoundType.ROUND_OFF))))
+                    Dim w_過不足賦課額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w_変更率 * w_昨期介護分当月内保険料額, 0, enmRoundType.ROUND_DOWN)))
 
-                    Dim w_今期介護分本来徴収額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(j0012 * j0017, 0, 1)))
+                    Dim w_今期介護分本来徴収額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(j0012 * j0017, 0, enmRoundType.ROUND_DOWN)))
 
                     ' DIV 1 to 9 takes the current-month total, DIV 10 to 18 the over/short
                     ' assessment, and every other DIV, including 0, the originally due amount.

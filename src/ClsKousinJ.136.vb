@@ -276,12 +276,12 @@ Partial Public Class ClsKousinJ
                     ' whole number, then J0037 is added. For example, 1000 - 125 = 875, 875 × 0.8
                     ' = 700, and with J0037 = 30 the result is J0039 = 730. The formatted string
                     ' is parsed back, so only the whole-number result survives.
-                    J0039 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0029_J0039 * 8 / 10, 0, MidpointRounding.AwayFromZero))) + J0037
+                    J0039 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0029_J0039 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + J0037
 
                     J0030_J0096 = J0051 - J0055
                     ' This follows the same 80%-and-round rule as J0039, applied to J0051 - J0055
                     ' plus J0057.
-                    J0059 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0030_J0096 * 8 / 10, 0, MidpointRounding.AwayFromZero))) + J0057
+                    J0059 = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J0030_J0096 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + J0057
 
                     Dim J0011_J0029_J0051 As Decimal
                     Dim J0012_J0030_J0090 As Decimal
@@ -326,13 +326,13 @@ Partial Public Class ClsKousinJ
                     Dim J0141_J0143 As Decimal
                     Dim J0140_J0142_J0144 As Decimal
                     J0130_J0132 = J0131 - J0135
-                    J0131_J0133 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0130_J0132 * 8 / 10, 0, MidpointRounding.AwayFromZero)))
+                    J0131_J0133 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0130_J0132 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
                     ' The 80% part and the rate part are rounded separately and then added, so the
                     ' total can differ by one from rounding the combined share. With a base of 3
                     ' and 率 of 0.15, this gives 2 + 0 = 2, while 3 × 0.95 = 2.85 rounds to 3.
                     ' J0161_J0163 below rounds the combined share instead, so the two rows must
                     ' not be merged into one formula.
-                    Dim J0131_J0133_率 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0130_J0132 * 率, 0, MidpointRounding.AwayFromZero)))
+                    Dim J0131_J0133_率 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0130_J0132 * 率, 0, enmRoundType.ROUND_DOWN)))
                     J0131_J0133 = J0131_J0133 + J0131_J0133_率
                     J0140_J0142 = J0141 - J0145
                     ' J0141_J0143 and J0171_J0173 add their extra figure without any scaling or
@@ -353,7 +353,7 @@ Partial Public Class ClsKousinJ
                     ' it gives 3, not the 2 that the J0131_J0133 row gives. Because 0.8 is a
                     ' Double literal, the sum and the product are computed as Double and only then
                     ' converted with CDec, unlike the Decimal products above.
-                    J0161_J0163 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(J0160_J0162 * (0.8 + 率)), 0, MidpointRounding.AwayFromZero)))
+                    J0161_J0163 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(J0160_J0162 * (0.8 + 率)), 0, enmRoundType.ROUND_DOWN)))
                     J0170_J0172 = J0171 - J0175
                     J0171_J0173 = J0172 + J0177
 
@@ -524,7 +524,7 @@ Partial Public Class ClsKousinJ
                     ' 0.66666667, and 0.123456785 gives 0.12345678. The fixed format always writes
                     ' eight decimals.
                     sqlstr += ",J0193 =  " & If(J0193_Denominator = 0, 0,
-                          String.Format("{0:###########0.00000000}", _common.Round(J0193_Numerator / J0193_Denominator, 8, MidpointRounding.ToEven)))
+                          String.Format("{0:###########0.00000000}", _common.Round(J0193_Numerator / J0193_Denominator, 8, enmRoundType.ROUND_OFF)))
 
                     ' Each update targets only the row just read, identified by its PKSEQ.
                     sqlstr += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

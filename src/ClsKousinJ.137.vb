@@ -91,18 +91,18 @@ Partial Public Class ClsKousinJ
                 w9台帳利用者数 = Refer2("基礎率", "率", "年度 = '" & w_nen & "'" & " And " & "区分コード" & " = " & "09", "")
 
                 'PR
-                w39納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((分子 - 認定者数) * w1率, 0, 1)))
+                w39納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((分子 - 認定者数) * w1率, 0, enmRoundType.ROUND_DOWN)))
 
                 'PS
-                w37納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w39納入義務額計 * 8 / 10, 0, 1)))
+                w37納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w39納入義務額計 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
 
                 'PT
-                w40納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w39納入義務額計 * w9台帳利用者数, 0, 1)))
+                w40納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w39納入義務額計 * w9台帳利用者数, 0, enmRoundType.ROUND_DOWN)))
 
                 w43納入義務額 = w37納入義務額計 + w40納入義務額計
 
                 'PU
-                w41納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((分子 - 認定者数) * 8 / 10, 0, 1) + p2係数))
+                w41納入義務額計 = CDec(String.Format("{0:###,###,###,##0}", _common.Round((分子 - 認定者数) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + p2係数))
 
                 ' This guard avoids dividing by zero when 分子 equals 認定者数. The ratio then stays 0,
                 ' so PV also comes out 0.
@@ -111,15 +111,15 @@ Partial Public Class ClsKousinJ
                 Else
                     ' The ratio is kept to 8 decimals before PV multiplies it by the PR total, so
                     ' rounding happens only at the final amount.
-                    w44納入義務額 = CDec(String.Format("{0:###,###,###,##0.00000000}", _common.Round(w41納入義務額計 / (分子 - 認定者数), 8, 0)))
+                    w44納入義務額 = CDec(String.Format("{0:###,###,###,##0.00000000}", _common.Round(w41納入義務額計 / (分子 - 認定者数), 8, enmRoundType.ROUND_OFF)))
                 End If
 
 
                 'PV
-                w44納入義務額 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w44納入義務額 * w39納入義務額計, 0, 1)))
+                w44納入義務額 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(w44納入義務額 * w39納入義務額計, 0, enmRoundType.ROUND_DOWN)))
 
                 'PW
-                w39納入義務額 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(分母 * w1率, 0, 1)))
+                w39納入義務額 = CDec(String.Format("{0:###,###,###,##0}", _common.Round(分母 * w1率, 0, enmRoundType.ROUND_DOWN)))
 
 
                 ' DIV 1 to 9 takes the PS plus PT sum, and DIV 10 to 18 takes the PV amount. Any

@@ -85,24 +85,24 @@ Partial Public Class ClsKousinJ
                     ' The adjusted amount applies the adjustment rate to the flat-rate benefit
                     ' minus the reduction. For example, (1,000,000 - 0) × 0.95 = 950,000. The
                     ' format drops decimals before the text is parsed back.
-                    Dim wJ0018 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wJ0011 - wJ0014) * wChouseiRitsu, 0, 1)))
+                    Dim wJ0018 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wJ0011 - wJ0014) * wChouseiRitsu, 0, enmRoundType.ROUND_DOWN)))
 
                     '給付費等の額（再掲）
-                    Dim wFJ0017_1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wJ0018 * 8 / 10, 0, 1)))
+                    Dim wFJ0017_1 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wJ0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
                     ' The 80% part and the base-rate part are rounded separately before adding.
                     ' For example, with J0018 = 950,000 and a base rate of 0.1, this gives 760,000
                     ' + 95,000 = 855,000.
-                    Dim wFJ0017_2 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wJ0018 * wHoseiRitu, 0, 1)))
+                    Dim wFJ0017_2 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wJ0018 * wHoseiRitu, 0, enmRoundType.ROUND_DOWN)))
                     Dim wFJ0017 As Decimal = wFJ0017_1 + wFJ0017_2
 
                     '給付費等の額（計）
-                    Dim wFJ0017_3 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wJ0011 - wJ0014) * 8 / 10, 0, 1) + (wJ0016)))
+                    Dim wFJ0017_3 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((wJ0011 - wJ0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + (wJ0016)))
                     '給付費等の額（定率分）
-                    Dim wFJ0017_4 As Decimal = CDec(If((wJ0011 - wJ0014) = 0, CObj(0), String.Format("{0:###,###,###,##0.00000000}", _common.Round(wFJ0017_3 / (wJ0011 - wJ0014), 8, 0))))
+                    Dim wFJ0017_4 As Decimal = CDec(If((wJ0011 - wJ0014) = 0, CObj(0), String.Format("{0:###,###,###,##0.00000000}", _common.Round(wFJ0017_3 / (wJ0011 - wJ0014), 8, enmRoundType.ROUND_OFF))))
                     '給付費等の額（除外補正分）
-                    Dim wFJ0017_5 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wFJ0017_4 * wJ0018, 0, 1)))
+                    Dim wFJ0017_5 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wFJ0017_4 * wJ0018, 0, enmRoundType.ROUND_DOWN)))
                     '定額分保険給付（再掲)
-                    Dim wFJ0017_6 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wJ0012 * wChouseiRitsu, 0, 1)))
+                    Dim wFJ0017_6 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(wJ0012 * wChouseiRitsu, 0, enmRoundType.ROUND_DOWN)))
 
 
                     ' DIV 1 to 9 takes the reshown amount, DIV 10 to 18 the exclusion-corrected

@@ -247,9 +247,9 @@ Partial Public Class ClsKousinJ
                     ' zero, then adds J0038 (column J0037). Example: Hiho2A 1233 gives 986.4,
                     ' which rounds to 986. The group-separator format is parsed back to a number
                     ' before the addition.
-                    Dim Hiho2B As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", DecimalRounder.Round((Hiho2A * 8) / 10, 0, MidpointRounding.AwayFromZero))) + CDbl(J0038))
+                    Dim Hiho2B As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", DecimalRounder.Round((Hiho2A * 8) / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(J0038))
                     Dim Hiho3A As Decimal = J0052 - J0056
-                    Dim Hiho3B As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", DecimalRounder.Round((Hiho3A * 8) / 10, 0, MidpointRounding.AwayFromZero))) + CDbl(J0058))
+                    Dim Hiho3B As Decimal = CDec(CDbl(String.Format("{0:###,###,###,##0}", DecimalRounder.Round((Hiho3A * 8) / 10, 0, enmRoundType.ROUND_DOWN))) + CDbl(J0058))
                     ' Kei1A and Kei1B repeat the expressions written to J0061 and J0062. Kei2
                     ' matches J0121/J0122, Kei3 matches J0151/J0152 and Kei4 matches J0181/J0182.
                     ' A change to one side must also be made to the other, or J0193 will no longer
@@ -269,8 +269,8 @@ Partial Public Class ClsKousinJ
                     ' them. Hiho9B rounds once over the combined factor. Example: with Hiho7A 3
                     ' and rate 0.15, 2.4 becomes 2 and 0.45 becomes 0, giving 2. Rounding 3 × 0.95
                     ' = 2.85 once would give 3.
-                    Dim Hiho7Base As Decimal = CDec(String.Format("{0:###,###,###,##0}", DecimalRounder.Round((Hiho7A * 8) / 10, 0, MidpointRounding.AwayFromZero)))
-                    Dim Hiho7Add As Decimal = CDec(String.Format("{0:###,###,###,##0}", DecimalRounder.Round(Hiho7A * J0001, 0, MidpointRounding.AwayFromZero)))
+                    Dim Hiho7Base As Decimal = CDec(String.Format("{0:###,###,###,##0}", DecimalRounder.Round((Hiho7A * 8) / 10, 0, enmRoundType.ROUND_DOWN)))
+                    Dim Hiho7Add As Decimal = CDec(String.Format("{0:###,###,###,##0}", DecimalRounder.Round(Hiho7A * J0001, 0, enmRoundType.ROUND_DOWN)))
                     Dim Hiho7B As Decimal = Hiho7Base + Hiho7Add
                     Dim Hiho8A As Decimal = J0142 - J0146
                     Dim Hiho8B As Decimal = J0143 + J0148
@@ -279,7 +279,7 @@ Partial Public Class ClsKousinJ
                     Dim Hiho9A As Decimal = J0162 - J0166
                     ' 0.8 is a Double, so the factor is computed as Double and converted back with
                     ' CDec before rounding. Example: Hiho9A 1000 with rate 0.1 gives 900.
-                    Dim Hiho9B As Decimal = CDec(String.Format("{0:###,###,###,##0}", DecimalRounder.Round(CDec(Hiho9A * (0.8 + J0001)), 0, MidpointRounding.AwayFromZero)))
+                    Dim Hiho9B As Decimal = CDec(String.Format("{0:###,###,###,##0}", DecimalRounder.Round(CDec(Hiho9A * (0.8 + J0001)), 0, enmRoundType.ROUND_DOWN)))
                     Dim Hiho10A As Decimal = J0172 - J0176
                     Dim Hiho10B As Decimal = J0173 + J0178
                     Dim Kei4A As Decimal = Hiho9A + Hiho10A
@@ -448,7 +448,7 @@ Partial Public Class ClsKousinJ
                     ' When GokeiA is 0, the ratio is stored as 0 instead of being divided.
                     ' Otherwise it is rounded to 8 decimals, with halves going to the even digit.
                     ' Example: 1 / 3 is stored as 0.33333333.
-                    Sql_kousin += ",J0193 =  " & If(GokeiA = 0, 0, String.Format("{0:###########0.00000000}", DecimalRounder.Round(GokeiB / GokeiA, 8, MidpointRounding.ToEven)))
+                    Sql_kousin += ",J0193 =  " & If(GokeiA = 0, 0, String.Format("{0:###########0.00000000}", DecimalRounder.Round(GokeiB / GokeiA, 8, enmRoundType.ROUND_OFF)))
 
                     ' PKSEQ identifies the row that was read. Each row is written by its own
                     ' UPDATE while the reader is still open.

@@ -96,18 +96,18 @@ Partial Public Class ClsKousinJ
                     ' up again for every row.
                     bukuri = Refer2("基礎率", "率", "年度 = " & "'" & tUpdateNENDO & "'" & " And " & "区分コード = 09", "")
                     '２．計算
-                    B = String.Format("{0:###,###,###,##0}", _common.Round((UPD - K) * CheckBf, 0, 1))     '金額１*単価
-                    ZZ = String.Format("{0:###,###,###,##0}", _common.Round(B * 8 / 10, 0, 1))           '×80/100
-                    G = String.Format("{0:###,###,###,##0}", _common.Round(B * bukuri, 0, 1))            '入院医療食事療養費
+                    B = String.Format("{0:###,###,###,##0}", _common.Round((UPD - K) * CheckBf, 0, enmRoundType.ROUND_DOWN))     '金額１*単価
+                    ZZ = String.Format("{0:###,###,###,##0}", _common.Round(B * 8 / 10, 0, enmRoundType.ROUND_DOWN))           '×80/100
+                    G = String.Format("{0:###,###,###,##0}", _common.Round(B * bukuri, 0, enmRoundType.ROUND_DOWN))            '入院医療食事療養費
                     D = ZZ + G                   '計算
                     ' Example: UPD 1000, K 200, price 10, rate 0.1, LC 50. Then B = 8000, ZZ =
                     ' 6400, G = 800, D = 7200 and F = 640 + 50 = 690.
-                    F = String.Format("{0:###,###,###,##0}", _common.Round((UPD - K) * 8 / 10, 0, 1) + LC)
+                    F = String.Format("{0:###,###,###,##0}", _common.Round((UPD - K) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + LC)
                     ' When UPD - K is 0, RR is set to 0 so the division never runs. In the
                     ' example, RR = 690 / 800 = 0.8625 and TK = 6900.
-                    RR = If(UPD - K = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(F / (UPD - K), 8, 0)))
-                    TK = String.Format("{0:###,###,###,##0}", _common.Round(RR * B, 0, 1))
-                    HK = String.Format("{0:###,###,###,##0}", _common.Round(I * CheckBf, 0, 1))
+                    RR = If(UPD - K = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(F / (UPD - K), 8, enmRoundType.ROUND_OFF)))
+                    TK = String.Format("{0:###,###,###,##0}", _common.Round(RR * B, 0, enmRoundType.ROUND_DOWN))
+                    HK = String.Format("{0:###,###,###,##0}", _common.Round(I * CheckBf, 0, enmRoundType.ROUND_DOWN))
 
                     ' DIV 1 to 9 takes D and DIV 10 to 18 takes TK. Every other DIV, including
                     ' 0 and values above 18, takes HK.

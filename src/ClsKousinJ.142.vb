@@ -247,12 +247,12 @@ Partial Public Class ClsKousinJ
                     ' grouping, and converted back to a number before w全体1_Ｆ is added. So only the
                     ' rounded share enters the sum. For example, ws2_Ａ = 12,345 gives a share of
                     ' 9,876.
-                    ws2_Ｂ = String.Format("{0:###,###,###,##0}", _common.Round((ws2_Ａ * 8) / 10, 0, 1)) + w全体1_Ｆ             '全体(Ａ)計(下段)
+                    ws2_Ｂ = String.Format("{0:###,###,###,##0}", _common.Round((ws2_Ａ * 8) / 10, 0, enmRoundType.ROUND_DOWN)) + w全体1_Ｆ             '全体(Ａ)計(下段)
                     Dim ws3_Ａ As Decimal
                     ws3_Ａ = w他2_Ａ - w他2_Ｃ                               '他(Ｂ)計(上段)
                     Dim ws3_Ｂ As Decimal
                     ' Same 8/10 rounding as ws2_Ｂ, with w他2_Ｅ added after rounding.
-                    ws3_Ｂ = String.Format("{0:###,###,###,##0}", _common.Round((ws3_Ａ * 8) / 10, 0, 1)) + w他2_Ｅ               '他(Ｂ)計(下段)
+                    ws3_Ｂ = String.Format("{0:###,###,###,##0}", _common.Round((ws3_Ａ * 8) / 10, 0, enmRoundType.ROUND_DOWN)) + w他2_Ｅ               '他(Ｂ)計(下段)
                     Dim ws4_Ａ As Decimal
                     ' Upper-row total for section (Ａ). It must keep the same terms as J0061, which
                     ' repeats this sum in the UPDATE.
@@ -283,9 +283,9 @@ Partial Public Class ClsKousinJ
                     Dim ws9_Ｃ As Decimal
                     ' ws9_Ｃ and ws9_Ｄ are rounded separately before being added. For example,
                     ' ws9_Ａ = 10,000 with w率 = 0.1 gives 8,000 + 1,000 = 9,000.
-                    ws9_Ｃ = String.Format("{0:###,###,###,##0}", _common.Round((ws9_Ａ * 8) / 10, 0, 1))
+                    ws9_Ｃ = String.Format("{0:###,###,###,##0}", _common.Round((ws9_Ａ * 8) / 10, 0, enmRoundType.ROUND_DOWN))
                     Dim ws9_Ｄ As Decimal
-                    ws9_Ｄ = String.Format("{0:###,###,###,##0}", _common.Round(ws9_Ａ * w率, 0, 1))
+                    ws9_Ｄ = String.Format("{0:###,###,###,##0}", _common.Round(ws9_Ａ * w率, 0, enmRoundType.ROUND_DOWN))
                     Dim ws9_Ｂ As Decimal
                     ws9_Ｂ = ws9_Ｃ + ws9_Ｄ
                     Dim ws10_Ａ As Decimal
@@ -302,7 +302,7 @@ Partial Public Class ClsKousinJ
                     ' Unlike ws9_Ｂ, the 0.8 and the rate are added first and rounded once. For
                     ' example, ws12_Ａ = 10,000 with w率 = 0.1 gives 9,000. With other amounts the
                     ' two methods can differ by one unit.
-                    ws12_Ｂ = String.Format("{0:###,###,###,##0}", _common.Round(ws12_Ａ * (0.8 + w率), 0, 1))
+                    ws12_Ｂ = String.Format("{0:###,###,###,##0}", _common.Round(ws12_Ａ * (0.8 + w率), 0, enmRoundType.ROUND_DOWN))
                     Dim ws13_Ａ As Decimal
                     ws13_Ａ = w全体4_Ａ - w全体4_Ｃ
                     Dim ws13_Ｂ As Decimal
@@ -439,7 +439,7 @@ Partial Public Class ClsKousinJ
                     ' decimals. A zero upper total stores 0 instead of dividing by zero. For
                     ' example, 9,000 / 12,000 is stored as 0.75000000.
                     sqlUpdate += ",J0193 =  " _
-                                  & If(ws15_Ａ = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(ws15_Ｂ / ws15_Ａ, 8, 0))) ' 確定計
+                                  & If(ws15_Ａ = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(ws15_Ｂ / ws15_Ａ, 8, enmRoundType.ROUND_OFF))) ' 確定計
 
                     ' PKSEQ identifies the row that was read, so each read row gets exactly one
                     ' UPDATE.

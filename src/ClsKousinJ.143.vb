@@ -72,18 +72,18 @@ Partial Public Class ClsKousinJ
                                                                  & " And " & "DIV" & " = " & _myReader("tb1_DIV"), "")
                     Dim 調整率 As Decimal = Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 09", "")
 
-                    Dim 調整前受給者一人あたり給付費 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((被保険者数 - 福祉用具貸与の減数) * 受給者一人あたり給付費Ａ, 0, 1)))
-                    Dim 調整前受給者一人あたり給付費の10分の8 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(調整前受給者一人あたり給付費 * 8 / 10, 0, 1)))
-                    Dim 受給者一人あたり給付費の調整分 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(調整前受給者一人あたり給付費 * 調整率, 0, 1)))
+                    Dim 調整前受給者一人あたり給付費 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((被保険者数 - 福祉用具貸与の減数) * 受給者一人あたり給付費Ａ, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 調整前受給者一人あたり給付費の10分の8 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(調整前受給者一人あたり給付費 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 受給者一人あたり給付費の調整分 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(調整前受給者一人あたり給付費 * 調整率, 0, enmRoundType.ROUND_DOWN)))
 
                     Dim 福祉用具数量分 As Decimal = 調整前受給者一人あたり給付費の10分の8 + 受給者一人あたり給付費の調整分
 
                     Dim 自動償還払いの件数 As Decimal = CDec(String.Format("{0:###,###,###,##0}",
-                      _common.Round((被保険者数 - 福祉用具貸与の減数) * 8 / 10, 0, 1) _
+                      _common.Round((被保険者数 - 福祉用具貸与の減数) * 8 / 10, 0, enmRoundType.ROUND_DOWN) _
                       + 高額該当の減数))
-                    Dim 自動償還払いの割合 As Decimal = CDec(If(被保険者数 - 福祉用具貸与の減数 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(自動償還払いの件数 / (被保険者数 - 福祉用具貸与の減数), 8, 0))))
-                    Dim 自動償還払いの計上額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(自動償還払いの割合 * 調整前受給者一人あたり給付費, 0, 1)))
-                    Dim 高額該当数量分 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(居宅サービス別予防給付費計算表用資料作成件数 * 受給者一人あたり給付費Ａ, 0, 1)))
+                    Dim 自動償還払いの割合 As Decimal = CDec(If(被保険者数 - 福祉用具貸与の減数 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(自動償還払いの件数 / (被保険者数 - 福祉用具貸与の減数), 8, enmRoundType.ROUND_OFF))))
+                    Dim 自動償還払いの計上額 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(自動償還払いの割合 * 調整前受給者一人あたり給付費, 0, enmRoundType.ROUND_DOWN)))
+                    Dim 高額該当数量分 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(居宅サービス別予防給付費計算表用資料作成件数 * 受給者一人あたり給付費Ａ, 0, enmRoundType.ROUND_DOWN)))
 
                     Dim J0019 As Decimal = If(_myReader("tb1_DIV") >= 1 And _myReader("tb1_DIV") <= 9, 福祉用具数量分, If(_myReader("tb1_DIV") >= 10 And _myReader("tb1_DIV") <= 18, 自動償還払いの計上額, 高額該当数量分))
 

@@ -225,9 +225,9 @@ Partial Public Class ClsKousinJ
                     ' 80% of the net, rounded to a whole number with halves away from zero, plus
                     ' J0037. Example: J0033 = 1,003 gives 802.4, which becomes 802, then J0037 is
                     ' added.
-                    Dim tb1_J0039 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0033 * 8 / 10, 0, MidpointRounding.AwayFromZero)) + tb1_J0037
+                    Dim tb1_J0039 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0033 * 8 / 10, 0, enmRoundType.ROUND_DOWN)) + tb1_J0037
                     Dim tb1_J0053 As Decimal = tb1_J0051 - tb1_J0055
-                    Dim tb1_J0059 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0053 * 8 / 10, 0, MidpointRounding.AwayFromZero)) + tb1_J0057
+                    Dim tb1_J0059 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0053 * 8 / 10, 0, enmRoundType.ROUND_DOWN)) + tb1_J0057
                     ' The total mixes the local nets with the JISY08F42A subtotals. Its order
                     ' matches the J0062 line below, which adds the matching rounded figures.
                     Dim tb1_J0061 As Decimal = tb1_J0013 + tb1_J0508 + tb1_J0033 + tb1_J2508 + tb1_J0053
@@ -244,12 +244,12 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0122 As Decimal = tb1_J0079 + tb1_J3509 + tb1_J0099 + tb1_J4509 + tb1_J0119
 
                     Dim tb1_J0133 As Decimal = tb1_J0131 - tb1_J0135
-                    Dim tb1_J0139q As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0133 * 8 / 10, 0, MidpointRounding.AwayFromZero))
+                    Dim tb1_J0139q As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0133 * 8 / 10, 0, enmRoundType.ROUND_DOWN))
                     ' The 8/10 part and the ritu part are rounded separately and then added,
                     ' unlike J0169, which rounds once on the combined rate. The results can
                     ' differ. Example: J0133 = 3 and ritu = 0.1 gives 2 + 0 = 2 here, but 3 with a
                     ' single rounding of 2.7.
-                    Dim tb1_J0139z As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0133 * ritu, 0, MidpointRounding.AwayFromZero))
+                    Dim tb1_J0139z As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0133 * ritu, 0, enmRoundType.ROUND_DOWN))
                     Dim tb1_J0139 As Decimal = tb1_J0139q + tb1_J0139z
                     Dim tb1_J0143 As Decimal = tb1_J0141 - tb1_J0145
                     Dim tb1_J0149 As Decimal = tb1_J0142 + tb1_J0147
@@ -259,7 +259,7 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0163 As Decimal = tb1_J0161 - tb1_J0165
                     ' Rounds once on 0.8 + ritu, with halves away from zero. Example: J0163 =
                     ' 1,000 and ritu = 0.1 gives 900.
-                    Dim tb1_J0169 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0163 * (0.8 + ritu), 0, MidpointRounding.AwayFromZero))
+                    Dim tb1_J0169 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(tb1_J0163 * (0.8 + ritu), 0, enmRoundType.ROUND_DOWN))
                     Dim tb1_J0173 As Decimal = tb1_J0171 - tb1_J0175
                     Dim tb1_J0179 As Decimal = tb1_J0172 + tb1_J0177
                     Dim tb1_J0181 As Decimal = tb1_J0163 + tb1_J0173
@@ -353,7 +353,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio is forced to 0 when J0191 is 0, so no division is attempted.
                     ' Otherwise it is rounded to 8 decimals with halves to even. Example: J0192 =
                     ' 1 and J0191 = 3 gives 0.33333333.
-                    sql += ",J0193 =  " & If(tb1_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(tb1_J0192 / tb1_J0191, 8, MidpointRounding.ToEven)))
+                    sql += ",J0193 =  " & If(tb1_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(tb1_J0192 / tb1_J0191, 8, enmRoundType.ROUND_OFF)))
 
                     ' Each record is updated by its own PKSEQ. Its UPDATE is sent before the next
                     ' row is read.

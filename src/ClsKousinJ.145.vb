@@ -67,17 +67,17 @@ Partial Public Class ClsKousinJ
                     ' Each result is rounded to whole units by _common.Round, formatted with
                     ' separators, then converted back to Decimal. Later steps use the rounded
                     ' figures. Example: J0011 1,000,000, J0014 200,000 and J0017 0.5 give 400,000.
-                    Dim d_k102 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_j0011 - d_j0014) * d_j0017, 0, 1))
+                    Dim d_k102 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_j0011 - d_j0014) * d_j0017, 0, enmRoundType.ROUND_DOWN))
                     ' 8/10 of d_k102, so 400,000 becomes 320,000.
-                    Dim d_j1802 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_k102 * 8) / 10, 0, 1))
-                    Dim d_j1803 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(d_k102 * d_r, 0, 1))
+                    Dim d_j1802 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_k102 * 8) / 10, 0, enmRoundType.ROUND_DOWN))
+                    Dim d_j1803 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(d_k102 * d_r, 0, enmRoundType.ROUND_DOWN))
                     Dim d_j1804 As Decimal = d_j1802 + d_j1803
-                    Dim d_j1805 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(((d_j0011 - d_j0014) * 8 / 10), 0, 1) + d_j0016)
+                    Dim d_j1805 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round(((d_j0011 - d_j0014) * 8 / 10), 0, enmRoundType.ROUND_DOWN) + d_j0016)
                     ' A zero base leaves the ratio at 0 instead of dividing by zero. Otherwise it
                     ' keeps 8 decimal places.
-                    Dim d_j0018 As Decimal = If(d_j0011 - d_j0014 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(d_j1805 / (d_j0011 - d_j0014), 8, 0)))
-                    Dim d_j0001 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_j0018 * d_k102), 0, 1))
-                    Dim d_j00017 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_j0012 * d_j0017), 0, 1))
+                    Dim d_j0018 As Decimal = If(d_j0011 - d_j0014 = 0, 0, String.Format("{0:###,###,###,##0.00000000}", _common.Round(d_j1805 / (d_j0011 - d_j0014), 8, enmRoundType.ROUND_OFF)))
+                    Dim d_j0001 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_j0018 * d_k102), 0, enmRoundType.ROUND_DOWN))
+                    Dim d_j00017 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((d_j0012 * d_j0017), 0, enmRoundType.ROUND_DOWN))
 
                     ' DIV 1-9 stores the burden total, DIV 10-18 the ratio-based figure, and any
                     ' other DIV the J0012-based figure.

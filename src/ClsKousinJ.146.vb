@@ -253,9 +253,9 @@ Partial Public Class ClsKousinJ
                     ' The rounded 80% is formatted with thousands separators and parsed back
                     ' before J0037 is added. For example, J0031 = 1,500 and J0035 = 250 give J0038
                     ' = 1,250, which becomes 1,000 + J0037.
-                    Dim J01_J0039 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0038 * 8 / 10, 0, 1))) + tb01_J0037
+                    Dim J01_J0039 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + tb01_J0037
                     Dim J01_J0058 As Decimal = tb01_J0051 - tb01_J0055
-                    Dim J01_J0059 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0058 * 8 / 10, 0, 1))) + tb01_J0057
+                    Dim J01_J0059 As Decimal = CDbl(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN))) + tb01_J0057
                     ' Each subtotal adds three values from this row and two from JISY08F42B. J0061
                     ' combines counts and J0062 combines the matching amounts, in the same order.
                     Dim J01_J0061 As Decimal = J01_J0018 + J01_J1508 + J01_J0038 + J01_J2508 + J01_J0058
@@ -269,13 +269,13 @@ Partial Public Class ClsKousinJ
                     Dim J01_J0121 As Decimal = J01_J0078 + J01_J3508 + J01_J0098 + J01_J4508 + J01_J0118
                     Dim J01_J0122 As Decimal = J01_J0079 + J01_J3509 + J01_J0099 + J01_J4509 + J01_J0119
                     Dim J01_J0138 As Decimal = tb01_J0131 - tb01_J0135
-                    Dim J01_J0139a As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0138 * 8 / 10, 0, 1)))
+                    Dim J01_J0139a As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN)))
                     ' J0139 rounds the 80% part and the rate part separately before adding them,
                     ' while J0169 rounds their combined factor once. For J0138 = 1,000 and a rate
                     ' of 0.1 this gives 800 + 100 = 900, the same as J0169 would. Rounding parts
                     ' separately can still differ from rounding their sum by a unit, so the two
                     ' routes are not interchangeable.
-                    Dim J01_J0139b As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0138 * リレーション0, 0, 1)))
+                    Dim J01_J0139b As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0138 * リレーション0, 0, enmRoundType.ROUND_DOWN)))
                     Dim J01_J0139 As Decimal = J01_J0139a + J01_J0139b
                     Dim J01_J0148 As Decimal = tb01_J0141 - tb01_J0145
                     Dim J01_J0149 As Decimal = tb01_J0142 + tb01_J0147
@@ -284,7 +284,7 @@ Partial Public Class ClsKousinJ
                     Dim J01_J0168 As Decimal = tb01_J0161 - tb01_J0165
                     ' J0168 is multiplied once by 0.8 plus the base rate and rounded a single
                     ' time. For example, 1,000 with a rate of 0.1 gives 900.
-                    Dim J01_J0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0168 * (0.8 + リレーション0), 0, 1)))
+                    Dim J01_J0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J01_J0168 * (0.8 + リレーション0), 0, enmRoundType.ROUND_DOWN)))
                     Dim J01_J0178 As Decimal = tb01_J0171 - tb01_J0175
                     Dim J01_J0179 As Decimal = tb01_J0172 + tb01_J0177
                     Dim J01_J0181 As Decimal = J01_J0168 + J01_J0178
@@ -458,7 +458,7 @@ Partial Public Class ClsKousinJ
                     ' branch, so the division never runs in that case. Otherwise the ratio is
                     ' rounded to 8 places and written with at least one integer digit, e.g. 750 /
                     ' 1,000 gives 0.75000000.
-                    sSql += ",J0193 =  " & If(J01_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(J01_J0192 / J01_J0191, 8, 0)))
+                    sSql += ",J0193 =  " & If(J01_J0191 = 0, 0, String.Format("{0:###########0.00000000}", _common.Round(J01_J0192 / J01_J0191, 8, enmRoundType.ROUND_OFF)))
 
                     ' Rows are updated one at a time by primary key while the reader over the same
                     ' table is still open.

@@ -188,8 +188,8 @@ Partial Public Class ClsKousinJ
                                                " And " & "DIV" & " = " & "01", "")
 
           ' For example, J0261 = 1000 gives 1000 * 32 / 100 = 320 before rounding to 0 places.
-          J0262 = _common.Round(J0261 * 32 / 100, 0, 1)
-          J0362 = _common.Round(J0361 * 32 / 100, 0, 1)
+          J0262 = _common.Round(J0261 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
+          J0362 = _common.Round(J0361 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
           ' These sums are computed before the UPDATE because J0532 below divides J0533 by J0531.
           ' The SET clauses for J0531 and J0533 repeat the same sums and must stay equal to these.
           J0531 = J0511 + J0521
@@ -227,7 +227,7 @@ Partial Public Class ClsKousinJ
           sql = sql & ",J0531 =  " & J0511 + J0521
           ' A zero J0531 writes 0 instead of dividing by zero. Otherwise, for example, J0533 = 3
           ' and J0531 = 8 give 0.375, kept to 8 decimal places.
-          sql = sql & ",J0532 =  " & If(J0531 = 0, 0, _common.Round(J0533 / J0531, 8, 0))
+          sql = sql & ",J0532 =  " & If(J0531 = 0, 0, _common.Round(J0533 / J0531, 8, enmRoundType.ROUND_OFF))
           sql = sql & ",J0533 =  " & J0191 + J0333
           sql = sql & ",J0561 =  " & J0261 + J0361
           sql = sql & ",J0562 =  " & J0262 + J0362

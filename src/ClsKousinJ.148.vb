@@ -155,7 +155,7 @@ Partial Public Class ClsKousinJ
                     sSQLw = sSQLw & ",J0521 =  " & wJ5221
                     sSQLw = sSQLw & ",J0531 =  " & wJ5211 + wJ5221
                     '通貨扶助費（＝①①－②③）が０のとき0にする
-                    sSQLw = sSQLw & ",J0532 =  " & If(wJ0212 = 0, 0, _common.Round(wJ0213 / wJ0212, 8, 0))
+                    sSQLw = sSQLw & ",J0532 =  " & If(wJ0212 = 0, 0, _common.Round(wJ0213 / wJ0212, 8, enmRoundType.ROUND_OFF))
                     '②③＋④
                     sSQLw = sSQLw & ",J0533 =  " & wJ0192 + wJ0202
 

@@ -175,7 +175,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio is the four J0192 amounts over the group 5 total; a zero
                     ' denominator stores 0 instead of dividing. For example, 3 / 7 gives
                     ' 0.428571428..., which is rounded to 8 decimal places.
-                    w_update &= ",J0532 =  " & If(J06173Bunnbo = 0, 0D, _common.Round((J06173Bunnshi) / (J06173Bunnbo), 8, 0))
+                    w_update &= ",J0532 =  " & If(J06173Bunnbo = 0, 0D, _common.Round((J06173Bunnshi) / (J06173Bunnbo), 8, enmRoundType.ROUND_OFF))
                     ' This is the same sum as J06173Bunnshi, stored unrounded.
                     w_update &= ",J0533 =  " & ((JA5) + (JA5S) + (JA5S3) + (JA5S4))
                     ' Each row is updated by its own PKSEQ while the reader is still open.

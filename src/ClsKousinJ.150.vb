@@ -138,7 +138,7 @@ Partial Public Class ClsKousinJ
                     ' The zero check must stay ahead of the division, because a Decimal divided by
                     ' zero throws DivideByZeroException. For example, numerators 2+1+0+1 = 4 over
                     ' J5215+J5191 = 10+6 = 16 gives 0.25 before _common.Round.
-                    strSQL2 &= ",J0532 =  " & If(J5192 = 0, 0, _common.Round(J0532_1 / J5192, 8, 0))
+                    strSQL2 &= ",J0532 =  " & If(J5192 = 0, 0, _common.Round(J0532_1 / J5192, 8, enmRoundType.ROUND_OFF))
                     ' This repeats the J0532_1 sum, so change both together.
                     strSQL2 &= ",J0533 =  " & J0192 + J0192_2 + J0192_3 + J0192_4
                     ' PKSEQ comes from the row being read, so each statement updates only that

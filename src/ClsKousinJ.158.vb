@@ -384,26 +384,26 @@ Partial Public Class ClsKousinJ
                     ' J001601–J001620 and used as the factor in KIJr and KIJrs, so the stored unit
                     ' amount always matches the figures derived from it. Rounding after those
                     ' products would make the stored columns disagree with each other.
-                    KIJgk31 = _common.Round(CDec(odrTEMP("tb1_J001601")), 1, 0)
-                    KIJgk32 = _common.Round(CDec(odrTEMP("tb1_J001602")), 1, 0)
-                    KIJgk33 = _common.Round(CDec(odrTEMP("tb1_J001603")), 1, 0)
-                    KIJgk34 = _common.Round(CDec(odrTEMP("tb1_J001604")), 1, 0)
-                    KIJgk35 = _common.Round(CDec(odrTEMP("tb1_J001605")), 1, 0)
-                    KIJgk36 = _common.Round(CDec(odrTEMP("tb1_J001606")), 1, 0)
-                    KIJgk37 = _common.Round(CDec(odrTEMP("tb1_J001607")), 1, 0)
-                    KIJgk38 = _common.Round(CDec(odrTEMP("tb1_J001608")), 1, 0)
-                    KIJgk39 = _common.Round(CDec(odrTEMP("tb1_J001609")), 1, 0)
-                    KIJgk310 = _common.Round(CDec(odrTEMP("tb1_J001610")), 1, 0)
-                    KIJgk311 = _common.Round(CDec(odrTEMP("tb1_J001611")), 1, 0)
-                    KIJgk312 = _common.Round(CDec(odrTEMP("tb1_J001612")), 1, 0)
-                    KIJgk313 = _common.Round(CDec(odrTEMP("tb1_J001613")), 1, 0)
-                    KIJgk314 = _common.Round(CDec(odrTEMP("tb1_J001614")), 1, 0)
-                    KIJgk315 = _common.Round(CDec(odrTEMP("tb1_J001615")), 1, 0)
-                    KIJgk316 = _common.Round(CDec(odrTEMP("tb1_J001616")), 1, 0)
-                    KIJgk317 = _common.Round(CDec(odrTEMP("tb1_J001617")), 1, 0)
-                    KIJgk318 = _common.Round(CDec(odrTEMP("tb1_J001618")), 1, 0)
-                    KIJgk319 = _common.Round(CDec(odrTEMP("tb1_J001619")), 1, 0)
-                    KIJgk320 = _common.Round(CDec(odrTEMP("tb1_J001620")), 1, 0)
+                    KIJgk31 = _common.Round(CDec(odrTEMP("tb1_J001601")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk32 = _common.Round(CDec(odrTEMP("tb1_J001602")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk33 = _common.Round(CDec(odrTEMP("tb1_J001603")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk34 = _common.Round(CDec(odrTEMP("tb1_J001604")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk35 = _common.Round(CDec(odrTEMP("tb1_J001605")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk36 = _common.Round(CDec(odrTEMP("tb1_J001606")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk37 = _common.Round(CDec(odrTEMP("tb1_J001607")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk38 = _common.Round(CDec(odrTEMP("tb1_J001608")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk39 = _common.Round(CDec(odrTEMP("tb1_J001609")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk310 = _common.Round(CDec(odrTEMP("tb1_J001610")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk311 = _common.Round(CDec(odrTEMP("tb1_J001611")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk312 = _common.Round(CDec(odrTEMP("tb1_J001612")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk313 = _common.Round(CDec(odrTEMP("tb1_J001613")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk314 = _common.Round(CDec(odrTEMP("tb1_J001614")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk315 = _common.Round(CDec(odrTEMP("tb1_J001615")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk316 = _common.Round(CDec(odrTEMP("tb1_J001616")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk317 = _common.Round(CDec(odrTEMP("tb1_J001617")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk318 = _common.Round(CDec(odrTEMP("tb1_J001618")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk319 = _common.Round(CDec(odrTEMP("tb1_J001619")), 1, enmRoundType.ROUND_OFF)
+                    KIJgk320 = _common.Round(CDec(odrTEMP("tb1_J001620")), 1, enmRoundType.ROUND_OFF)
 
                     Dim KIJr1 As Decimal
                     Dim KIJr2 As Decimal
@@ -432,26 +432,26 @@ Partial Public Class ClsKousinJ
                     ' that Decimal has to cut off. A count of 7 with unit amount 100 gives 700 /
                     ' 12 = 58.333... before rounding. A zero count or zero unit amount gives 0,
                     ' and the divisor is fixed, so no division by zero can occur here.
-                    KIJr1 = _common.Round(KIJhk1 * KIJgk31 / 12, 2, 0)
-                    KIJr2 = _common.Round(KIJhk2 * KIJgk32 / 12, 2, 0)
-                    KIJr3 = _common.Round(KIJhk3 * KIJgk33 / 12, 2, 0)
-                    KIJr4 = _common.Round(KIJhk4 * KIJgk34 / 12, 2, 0)
-                    KIJr5 = _common.Round(KIJhk5 * KIJgk35 / 12, 2, 0)
-                    KIJr6 = _common.Round(KIJhk6 * KIJgk36 / 12, 2, 0)
-                    KIJr7 = _common.Round(KIJhk7 * KIJgk37 / 12, 2, 0)
-                    KIJr8 = _common.Round(KIJhk8 * KIJgk38 / 12, 2, 0)
-                    KIJr9 = _common.Round(KIJhk9 * KIJgk39 / 12, 2, 0)
-                    KIJr10 = _common.Round(KIJhk10 * KIJgk310 / 12, 2, 0)
-                    KIJr11 = _common.Round(KIJhk11 * KIJgk311 / 12, 2, 0)
-                    KIJr12 = _common.Round(KIJhk12 * KIJgk312 / 12, 2, 0)
-                    KIJr13 = _common.Round(KIJhk13 * KIJgk313 / 12, 2, 0)
-                    KIJr14 = _common.Round(KIJhk14 * KIJgk314 / 12, 2, 0)
-                    KIJr15 = _common.Round(KIJhk15 * KIJgk315 / 12, 2, 0)
-                    KIJr16 = _common.Round(KIJhk16 * KIJgk316 / 12, 2, 0)
-                    KIJr17 = _common.Round(KIJhk17 * KIJgk317 / 12, 2, 0)
-                    KIJr18 = _common.Round(KIJhk18 * KIJgk318 / 12, 2, 0)
-                    KIJr19 = _common.Round(KIJhk19 * KIJgk319 / 12, 2, 0)
-                    KIJr20 = _common.Round(KIJhk20 * KIJgk320 / 12, 2, 0)
+                    KIJr1 = _common.Round(KIJhk1 * KIJgk31 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr2 = _common.Round(KIJhk2 * KIJgk32 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr3 = _common.Round(KIJhk3 * KIJgk33 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr4 = _common.Round(KIJhk4 * KIJgk34 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr5 = _common.Round(KIJhk5 * KIJgk35 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr6 = _common.Round(KIJhk6 * KIJgk36 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr7 = _common.Round(KIJhk7 * KIJgk37 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr8 = _common.Round(KIJhk8 * KIJgk38 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr9 = _common.Round(KIJhk9 * KIJgk39 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr10 = _common.Round(KIJhk10 * KIJgk310 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr11 = _common.Round(KIJhk11 * KIJgk311 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr12 = _common.Round(KIJhk12 * KIJgk312 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr13 = _common.Round(KIJhk13 * KIJgk313 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr14 = _common.Round(KIJhk14 * KIJgk314 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr15 = _common.Round(KIJhk15 * KIJgk315 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr16 = _common.Round(KIJhk16 * KIJgk316 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr17 = _common.Round(KIJhk17 * KIJgk317 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr18 = _common.Round(KIJhk18 * KIJgk318 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr19 = _common.Round(KIJhk19 * KIJgk319 / 12, 2, enmRoundType.ROUND_OFF)
+                    KIJr20 = _common.Round(KIJhk20 * KIJgk320 / 12, 2, enmRoundType.ROUND_OFF)
 
                     Dim KIJs21VALUE01 As Decimal
                     Dim KIJs21VALUE02 As Decimal
@@ -522,26 +522,26 @@ Partial Public Class ClsKousinJ
                     ' × 3 = 3000 before rounding. The product uses the argument pair 0, 1, unlike
                     ' the 1, 0 and 2, 0 used for the other roundings, so this group is not rounded
                     ' the same way as the rest.
-                    KIJrs1 = _common.Round(KIJgk31 * KIJs21VALUE01, 0, 1)
-                    KIJrs2 = _common.Round(KIJgk32 * KIJs21VALUE02, 0, 1)
-                    KIJrs3 = _common.Round(KIJgk33 * KIJs21VALUE03, 0, 1)
-                    KIJrs4 = _common.Round(KIJgk34 * KIJs21VALUE04, 0, 1)
-                    KIJrs5 = _common.Round(KIJgk35 * KIJs21VALUE05, 0, 1)
-                    KIJrs6 = _common.Round(KIJgk36 * KIJs21VALUE06, 0, 1)
-                    KIJrs7 = _common.Round(KIJgk37 * KIJs21VALUE07, 0, 1)
-                    KIJrs8 = _common.Round(KIJgk38 * KIJs21VALUE08, 0, 1)
-                    KIJrs9 = _common.Round(KIJgk39 * KIJs21VALUE09, 0, 1)
-                    KIJrs10 = _common.Round(KIJgk310 * KIJs21VALUE10, 0, 1)
-                    KIJrs11 = _common.Round(KIJgk311 * KIJs21VALUE11, 0, 1)
-                    KIJrs12 = _common.Round(KIJgk312 * KIJs21VALUE12, 0, 1)
-                    KIJrs13 = _common.Round(KIJgk313 * KIJs21VALUE13, 0, 1)
-                    KIJrs14 = _common.Round(KIJgk314 * KIJs21VALUE14, 0, 1)
-                    KIJrs15 = _common.Round(KIJgk315 * KIJs21VALUE15, 0, 1)
-                    KIJrs16 = _common.Round(KIJgk316 * KIJs21VALUE16, 0, 1)
-                    KIJrs17 = _common.Round(KIJgk317 * KIJs21VALUE17, 0, 1)
-                    KIJrs18 = _common.Round(KIJgk318 * KIJs21VALUE18, 0, 1)
-                    KIJrs19 = _common.Round(KIJgk319 * KIJs21VALUE19, 0, 1)
-                    KIJrs20 = _common.Round(KIJgk320 * KIJs21VALUE20, 0, 1)
+                    KIJrs1 = _common.Round(KIJgk31 * KIJs21VALUE01, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs2 = _common.Round(KIJgk32 * KIJs21VALUE02, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs3 = _common.Round(KIJgk33 * KIJs21VALUE03, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs4 = _common.Round(KIJgk34 * KIJs21VALUE04, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs5 = _common.Round(KIJgk35 * KIJs21VALUE05, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs6 = _common.Round(KIJgk36 * KIJs21VALUE06, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs7 = _common.Round(KIJgk37 * KIJs21VALUE07, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs8 = _common.Round(KIJgk38 * KIJs21VALUE08, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs9 = _common.Round(KIJgk39 * KIJs21VALUE09, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs10 = _common.Round(KIJgk310 * KIJs21VALUE10, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs11 = _common.Round(KIJgk311 * KIJs21VALUE11, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs12 = _common.Round(KIJgk312 * KIJs21VALUE12, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs13 = _common.Round(KIJgk313 * KIJs21VALUE13, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs14 = _common.Round(KIJgk314 * KIJs21VALUE14, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs15 = _common.Round(KIJgk315 * KIJs21VALUE15, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs16 = _common.Round(KIJgk316 * KIJs21VALUE16, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs17 = _common.Round(KIJgk317 * KIJs21VALUE17, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs18 = _common.Round(KIJgk318 * KIJs21VALUE18, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs19 = _common.Round(KIJgk319 * KIJs21VALUE19, 0, enmRoundType.ROUND_DOWN)
+                    KIJrs20 = _common.Round(KIJgk320 * KIJs21VALUE20, 0, enmRoundType.ROUND_DOWN)
 
                     Dim KIJr21 As Decimal
                     ' J0210 is written back unchanged and is the divisor of J0220. J0220 = KIJsKs
@@ -883,7 +883,7 @@ Partial Public Class ClsKousinJ
                     ' exact products. For example, three items of 58.333... total exactly 175 from
                     ' the unrounded values, but here the total is built from their rounded forms
                     ' and can differ.
-                    SQL2 = SQL2 + ",J0217 = " & " " & _common.Round(KIJr1 + KIJr2 + KIJr3 + KIJr4 + KIJr5 + KIJr6 + KIJr7 + KIJr8 + KIJr9 + KIJr10 + KIJr11 + KIJr12 + KIJr13 + KIJr14 + KIJr15 + KIJr16 + KIJr17 + KIJr18 + KIJr19 + KIJr20, 2, 0) & ""
+                    SQL2 = SQL2 + ",J0217 = " & " " & _common.Round(KIJr1 + KIJr2 + KIJr3 + KIJr4 + KIJr5 + KIJr6 + KIJr7 + KIJr8 + KIJr9 + KIJr10 + KIJr11 + KIJr12 + KIJr13 + KIJr14 + KIJr15 + KIJr16 + KIJr17 + KIJr18 + KIJr19 + KIJr20, 2, enmRoundType.ROUND_OFF) & ""
                     ' The sum is worked out before it is joined into the text because + binds
                     ' tighter than & in VB, and with every operand a Decimal the + here is
                     ' arithmetic. Under Option Strict Off, turning any operand into a string would
@@ -891,7 +891,7 @@ Partial Public Class ClsKousinJ
                     ' through _common.Round again.
                     SQL2 = SQL2 + ",J0219 = " & " " & KIJrs1 + KIJrs2 + KIJrs3 + KIJrs4 + KIJrs5 + KIJrs6 + KIJrs7 + KIJrs8 + KIJrs9 + KIJrs10 + KIJrs11 + KIJrs12 + KIJrs13 + KIJrs14 + KIJrs15 + KIJrs16 + KIJrs17 + KIJrs18 + KIJrs19 + KIJrs20 & ""
                     'KIJr21がゼロの時はゼロ除算を避けて0とする
-                    SQL2 = SQL2 + ",J0220 = " & " " & If(KIJr21 = 0, 0, _common.Round(KIJsKs / KIJr21, 1, 0)) & ""
+                    SQL2 = SQL2 + ",J0220 = " & " " & If(KIJr21 = 0, 0, _common.Round(KIJsKs / KIJr21, 1, enmRoundType.ROUND_OFF)) & ""
 
                     '2018/10
                     SQL2 = SQL2 + " where PKSEQ = " & odrTEMP("tb1_PKSEQ") & ";"

@@ -141,7 +141,7 @@ Partial Public Class ClsKousinJ
             If (dtaReader.HasRows) Then
                 While dtaReader.Read()
                     Dim w1 As Decimal = dtaReader("tb2_J0041")
-                    Dim w2 As Decimal = _common.Round(dtaReader("tb2_J0044"), 4, 0)
+                    Dim w2 As Decimal = _common.Round(dtaReader("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     Dim w3 As Decimal = dtaReader("tb2_J0341")
                     Dim w4 As Decimal = dtaReader("tb2_J0641")
 
@@ -161,11 +161,11 @@ Partial Public Class ClsKousinJ
                     sql = sql & ",J2040" & l.ToString("d2") & "=" & "'" & dtaReader("tb2_J0040").ToString().Replace("'", "''") & "'"
                     sql = sql & ",J2041" & l.ToString("d2") & "=" & w1
                     sql = sql & ",J2044" & l.ToString("d2") & "=" & w2
-                    sql = sql & ",J2045" & l.ToString("d2") & "=" & _common.Round(w1 * w2, 0, 1)
+                    sql = sql & ",J2045" & l.ToString("d2") & "=" & _common.Round(w1 * w2, 0, enmRoundType.ROUND_DOWN)
                     sql = sql & ",J2341" & l.ToString("d2") & "=" & w3
-                    sql = sql & ",J2345" & l.ToString("d2") & "=" & _common.Round(w3 * w2, 0, 1)
+                    sql = sql & ",J2345" & l.ToString("d2") & "=" & _common.Round(w3 * w2, 0, enmRoundType.ROUND_DOWN)
                     sql = sql & ",J2641" & l.ToString("d2") & "=" & w4
-                    sql = sql & ",J2645" & l.ToString("d2") & "=" & _common.Round(w4 * w2, 0, 1)
+                    sql = sql & ",J2645" & l.ToString("d2") & "=" & _common.Round(w4 * w2, 0, enmRoundType.ROUND_DOWN)
                     sql = sql & " where PKSEQ = " & dtaReader("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sql)
 

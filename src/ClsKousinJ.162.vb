@@ -90,22 +90,22 @@ Partial Public Class ClsKousinJ
                     j0014 = OdrReader("tb1_J0014")
                     j0015 = OdrReader("tb1_J0015")
                     j0016 = OdrReader("tb1_J0016")
-                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", ""), 8, 0)
+                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' The rate is rounded to 4 decimals before it is multiplied.
                     j0017 = _common.Round(Refer2("JISY08F121", "J0017", "NENDO = '" & OdrReader("tb1_NENDO") & "'" &
                                         " And " & "TCD" & " = " & OdrReader("tb1_TCD") &
                                         " And " & "HCD" & " = " & OdrReader("tb1_HCD") &
-                                        " And " & "DIV" & " = " & OdrReader("tb1_DIV"), ""), 4, 0)
+                                        " And " & "DIV" & " = " & OdrReader("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     ' When the flag is nonzero, J0018 and every t value keep the stored J0018 and
                     ' J0019, so the hand input survives.
-                    j0018 = If(flag = 0, _common.Round((j0011 - j0014) * j0017, 0, 1), OdrReader("tb1_J0018"))
-                    t1 = If(flag = 0, _common.Round(j0018 * 7 / 10, 0, 1) - _common.Round(j0161 * j0017, 0, 1) + _common.Round(j0018 * 基礎率, 0, 1), OdrReader("tb1_J0019"))
+                    j0018 = If(flag = 0, _common.Round((j0011 - j0014) * j0017, 0, enmRoundType.ROUND_DOWN), OdrReader("tb1_J0018"))
+                    t1 = If(flag = 0, _common.Round(j0018 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - _common.Round(j0161 * j0017, 0, enmRoundType.ROUND_DOWN) + _common.Round(j0018 * 基礎率, 0, enmRoundType.ROUND_DOWN), OdrReader("tb1_J0019"))
                     ' A zero insured count gives 0 instead of dividing. For example, 900 insured,
                     ' J0161 50 and J0016 20 give (630 - 50 + 20) / 900 = 0.66666667, which is then
                     ' multiplied by J0018.
                     t2 = If(flag = 0, If(j0011 - j0014 = 0, 0,
-                                  _common.Round(_common.Round((_common.Round((j0011 - j0014) * 7 / 10, 0, 1) - j0161 + j0016) / (j0011 - j0014), 8, 0) * j0018, 0, 1)), OdrReader("tb1_J0019"))
-                    t3 = If(flag = 0, _common.Round(j0012 * j0017, 0, 1), OdrReader("tb1_J0019"))
+                                  _common.Round(_common.Round((_common.Round((j0011 - j0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) - j0161 + j0016) / (j0011 - j0014), 8, enmRoundType.ROUND_OFF) * j0018, 0, enmRoundType.ROUND_DOWN)), OdrReader("tb1_J0019"))
+                    t3 = If(flag = 0, _common.Round(j0012 * j0017, 0, enmRoundType.ROUND_DOWN), OdrReader("tb1_J0019"))
 
                     ' DIV is compared as text, so it must be two digits with a leading zero.
                     ' "01"–"15" take t1, "16"–"30" take t2, and anything else, including "5",

@@ -364,7 +364,7 @@ Partial Public Class ClsKousinJ
                     J0177 = odr!tb1_J0177
 
                     '率
-                    v率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & TAISYOU_NENDO & "'" & " And 区分コード = 13", ""), 8, 0)
+                    v率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & TAISYOU_NENDO & "'" & " And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     '再計算部分
 
@@ -378,9 +378,9 @@ Partial Public Class ClsKousinJ
                     ' This uses the J0038 just decided on the line above, so the two lines must
                     ' stay in this order. When flag 02 is 0, J0038 = 1,000, J0034 = 200 and J0037
                     ' = 50 give 700 - 200 + 50 = 550.
-                    v再計算J0039 = (If(odr!tb1_入力フラグ02 = 0, _common.Round(v再計算J0038 * 7 / 10, 0, 1) - J0034 + J0037, odr!tb1_J0039))
+                    v再計算J0039 = (If(odr!tb1_入力フラグ02 = 0, _common.Round(v再計算J0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - J0034 + J0037, odr!tb1_J0039))
                     v再計算J0058 = (If(odr!tb1_入力フラグ03 = 0, J0051 - J0055, odr!tb1_J0058))
-                    v再計算J0059 = (If(odr!tb1_入力フラグ03 = 0, _common.Round(v再計算J0058 * 7 / 10, 0, 1) - J0054 + J0057, odr!tb1_J0059))
+                    v再計算J0059 = (If(odr!tb1_入力フラグ03 = 0, _common.Round(v再計算J0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - J0054 + J0057, odr!tb1_J0059))
 
                     ' These totals are always recomputed, whatever the flags say. Hand-entered
                     ' subtotals and the JISY08KF712 values therefore flow straight into them. They
@@ -406,7 +406,7 @@ Partial Public Class ClsKousinJ
                     ' example, J0138 = 1,005, J0034-style deduction J0134 = 100 and v率 = 0.05:
                     ' 703.5 and 50.25 are each rounded before 703.5 - 100 + 50.25 is formed. This
                     ' can differ from the single rounding used for J0169.
-                    v再計算J0139 = (If(odr!tb1_入力フラグ07 = 0, _common.Round(v再計算J0138 * 7 / 10, 0, 1) - J0134 + _common.Round(v再計算J0138 * v率, 0, 1), odr!tb1_J0139))
+                    v再計算J0139 = (If(odr!tb1_入力フラグ07 = 0, _common.Round(v再計算J0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - J0134 + _common.Round(v再計算J0138 * v率, 0, enmRoundType.ROUND_DOWN), odr!tb1_J0139))
                     v再計算J0148 = (If(odr!tb1_入力フラグ08 = 0, J0141 - J0145, odr!tb1_J0148))
                     v再計算J0149 = (If(odr!tb1_入力フラグ08 = 0, J0142 + J0147, odr!tb1_J0149))
 
@@ -418,7 +418,7 @@ Partial Public Class ClsKousinJ
                     v再計算J0168 = (If(odr!tb1_入力フラグ09 = 0, J0161 - J0165, odr!tb1_J0168))
                     ' 0.7 and the rate are added first and rounded once. For example, J0168 =
                     ' 1,000 and v率 = 0.05 give 1,000 × 0.75 = 750.
-                    v再計算J0169 = (If(odr!tb1_入力フラグ09 = 0, _common.Round((v再計算J0168 * (0.7 + v率)), 0, 1), odr!tb1_J0169))
+                    v再計算J0169 = (If(odr!tb1_入力フラグ09 = 0, _common.Round((v再計算J0168 * (0.7 + v率)), 0, enmRoundType.ROUND_DOWN), odr!tb1_J0169))
                     v再計算J0178 = (If(odr!tb1_入力フラグ10 = 0, J0171 - J0175, odr!tb1_J0178))
                     v再計算J0179 = (If(odr!tb1_入力フラグ10 = 0, J0172 + J0177, odr!tb1_J0179))
 
@@ -433,7 +433,7 @@ Partial Public Class ClsKousinJ
                     J0192 = (v再計算J0062 + v再計算J0122 + v再計算J0152 + v再計算J0182)
                     ' A zero J0191 stores 0 rather than dividing. For example, J0192 = 750 and
                     ' J0191 = 1,000 give 0.75.
-                    J0193 = (If(J0191 = 0, 0, _common.Round((J0192 / J0191), 8, 0)))
+                    J0193 = (If(J0191 = 0, 0, _common.Round((J0192 / J0191), 8, enmRoundType.ROUND_OFF)))
 
                     str更新 = "UPDATE JISY08K7 SET "
                     ' The rate used in this row's calculation is stored with it, so the stored

@@ -80,23 +80,23 @@ Partial Public Class ClsKousinJ
                     Dim fk As Decimal = myReader("tb1_J0015")
                     Dim zsk As Decimal = myReader("tb1_J0016")
 
-                    Dim tbrt As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tnendo & "' And 区分コード = 13", ""), 8, 0)
-                    Dim trt As Decimal = _common.Round(Refer2("JISY08F121", "J0017", "NENDO = '" & myReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader("tb1_TCD") & " And " & "HCD" & " = " & myReader("tb1_HCD") & " And " & "DIV" & " = " & myReader("tb1_DIV"), ""), 4, 0)
+                    Dim tbrt As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tnendo & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
+                    Dim trt As Decimal = _common.Round(Refer2("JISY08F121", "J0017", "NENDO = '" & myReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & myReader("tb1_TCD") & " And " & "HCD" & " = " & myReader("tb1_HCD") & " And " & "DIV" & " = " & myReader("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
                     ' Example: sk = 1000, tk = 200, trt = 0.5 gives kei1 = 400.
-                    kei1 = If(kei97 = 0, _common.Round((sk - tk) * trt, 0, 1), myReader("tb1_J0018"))
+                    kei1 = If(kei97 = 0, _common.Round((sk - tk) * trt, 0, enmRoundType.ROUND_DOWN), myReader("tb1_J0018"))
                     ' Example: kei1 = 400, hk = 100, trt = 0.5, tbrt = 0.1 gives 280 - 50 + 40 =
                     ' 270.
-                    zr = If(kei97 = 0, (_common.Round((kei1 * 7) / 10, 0, 1) _
-                         - _common.Round(hk * trt, 0, 1)) + _common.Round(kei1 * tbrt, 0, 1), myReader("tb1_J0019"))
+                    zr = If(kei97 = 0, (_common.Round((kei1 * 7) / 10, 0, enmRoundType.ROUND_DOWN) _
+                         - _common.Round(hk * trt, 0, enmRoundType.ROUND_DOWN)) + _common.Round(kei1 * tbrt, 0, enmRoundType.ROUND_DOWN), myReader("tb1_J0019"))
 
                     ' The sk - tk = 0 guard avoids dividing by zero. Example: sk - tk = 800, hk =
                     ' 100, zsk = 20, kei1 = 400 gives (560 - 100 + 20) / 800 = 0.6, then 0.6 * 400
                     ' = 240.
-                    age = If(kei97 = 0, If(sk - tk = 0, 0, _common.Round((_common.Round(((_common.Round((sk - tk) * 7 / 10, 0, 1) _
-                          - hk) + zsk) / (sk - tk), 8, 0) * kei1), 0, 1)), myReader("tb1_J0019"))
+                    age = If(kei97 = 0, If(sk - tk = 0, 0, _common.Round((_common.Round(((_common.Round((sk - tk) * 7 / 10, 0, enmRoundType.ROUND_DOWN) _
+                          - hk) + zsk) / (sk - tk), 8, enmRoundType.ROUND_OFF) * kei1), 0, enmRoundType.ROUND_DOWN)), myReader("tb1_J0019"))
 
-                    jhr = If(kei97 = 0, _common.Round(gk * trt, 0, 1), myReader("tb1_J0019"))
+                    jhr = If(kei97 = 0, _common.Round(gk * trt, 0, enmRoundType.ROUND_DOWN), myReader("tb1_J0019"))
 
                     ' DIV is compared as a string, so it must be two digits with a leading zero.
                     ' "01"-"15" take zr, "16"-"30" take age, and anything else takes jhr. For a

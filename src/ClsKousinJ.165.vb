@@ -347,7 +347,7 @@ Partial Public Class ClsKousinJ
                     w_J0177 = myReader!tb1_J0177
 
                     '基礎率取得
-                    w_R1 = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & w_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    w_R1 = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & w_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     'チェック項目計算
                     If myReader!tb1_入力フラグ01 = 0 Then
@@ -365,7 +365,7 @@ Partial Public Class ClsKousinJ
                     ' J0034 is subtracted and J0037 added.
                     If myReader!tb1_入力フラグ02 = 0 Then
                         w_J0038 = w_J0031 - w_J0035
-                        w_J0039 = DecimalRounder.Round(w_J0038 * 7 / 10, 0, 1) - w_J0034 + w_J0037
+                        w_J0039 = DecimalRounder.Round(w_J0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - w_J0034 + w_J0037
                     Else
                         w_J0038 = myReader!tb1_J0038
                         w_J0039 = myReader!tb1_J0039
@@ -373,7 +373,7 @@ Partial Public Class ClsKousinJ
 
                     If myReader!tb1_入力フラグ03 = 0 Then
                         w_J0058 = w_J0051 - w_J0055
-                        w_J0059 = DecimalRounder.Round(w_J0058 * 7 / 10, 0, 1) - w_J0054 + w_J0057
+                        w_J0059 = DecimalRounder.Round(w_J0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - w_J0054 + w_J0057
                     Else
                         w_J0058 = myReader!tb1_J0058
                         w_J0059 = myReader!tb1_J0059
@@ -421,7 +421,7 @@ Partial Public Class ClsKousinJ
                         ' The 7/10 share and the base-rate share are rounded separately and then
                         ' combined. w_R1 was already rounded to 8 decimals when it was read. For
                         ' example, J0138 = 1000 and w_R1 = 0.05 give 700 - J0134 + 50.
-                        w_J0139 = DecimalRounder.Round(w_J0138 * 7 / 10, 0, 1) - w_J0134 + DecimalRounder.Round(w_J0138 * w_R1, 0, 1)
+                        w_J0139 = DecimalRounder.Round(w_J0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - w_J0134 + DecimalRounder.Round(w_J0138 * w_R1, 0, enmRoundType.ROUND_DOWN)
                     Else
                         w_J0138 = myReader!tb1_J0138
                         w_J0139 = myReader!tb1_J0139
@@ -446,7 +446,7 @@ Partial Public Class ClsKousinJ
                         ' differ by a unit from the two-rounding form used for J0139. For example,
                         ' 1000 * (0.7 + 0.05) gives 750. The literal 0.7 is a Double, so this
                         ' product is evaluated as Double before rounding.
-                        w_J0169 = DecimalRounder.Round(w_J0168 * (0.7 + w_R1), 0, 1)
+                        w_J0169 = DecimalRounder.Round(w_J0168 * (0.7 + w_R1), 0, enmRoundType.ROUND_DOWN)
                     Else
                         w_J0168 = myReader!tb1_J0168
                         w_J0169 = myReader!tb1_J0169
@@ -706,7 +706,7 @@ Partial Public Class ClsKousinJ
                     ' A zero J0191 stores 0 instead of dividing, because Decimal division by zero
                     ' throws. For example, J0192 = 700 and J0191 = 1000 give 0.7, rounded to 8
                     ' decimals with mode 0.
-                    strsql += ",J0193 =  " & If(w_J0191 = 0, 0, DecimalRounder.Round(w_J0192 / w_J0191, 8, 0))
+                    strsql += ",J0193 =  " & If(w_J0191 = 0, 0, DecimalRounder.Round(w_J0192 / w_J0191, 8, enmRoundType.ROUND_OFF))
 
                     ' Each UPDATE touches exactly the row just read, keyed by PKSEQ. Rows are
                     ' written one at a time as the reader advances.

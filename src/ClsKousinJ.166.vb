@@ -103,15 +103,15 @@ Partial Public Class ClsKousinJ
                     '健保施設機能マスタに保存する値
 
                     '基礎率 = 基礎率マスタの率(年度=" & Nendo & "And 区分コード = 13)
-                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & CStr(nendo) & "' And 区分コード = 13", ""), 8, 0)
+                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & CStr(nendo) & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     '率を求めます ' 健保施設機能-1-1Fの率(年度=" & Nendo & ")
-                    率等 = _common.Round(Refer2("JISY08F121", "J0017", "NENDO = '" & OdrRd_JISY08KF711("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrRd_JISY08KF711("tb1_TCD") & " And " & "HCD" & " = " & OdrRd_JISY08KF711("tb1_HCD") & " And " & "DIV" & " = " & OdrRd_JISY08KF711("tb1_DIV"), ""), 4, 0)
+                    率等 = _common.Round(Refer2("JISY08F121", "J0017", "NENDO = '" & OdrRd_JISY08KF711("tb1_NENDO") & "'" & " And " & "TCD" & " = " & OdrRd_JISY08KF711("tb1_TCD") & " And " & "HCD" & " = " & OdrRd_JISY08KF711("tb1_HCD") & " And " & "DIV" & " = " & OdrRd_JISY08KF711("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
-                    一般療養費額額 = If(入力フラグ = 0, _common.Round(((J0011 - J0014) * 率等), 0, 1), OdrRd_JISY08KF711("tb1_J0018"))
-                    現金給付額 = If(入力フラグ = 0, (_common.Round(一般療養費額額 * 7 / 10, 0, 1) - _common.Round(J0161 * 率等, 0, 1)) + _common.Round(一般療養費額額 * 基礎率, 0, 1), OdrRd_JISY08KF711("tb1_J0019"))
-                    大計率割合 = If(入力フラグ = 0, If((J0011 - J0014) = 0, 0, _common.Round(_common.Round(((_common.Round((J0011 - J0014) * 7 / 10, 0, 1) - J0161) + J0016) / (J0011 - J0014), 8, 0) * 一般療養費額額, 0, 1)), OdrRd_JISY08KF711("tb1_J0019"))
-                    大計率_24Ｆ = If(入力フラグ = 0, _common.Round(J0012 * 率等, 0, 1), OdrRd_JISY08KF711("tb1_J0019"))
+                    一般療養費額額 = If(入力フラグ = 0, _common.Round(((J0011 - J0014) * 率等), 0, enmRoundType.ROUND_DOWN), OdrRd_JISY08KF711("tb1_J0018"))
+                    現金給付額 = If(入力フラグ = 0, (_common.Round(一般療養費額額 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - _common.Round(J0161 * 率等, 0, enmRoundType.ROUND_DOWN)) + _common.Round(一般療養費額額 * 基礎率, 0, enmRoundType.ROUND_DOWN), OdrRd_JISY08KF711("tb1_J0019"))
+                    大計率割合 = If(入力フラグ = 0, If((J0011 - J0014) = 0, 0, _common.Round(_common.Round(((_common.Round((J0011 - J0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) - J0161) + J0016) / (J0011 - J0014), 8, enmRoundType.ROUND_OFF) * 一般療養費額額, 0, enmRoundType.ROUND_DOWN)), OdrRd_JISY08KF711("tb1_J0019"))
+                    大計率_24Ｆ = If(入力フラグ = 0, _common.Round(J0012 * 率等, 0, enmRoundType.ROUND_DOWN), OdrRd_JISY08KF711("tb1_J0019"))
 
                     Dim Kin1 As Decimal = If(OdrRd_JISY08KF711("tb1_DIV") >= "01" And OdrRd_JISY08KF711("tb1_DIV") <= "15", 現金給付額, If(OdrRd_JISY08KF711("tb1_DIV") >= "16" And OdrRd_JISY08KF711("tb1_DIV") <= "30", 大計率割合, 大計率_24Ｆ))
                     Sql_UPDATE = "UPDATE JISY08KF711 SET "

@@ -359,7 +359,7 @@ Partial Public Class ClsKousinJ
                     J0176 = dr("tb1_J0176")
                     J0177 = dr("tb1_J0177")
 
-                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & ﾈﾝﾄﾞ & "'" & " And " & "区分コード = 13", ""), 8, 0)
+                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & ﾈﾝﾄﾞ & "'" & " And " & "区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     'K10行目の計算 
                     K10 = If(dr("tb1_入力フラグ01") = 0, J0011 - J0015, dr("tb1_J0018"))
@@ -372,12 +372,12 @@ Partial Public Class ClsKousinJ
                     ' K38 must be set before this line. Example: K38 = 1000, J0034 = 50, J0037 =
                     ' 20 gives 700 - 50 + 20 = 670. The 7/10 product is rounded to 0 places by
                     ' _common.Round with mode 1 before the other terms are applied.
-                    K40 = If(dr("tb1_入力フラグ02") = 0, _common.Round(((K38 * 7) / 10), 0, 1) - J0034 + J0037, dr("tb1_J0039"))
+                    K40 = If(dr("tb1_入力フラグ02") = 0, _common.Round(((K38 * 7) / 10), 0, enmRoundType.ROUND_DOWN) - J0034 + J0037, dr("tb1_J0039"))
 
                     'K58行目の計算
                     K58 = If(dr("tb1_入力フラグ03") = 0, J0051 - J0055, dr("tb1_J0058"))
                     ' Same shape as K40, using flag 03 and the J005x columns.
-                    K60 = If(dr("tb1_入力フラグ03") = 0, _common.Round(((K58 * 7) / 10), 0, 1) - J0054 + J0057, dr("tb1_J0059"))
+                    K60 = If(dr("tb1_入力フラグ03") = 0, _common.Round(((K58 * 7) / 10), 0, enmRoundType.ROUND_DOWN) - J0054 + J0057, dr("tb1_J0059"))
 
                     'K78行目の計算
                     K78 = K10 + J1508 + K38 + J2508 + K58
@@ -405,7 +405,7 @@ Partial Public Class ClsKousinJ
                     K148 = If(dr("tb1_入力フラグ07") = 0, J0131 - J0135, dr("tb1_J0138"))
                     ' Both parts are rounded separately. Example: K148 = 1000 and 基礎率 = 0.1 give
                     ' 700 - J0134 + 100.
-                    K150 = If(dr("tb1_入力フラグ07") = 0, _common.Round(((K148 * 7) / 10), 0, 1) - J0134 + _common.Round((K148 * 基礎率), 0, 1), dr("tb1_J0139"))
+                    K150 = If(dr("tb1_入力フラグ07") = 0, _common.Round(((K148 * 7) / 10), 0, enmRoundType.ROUND_DOWN) - J0134 + _common.Round((K148 * 基礎率), 0, enmRoundType.ROUND_DOWN), dr("tb1_J0139"))
 
                     K168 = If(dr("tb1_入力フラグ08") = 0, J0141 - J0145, dr("tb1_J0148"))
                     ' K170 adds J0147 to J0142, in the same form as K12.
@@ -420,7 +420,7 @@ Partial Public Class ClsKousinJ
                     ' This rounds once over the combined factor, whereas K150 rounds its two parts
                     ' separately, so the two forms can differ by one unit. 0.7 is a Double
                     ' literal, so this product is evaluated in Double rather than Decimal.
-                    K200 = If(dr("tb1_入力フラグ09") = 0, _common.Round(K198 * (0.7 + 基礎率), 0, 1), dr("tb1_J0169"))
+                    K200 = If(dr("tb1_入力フラグ09") = 0, _common.Round(K198 * (0.7 + 基礎率), 0, enmRoundType.ROUND_DOWN), dr("tb1_J0169"))
                     K218 = If(dr("tb1_入力フラグ10") = 0, J0171 - J0175, dr("tb1_J0178"))
                     K220 = If(dr("tb1_入力フラグ10") = 0, J0172 + J0177, dr("tb1_J0179"))
 
@@ -526,7 +526,7 @@ Partial Public Class ClsKousinJ
                     strSQL = strSQL & ",J0192 = " & " " & K320
                     ' A zero K300 stores 0 instead of dividing. Example: K320 = 750 and K300 =
                     ' 1000 give 0.75, rounded to 8 places.
-                    strSQL = strSQL & ",J0193 = " & " " & (If(K300 = 0, 0, _common.Round(K320 / K300, 8, 0)))
+                    strSQL = strSQL & ",J0193 = " & " " & (If(K300 = 0, 0, _common.Round(K320 / K300, 8, enmRoundType.ROUND_OFF)))
 
                     ' Each UPDATE targets exactly the row read, by PKSEQ.
                     strSQL = strSQL & " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

@@ -52,19 +52,19 @@ Partial Public Class ClsKousinJ
                     Dim j0016 As Decimal = CDec(r("tb1_J0016"))      '処理件数　歳出（前年度）
 
                     Dim J0017 As Decimal = _common.Round(Refer2("JISY08F221", "J0017",
-                         "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), ""), 4, 0)
-                    Dim j0018 As Decimal = _common.Round((j0011 - j0014) * J0017, 0, 1)
+                         "NENDO = '" & r("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r("tb1_TCD") & " And " & "HCD" & " = " & r("tb1_HCD") & " And " & "DIV" & " = " & r("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
+                    Dim j0018 As Decimal = _common.Round((j0011 - j0014) * J0017, 0, enmRoundType.ROUND_DOWN)
                     ' This is zero when j0011 equals j0014, which avoids dividing by zero. For
                     ' example, a difference of 10 with j0016 = 2 gives (8 + 2) / 10 = 1, so j0019
                     ' = j0018.
-                    Dim j0019 As Decimal = If(j0011 - j0014 = 0, 0, _common.Round(_common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, 1) + j0016) / (j0011 - j0014), 8, 0) * j0018, 0, 1))
-                    Dim tmp_J0020 As Decimal = _common.Round(j0012 * J0017, 0, 1)
+                    Dim j0019 As Decimal = If(j0011 - j0014 = 0, 0, _common.Round(_common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + j0016) / (j0011 - j0014), 8, enmRoundType.ROUND_OFF) * j0018, 0, enmRoundType.ROUND_DOWN))
+                    Dim tmp_J0020 As Decimal = _common.Round(j0012 * J0017, 0, enmRoundType.ROUND_DOWN)
 
-                    Dim rate As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & nendo & "' And 区分コード = " & "13", ""), 8, 0)
+                    Dim rate As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & nendo & "' And 区分コード = " & "13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' The 80% share and the rate share are rounded separately and then added. For
                     ' example, j0018 = 1000 with rate 0.1 gives 800 + 100 = 900.
-                    Dim j0019_2 As Decimal = _common.Round(j0018 * 8 / 10, 0, 1) + _common.Round(j0018 * rate, 0, 1)
+                    Dim j0019_2 As Decimal = _common.Round(j0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(j0018 * rate, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text, so the ranges hold only for two-digit values. "01"
                     ' to "15" takes j0019_2, "16" to "30" takes j0019, and anything else takes

@@ -79,24 +79,24 @@ Partial Public Class ClsKousinJ
                     ' DIV, and is rounded to 4 decimal places.
                     k3 = _common.Round(Refer2("JISY08F21F", "J0017", "NENDO = '" & rdta("tb1_NENDO") & "'" & " And " & "TCD" & _
                                 " = " & rdta("tb1_TCD") & " And " & "HCD" & " = " & rdta("tb1_HCD") & " And " & _
-                                "DIV" & " = " & rdta("tb1_DIV"), ""), 4, 0)
+                                "DIV" & " = " & rdta("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     Dim k4, ks18a As Decimal
                     ' The burden is (d1 - d3) times the rate, rounded to a whole amount.
-                    k4 = _common.Round((d1 - d3) * k3, 0, 1)        '負担額
+                    k4 = _common.Round((d1 - d3) * k3, 0, enmRoundType.ROUND_DOWN)        '負担額
                     ' When d1 - d3 is zero, the result is 0, so the division is never reached.
                     ' Example: d1 - d3 = 1000, k2 = 50, k4 = 300 gives (800 + 50) / 1000 = 0.85,
                     ' and 0.85 * 300 = 255.
-                    ks18a = If((d1 - d3) = 0, 0, _common.Round(_common.Round((_common.Round((d1 - d3) * 8 / 10, 0, 1) + k2) / (d1 - d3), 8, 0) * k4, 0, 1))
+                    ks18a = If((d1 - d3) = 0, 0, _common.Round(_common.Round((_common.Round((d1 - d3) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + k2) / (d1 - d3), 8, enmRoundType.ROUND_OFF) * k4, 0, enmRoundType.ROUND_DOWN))
                     Dim h_kei As Decimal
                     ' This uses d2 alone, not d1 - d3.
-                    h_kei = _common.Round(d2 * k3, 0, 1)
+                    h_kei = _common.Round(d2 * k3, 0, enmRoundType.ROUND_DOWN)
                     Dim ks86, ks10 As Decimal
                     ' The base rate for the row's own year under 区分コード 13, kept to 8 decimal
                     ' places.
-                    ks86 = _common.Round(Refer2("基礎率", "率", "年度 = '" & dt & "' And 区分コード = 13", ""), 8, 0)
+                    ks86 = _common.Round(Refer2("基礎率", "率", "年度 = '" & dt & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' 80% of the burden plus the burden times the base rate, each rounded on its
                     ' own. Example: k4 = 300, ks86 = 0.05 gives 240 + 15 = 255.
-                    ks10 = _common.Round(k4 * 8 / 10, 0, 1) + _common.Round(k4 * ks86, 0, 1)
+                    ks10 = _common.Round(k4 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(k4 * ks86, 0, enmRoundType.ROUND_DOWN)
                     '--------------------------------------------------------------------------------------
                     Dim kei_J19 As Decimal '３割換算適用区分
                     ' DIV 01 to 15 takes ks10, DIV 16 to 30 takes ks18a, and any other DIV takes

@@ -77,17 +77,17 @@ Partial Public Class ClsKousinJ
                     J0016 = CDec(Rs("tb1_J0016"))                   '// E
                     ' F, the rate for the same year, prefecture, insurer and division, rounded to
                     ' 4 decimal places.
-                    J0017 = _common.Round(Refer2("JISY08F21F", "J0017", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), ""), 4, 0)
-                    J0018 = _common.Round((J0011 - J0014) * J0017, 0, 1)                            '// (A-C)*F 1位四捨五入
+                    J0017 = _common.Round(Refer2("JISY08F21F", "J0017", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
+                    J0018 = _common.Round((J0011 - J0014) * J0017, 0, enmRoundType.ROUND_DOWN)                            '// (A-C)*F 1位四捨五入
                     ' Zero when A = C, so the division never runs with a zero divisor. Example:
                     ' A=1000, C=200, E=50 gives (640+50)/800 = 0.8625, and with F=0.5, J0018=400,
                     ' the result is 345.
-                    J0021 = If(J0011 - J0014 = 0, 0, _common.Round(_common.Round((_common.Round((J0011 - J0014) * 8 / 10, 0, 1) + J0016) / (J0011 - J0014), 8, 0) * J0018, 0, 1))
-                    J0022 = _common.Round(J0012 * J0017, 0, 1)                               '// B*F 1位四捨五入
-                    Rate13 = _common.Round(Refer2("基礎率", "率", "年度 = '" & NENDO & "' And " & "区分コード" & " = " & "13", ""), 8, 0)
+                    J0021 = If(J0011 - J0014 = 0, 0, _common.Round(_common.Round((_common.Round((J0011 - J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J0016) / (J0011 - J0014), 8, enmRoundType.ROUND_OFF) * J0018, 0, enmRoundType.ROUND_DOWN))
+                    J0022 = _common.Round(J0012 * J0017, 0, enmRoundType.ROUND_DOWN)                               '// B*F 1位四捨五入
+                    Rate13 = _common.Round(Refer2("基礎率", "率", "年度 = '" & NENDO & "' And " & "区分コード" & " = " & "13", ""), 8, enmRoundType.ROUND_OFF)
                     ' Each part is rounded separately. Example: J0018=400, Rate13=0.05 gives
                     ' 320+20 = 340.
-                    J0019A = _common.Round(J0018 * 8 / 10, 0, 1) + _common.Round(J0018 * Rate13, 0, 1)
+                    J0019A = _common.Round(J0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0018 * Rate13, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as a string, so the ranges hold only for two-digit
                     ' zero-padded codes. 01-15 takes J0019A, 16-30 takes J0021, and any other code
                     ' takes J0022.

@@ -78,11 +78,11 @@ Partial Public Class ClsKousinJ
                                                         & "TCD" & " = " & dr("tb1_TCD") & " And " _
                                                         & "HCD" & " = " & dr("tb1_HCD") & " And " _
                                                         & "DIV" & " = " & dr("tb1_DIV") _
-                                                        , ""), 4, 0)
+                                                        , ""), 4, enmRoundType.ROUND_OFF)
 
                     ' For example, J0011 1000, J0014 200 and rate 0.0123 give 9.84 before rounding
                     ' to a whole number.
-                    Dim J0018 As Decimal = _common.Round((J0011 - J0014) * J0017, 0, 1)
+                    Dim J0018 As Decimal = _common.Round((J0011 - J0014) * J0017, 0, enmRoundType.ROUND_DOWN)
 
                     Dim J0019 As Decimal
 
@@ -93,21 +93,21 @@ Partial Public Class ClsKousinJ
                         ' This scales J0018 by (0.8 × base + J0016) / base, where base is J0011 -
                         ' J0014. For example, base 800 and J0016 40 give (640 + 40) / 800 = 0.85,
                         ' so J0018 is multiplied by 0.85.
-                        J0019 = _common.Round(_common.Round((_common.Round(((J0011 - J0014) * 8) / 10, 0, 1) + J0016) / (J0011 - J0014), 8, 0) * J0018, 0, 1)
+                        J0019 = _common.Round(_common.Round((_common.Round(((J0011 - J0014) * 8) / 10, 0, enmRoundType.ROUND_DOWN) + J0016) / (J0011 - J0014), 8, enmRoundType.ROUND_OFF) * J0018, 0, enmRoundType.ROUND_DOWN)
                     End If
 
-                    Dim J0032 As Decimal = _common.Round(J0012 * J0017, 0, 1)
+                    Dim J0032 As Decimal = _common.Round(J0012 * J0017, 0, enmRoundType.ROUND_DOWN)
 
                     'J070300套 Y01-Y12:2013/04/01以降
                     Dim J0030 As Decimal = _common.Round(Refer2("基礎率" _
                                                         , "率" _
                                                         , "年度 = '" & wNENDO & "'" & " And " _
                                                         & "区分コード = 13" _
-                                                        , ""), 8, 0)
+                                                        , ""), 8, enmRoundType.ROUND_OFF)
 
                     ' The two parts are rounded separately before they are added, so the sum can
                     ' differ from rounding J0018 × (0.8 + J0030) once.
-                    Dim J0031 As Decimal = _common.Round((J0018 * 8) / 10, 0, 1) + _common.Round(J0018 * J0030, 0, 1)
+                    Dim J0031 As Decimal = _common.Round((J0018 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0018 * J0030, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text, so this depends on two-digit codes: 01-15 use
                     ' J0031, 16-30 use J0019, and everything else uses J0032.

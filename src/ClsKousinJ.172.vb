@@ -65,9 +65,9 @@ Partial Public Class ClsKousinJ
                          "NENDO = '" & tbl("tb1_NENDO") & "'" & _
                         " And " & "TCD" & " = " & tbl("tb1_TCD") & _
                         " And " & "HCD" & " = " & tbl("tb1_HCD") & _
-                        " And " & "DIV" & " = " & tbl("tb1_DIV"), ""), 4, 0)
+                        " And " & "DIV" & " = " & tbl("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
-                    Dim tbl_J0018 As Decimal = _common.Round((tbl_J0011 - tbl_J0014) * J0017, 0, 1)
+                    Dim tbl_J0018 As Decimal = _common.Round((tbl_J0011 - tbl_J0014) * J0017, 0, enmRoundType.ROUND_DOWN)
 
                     Dim tbl_J0019 As Decimal
                     ' The ratio below divides by J0011 - J0014, so a zero base would divide by
@@ -78,18 +78,18 @@ Partial Public Class ClsKousinJ
                         ' Eight tenths of the base plus J0016, taken as a ratio of the base and
                         ' applied to J0018. For example, base 1000, J0016 50 and J0018 500 give
                         ' 850 / 1000 = 0.85, so 425.
-                        tbl_J0019 = _common.Round((_common.Round((_common.Round(((tbl_J0011 - tbl_J0014) * 8) / 10, 0, 1) + tbl_J0016) / (tbl_J0011 - tbl_J0014), 8, 0)) * tbl_J0018, 0, 1)
+                        tbl_J0019 = _common.Round((_common.Round((_common.Round(((tbl_J0011 - tbl_J0014) * 8) / 10, 0, enmRoundType.ROUND_DOWN) + tbl_J0016) / (tbl_J0011 - tbl_J0014), 8, enmRoundType.ROUND_OFF)) * tbl_J0018, 0, enmRoundType.ROUND_DOWN)
                     End If
 
-                    Dim tbl_J0020 As Decimal = _common.Round((tbl_J0012) * J0017, 0, 1)
+                    Dim tbl_J0020 As Decimal = _common.Round((tbl_J0012) * J0017, 0, enmRoundType.ROUND_DOWN)
 
                     Dim K1013 As Decimal = _common.Round(Refer2("基礎率", "率", _
                         "年度 = '" & tbl_NENDO & "' And " & _
-                        "区分コード = 13", ""), 8, 0)
+                        "区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' Eight tenths of J0018 plus J0018 times rate code 13, each rounded. For
                     ' example, J0018 500 and a rate of 0.1 give 400 + 50 = 450.
-                    Dim tbl_J0021 As Decimal = (_common.Round(tbl_J0018 * 8 / 10, 0, 1)) + (_common.Round(tbl_J0018 * K1013, 0, 1))
+                    Dim tbl_J0021 As Decimal = (_common.Round(tbl_J0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN)) + (_common.Round(tbl_J0018 * K1013, 0, enmRoundType.ROUND_DOWN))
 
                     ' DIV is compared as a string, so these ranges hold only for two-digit,
                     ' zero-padded codes. The ratio result from above survives only for 16 to 30.

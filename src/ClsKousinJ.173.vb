@@ -352,16 +352,16 @@ Partial Public Class ClsKousinJ
                     ' form, not the raw column text used in the JISY08KF722 lookups. The rounded
                     ' rate is stored in column J0001 and also used as a multiplier in J0132 and
                     ' J0162.
-                    J0011 = _common.Round(Refer2("基礎率", "率", "年度 = " & "'" & eNENDO & "'" & " And 区分コード = 13", ""), 8, 0)
+                    J0011 = _common.Round(Refer2("基礎率", "率", "年度 = " & "'" & eNENDO & "'" & " And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     J0012 = E0011 - E0015
                     J0013 = E0012 + E0017
                     J0031 = E1501 - E1503
                     ' The subtotal is 90% of the net amount, rounded with _common.Round(..., 0,
                     ' 1), plus J0037. For a net of 1005, the value before rounding is 904.5. J0052
                     ' below follows the same rule with J0057.
-                    J0032 = _common.Round((J0031 * 9 / 10), 0, 1) + E1505
+                    J0032 = _common.Round((J0031 * 9 / 10), 0, enmRoundType.ROUND_DOWN) + E1505
                     J0051 = E0031 - E0035
-                    J0052 = _common.Round((J0051 * 9 / 10), 0, 1) + E0037
+                    J0052 = _common.Round((J0051 * 9 / 10), 0, enmRoundType.ROUND_DOWN) + E0037
                     ' J0018/J0019 add up the three net blocks and the two KF722 figures.
                     ' J0121/J0122, J0151/J0152 and J0181/J0182 are built the same way for their
                     ' groups. J0191/J0192 sum all four group totals.
@@ -380,7 +380,7 @@ Partial Public Class ClsKousinJ
                     J0131 = E5501 - E5503
                     ' The 90% part and the net × base-rate part are each rounded before they are
                     ' added.
-                    J0132 = _common.Round((J0131 * 9 / 10), 0, 1) + _common.Round((J0131 * J0011), 0, 1)
+                    J0132 = _common.Round((J0131 * 9 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round((J0131 * J0011), 0, enmRoundType.ROUND_DOWN)
                     J0141 = E6501 - E6503
                     J0142 = E6502 + E6505
                     J0151 = J0131 + J0141
@@ -391,7 +391,7 @@ Partial Public Class ClsKousinJ
                     ' once here, whereas J0132 rounds its two parts separately. With J0011 = 0.05
                     ' and a net of 1005, this rounds 954.75 once, while J0132 rounds 904.5 and
                     ' 50.25 on their own, so the two results can differ by one unit.
-                    J0162 = _common.Round((J0161 * (0.9 + J0011)), 0, 1)
+                    J0162 = _common.Round((J0161 * (0.9 + J0011)), 0, enmRoundType.ROUND_DOWN)
                     J0171 = E7601 - E7603
                     ' J0172 is J0172 plus J0177, the same form J0142 uses with J0147.
                     J0172 = E7602 + E7605
@@ -553,7 +553,7 @@ Partial Public Class ClsKousinJ
                     strSQL += ",J0192 =  " & J0192
                     ' This is the ratio of the grand totals. It is stored as 0 when J0191 is 0, so
                     ' no division by zero is attempted. For example, 1,500 / 2,000 = 0.75.
-                    strSQL += ",J0193 =  " & If(J0191 = 0, 0, _common.Round(J0192 / J0191, 8, 0))
+                    strSQL += ",J0193 =  " & If(J0191 = 0, 0, _common.Round(J0192 / J0191, 8, enmRoundType.ROUND_OFF))
                     ' Each record is updated by PKSEQ alone, one statement per record, while the
                     ' reader is still open.
                     strSQL += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

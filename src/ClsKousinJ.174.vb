@@ -72,11 +72,11 @@ Partial Public Class ClsKousinJ
                                             & "HCD" & " = " & dr("tb1_HCD") _
                                                 & " And " _
                                             & "DIV" & " = " & dr("tb1_DIV") _
-                                          , ""), 4, 0) '実施割合
+                                          , ""), 4, enmRoundType.ROUND_OFF) '実施割合
 
                     ' Members minus group examinees, scaled by the ratio. Example: (1000 - 200) *
                     ' 0.5 = 400.
-                    Dim w_実施率 As Decimal = _common.Round((w_当月加入者数 - w_受診者数_集団) * w_実施割合, 0, 1)
+                    Dim w_実施率 As Decimal = _common.Round((w_当月加入者数 - w_受診者数_集団) * w_実施割合, 0, enmRoundType.ROUND_DOWN)
                     Dim w_年間実施率 As Decimal
                     ' When members equal group examinees the divisor below is zero, so the annual
                     ' rate is set to 0 instead of dividing.
@@ -86,17 +86,17 @@ Partial Public Class ClsKousinJ
                         ' Example: 1000 members, 200 group examinees, 40 joint, ratio 0.5. Base
                         ' 800, 800 * 9 / 10 = 720, (720 + 40) / 800 = 0.95, rate 400, so the
                         ' annual rate is 380.
-                        w_年間実施率 = _common.Round(((_common.Round(((_common.Round((w_当月加入者数 - w_受診者数_集団) * 9 / 10, 0, 1)) _
-                            + w_受診者数_共同実施) / (w_当月加入者数 - w_受診者数_集団), 8, 0)) * w_実施率), 0, 1)
+                        w_年間実施率 = _common.Round(((_common.Round(((_common.Round((w_当月加入者数 - w_受診者数_集団) * 9 / 10, 0, enmRoundType.ROUND_DOWN)) _
+                            + w_受診者数_共同実施) / (w_当月加入者数 - w_受診者数_集団), 8, enmRoundType.ROUND_OFF)) * w_実施率), 0, enmRoundType.ROUND_DOWN)
                     End If
 
-                    Dim w_今回対象人数 As Decimal = _common.Round(w_うち特定健康診査対象者数 * w_実施割合, 0, 1) '今回対象人数
+                    Dim w_今回対象人数 As Decimal = _common.Round(w_うち特定健康診査対象者数 * w_実施割合, 0, enmRoundType.ROUND_DOWN) '今回対象人数
                     ' This base rate depends only on the fiscal year, so it is the same for every
                     ' row read here.
-                    Dim w_年間対象者数1 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & w_年度 & "' And 区分コード = 13", ""), 8, 0)
+                    Dim w_年間対象者数1 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & w_年度 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' Example: rate 100 and base rate 0.5 give 90 + 50 = 140.
-                    Dim w_計算1 As Decimal = _common.Round((w_実施率 * 9 / 10), 0, 1) + _common.Round((w_実施率 * w_年間対象者数1), 0, 1)
+                    Dim w_計算1 As Decimal = _common.Round((w_実施率 * 9 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round((w_実施率 * w_年間対象者数1), 0, enmRoundType.ROUND_DOWN)
 
                     Dim w_年間対象者数 As Decimal
                     ' DIV picks the annual target: 01 to 09 use calculation 1, 10 to 18 use the

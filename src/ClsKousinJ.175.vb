@@ -231,7 +231,7 @@ Partial Public Class ClsKousinJ
                     Dim mJ0177 As Decimal = dR("tb1_J0177")
                     ' The yearly rate with 区分コード 13 is looked up once per record. J0001, j0140c41
                     ' and j0170c41 all use this same rounded value.
-                    Dim m基礎額率 As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & tbl1年度 & "' And 区分コード = 13", ""), 8, 0)       '1996/04/01計算区分対応 一般 入院 自費    RoundにてMidRound()に対応
+                    Dim m基礎額率 As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & tbl1年度 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)       '1996/04/01計算区分対応 一般 入院 自費    RoundにてMidRound()に対応
                     ' No column written by the update below is among the columns read here.
                     ' Running the method again on unchanged inputs therefore writes the same
                     ' values.
@@ -241,9 +241,9 @@ Partial Public Class ClsKousinJ
                     ' The 9/10 share is rounded to a whole number before J0037 is added, so J0037
                     ' itself is never scaled. Example: j0039c41 = 1235 gives 1111.5, which is
                     ' rounded with mode 1 before J0037 is added.
-                    Dim j0040c41 As Decimal = DecimalRounder.Round(j0039c41 * 9 / 10, 0, 1) + mJ0037
+                    Dim j0040c41 As Decimal = DecimalRounder.Round(j0039c41 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + mJ0037
                     Dim j0059c41 As Decimal = mJ0051 - mJ0055
-                    Dim j0060c41 As Decimal = DecimalRounder.Round(j0059c41 * 9 / 10, 0, 1) + mJ0057
+                    Dim j0060c41 As Decimal = DecimalRounder.Round(j0059c41 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + mJ0057
                     ' First block total: the three row differences J0011-J0015, J0031-J0035 and
                     ' J0051-J0055 plus the two list totals. Example: 100 + 20 + 300 + 40 + 50 =
                     ' 510.
@@ -268,7 +268,7 @@ Partial Public Class ClsKousinJ
                     ' instead rounds once on the combined factor, so the two forms are not
                     ' interchangeable. Example: with 15 and a rate of 0.1, this line rounds 13.5
                     ' and 1.5 separately, while j0170c41 rounds 15.0 once.
-                    Dim j0140c41 As Decimal = DecimalRounder.Round(j0139c41 * 9 / 10, 0, 1) + DecimalRounder.Round(j0139c41 * m基礎額率, 0, 1)
+                    Dim j0140c41 As Decimal = DecimalRounder.Round(j0139c41 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + DecimalRounder.Round(j0139c41 * m基礎額率, 0, enmRoundType.ROUND_DOWN)
                     Dim j0149c41 As Decimal = mJ0141 - mJ0145
                     Dim j0150c41 As Decimal = mJ0142 + mJ0147
                     ' Third and fourth blocks pair a rate-based part with a plain part, where the
@@ -277,7 +277,7 @@ Partial Public Class ClsKousinJ
                     Dim j0159c41 As Decimal = j0139c41 + j0149c41
                     Dim j0160c41 As Decimal = j0140c41 + j0150c41
                     Dim j0169c41 As Decimal = mJ0161 - mJ0165
-                    Dim j0170c41 As Decimal = DecimalRounder.Round(j0169c41 * (0.9 + m基礎額率), 0, 1)
+                    Dim j0170c41 As Decimal = DecimalRounder.Round(j0169c41 * (0.9 + m基礎額率), 0, enmRoundType.ROUND_DOWN)
                     Dim j0179c41 As Decimal = mJ0171 - mJ0175
                     Dim j0180c41 As Decimal = mJ0172 + mJ0177
                     Dim j0189c41 As Decimal = j0169c41 + j0179c41
@@ -398,7 +398,7 @@ Partial Public Class ClsKousinJ
                     ' Ratio of j0192c41 to j0191c41, rounded through DecimalRounder.Round with the
                     ' same arguments as the rate. It is written as 0 when j0191c41 is 0, so no
                     ' division by zero is attempted. Example: 180 / 200 gives 0.9.
-                    strUpdate += "," & "J0193" & " =  " & If(j0191c41 = 0, 0, DecimalRounder.Round(j0192c41 / j0191c41, 8, 0)) '1996/04/01 集計表(2)の修正例３に対応
+                    strUpdate += "," & "J0193" & " =  " & If(j0191c41 = 0, 0, DecimalRounder.Round(j0192c41 / j0191c41, 8, enmRoundType.ROUND_OFF)) '1996/04/01 集計表(2)の修正例３に対応
                     ' The update is keyed on PKSEQ alone; the selection filters are not repeated
                     ' here.
                     strUpdate += " where " & "PKSEQ" & " = " & dR("tb1_PKSEQ") & ";"

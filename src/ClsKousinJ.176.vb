@@ -59,20 +59,20 @@ Partial Public Class ClsKousinJ
                     Dim w_55 As Decimal = BrTbl("tb1_J0016")
                     ' The coefficient is taken from the matching JISY08F21C row and rounded to 4
                     ' places.
-                    Dim w_57 As Decimal = _common.Round(Refer2("JISY08F21C", "J0017", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), ""), 4, 0)
+                    Dim w_57 As Decimal = _common.Round(Refer2("JISY08F21C", "J0017", "NENDO = " & "'" & BrTbl("tb1_NENDO") & "'" & " And " & "TCD" & " = " & BrTbl("tb1_TCD") & " And " & "HCD" & " = " & BrTbl("tb1_HCD") & " And " & "DIV" & " = " & BrTbl("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     ' The payment amount is (J0011 - J0014) times the coefficient, rounded to a
                     ' whole number.
-                    Dim w6介護給付費納付金額 As Decimal = _common.Round((w介護給付費総額 - w_53) * w_57, 0, 1)
+                    Dim w6介護給付費納付金額 As Decimal = _common.Round((w介護給付費総額 - w_53) * w_57, 0, enmRoundType.ROUND_DOWN)
                     ' Guarded because the divisor is J0011 minus J0014; when that is zero the
                     ' allocation is 0. Otherwise: (9/10 of the difference, rounded) plus J0016,
                     ' divided by the difference, rounded to 8 places, times the payment amount.
                     ' Example: difference 1000, J0016 50 gives 950/1000 = 0.95.
-                    Dim w60b As Decimal = If((w介護給付費総額 - w_53) = 0, 0, _common.Round(_common.Round((_common.Round((w介護給付費総額 - w_53) * 9 / 10, 0, 1) + w_55) / (w介護給付費総額 - w_53), 8, 0) * w6介護給付費納付金額, 0, 1))
-                    Dim w60c As Decimal = _common.Round(w_51 * w_57, 0, 1)
-                    Dim w基礎率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & wkNENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim w60b As Decimal = If((w介護給付費総額 - w_53) = 0, 0, _common.Round(_common.Round((_common.Round((w介護給付費総額 - w_53) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + w_55) / (w介護給付費総額 - w_53), 8, enmRoundType.ROUND_OFF) * w6介護給付費納付金額, 0, enmRoundType.ROUND_DOWN))
+                    Dim w60c As Decimal = _common.Round(w_51 * w_57, 0, enmRoundType.ROUND_DOWN)
+                    Dim w基礎率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & wkNENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' Both parts are rounded separately before adding. Example: amount 1000 and
                     ' rate 0.05 give 900 + 50 = 950.
-                    Dim w60a As Decimal = _common.Round(w6介護給付費納付金額 * 9 / 10, 0, 1) + _common.Round(w6介護給付費納付金額 * w基礎率, 0, 1)
+                    Dim w60a As Decimal = _common.Round(w6介護給付費納付金額 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(w6介護給付費納付金額 * w基礎率, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text, so the ranges hold only for two-character
                     ' zero-padded codes. 01-09 take w60a, 10-18 take w60b, and every other code

@@ -277,7 +277,7 @@ Partial Public Class ClsKousinJ
                     Dim w_J0177 As Decimal = dr("tb1_J0177")
 
                     'J1006減額率 = ROUND(基礎率(R=8,K=13),8)
-                    Dim wJ1006減額率 As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & w_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim wJ1006減額率 As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & w_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     'J1007 = J0011-J0015
                     Dim w_J0018 As Decimal = w_J0011 - w_J0015
                     'J1008 = J0012+J0017
@@ -285,11 +285,11 @@ Partial Public Class ClsKousinJ
                     'J2007 = J0031-J0035
                     Dim w_J0038 As Decimal = w_J0031 - w_J0035
                     'J2008 = ROUND(J2007*0.9,0)+J0037
-                    Dim w_J0039 As Decimal = DecimalRounder.Round(w_J0038 * 9 / 10, 0, 1) + w_J0037
+                    Dim w_J0039 As Decimal = DecimalRounder.Round(w_J0038 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + w_J0037
                     'J3007 = J0051-J0055
                     Dim w_J0058 As Decimal = w_J0051 - w_J0055
                     'J3008 = ROUND(J3007*0.9,0)+J0057
-                    Dim w_J0059 As Decimal = DecimalRounder.Round(w_J0058 * 9 / 10, 0, 1) + w_J0057
+                    Dim w_J0059 As Decimal = DecimalRounder.Round(w_J0058 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + w_J0057
                     'J0061 = J0018+J0028+J0038+J0048+J0058
                     Dim w_J0061 As Decimal = w_J0018 + wJ1508 + w_J0038 + wJ2508 + w_J0058
                     'J0062 = J0019+J0029+J0039+J0049+J0059
@@ -313,7 +313,7 @@ Partial Public Class ClsKousinJ
                     'J6007 = J0131-J0135
                     Dim w_J0138 As Decimal = w_J0131 - w_J0135
                     'J6008 = ROUND(J6007*0.9,0)+ROUND(J6007*J1006減額率,0)
-                    Dim w_J0139 As Decimal = DecimalRounder.Round(w_J0138 * 9 / 10, 0, 1) + DecimalRounder.Round(w_J0138 * wJ1006減額率, 0, 1)
+                    Dim w_J0139 As Decimal = DecimalRounder.Round(w_J0138 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + DecimalRounder.Round(w_J0138 * wJ1006減額率, 0, enmRoundType.ROUND_DOWN)
                     'J7007 = J0141-J0145
                     Dim w_J0148 As Decimal = w_J0141 - w_J0145
                     'J7008 = J0142+J0147
@@ -325,7 +325,7 @@ Partial Public Class ClsKousinJ
                     'J8007 = J0161-J0165
                     Dim w_J0168 As Decimal = w_J0161 - w_J0165
                     'J8008 = ROUND(J8007*(0.9+J1006減額率),0)
-                    Dim w_J0169 As Decimal = DecimalRounder.Round(w_J0168 * (0.9 + wJ1006減額率), 0, 1)
+                    Dim w_J0169 As Decimal = DecimalRounder.Round(w_J0168 * (0.9 + wJ1006減額率), 0, enmRoundType.ROUND_DOWN)
                     'J9007 = J0171-J0175
                     Dim w_J0178 As Decimal = w_J0171 - w_J0175
                     'J9008 = J0172+J0177
@@ -523,7 +523,7 @@ Partial Public Class ClsKousinJ
                     ' The zero guard writes 0 rather than dividing, because Decimal division by
                     ' zero throws. Otherwise the ratio is rounded to 8 places, for example 1500 /
                     ' 400 = 3.75.
-                    strSQL = strSQL & ",J0193 =  " & If(w_J0191 = 0, 0, DecimalRounder.Round(w_J0192 / w_J0191, 8, 0))
+                    strSQL = strSQL & ",J0193 =  " & If(w_J0191 = 0, 0, DecimalRounder.Round(w_J0192 / w_J0191, 8, enmRoundType.ROUND_OFF))
 
                     ' Only the row fetched by this iteration is rewritten, keyed by PKSEQ alone.
                     strSQL += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"

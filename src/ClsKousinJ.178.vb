@@ -69,13 +69,13 @@ Partial Public Class ClsKousinJ
                     Dim W_F As Decimal = CDec(dr("tb1_J0014"))
                     Dim W_H As Decimal = CDec(dr("tb1_J0015"))
                     Dim W_G1 As Decimal = CDec(dr("tb1_J0016"))
-                    Dim W_M4 As Decimal = _common.Round(Refer2("JISY08F31", "J0017", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), ""), 4, 0)
+                    Dim W_M4 As Decimal = _common.Round(Refer2("JISY08F31", "J0017", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     Dim W_K4 As Decimal
                     Dim W_K1 As Decimal
                     Dim W_M8 As Decimal
                     Dim W_A1 As Decimal
 
-                    W_K4 = _common.Round((W_Kyoufu - W_F) * W_M4, 0, 1)
+                    W_K4 = _common.Round((W_Kyoufu - W_F) * W_M4, 0, enmRoundType.ROUND_DOWN)
 
                     ' K1 divides by (J0011 - J0014), so a zero base would divide by zero and is
                     ' set to 0 instead.
@@ -84,16 +84,16 @@ Partial Public Class ClsKousinJ
                     Else
                         ' Scales K4 by (70% of the base + J0016) / base. For example, base 1000
                         ' and J0016 200 give (700 + 200) / 1000 = 0.9.
-                        W_K1 = _common.Round(_common.Round((_common.Round(((W_Kyoufu - W_F) * 7) / 10, 0, 1) + W_G1) / (W_Kyoufu - W_F), 8, 0) * W_K4, 0, 1)
+                        W_K1 = _common.Round(_common.Round((_common.Round(((W_Kyoufu - W_F) * 7) / 10, 0, enmRoundType.ROUND_DOWN) + W_G1) / (W_Kyoufu - W_F), 8, enmRoundType.ROUND_OFF) * W_K4, 0, enmRoundType.ROUND_DOWN)
                     End If
 
-                    W_M8 = _common.Round(W_Hinyou * W_M4, 0, 1)
+                    W_M8 = _common.Round(W_Hinyou * W_M4, 0, enmRoundType.ROUND_DOWN)
 
-                    W_A1 = _common.Round(Refer2("基礎率", "率", "年度 = '" & W_Nendo & "' And 区分コード = 13", ""), 8, 0)
+                    W_A1 = _common.Round(Refer2("基礎率", "率", "年度 = '" & W_Nendo & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' This is 70% of K4 plus K4 times the class-13 base rate. For example, K4 1000
                     ' and rate 0.05 give 700 + 50 = 750.
-                    W_Value1 = _common.Round((W_K4 * 7) / 10, 0, 1) + _common.Round(W_K4 * W_A1, 0, 1)
+                    W_Value1 = _common.Round((W_K4 * 7) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(W_K4 * W_A1, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV 01–09 stores Value1, 10–18 stores K1, and any other code stores M8.
                     If dr("tb1_DIV") >= "01" And dr("tb1_DIV") <= "09" Then

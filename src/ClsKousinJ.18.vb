@@ -375,7 +375,7 @@ Partial Public Class ClsKousinJ
                     Dim WJ0044 As Decimal
                     ' J0044 is rounded once, before any product is formed. The stored J3044 value
                     ' and the three amounts below then all use the same figure.
-                    WJ0044 = _common.Round(dRead("tb2_J0044"), 4, 0)
+                    WJ0044 = _common.Round(dRead("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     Dim WJ0341 As Decimal
                     WJ0341 = dRead("tb2_J0341")
                     Dim WJ0641 As Decimal
@@ -400,11 +400,11 @@ Partial Public Class ClsKousinJ
                     uSql &= ",J3044" & WDIV.ToString("d2") & "=" & CStr(WJ0044)
                     ' Each amount is a count times the rounded J0044 value, then rounded again.
                     ' The same WJ0044 is used for J3045, J3345 and J3645.
-                    uSql &= ",J3045" & WDIV.ToString("d2") & "=" & _common.Round(WJ0041 * WJ0044, 0, 1)
+                    uSql &= ",J3045" & WDIV.ToString("d2") & "=" & _common.Round(WJ0041 * WJ0044, 0, enmRoundType.ROUND_DOWN)
                     uSql &= ",J3341" & WDIV.ToString("d2") & "=" & CStr(WJ0341)
-                    uSql &= ",J3345" & WDIV.ToString("d2") & "=" & _common.Round(WJ0341 * WJ0044, 0, 1)
+                    uSql &= ",J3345" & WDIV.ToString("d2") & "=" & _common.Round(WJ0341 * WJ0044, 0, enmRoundType.ROUND_DOWN)
                     uSql &= ",J3641" & WDIV.ToString("d2") & "=" & CStr(WJ0641)
-                    uSql &= ",J3645" & WDIV.ToString("d2") & "=" & _common.Round(WJ0641 * WJ0044, 0, 1)
+                    uSql &= ",J3645" & WDIV.ToString("d2") & "=" & _common.Round(WJ0641 * WJ0044, 0, enmRoundType.ROUND_DOWN)
                     uSql &= " where PKSEQ = " & dRead("tb1_PKSEQ") & ";"
                     ' SQLの実行 
                     _database.ExecuteSql(uSql)

@@ -67,17 +67,17 @@ Partial Public Class ClsKousinJ
                     ' This is the rate for the same year, prefecture, insurer and division in
                     ' JISY08F31, rounded to 4 places.
                     Dim J0007 As Decimal = _common.Round(Refer2("JISY08F31", "J0017", "NENDO = '" & dbreader("tb1_NENDO") & "'" & " And " &
-                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), ""), 4, 0)
-                    Dim J0008 As Decimal = _common.Round((J0001 - J0004) * J0007, 0, 1)  '療養の給付
+                        "TCD" & " = " & dbreader("tb1_TCD") & " And " & "HCD" & " = " & dbreader("tb1_HCD") & " And " & "DIV" & " = " & dbreader("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
+                    Dim J0008 As Decimal = _common.Round((J0001 - J0004) * J0007, 0, enmRoundType.ROUND_DOWN)  '療養の給付
                     ' When J0001 equals J0004 the result is 0, which avoids dividing by zero. With
                     ' a difference of 1000 and J0006 = 100, the ratio is (700 + 100) / 1000 = 0.8,
                     ' and that ratio is applied to J0008.
-                    Dim J0009 As Decimal = If(J0001 - J0004 = 0, 0, _common.Round(_common.Round((_common.Round(((J0001 - J0004) * 7 / 10), 0, 1) + J0006) / (J0001 - J0004), 8, 0) * J0008, 0, 1))  '入院時食事療養
-                    Dim J0010 As Decimal = _common.Round(J0002 * J0007, 0, 1)  '委託費（同意者）
+                    Dim J0009 As Decimal = If(J0001 - J0004 = 0, 0, _common.Round(_common.Round((_common.Round(((J0001 - J0004) * 7 / 10), 0, enmRoundType.ROUND_DOWN) + J0006) / (J0001 - J0004), 8, enmRoundType.ROUND_OFF) * J0008, 0, enmRoundType.ROUND_DOWN))  '入院時食事療養
+                    Dim J0010 As Decimal = _common.Round(J0002 * J0007, 0, enmRoundType.ROUND_DOWN)  '委託費（同意者）
                     '計算した基礎率を取得する
-                    Dim meisaiKiso As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & Nendo & "' And 区分コード = 13", ""), 8, 0)
+                    Dim meisaiKiso As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & Nendo & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' With J0008 = 1000 and a base rate of 0.1, this gives 700 + 100 = 800.
-                    Dim J0009_2 As Decimal = _common.Round((J0008 * 7 / 10), 0, 1) + _common.Round((J0008 * meisaiKiso), 0, 1)
+                    Dim J0009_2 As Decimal = _common.Round((J0008 * 7 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round((J0008 * meisaiKiso), 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text, so this split only holds for two-digit, zero-padded
                     ' codes. 01–09 get J0009_2, 10–18 get J0009, and every other code gets J0010.

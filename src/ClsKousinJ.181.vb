@@ -256,7 +256,7 @@ Partial Public Class ClsKousinJ
                     ' 8 decimals with banker's rounding. For example, 0.123456785 becomes
                     ' 0.12345678. It is looked up again for every row, and it feeds J0001, J0139
                     ' and J0169.
-                    Dim 率２ As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & NENDO1 & "' And 区分コード = 13", ""), 8, MidpointRounding.ToEven)
+                    Dim 率２ As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & NENDO1 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' The net value is J0011 minus J0015. For example, 120 - 20 gives 100.
                     Dim J0018_1 As Decimal = J0011 - J0015
@@ -266,11 +266,11 @@ Partial Public Class ClsKousinJ
                     ' 70 % of the net amount is rounded half away from zero, and then J0037 is
                     ' added unrounded. For example, a net of 1235 with J0037 of 10 gives 864.5,
                     ' rounded to 865, plus 10, for 875.
-                    Dim J0039_1 As Decimal = DecimalRounder.Round(J0038_1 * 7 / 10, 0, MidpointRounding.AwayFromZero) + J0037
+                    Dim J0039_1 As Decimal = DecimalRounder.Round(J0038_1 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + J0037
                     Dim J0058_1 As Decimal = J0051 - J0055
                     ' This is the same 70 % rule as 249, applied to the J0051 group with J0057 as
                     ' the add-on.
-                    Dim J0059_1 As Decimal = DecimalRounder.Round(J0058_1 * 7 / 10, 0, MidpointRounding.AwayFromZero) + J0057
+                    Dim J0059_1 As Decimal = DecimalRounder.Round(J0058_1 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + J0057
                     ' This subtotal adds the net values of the J0011, J0031 and J0051 groups and
                     ' the J1508 and J2508 lookups. Each value counts exactly once.
                     Dim J0061_1 As Decimal = J0018_1 + J1508 + J0038_1 + J2508 + J0058_1
@@ -293,7 +293,7 @@ Partial Public Class ClsKousinJ
                     ' they are added. For example, 1235 gives 864.5, rounded to 865, and with 率２
                     ' 0.05 it gives 61.75, rounded to 62, for 927 in all. Rounding the sum once
                     ' can give a different total.
-                    Dim J0139_1 As Decimal = DecimalRounder.Round(J0138_1 * 7 / 10, 0, MidpointRounding.AwayFromZero) + DecimalRounder.Round(J0138_1 * 率２, 0, MidpointRounding.AwayFromZero)
+                    Dim J0139_1 As Decimal = DecimalRounder.Round(J0138_1 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + DecimalRounder.Round(J0138_1 * 率２, 0, enmRoundType.ROUND_DOWN)
                     Dim J0148_1 As Decimal = J0141 - J0145
                     ' The J0141 group is handled like 247, by adding J0147 with no factor.
                     Dim J0149_1 As Decimal = J0142 + J0147
@@ -305,7 +305,7 @@ Partial Public Class ClsKousinJ
                     ' example, with a base of 15 and 率２ 0.1, this gives 15 × 0.8 = 12, while 263
                     ' gives 11 + 2 = 13. 0.7 is a Double literal, so this product is worked out in
                     ' Double and not in Decimal.
-                    Dim J0169_1 As Decimal = DecimalRounder.Round(J0168_1 * (0.7 + 率２), 0, MidpointRounding.AwayFromZero)
+                    Dim J0169_1 As Decimal = DecimalRounder.Round(J0168_1 * (0.7 + 率２), 0, enmRoundType.ROUND_DOWN)
                     Dim J0178_1 As Decimal = J0171 - J0175
                     ' The J0171 group also adds J0177 with no factor.
                     Dim J0179_1 As Decimal = J0172 + J0177
@@ -452,7 +452,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio is J0192 divided by J0191, rounded to 8 decimals with banker's
                     ' rounding. For example, 12345 / 100 gives 123.45. When J0191 is 0, 0 is
                     ' stored and the division is skipped.
-                    sql1 &= ",J0193 =  " & If(J0191_1 = 0, 0, DecimalRounder.Round(J0192_1 / J0191_1, 8, MidpointRounding.ToEven))
+                    sql1 &= ",J0193 =  " & If(J0191_1 = 0, 0, DecimalRounder.Round(J0192_1 / J0191_1, 8, enmRoundType.ROUND_OFF))
                     ' Each record is updated on its own by PKSEQ, while the reader is still open.
                     ' No transaction is opened in this method, so rows updated before a failure
                     ' keep their new values.

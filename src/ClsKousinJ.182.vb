@@ -70,12 +70,12 @@ Partial Public Class ClsKousinJ
                     ' J0017 comes from the JISY08F31 row with the same year, region, insurer and
                     ' subdivision, and is rounded to 4 places.
                     Dim データ保険者名_J0017 As Decimal = _common.Round(Me.Refer2("JISY08F31", "J0017", _
-                                             "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), ""), 4, 0)
+                                             "NENDO = '" & dt("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dt("tb1_TCD") & " And " & "HCD" & " = " & dt("tb1_HCD") & " And " & "DIV" & " = " & dt("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
 
                     ' Example: J0011 = 1000, J0014 = 200 and J0017 = 0.5 give J0018 = 800 × 0.5 =
                     ' 400.
-                    Dim データ保険者名_J0018 As Decimal = _common.Round((データ保険者名_J0011 - データ保険者名_J0014) * データ保険者名_J0017, 0, 1)
+                    Dim データ保険者名_J0018 As Decimal = _common.Round((データ保険者名_J0011 - データ保険者名_J0014) * データ保険者名_J0017, 0, enmRoundType.ROUND_DOWN)
 
                     Dim データ保険者名_J0019 As Decimal
 
@@ -83,17 +83,17 @@ Partial Public Class ClsKousinJ
                     If データ保険者名_J0011 - データ保険者名_J0014 = 0 Then
                         データ保険者名_J0019 = 0
                     Else
-                        データ保険者名_J0019 = _common.Round(_common.Round((_common.Round((データ保険者名_J0011 - データ保険者名_J0014) * 7 / 10, 0, 1) + データ保険者名_J0016) / (データ保険者名_J0011 - データ保険者名_J0014), 8, 0) * データ保険者名_J0018, 0, 1)
+                        データ保険者名_J0019 = _common.Round(_common.Round((_common.Round((データ保険者名_J0011 - データ保険者名_J0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + データ保険者名_J0016) / (データ保険者名_J0011 - データ保険者名_J0014), 8, enmRoundType.ROUND_OFF) * データ保険者名_J0018, 0, enmRoundType.ROUND_DOWN)
                     End If
 
-                    Dim データ保険者名_J特別係数 As Decimal = _common.Round(データ保険者名_J0012 * データ保険者名_J0017, 0, 1)
+                    Dim データ保険者名_J特別係数 As Decimal = _common.Round(データ保険者名_J0012 * データ保険者名_J0017, 0, enmRoundType.ROUND_DOWN)
                     ' The base rate is looked up by fiscal year and category code 13.
-                    Dim サンプル基礎率 As Decimal = _common.Round(Me.Refer2("基礎率", "率", "年度 = '" & データ保険者名_NENDO & "'" & " And " & "区分コード" & " = " & 13, ""), 8, 0)
+                    Dim サンプル基礎率 As Decimal = _common.Round(Me.Refer2("基礎率", "率", "年度 = '" & データ保険者名_NENDO & "'" & " And " & "区分コード" & " = " & 13, ""), 8, enmRoundType.ROUND_OFF)
 
                     ' Each half is rounded on its own before adding. With J0018 = 400 and a rate
                     ' of 0.1, this gives 280 + 40 = 320.
-                    Dim データ保険者名_令和12年度以降_記号以外費用額_定額 As Decimal = _common.Round(データ保険者名_J0018 * 7 / 10, 0, 1) + _
-                                                                                        _common.Round(データ保険者名_J0018 * サンプル基礎率, 0, 1)
+                    Dim データ保険者名_令和12年度以降_記号以外費用額_定額 As Decimal = _common.Round(データ保険者名_J0018 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _
+                                                                                        _common.Round(データ保険者名_J0018 * サンプル基礎率, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text. "01"–"09" takes the fixed amount, "10"–"18" takes
                     ' J0019, and any other code takes the special coefficient.

@@ -253,7 +253,7 @@ Partial Public Class ClsKousinJ
                     ' rate on each row. NENDO is a Date, so the filter holds its string form under
                     ' the current culture. The rate is kept to 8 decimal places and feeds J0139
                     ' and J0169.
-                    Dim J0001_NAB率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim J0001_NAB率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     Dim J0018_被保険者数_NAB率 As Decimal
                     J0018_被保険者数_NAB率 = J0011_保険料算定保険者数 - J0015_再掲_普通の被保険者数
@@ -266,7 +266,7 @@ Partial Public Class ClsKousinJ
                     ' Only the 7/10 share is rounded, and J0037 is then added unrounded. Example:
                     ' J0038 = 1,000 and J0037 = 50 give 700 + 50 = 750.
                     J0039_療養の給付等給付費_クレーム_定率_NAB = _
-                        _common.Round((J0038_療養の給付等受診件数被保険者数_クレーム_定率_NAB * 7) / 10, 0, 1) + J0037_療養の給付等給付費等金額_六月まで除く_クレー
+                        _common.Round((J0038_療養の給付等受診件数被保険者数_クレーム_定率_NAB * 7) / 10, 0, enmRoundType.ROUND_DOWN) + J0037_療養の給付等給付費等金額_六月まで除く_クレー
 
                     Dim J0058_診療費給付費_クレーム_定額_NAB As Decimal
                     J0058_診療費給付費_クレーム_定額_NAB = J0051_合計 - J0055_入院_食事療養を除く_被保険者数_クレーム_定額_NAB
@@ -274,7 +274,7 @@ Partial Public Class ClsKousinJ
                     ' Same rule as J0039. Example: J0058 = 2,000 and J0057 = 30 give 1,400 + 30 =
                     ' 1,430.
                     J0059_療養の給付等給付費_クレーム_定額_NAB = _
-                        _common.Round((J0058_診療費給付費_クレーム_定額_NAB * 7) / 10, 0, 1) + J0057_療養費給付費_クレーム_定額_NAB
+                        _common.Round((J0058_診療費給付費_クレーム_定額_NAB * 7) / 10, 0, enmRoundType.ROUND_DOWN) + J0057_療養費給付費_クレーム_定額_NAB
 
                     Dim J0061_療養の給付等被保険者数_クレーム_定額_退 As Decimal
                     ' J0061 sums the x8 column of blocks J001x to J005x, and J0062 sums their x9
@@ -316,8 +316,8 @@ Partial Public Class ClsKousinJ
                     ' Example: J0138 = 1,000 and rate 0.1 give 700 + 100 = 800. With J0138 = 1,005
                     ' the parts 703.5 and 100.5 are each rounded on their own, so the sum can
                     ' differ by one from rounding 804 once.
-                    J0139_療養の給付費等現金給付費_定額_退 = _common.Round((J0138_療養の給付費等現金給付費_定額_退 * 7) / 10, 0, 1) _
-                        + _common.Round(J0138_療養の給付費等現金給付費_定額_退 * J0001_NAB率, 0, 1)
+                    J0139_療養の給付費等現金給付費_定額_退 = _common.Round((J0138_療養の給付費等現金給付費_定額_退 * 7) / 10, 0, enmRoundType.ROUND_DOWN) _
+                        + _common.Round(J0138_療養の給付費等現金給付費_定額_退 * J0001_NAB率, 0, enmRoundType.ROUND_DOWN)
 
                     Dim J0148_合計_定額_退 As Decimal
                     J0148_合計_定額_退 = J0141_入院_食事療養を除く_被保険者数_定額_退 - J0145_移送費支給費_定額_退
@@ -338,7 +338,7 @@ Partial Public Class ClsKousinJ
                     ' through Double and rounded once. Example: J0168 = 1,000 and rate 0.1 give
                     ' about 800 before rounding. Rewriting either formula in the other's style can
                     ' shift results by one.
-                    J0169_合計_定額_退 = _common.Round(CDec(CDbl(J0168_療養の給付等給付費_クレーム_定額_NAB) * (0.7 + CDbl(J0001_NAB率))), 0, 1)
+                    J0169_合計_定額_退 = _common.Round(CDec(CDbl(J0168_療養の給付等給付費_クレーム_定額_NAB) * (0.7 + CDbl(J0001_NAB率))), 0, enmRoundType.ROUND_DOWN)
 
                     Dim J0178_合計_クレーム_定額_NAB As Decimal
                     J0178_合計_クレーム_定額_NAB = J0171_入院_食事療養を除く_被保険者数_クレーム_定額_NAB - J0175_移送費支給費_クレーム_定額_NAB
@@ -369,7 +369,7 @@ Partial Public Class ClsKousinJ
                     Else
                         ' Unit price per point, kept to 8 decimal places. Example: J0192 =
                         ' 1,500,000 and J0191 = 1,200,000 give 1.25.
-                        J0193_計_点数単価 = _common.Round(J0192_合計_計 / J0191_合計_計, 8, 0)
+                        J0193_計_点数単価 = _common.Round(J0192_合計_計 / J0191_合計_計, 8, enmRoundType.ROUND_OFF)
                     End If
 
                     Dim sKousin As String

@@ -80,17 +80,17 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0016 As Decimal = dBReader("tb1_J0016")
                     ' The rate comes from the JISY08F111 row with the same year, prefecture,
                     ' insurer and DIV, the same key used for J0001–J0010 below.
-                    Dim wk_J0017 As Decimal = _common.Round(Refer2("JISY08F111", "J0017", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), ""), 4, 0)
-                    Dim wk_J0018 As Decimal = _common.Round(((tb1_J0011 - tb1_J0014) * wk_J0017), 0, 1)
+                    Dim wk_J0017 As Decimal = _common.Round(Refer2("JISY08F111", "J0017", "NENDO = " & "'" & dBReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dBReader("tb1_TCD") & " And " & "HCD" & " = " & dBReader("tb1_HCD") & " And " & "DIV" & " = " & dBReader("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
+                    Dim wk_J0018 As Decimal = _common.Round(((tb1_J0011 - tb1_J0014) * wk_J0017), 0, enmRoundType.ROUND_DOWN)
                     ' A zero base (J0011 − J0014) gives 0 instead of dividing by zero. With a base
                     ' of 1000 and J0016 = 50, the ratio is (800 + 50) / 1000 = 0.85, which is then
                     ' multiplied by J0018.
-                    Dim wk_J0019 As Decimal = If((tb1_J0011 - tb1_J0014) = 0, 0, _common.Round(_common.Round(((_common.Round((((tb1_J0011 - tb1_J0014) * 8) / 10), 0, 1) + tb1_J0016) / (tb1_J0011 - tb1_J0014)), 8, 0) * wk_J0018, 0, 1))
-                    Dim wk_J0020 As Decimal = _common.Round((tb1_J0012 * wk_J0017), 0, 1)
-                    Dim kijunkinitem As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim wk_J0019 As Decimal = If((tb1_J0011 - tb1_J0014) = 0, 0, _common.Round(_common.Round(((_common.Round((((tb1_J0011 - tb1_J0014) * 8) / 10), 0, enmRoundType.ROUND_DOWN) + tb1_J0016) / (tb1_J0011 - tb1_J0014)), 8, enmRoundType.ROUND_OFF) * wk_J0018, 0, enmRoundType.ROUND_DOWN))
+                    Dim wk_J0020 As Decimal = _common.Round((tb1_J0012 * wk_J0017), 0, enmRoundType.ROUND_DOWN)
+                    Dim kijunkinitem As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' 80% of J0018 plus J0018 times the 区分コード 13 rate. With J0018 = 1000 and a
                     ' rate of 0.05 this is 800 + 50 = 850.
-                    Dim wk_J0021 As Decimal = _common.Round(((wk_J0018 * 8) / 10), 0, 1) + _common.Round(wk_J0018 * kijunkinitem, 0, 1)
+                    Dim wk_J0021 As Decimal = _common.Round(((wk_J0018 * 8) / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round(wk_J0018 * kijunkinitem, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as text, so "01"–"09" takes J0021, "10"–"18" takes J0019,
                     ' and every other DIV takes J0020.
                     Dim wk_J0022 As Decimal = If((dBReader("tb1_DIV") >= "01" And dBReader("tb1_DIV") <= "09"), wk_J0021, If((dBReader("tb1_DIV") >= "10" And dBReader("tb1_DIV") <= "18"), wk_J0019, wk_J0020))

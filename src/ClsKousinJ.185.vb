@@ -335,7 +335,7 @@ Partial Public Class ClsKousinJ
                     Dec0177 = OdrData("tb1_J0177")
 
                     '**** 基礎率取得 ****
-                    Dec_wk = _common.Round(Refer2("基礎率", "率", "年度 = '" & Date1 & "' And 区分コード = 13", ""), 8, 0)
+                    Dec_wk = _common.Round(Refer2("基礎率", "率", "年度 = '" & Date1 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' Dec7 and Dec8 are written to J0018 and J0019 and are the first terms of
                     ' J0061 and J0062.
@@ -346,10 +346,10 @@ Partial Public Class ClsKousinJ
                     ' Eight tenths of J0038, rounded, plus J0037. For example, J0031 = 150 and
                     ' J0035 = 25 give J0038 = 125; 125 × 8 / 10 = 100; with J0037 = 40, J0039 =
                     ' 140. When the product is not whole, _common.Round decides the result.
-                    DecJ0039 = _common.Round((DecJ0038 * 8) / 10, 0, 1) + Dec0037
+                    DecJ0039 = _common.Round((DecJ0038 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + Dec0037
                     DecJ0058 = Dec0051 - Dec0055
                     ' Same rule as J0039, applied to the J0051/J0055/J0057 group.
-                    DecJ0059 = _common.Round((DecJ0058 * 8) / 10, 0, 1) + Dec0057
+                    DecJ0059 = _common.Round((DecJ0058 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + Dec0057
                     ' J0061 and J0062 add the paired figures of the three groups above plus the
                     ' two JISY08KF732 pairs. They must follow the J0038, J0039, J0058 and J0059
                     ' assignments, which they read.
@@ -373,7 +373,7 @@ Partial Public Class ClsKousinJ
                     ' added. J0169 below rounds once on the combined factor, so the same count and
                     ' rate can yield results that differ by one. For example, with a count of 5
                     ' and a rate of 0.3: 4 + Round(1.5) here, against Round(5.5) there.
-                    DecJ0139 = _common.Round((DecJ0138 * 8) / 10, 0, 1) + _common.Round(DecJ0138 * Dec_wk, 0, 1)
+                    DecJ0139 = _common.Round((DecJ0138 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(DecJ0138 * Dec_wk, 0, enmRoundType.ROUND_DOWN)
                     DecJ0148 = Dec0141 - Dec0145
                     ' Adds the two X1,000円 amounts J0142 and J0147 without any rounding.
                     DecJ0149 = Dec0142 + Dec0147
@@ -385,7 +385,7 @@ Partial Public Class ClsKousinJ
                     DecJ0168 = Dec0161 - Dec0165
                     ' 0.8 is a Double literal, so under Option Strict Off this product is computed
                     ' as Double before it is rounded. Example: 100 × (0.8 + 0.25) = 105.
-                    DecJ0169 = _common.Round(DecJ0168 * (0.8 + Dec_wk), 0, 1)
+                    DecJ0169 = _common.Round(DecJ0168 * (0.8 + Dec_wk), 0, enmRoundType.ROUND_DOWN)
                     DecJ0178 = Dec0171 - Dec0175
                     DecJ0179 = Dec0172 + Dec0177
                     ' J0181 and J0182 are the totals of this section. They need J0168/J0178 and
@@ -487,7 +487,7 @@ Partial Public Class ClsKousinJ
                     updStr = updStr & ",J0192 =  " & DecJ0192
                     ' Ratio of the two grand totals, guarded so that a zero J0191 stores 0 instead
                     ' of dividing. Example: 1,500 / 1,200 = 1.25.
-                    updStr = updStr & ",J0193 =  " & If(DecJ0191 = 0, 0, _common.Round(DecJ0192 / DecJ0191, 8, 0))
+                    updStr = updStr & ",J0193 =  " & If(DecJ0191 = 0, 0, _common.Round(DecJ0192 / DecJ0191, 8, enmRoundType.ROUND_OFF))
                     ' PKSEQ limits the UPDATE to the row just read. updStr is rebuilt from
                     ' "UPDATE" on each pass, so no text carries over between rows.
                     updStr += " where PKSEQ = " & OdrData("tb1_PKSEQ") & ";"

@@ -229,7 +229,7 @@ Partial Public Class ClsKousinJ
                     ' Every selected row has the same NENDO, so this lookup yields the same rate
                     ' on each iteration. The rate is also stored in J0001 alongside the figures
                     ' derived from it.
-                    Dim 基礎率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", ""), 8, 0)
+                    Dim 基礎率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' Insured counts are net of the xx5 column (xx1 − xx5). Dependants in this
                     ' first group are J0012 plus J0017.
                     Dim 被保険者 As Decimal = J0011 - J0015
@@ -238,9 +238,9 @@ Partial Public Class ClsKousinJ
                     ' Groups 9 and 10 count their insured at 80% on the dependant side, plus the
                     ' xx7 column. Example: 被保険者9 = 50 and J0037 = 3 give 40 + 3 = 43. Decimal
                     ' arithmetic keeps 8/10 exact before rounding.
-                    Dim 被保険者9率 As Decimal = _common.Round(被保険者9 * 8 / 10, 0, 1) + J0037
+                    Dim 被保険者9率 As Decimal = _common.Round(被保険者9 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J0037
                     Dim 被保険者10 As Decimal = J0051 - J0055
-                    Dim 被保険者10率 As Decimal = _common.Round(被保険者10 * 8 / 10, 0, 1) + J0057
+                    Dim 被保険者10率 As Decimal = _common.Round(被保険者10 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J0057
                     Dim 小計被保険者 As Decimal = 被保険者 + J1508 + 被保険者9 + J2508 + 被保険者10
                     ' The dependant subtotal takes the weighted figures of groups 9 and 10, not
                     ' J0032 or J0052.
@@ -260,7 +260,7 @@ Partial Public Class ClsKousinJ
                     ' The two parts are rounded separately here, whereas group 22 rounds once on
                     ' 0.8 + 基礎率, so equal inputs can give different results in the two groups.
                     ' Example: 被保険者21 = 100 and 基礎率 = 0.05 give 80 + 5 = 85.
-                    Dim 被保険者21率 As Decimal = _common.Round(被保険者21 * 8 / 10, 0, 1) + _common.Round(被保険者21 * 基礎率, 0, 1)
+                    Dim 被保険者21率 As Decimal = _common.Round(被保険者21 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(被保険者21 * 基礎率, 0, enmRoundType.ROUND_DOWN)
                     Dim 被保険者21ua As Decimal = J0141 - J0145
                     Dim 被保険者21uaa As Decimal = J0142 + J0147
                     Dim 小計被保険者21 As Decimal = 被保険者21 + 被保険者21ua
@@ -269,7 +269,7 @@ Partial Public Class ClsKousinJ
                     Dim 被保険者22 As Decimal = J0161 - J0165
                     ' 0.8 is a Double literal, so 0.8 + 基礎率 and the product are Double, not
                     ' Decimal as in group 21.
-                    Dim 被保険者22率 As Decimal = _common.Round(被保険者22 * (0.8 + 基礎率), 0, 1)
+                    Dim 被保険者22率 As Decimal = _common.Round(被保険者22 * (0.8 + 基礎率), 0, enmRoundType.ROUND_DOWN)
                     Dim 被保険者22ua As Decimal = J0171 - J0175
                     Dim 被保険者22uaa As Decimal = J0172 + J0177
                     Dim 小計被保険者22 As Decimal = 被保険者22 + 被保険者22ua
@@ -390,7 +390,7 @@ Partial Public Class ClsKousinJ
                     sql = sql & ",J0192 =  " & 合計被扶養者
                     ' Ratio of total dependants to total insured, written as 0 when no insured are
                     ' counted instead of dividing by zero. Example: 150 / 200 = 0.75.
-                    sql = sql & ",J0193 =  " & If(合計被保険者 = 0, 0, _common.Round(合計被扶養者 / 合計被保険者, 8, 0))
+                    sql = sql & ",J0193 =  " & If(合計被保険者 = 0, 0, _common.Round(合計被扶養者 / 合計被保険者, 8, enmRoundType.ROUND_OFF))
                     sql = sql & " where PKSEQ = " & reader.Item("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(sql)

@@ -77,25 +77,25 @@ Partial Public Class ClsKousinJ
                     '計算部
                     '--------------------------------------------------------
                     '平均給付率_J070323F()
-                    Dim Dec7323J0017 As Decimal = _common.Round(Refer2("JISY08F111", "J0017", "NENDO = '" & objDr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & objDr("tb1_TCD") & " And " & "HCD" & " = " & objDr("tb1_HCD") & " And " & "DIV" & " = " & objDr("tb1_DIV"), ""), 4, 0)
+                    Dim Dec7323J0017 As Decimal = _common.Round(Refer2("JISY08F111", "J0017", "NENDO = '" & objDr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & objDr("tb1_TCD") & " And " & "HCD" & " = " & objDr("tb1_HCD") & " And " & "DIV" & " = " & objDr("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
                     '療養の給付等に要する費用の額（除く食事療養標準負担額及び生活療養標準負担額 - （総医療費（保険審査分）- 療養の給付等に要する費用の額）＋食事 療養標準負担額及び生活療養標準負担額
                     '獲得額_J070323F()
-                    Dim Dec7323J0018 As Decimal = _common.Round(((Dec7323J0011 - Dec7323J0014) * Dec7323J0017), 0, 1)
+                    Dim Dec7323J0018 As Decimal = _common.Round(((Dec7323J0011 - Dec7323J0014) * Dec7323J0017), 0, enmRoundType.ROUND_DOWN)
 
                     '01.退職者健康保険との調整額(療養給付費関係)
                     'その他変化額_J070323F()
-                    Dim Dec7323J0013 As Decimal = If(Dec7323J0011 - Dec7323J0014 = 0, 0, _common.Round(_common.Round((_common.Round(((Dec7323J0011 - Dec7323J0014) * 8 / 10), 0, 1) + Dec7323J0016) / (Dec7323J0011 - Dec7323J0014), 8, 0) * Dec7323J0018, 0, 1))
+                    Dim Dec7323J0013 As Decimal = If(Dec7323J0011 - Dec7323J0014 = 0, 0, _common.Round(_common.Round((_common.Round(((Dec7323J0011 - Dec7323J0014) * 8 / 10), 0, enmRoundType.ROUND_DOWN) + Dec7323J0016) / (Dec7323J0011 - Dec7323J0014), 8, enmRoundType.ROUND_OFF) * Dec7323J0018, 0, enmRoundType.ROUND_DOWN))
 
                     ' All three candidates are computed for every row, and DIV picks one of them.
                     Dim Dec7323J0019 As Decimal
                     '08.退職者給付拠出金
-                    Dim Dec7323J0500 As Decimal = _common.Round(Dec7323J0012 * Dec7323J0017, 0, 1)
+                    Dim Dec7323J0500 As Decimal = _common.Round(Dec7323J0012 * Dec7323J0017, 0, enmRoundType.ROUND_DOWN)
                     ' DecA is the 基礎率 rate for this row's year with 区分コード 13.
-                    Dim DecA As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & DBNENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim DecA As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & DBNENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' Each term is rounded before adding, so the sum can differ from rounding the
                     ' total. With J0018 = 1000 and DecA = 0.05 this gives 800 + 50 = 850.
-                    Dim DecB As Decimal = _common.Round((Dec7323J0018 * 8 / 10), 0, 1) + _common.Round(Dec7323J0018 * DecA, 0, 1)
+                    Dim DecB As Decimal = _common.Round((Dec7323J0018 * 8 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round(Dec7323J0018 * DecA, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is matched by range. When DIV is text, zero-padded two-digit codes are
                     ' needed: "1" is neither between "01" and "09" nor between "10" and "18", so

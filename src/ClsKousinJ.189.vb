@@ -266,7 +266,7 @@ Partial Public Class ClsKousinJ
 
 
                     'ワークデータを計算
-                    Dim w_RITU As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & w_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim w_RITU As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & w_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
 
                     Dim w_OL2 As Decimal = w_J0011 - w_J0015
@@ -277,11 +277,11 @@ Partial Public Class ClsKousinJ
                     Dim w_OL6 As Decimal = w_J0031 - w_J0035
                     ' The computed amount is 8/10 of the net amount, rounded, plus J0037. For
                     ' example, net 1000 gives 800 + J0037.
-                    Dim w_OL5 As Decimal = _common.Round(w_OL6 * 8 / 10, 0, 1) + w_J0037
+                    Dim w_OL5 As Decimal = _common.Round(w_OL6 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + w_J0037
 
                     Dim w_OL8 As Decimal = w_J0051 - w_J0055
                     ' Same rule as w_OL5, applied to the J005x section.
-                    Dim w_OL7 As Decimal = _common.Round(w_OL8 * 8 / 10, 0, 1) + w_J0057
+                    Dim w_OL7 As Decimal = _common.Round(w_OL8 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + w_J0057
 
                     ' Total of the first three sections. Net amounts and computed amounts are
                     ' summed separately, and the two JISY08KF732 sections are placed between them
@@ -305,7 +305,7 @@ Partial Public Class ClsKousinJ
                     Dim w_O1012 As Decimal = w_J0131 - w_J0135
                     ' The 8/10 part and the rate part are each rounded on their own and then
                     ' added. With w_O1012 = 1234, the first part is 987.2 before rounding.
-                    Dim w_O1008 As Decimal = _common.Round(w_O1012 * 8 / 10, 0, 1) + _common.Round(w_O1012 * w_RITU, 0, 1)
+                    Dim w_O1008 As Decimal = _common.Round(w_O1012 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(w_O1012 * w_RITU, 0, enmRoundType.ROUND_DOWN)
                     Dim w_O1016 As Decimal = w_J0141 - w_J0145
                     Dim w_O1014 As Decimal = w_J0142 + w_J0147
 
@@ -319,7 +319,7 @@ Partial Public Class ClsKousinJ
                     ' rather than Decimal. The rate is also applied once to the whole amount,
                     ' whereas w_O1008 rounds its two parts separately and adds them. The two
                     ' results can differ, so do not merge the two formulas.
-                    Dim w_O1108 As Decimal = _common.Round(w_O1111 * (0.8 + w_RITU), 0, 1)
+                    Dim w_O1108 As Decimal = _common.Round(w_O1111 * (0.8 + w_RITU), 0, enmRoundType.ROUND_DOWN)
                     Dim w_O1113 As Decimal = w_J0171 - w_J0175
                     Dim w_O1112 As Decimal = w_J0172 + w_J0177
 
@@ -341,7 +341,7 @@ Partial Public Class ClsKousinJ
                     Else
                         ' The ratio is the grand computed amount over the grand net amount. For
                         ' example, 750 / 1000 gives 0.75, kept to the precision given to Round.
-                        w_O1315 = _common.Round(w_O1309 / w_O1311, 8, 0)
+                        w_O1315 = _common.Round(w_O1309 / w_O1311, 8, enmRoundType.ROUND_OFF)
                     End If
 
                     'データを更新

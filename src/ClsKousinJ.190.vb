@@ -73,22 +73,22 @@ Partial Public Class ClsKousinJ
                     item3 = reader.Item("tb1_J0014") '通常療養費
                     item4 = reader.Item("tb1_J0015") '高額療養費
                     item5 = reader.Item("tb1_J0016") '移送費
-                    item6 = _common.Round(Refer2("JISY08F41", "J0017", "NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD") & " And " & "DIV" & " = " & reader.Item("tb1_DIV"), ""), 4, 0)     'ＪＪ１３／（Ｊ１４－Ｊ３）
+                    item6 = _common.Round(Refer2("JISY08F41", "J0017", "NENDO = '" & reader.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader.Item("tb1_TCD") & " And " & "HCD" & " = " & reader.Item("tb1_HCD") & " And " & "DIV" & " = " & reader.Item("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)     'ＪＪ１３／（Ｊ１４－Ｊ３）
 
-                    item7 = _common.Round((item1 - item3) * item6, 0, 1)
+                    item7 = _common.Round((item1 - item3) * item6, 0, enmRoundType.ROUND_DOWN)
                     ' When item1 equals item3 the divisor is zero, so item8 is set to 0. For
                     ' example, item1 1000, item3 200 and item5 10 give (640 + 10) / 800 = 0.8125,
                     ' which is rounded and then multiplied by item7.
-                    item8 = If(item1 - item3 = 0, 0, _common.Round(_common.Round((_common.Round((item1 - item3) * 8 / 10, 0, 1) + item5) / (item1 - item3), 8, 0) * item7, 0, 1))
-                    item9 = _common.Round(item2 * item6, 0, 1)
+                    item8 = If(item1 - item3 = 0, 0, _common.Round(_common.Round((_common.Round((item1 - item3) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + item5) / (item1 - item3), 8, enmRoundType.ROUND_OFF) * item7, 0, enmRoundType.ROUND_DOWN))
+                    item9 = _common.Round(item2 * item6, 0, enmRoundType.ROUND_DOWN)
 
                     ' The base rate is looked up for every row, using that row's own fiscal year
                     ' and 区分コード 13.
-                    item10 = _common.Round(Refer2("基礎率", "率", "年度 = '" & CType(年度, String) & "' And 区分コード = 13", ""), 8, 0)
+                    item10 = _common.Round(Refer2("基礎率", "率", "年度 = '" & CType(年度, String) & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' This is 80% of item7 plus item7 times the base rate, each part rounded
                     ' separately. With item7 1000 and rate 0.05 the result is 800 + 50 = 850.
-                    item11 = _common.Round((item7 * 8 / 10), 0, 1) + _common.Round(item7 * item10, 0, 1)
+                    item11 = _common.Round((item7 * 8 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round(item7 * item10, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV 01–09 stores item11, DIV 10–18 stores item8, and every other DIV stores
                     ' item9, which is then written to J0019.

@@ -289,7 +289,7 @@ Partial Public Class ClsKousinJ
                     ' 旧基礎率t620100.率 
                     Dim wKIS_J1508 As Decimal = _common.Round(Refer2("基礎率", "率",
                         "年度 = '" & J0011Ed11 & "'" & " And " & _
-                        "区分コード" & " = " & 13, ""), 8, 0)
+                        "区分コード" & " = " & 13, ""), 8, enmRoundType.ROUND_OFF)
 
                     ' 現5/給与
                     Dim J0015Ed As Decimal
@@ -311,7 +311,7 @@ Partial Public Class ClsKousinJ
                     ' The amount times 8/10 is rounded to whole units before J0037 is added.
                     ' Example: J0016Ed = 1234 gives 987.2 before rounding. 299 repeats the same
                     ' step with J0057.
-                    J0016Ed3 = _common.Round(((J0016Ed * 8) / 10), 0, 1) + J0011Ed11B
+                    J0016Ed3 = _common.Round(((J0016Ed * 8) / 10), 0, enmRoundType.ROUND_DOWN) + J0011Ed11B
 
                     ' 旧20/給与
                     Dim J0017Ed As Decimal
@@ -319,7 +319,7 @@ Partial Public Class ClsKousinJ
 
                     ' 現21(1)
                     Dim J0017Ed3 As Decimal
-                    J0017Ed3 = _common.Round(((J0017Ed * 8) / 10), 0, 1) + J0011Ed20
+                    J0017Ed3 = _common.Round(((J0017Ed * 8) / 10), 0, enmRoundType.ROUND_DOWN) + J0011Ed20
 
                     ' 現5/標賞
                     Dim J0018Ed As Decimal
@@ -391,7 +391,7 @@ Partial Public Class ClsKousinJ
                     ' Each part is rounded to whole units on its own before the two are added.
                     ' Example: with J0021Ed3 = 1234, the 8/10 part is 987.2 before rounding, and
                     ' the rate part is 1234 times the 8-decimal 基礎率.
-                    J0022Ed2 = _common.Round(((J0021Ed3 * 8) / 10), 0, 1) + _common.Round(J0021Ed3 * wKIS_J1508, 0, 1)
+                    J0022Ed2 = _common.Round(((J0021Ed3 * 8) / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round(J0021Ed3 * wKIS_J1508, 0, enmRoundType.ROUND_DOWN)
 
                     ' 現21/介護標
                     Dim J0022Ed3 As Decimal
@@ -407,7 +407,7 @@ Partial Public Class ClsKousinJ
                     ' rounded. This rounds once over the combined rate, while 359 rounds the 8/10
                     ' part and the rate part separately. The two formulas can therefore differ by
                     ' one unit for the same base and are not interchangeable.
-                    J0023Ed2 = _common.Round(CDec(J0023Ed * (0.8 + wKIS_J1508)), 0, 1)
+                    J0023Ed2 = _common.Round(CDec(J0023Ed * (0.8 + wKIS_J1508)), 0, enmRoundType.ROUND_DOWN)
 
                     ' 旧 5/標賞
                     Dim J0023Ed9 As Decimal
@@ -627,7 +627,7 @@ Partial Public Class ClsKousinJ
                     strSQL1 = strSQL1 & ",J0192 = " & " " & J0192Ed
 
                     ' 介護保険料率 現額率(6)分母分子
-                    strSQL1 = strSQL1 & ",J0193 = " & " " & If(J0191Ed = 0, 0, _common.Round(J0192Ed / J0191Ed, 8, 0))
+                    strSQL1 = strSQL1 & ",J0193 = " & " " & If(J0191Ed = 0, 0, _common.Round(J0192Ed / J0191Ed, 8, enmRoundType.ROUND_OFF))
 
 
                     ' 更新 実行

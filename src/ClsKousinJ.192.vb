@@ -79,9 +79,9 @@ Partial Public Class ClsKousinJ
 
 
           dblX1 = Refer2("JISY08F41", "J0017", "NENDO" & " = " & "'" & dread("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dread("tb1_TCD") & " And " & "HCD" & " = " & dread("tb1_HCD") & " And " & "DIV" & " = " & dread("tb1_DIV"), "")
-          dblX1 = _common.Round(dblX1, 4, 0)
+          dblX1 = _common.Round(dblX1, 4, enmRoundType.ROUND_OFF)
 
-          dblX2 = _common.Round((dblJ0011 - dblJ0014) * dblX1, 0, 1)
+          dblX2 = _common.Round((dblJ0011 - dblJ0014) * dblX1, 0, enmRoundType.ROUND_DOWN)
 
 
           ' When J0011 equals J0014, X3 is set to 0 so the ratio below never divides by zero.
@@ -89,17 +89,17 @@ Partial Public Class ClsKousinJ
             dblX3 = 0
           Else
             ' X2 is scaled by (80% of (J0011 - J0014) + J0016) / (J0011 - J0014).
-            dblX3 = _common.Round(_common.Round((_common.Round((dblJ0011 - dblJ0014) * 8 / 10, 0, 1) + dblJ0016) / (dblJ0011 - dblJ0014), 8, 0) * dblX2, 0, 1)
+            dblX3 = _common.Round(_common.Round((_common.Round((dblJ0011 - dblJ0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + dblJ0016) / (dblJ0011 - dblJ0014), 8, enmRoundType.ROUND_OFF) * dblX2, 0, enmRoundType.ROUND_DOWN)
           End If
 
 
-          dblX4 = _common.Round((dblJ0012 * dblX1), 0, 1)
+          dblX4 = _common.Round((dblJ0012 * dblX1), 0, enmRoundType.ROUND_DOWN)
 
           ' This is looked up again for every record, by that record's year.
-          dblX5 = _common.Round(Refer2("基礎率", "率", "年度 = '" & CStr(NENDO) & "' " & "And 区分コード = 13", ""), 8, 0)
+          dblX5 = _common.Round(Refer2("基礎率", "率", "年度 = '" & CStr(NENDO) & "' " & "And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
           ' 80% of X2 and X2 × X5 are rounded separately before they are added.
-          dblX6 = _common.Round((dblX2 * 8 / 10), 0, 1) + _common.Round((dblX2 * dblX5), 0, 1)
+          dblX6 = _common.Round((dblX2 * 8 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round((dblX2 * dblX5), 0, enmRoundType.ROUND_DOWN)
 
           dblJ0017 = dblX1
           dblJ0018 = dblX2

@@ -218,15 +218,15 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0177 As Decimal = dataGyou("tb1_J0177")
                     ' R_13 is the base rate for the row's year with 区分コード 13. It is rounded once
                     ' here, so J0001 and the shares in J0139 and J0169 all use the same value.
-                    Dim R_13 As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim R_13 As Decimal = DecimalRounder.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     Dim wk_J0013 As Decimal = tb1_J0011 - tb1_J0015
                     Dim wk_J0019 As Decimal = tb1_J0012 + tb1_J0017
                     Dim wk_J0038 As Decimal = tb1_J0031 - tb1_J0035
                     ' The 80% share is rounded before J0037 is added. For example, a difference of
                     ' 750 gives 600 before rounding, and J0037 is then added to that.
-                    Dim wk_J0039 As Decimal = DecimalRounder.Round(wk_J0038 * 8 / 10, 0, 1) + tb1_J0037
+                    Dim wk_J0039 As Decimal = DecimalRounder.Round(wk_J0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0037
                     Dim wk_J0058 As Decimal = tb1_J0051 - tb1_J0055
-                    Dim wk_J0059 As Decimal = DecimalRounder.Round(wk_J0058 * 8 / 10, 0, 1) + tb1_J0057
+                    Dim wk_J0059 As Decimal = DecimalRounder.Round(wk_J0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0057
                     ' This is the subtotal of the first three sections plus their two detail
                     ' figures: wk_J0013 + J1508 + wk_J0038 + J2508 + wk_J0058. For example, 750 +
                     ' 10 + 600 + 20 + 300 = 1680.
@@ -250,7 +250,7 @@ Partial Public Class ClsKousinJ
                     ' Each share is rounded on its own and then the two are added. J0169 instead
                     ' applies the combined rate and rounds once. The two forms can differ by one
                     ' unit, so changing one to match the other changes stored figures.
-                    Dim wk_J0139 As Decimal = DecimalRounder.Round(wk_J0138 * 8 / 10, 0, 1) + DecimalRounder.Round(wk_J0138 * R_13, 0, 1)
+                    Dim wk_J0139 As Decimal = DecimalRounder.Round(wk_J0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + DecimalRounder.Round(wk_J0138 * R_13, 0, enmRoundType.ROUND_DOWN)
                     Dim wk_J0148 As Decimal = tb1_J0141 - tb1_J0145
                     Dim wk_J0149 As Decimal = tb1_J0142 + tb1_J0147
                     ' These sums take only the two differences J0138 and J0148, with no detail
@@ -260,7 +260,7 @@ Partial Public Class ClsKousinJ
                     Dim wk_J0168 As Decimal = tb1_J0161 - tb1_J0165
                     ' The rate is 0.8 plus R_13, applied in one step. For example, with R_13 = 0.1
                     ' and a difference of 1000, the product is 900 before rounding.
-                    Dim wk_J0169 As Decimal = DecimalRounder.Round(wk_J0168 * (0.8 + R_13), 0, 1)
+                    Dim wk_J0169 As Decimal = DecimalRounder.Round(wk_J0168 * (0.8 + R_13), 0, enmRoundType.ROUND_DOWN)
                     Dim wk_J0178 As Decimal = tb1_J0171 - tb1_J0175
                     Dim wk_J0179 As Decimal = tb1_J0172 + tb1_J0177
                     Dim wk_J0181 As Decimal = wk_J0168 + wk_J0178
@@ -359,7 +359,7 @@ Partial Public Class ClsKousinJ
                     sSQL &= ",J0192 =  " & wk_J0192
                     ' The ratio is 0 when J0191 is 0, which avoids dividing by zero. Otherwise it
                     ' is J0192 / J0191, rounded. For example, 900 / 1200 gives 0.75.
-                    sSQL &= ",J0193 =  " & If(wk_J0191 = 0, 0, DecimalRounder.Round(wk_J0192 / wk_J0191, 8, 0))
+                    sSQL &= ",J0193 =  " & If(wk_J0191 = 0, 0, DecimalRounder.Round(wk_J0192 / wk_J0191, 8, enmRoundType.ROUND_OFF))
                     ' PKSEQ limits the update to the row just read. Each row is written
                     ' separately, so rows finished before a failure stay updated.
                     sSQL += " where PKSEQ = " & dataGyou("tb1_PKSEQ") & ";"

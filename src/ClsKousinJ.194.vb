@@ -56,19 +56,19 @@ Partial Public Class ClsKousinJ
                     tb1_J0015 = Data11dr("tb1_J0015")
                     tb1_J0016 = Data11dr("tb1_J0016")
 
-                    r = _common.Round(Refer2("JISY08F41", "J0017", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), ""), 4, 0)
-                    s = _common.Round(((tb1_J0011 - tb1_J0014) * r), 0, 1) ''16
+                    r = _common.Round(Refer2("JISY08F41", "J0017", "NENDO = '" & Data11dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Data11dr("tb1_TCD") & " And " & "HCD" & " = " & Data11dr("tb1_HCD") & " And " & "DIV" & " = " & Data11dr("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
+                    s = _common.Round(((tb1_J0011 - tb1_J0014) * r), 0, enmRoundType.ROUND_DOWN) ''16
                     ' The ratio divides by J0011 minus J0014, so r1 is set to 0 when that
                     ' difference is zero. For example, a difference of 100 with J0016 = 20 gives
                     ' (80 + 20) / 100 = 1, so r1 equals s.
-                    r1 = If(tb1_J0011 - tb1_J0014 = 0, 0, _common.Round(_common.Round((_common.Round((tb1_J0011 - tb1_J0014) * 8 / 10, 0, 1) + tb1_J0016) / (tb1_J0011 - tb1_J0014), 8, 0) * s, 0, 1)) ''17
-                    s1 = _common.Round(tb1_J0012 * r, 0, 1) ''18
+                    r1 = If(tb1_J0011 - tb1_J0014 = 0, 0, _common.Round(_common.Round((_common.Round((tb1_J0011 - tb1_J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0016) / (tb1_J0011 - tb1_J0014), 8, enmRoundType.ROUND_OFF) * s, 0, enmRoundType.ROUND_DOWN)) ''17
+                    s1 = _common.Round(tb1_J0012 * r, 0, enmRoundType.ROUND_DOWN) ''18
 
-                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    基礎率 = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' b is 80% of s plus s times the base rate. For example, s = 1000 and a rate
                     ' of 0.05 give 800 + 50 = 850.
-                    Dim b As Decimal = (_common.Round(s * 8 / 10, 0, 1) + _common.Round(s * 基礎率, 0, 1))
+                    Dim b As Decimal = (_common.Round(s * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(s * 基礎率, 0, enmRoundType.ROUND_DOWN))
 
                     ' DIV is compared as text, so it must be two digits. Codes 01 to 09 take b, 10
                     ' to 18 take r1, and any other code takes s1.

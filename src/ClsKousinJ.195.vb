@@ -231,7 +231,7 @@ Partial Public Class ClsKousinJ
                     ' The rate is looked up by the row's NENDO, which the WHERE clause fixes to
                     ' FiscalYear, so every row in one call gets the same rate. It is rounded to 8
                     ' places, written to J0001, and used for J0139 and J0169.
-                    KisoRitu = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    KisoRitu = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     'J0001 計上額(率)     ＝ 基礎率(13)
                     'J0021 確定点数　　　 ＝ HW_J1501
@@ -279,10 +279,10 @@ Partial Public Class ClsKousinJ
                     ' units, plus J0037. This arithmetic stays Decimal. Example: J0031 = 15000 and
                     ' J0035 = 2500 give J0038 = 12500. With J0037 = 300, J0039 = 10000 + 300 =
                     ' 10300.
-                    Dim hw_J0039 As Decimal = _common.Round((hw_J0038 * 8) / 10, 0, 1) + tb1_J0037
+                    Dim hw_J0039 As Decimal = _common.Round((hw_J0038 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0037
 
                     Dim hw_J0058 As Decimal = tb1_J0051 - tb1_J0055
-                    Dim hw_J0059 As Decimal = _common.Round((hw_J0058 * 8) / 10, 0, 1) + tb1_J0057
+                    Dim hw_J0059 As Decimal = _common.Round((hw_J0058 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0057
                     ' The cumulative total of the first group is the three recomputed cumulative
                     ' amounts plus the two reference amounts J1508 and J2508. hw_J0062 is the
                     ' matching monthly total built from the same positions.
@@ -308,7 +308,7 @@ Partial Public Class ClsKousinJ
                     ' Each part is rounded to whole units with mode 1 before the two are added.
                     ' Example: hw_J0138 = 1000 and KisoRitu = 0.05 give 800 + 50 = 850. The
                     ' product with KisoRitu stays Decimal because both operands are Decimal.
-                    Dim hw_J0139 As Decimal = _common.Round((hw_J0138 * 8) / 10, 0, 1) + _common.Round(hw_J0138 * KisoRitu, 0, 1)
+                    Dim hw_J0139 As Decimal = _common.Round((hw_J0138 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(hw_J0138 * KisoRitu, 0, enmRoundType.ROUND_DOWN)
 
                     Dim hw_J0148 As Decimal = tb1_J0141 - tb1_J0145
                     Dim hw_J0149 As Decimal = tb1_J0142 + tb1_J0147
@@ -323,7 +323,7 @@ Partial Public Class ClsKousinJ
                     ' KisoRitu and its product with hw_J0168 are Double, not Decimal, and the
                     ' result is rounded once as a whole. hw_J0139 rounds its two parts separately
                     ' in Decimal, so the same base can give results that differ by a unit.
-                    Dim hw_J0169 As Decimal = _common.Round(hw_J0168 * (8 / 10 + KisoRitu), 0, 1)
+                    Dim hw_J0169 As Decimal = _common.Round(hw_J0168 * (8 / 10 + KisoRitu), 0, enmRoundType.ROUND_DOWN)
 
                     Dim hw_J0178 As Decimal = tb1_J0171 - tb1_J0175
                     Dim hw_J0179 As Decimal = tb1_J0172 + tb1_J0177
@@ -422,7 +422,7 @@ Partial Public Class ClsKousinJ
                     ' rounded to 8 places. When the cumulative total is zero, 0 is written
                     ' instead, because Decimal division by zero would throw. Example: 850 / 10000
                     ' gives 0.085.
-                    mySql = mySql & "," & "J0193" & " =  " & If(hw_J0191 = 0, 0, _common.Round(hw_J0192 / hw_J0191, 8, 0))
+                    mySql = mySql & "," & "J0193" & " =  " & If(hw_J0191 = 0, 0, _common.Round(hw_J0192 / hw_J0191, 8, enmRoundType.ROUND_OFF))
                     ' PKSEQ alone identifies the row, so each UPDATE affects only the row just
                     ' read.
                     mySql += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"

@@ -59,18 +59,18 @@ Partial Public Class ClsKousinJ
                     Dim J0015 As Decimal = drJ9.Item("tb1_J0015")
                     Dim J0016 As Decimal = drJ9.Item("tb1_J0016")
 
-                    Dim l率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & Hnendo & "' And 区分コード = 13", ""), 8, 0)
+                    Dim l率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & Hnendo & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
-                    Dim WJ0017 As Decimal = _common.Round(Refer2("JISY08F121", "J0017", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), ""), 4, 0)
+                    Dim WJ0017 As Decimal = _common.Round(Refer2("JISY08F121", "J0017", "NENDO = '" & drJ9.Item("tb1_NENDO") & "' And " & "TCD" & " = " & drJ9.Item("tb1_TCD") & " And " & "HCD" & " = " & drJ9.Item("tb1_HCD") & " And " & "DIV" & " = " & drJ9.Item("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     ' A nonzero flag keeps the stored J0018 and J0019, but J0013 is still
                     ' recomputed below.
-                    Dim WJ0018 As Decimal = If(入力フラグ = 0, _common.Round(((J0011 - J0014) * WJ0017), 0, 1), drJ9.Item("tb1_J0018"))
+                    Dim WJ0018 As Decimal = If(入力フラグ = 0, _common.Round(((J0011 - J0014) * WJ0017), 0, enmRoundType.ROUND_DOWN), drJ9.Item("tb1_J0018"))
                     ' For example, J0011 - J0014 = 800 and WJ0017 = 0.5 give WJ0018 = 400; with
                     ' J0161 = 100 and l率 = 0.1, the result is 280 - 50 + 40 = 270.
-                    Dim WJ0019 As Decimal = If(入力フラグ = 0, _common.Round(((WJ0018 * 7) / 10), 0, 1) - _common.Round((J0161 * WJ0017), 0, 1) + _common.Round((WJ0018 * l率), 0, 1), drJ9.Item("tb1_J0019"))
+                    Dim WJ0019 As Decimal = If(入力フラグ = 0, _common.Round(((WJ0018 * 7) / 10), 0, enmRoundType.ROUND_DOWN) - _common.Round((J0161 * WJ0017), 0, enmRoundType.ROUND_DOWN) + _common.Round((WJ0018 * l率), 0, enmRoundType.ROUND_DOWN), drJ9.Item("tb1_J0019"))
                     ' A zero J0011 - J0014 would divide by zero, so it yields 0.
-                    Dim WJ0019k As Decimal = If(入力フラグ = 0, If((J0011 - J0014) = 0, 0, _common.Round(_common.Round(((_common.Round(((J0011 - J0014) * 7) / 10, 0, 1) - J0161 + J0016) / (J0011 - J0014)), 8, 0) * WJ0018, 0, 1)), drJ9.Item("tb1_J0019"))
-                    Dim WJ0019t As Decimal = If(入力フラグ = 0, _common.Round(J0012 * WJ0017, 0, 1), drJ9.Item("tb1_J0019"))
+                    Dim WJ0019k As Decimal = If(入力フラグ = 0, If((J0011 - J0014) = 0, 0, _common.Round(_common.Round(((_common.Round(((J0011 - J0014) * 7) / 10, 0, enmRoundType.ROUND_DOWN) - J0161 + J0016) / (J0011 - J0014)), 8, enmRoundType.ROUND_OFF) * WJ0018, 0, enmRoundType.ROUND_DOWN)), drJ9.Item("tb1_J0019"))
+                    Dim WJ0019t As Decimal = If(入力フラグ = 0, _common.Round(J0012 * WJ0017, 0, enmRoundType.ROUND_DOWN), drJ9.Item("tb1_J0019"))
 
                     ' DIV is compared as text, so codes must be two digits: "01" to "15" take
                     ' WJ0019, "16" to "30" take WJ0019k, and anything else takes WJ0019t.

@@ -272,7 +272,7 @@ Partial Public Class ClsKousinJ
                     Dim a227訪問調剤計 As Decimal = dr.Item("tb1_J0177")                                 '   〃　　　　　　　　　計
                     ' The flat rate comes from 基礎率 with 区分コード 13 for the row's year. It is written
                     ' to J0001 and used in a164見込額 and a168見込額.
-                    Dim a255定率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & R年度 & "' And 区分コード = 13", ""), 8, 0)                                               '定率　率
+                    Dim a255定率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & R年度 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)                                               '定率　率
 
                     ' Each 入力フラグ covers one pair of estimate columns. 0 means both are computed
                     ' from the figures. Any other value keeps the pair already stored in the row,
@@ -287,10 +287,10 @@ Partial Public Class ClsKousinJ
                     ' With a121見込額 1,000, a113一般 50 and a117日雇 20 the result is 700 - 50 + 20 =
                     ' 670. The multiply comes before the divide, so the 7 / 10 step stays in
                     ' Decimal.
-                    Dim a122見込額 As Decimal = If(dr.Item("tb1_入力フラグ02") = 0, _common.Round(a121見込額 * 7 / 10, 0, 1) - a113一般 + a117日雇, dr.Item("tb1_J0039"))
+                    Dim a122見込額 As Decimal = If(dr.Item("tb1_入力フラグ02") = 0, _common.Round(a121見込額 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - a113一般 + a117日雇, dr.Item("tb1_J0039"))
 
                     Dim a131見込額 As Decimal = If(dr.Item("tb1_入力フラグ03") = 0, a131入院老病 - a135出産老時入院, dr.Item("tb1_J0058"))
-                    Dim a132見込額 As Decimal = If(dr.Item("tb1_入力フラグ03") = 0, _common.Round(a131見込額 * 7 / 10, 0, 1) - a134一般 + a137日雇, dr.Item("tb1_J0059"))
+                    Dim a132見込額 As Decimal = If(dr.Item("tb1_入力フラグ03") = 0, _common.Round(a131見込額 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - a134一般 + a137日雇, dr.Item("tb1_J0059"))
 
                     ' These sums have no flag of their own and are always recomputed, from
                     ' whatever the flagged pairs above hold. For example 100 + 10 + 200 + 20 + 300
@@ -317,7 +317,7 @@ Partial Public Class ClsKousinJ
 
                     ' With a163見込額 1,000 and a rate of 0.1 this gives 700 - a196食事標準 + 100. The 70
                     ' percent part and the rate part are rounded separately.
-                    Dim a164見込額 As Decimal = If(dr.Item("tb1_入力フラグ07") = 0, _common.Round(a163見込額 * 7 / 10, 0, 1) - a196食事標準 + _common.Round(a163見込額 * a255定率, 0, 1), dr.Item("tb1_J0139"))
+                    Dim a164見込額 As Decimal = If(dr.Item("tb1_入力フラグ07") = 0, _common.Round(a163見込額 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - a196食事標準 + _common.Round(a163見込額 * a255定率, 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_J0139"))
 
                     Dim a165見込額 As Decimal = If(dr.Item("tb1_入力フラグ08") = 0, a201出産診療医科 - a205出産食療医科, dr.Item("tb1_J0148"))
                     Dim a166見込額 As Decimal = If(dr.Item("tb1_入力フラグ08") = 0, a202出産診療歯科外 + a207給付額, dr.Item("tb1_J0149"))
@@ -331,7 +331,7 @@ Partial Public Class ClsKousinJ
                     ' Double, unlike the Decimal arithmetic of the other estimates. Unlike
                     ' a164見込額, the rate is added before a single rounding: 1,000 × (0.7 + 0.1) =
                     ' 800.
-                    Dim a168見込額 As Decimal = If(dr.Item("tb1_入力フラグ09") = 0, _common.Round(a167見込額 * (0.7 + a255定率), 0, 1), dr.Item("tb1_J0169"))
+                    Dim a168見込額 As Decimal = If(dr.Item("tb1_入力フラグ09") = 0, _common.Round(a167見込額 * (0.7 + a255定率), 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_J0169"))
 
                     Dim a171見込額 As Decimal = If(dr.Item("tb1_入力フラグ10") = 0, a221訪問調剤医科入院 - a225訪問調剤医療入院, dr.Item("tb1_J0178"))
                     Dim a172見込額 As Decimal = If(dr.Item("tb1_入力フラグ10") = 0, a222訪問調剤医科外入院 + a227訪問調剤計, dr.Item("tb1_J0179"))
@@ -426,7 +426,7 @@ Partial Public Class ClsKousinJ
                     strUpdata = strUpdata & ",J0192 =  " & b22見込額
                     ' The zero check keeps Decimal division from throwing when b21見込額 is zero; the
                     ' ratio is then stored as 0. For example 1,500 over 2,000 gives 0.75.
-                    strUpdata = strUpdata & ",J0193 =  " & If(b21見込額 = 0, 0, _common.Round(b22見込額 / b21見込額, 8, 0))
+                    strUpdata = strUpdata & ",J0193 =  " & If(b21見込額 = 0, 0, _common.Round(b22見込額 / b21見込額, 8, enmRoundType.ROUND_OFF))
                     ' PKSEQ identifies the single row just read, so each update touches only that
                     ' row.
                     strUpdata += " where PKSEQ = " & dr.Item("tb1_PKSEQ") & ";"

@@ -58,22 +58,22 @@ Partial Public Class ClsKousinJ
                     "NENDO = '" & dbR("tb1_NENDO") & "'" _
     & " And " & "TCD" & " = " & dbR("tb1_TCD") _
     & " And " & "HCD" & " = " & dbR("tb1_HCD") _
-    & " And " & "DIV" & " = " & dbR("tb1_DIV"), ""), 4, 0)
+    & " And " & "DIV" & " = " & dbR("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     Dim w率est再計算 As Decimal
                     '率est再計算=ROUND(AB10*(M10-Q10),0)'要精検数を再計算
-                    w率est再計算 = _common.Round((w人数 - w要精検est) * w率est, 0, 1)
+                    w率est再計算 = _common.Round((w人数 - w要精検est) * w率est, 0, enmRoundType.ROUND_DOWN)
                     ' When 人数 equals 要精検est, the result is forced to 0 so that the division cannot
                     ' fail.
-                    Dim w精検人数est再計 As Decimal = If((w人数 - w要精検est) = 0, 0, _common.Round(_common.Round((_common.Round((w人数 - w要精検est) * 8 / 10, 0, 1) + w精検人数est) / (w人数 - w要精検est), 8, 0) * w率est再計算, 0, 1))
+                    Dim w精検人数est再計 As Decimal = If((w人数 - w要精検est) = 0, 0, _common.Round(_common.Round((_common.Round((w人数 - w要精検est) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + w精検人数est) / (w人数 - w要精検est), 8, enmRoundType.ROUND_OFF) * w率est再計算, 0, enmRoundType.ROUND_DOWN))
 
-                    Dim w修正率 As Decimal = _common.Round(w検体数 * w率est, 0, 1)
+                    Dim w修正率 As Decimal = _common.Round(w検体数 * w率est, 0, enmRoundType.ROUND_DOWN)
 
                     Dim w基礎率est As Decimal = _common.Round(Refer2("基礎率", "率",
                     "年度 = '" & wNENDO & "'" &
-                    " And 区分コード = 13", ""), 8, 0)
+                    " And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' For example, 率est再計算 10 and base rate 0.1 give 8 + 1 = 9 before rounding.
-                    Dim w計画精検est As Decimal = _common.Round(w率est再計算 * 8 / 10, 0, 1) + _common.Round(w率est再計算 * w基礎率est, 0, 1)
+                    Dim w計画精検est As Decimal = _common.Round(w率est再計算 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(w率est再計算 * w基礎率est, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wJ0019 As Decimal
                     ' DIV bands pick J0019: 01 to 15 take the planned count, 16 to 30 the

@@ -100,28 +100,28 @@ Partial Public Class ClsKousinJ
                                                 & "HCD" & " = " & dbReader.Item("tb1_HCD") _
                                                 & " And " _
                                                 & "DIV" & " = " & wdiv02, "") _
-                                                        ), 4, 0)                        '統制率/小数４
+                                                        ), 4, enmRoundType.ROUND_OFF)                        '統制率/小数４
                     ' With J0011 1000, J0014 200 and a rate of 0.25, this is 200.
-                    Dim j0018_tousei_suuryou As Decimal = _common.Round((j0011_sougaku - j0014_ikai_fusanntei) * j0017_tousei, 0, 1)
+                    Dim j0018_tousei_suuryou As Decimal = _common.Round((j0011_sougaku - j0014_ikai_fusanntei) * j0017_tousei, 0, enmRoundType.ROUND_DOWN)
                     ' When J0011 minus J0014 is zero the result is 0, which avoids dividing by
                     ' zero. Otherwise, with that difference 800, J0016 40 and J0018 200: 800*8/10
                     ' = 640, (640+40)/800 = 0.85 kept to 8 places, times 200 gives 170.
                     Dim j0018_tousei_suuryou02 As Decimal = If(j0011_sougaku - j0014_ikai_fusanntei = 0, 0,
-                       _common.Round(_common.Round((_common.Round(((j0011_sougaku - j0014_ikai_fusanntei) * 8) / 10, 0, 1) + j0016_tousei_words) / (j0011_sougaku - j0014_ikai_fusanntei), 8, 0) * j0018_tousei_suuryou, 0, 1))
+                       _common.Round(_common.Round((_common.Round(((j0011_sougaku - j0014_ikai_fusanntei) * 8) / 10, 0, enmRoundType.ROUND_DOWN) + j0016_tousei_words) / (j0011_sougaku - j0014_ikai_fusanntei), 8, enmRoundType.ROUND_OFF) * j0018_tousei_suuryou, 0, enmRoundType.ROUND_DOWN))
 
 
-                    Dim j0013_sonota As Decimal = _common.Round(j0012_kyufu_kanou * j0017_tousei, 0, 1)
+                    Dim j0013_sonota As Decimal = _common.Round(j0012_kyufu_kanou * j0017_tousei, 0, enmRoundType.ROUND_DOWN)
                     ' This is the base rate for 区分コード 13 in the row's year, kept to 8 places.
                     Dim j0018_shourai_sonota As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & y10_nendo & "'" _
                                                 & " And " _
                                                 & "区分コード = 13", "") _
-                                                , 8, 0)
+                                                , 8, enmRoundType.ROUND_OFF)
 
 
                     ' The 8/10 part and the base-rate part are rounded separately and then added.
                     ' J0018 200 with a rate of 0.1 gives 160 + 20 = 180.
-                    Dim j0018_sonota As Decimal = _common.Round((j0018_tousei_suuryou * 8) / 10, 0, 1) _
-                                    + _common.Round(j0018_tousei_suuryou * j0018_shourai_sonota, 0, 1)
+                    Dim j0018_sonota As Decimal = _common.Round((j0018_tousei_suuryou * 8) / 10, 0, enmRoundType.ROUND_DOWN) _
+                                    + _common.Round(j0018_tousei_suuryou * j0018_shourai_sonota, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV 01–15 stores the sum above, 16–30 the ratio-scaled amount, and any other
                     ' DIV the J0012-based amount.

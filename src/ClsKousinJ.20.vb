@@ -396,7 +396,7 @@ Partial Public Class ClsKousinJ
                     Dim num As Decimal = dataReader("tb2_J0041")
                     ' The coefficient is rounded once, and that value is used for J4044 and for
                     ' all three products.
-                    Dim coe As Decimal = _common.Round(dataReader("tb2_J0044"), 4, 0)
+                    Dim coe As Decimal = _common.Round(dataReader("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     Dim num1 As Decimal = dataReader("tb2_J0341")
                     Dim num4 As Decimal = dataReader("tb2_J0641")
@@ -427,11 +427,11 @@ Partial Public Class ClsKousinJ
                     ' The stored product uses the same rounded coefficient as J4044, so the two
                     ' stay consistent. For example, num 1000 × coe 0.1234 = 123.4 before rounding
                     ' to 0 places.
-                    sqlstr += ",J4045" + dvv.ToString("d2") + "=" & _common.Round(num * coe, 0, 1)
+                    sqlstr += ",J4045" + dvv.ToString("d2") + "=" & _common.Round(num * coe, 0, enmRoundType.ROUND_DOWN)
                     sqlstr += ",J4341" + dvv.ToString("d2") + "=" & num1
-                    sqlstr += ",J4345" + dvv.ToString("d2") + "=" & _common.Round(num1 * coe, 0, 1)
+                    sqlstr += ",J4345" + dvv.ToString("d2") + "=" & _common.Round(num1 * coe, 0, enmRoundType.ROUND_DOWN)
                     sqlstr += ",J4641" + dvv.ToString("d2") + "=" & num4
-                    sqlstr += ",J4645" + dvv.ToString("d2") + "=" & _common.Round(num4 * coe, 0, 1)
+                    sqlstr += ",J4645" + dvv.ToString("d2") + "=" & _common.Round(num4 * coe, 0, enmRoundType.ROUND_DOWN)
 
                     sqlstr += " where PKSEQ = " & dataReader("tb1_PKSEQ") & ";"
 

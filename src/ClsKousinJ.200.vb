@@ -249,7 +249,7 @@ Partial Public Class ClsKousinJ
                     ' The rate is looked up for every row, keyed by that row's NENDO and 区分コード 13.
                     ' It is rounded with arguments 8, 0, while money amounts below use 0, 1. c is
                     ' stored in J0001 and is used by both J0139 and J0169.
-                    Dim c As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & rsTBL01年度 & "' And 区分コード = 13", ""), 8, 0)
+                    Dim c As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & rsTBL01年度 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' Variable names do not always match the column they are written to. YYYYJ0013
                     ' goes to J0018, NNNNJ0033 to J0038, NNNNJ0053 to J0058, YYYYJ0133 to J0138,
@@ -259,10 +259,10 @@ Partial Public Class ClsKousinJ
                     Dim YYYYJ0019 As Decimal = rsTBL01J0012 + rsTBL01J0017
                     Dim NNNNJ0033 As Decimal = rsTBL01J0031 - rsTBL01J0035
                     '障害支援費の金額(4)ハ
-                    Dim KARI4hanarei As Decimal = _common.Round(NNNNJ0033 * 8 / 10, 0, 1) + rsTBL01J0037
+                    Dim KARI4hanarei As Decimal = _common.Round(NNNNJ0033 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + rsTBL01J0037
                     Dim NNNNJ0053 As Decimal = rsTBL01J0051 - rsTBL01J0055
                     '障害支援費の金額(5)
-                    Dim KARI5hanarei As Decimal = _common.Round(NNNNJ0053 * 8 / 10, 0, 1) + rsTBL01J0057
+                    Dim KARI5hanarei As Decimal = _common.Round(NNNNJ0053 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + rsTBL01J0057
                     ' The total net amount (J0061) adds the two net differences, the two
                     ' age-counted amounts and the J0053 net. The items run in the same order as
                     ' the share total on the next line.
@@ -288,7 +288,7 @@ Partial Public Class ClsKousinJ
                     Dim YYYYJ0133 As Decimal = rsTBL01J0131 - rsTBL01J0135
                     ' Example: YYYYJ0133 = 1,000 and c = 0.05 give 800 + 50 = 850. A net amount
                     ' such as 1,237 gives 989.6 and 61.85 before each part is rounded.
-                    Dim NNNNJ0139 As Decimal = _common.Round(YYYYJ0133 * 8 / 10, 0, 1) + _common.Round(YYYYJ0133 * c, 0, 1)
+                    Dim NNNNJ0139 As Decimal = _common.Round(YYYYJ0133 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(YYYYJ0133 * c, 0, enmRoundType.ROUND_DOWN)
                     Dim YYYYJ0148 As Decimal = rsTBL01J0141 - rsTBL01J0145
                     Dim YYYYJ0149 As Decimal = rsTBL01J0142 + rsTBL01J0147
                     ' J0151 adds the two net differences, and J0152 on the next line adds the
@@ -300,7 +300,7 @@ Partial Public Class ClsKousinJ
                     ' 8/10 part and the c part separately and then adds them. Equal net amounts
                     ' and the same c can therefore give different J0169 and J0139 values, so keep
                     ' the two formulas apart when changing either one.
-                    Dim NNNNJ0183 As Decimal = _common.Round(YYYYJ0163 * (0.8 + c), 0, 1)
+                    Dim NNNNJ0183 As Decimal = _common.Round(YYYYJ0163 * (0.8 + c), 0, enmRoundType.ROUND_DOWN)
                     Dim YYYYJ0173 As Decimal = rsTBL01J0171 - rsTBL01J0175
                     Dim YYYYJ0179 As Decimal = rsTBL01J0172 + rsTBL01J0177
                     ' J0181 adds the two net differences, and J0182 on the next line adds J0169
@@ -419,7 +419,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio J0192 / J0191 is set to 0 when J0191 is zero, so a row with no net
                     ' amounts does not divide by zero. Example: 850 / 1,000 gives 0.85. The ratio
                     ' is rounded with the same 8, 0 arguments as c.
-                    strSql = strSql & ",J0193 =  " & If(NNNNJ0197 = 0, 0, _common.Round(N0193 / NNNNJ0197, 8, 0)) & ""
+                    strSql = strSql & ",J0193 =  " & If(NNNNJ0197 = 0, 0, _common.Round(N0193 / NNNNJ0197, 8, enmRoundType.ROUND_OFF)) & ""
 
                     ' Each row is written by its own UPDATE keyed on PKSEQ, while RS is still
                     ' reading. Together with c, one row costs 61 Refer2 lookups plus one UPDATE.

@@ -252,10 +252,9 @@ Partial Public Class ClsKousinJ
                     Dim t_Z0174 As Decimal = rs1("tb1_J0176")
                     Dim t_Z0175 As Decimal = rs1("tb1_J0177")
 
-                    ' Rate read for the row's year with 区分コード 13 and rounded to 8 places. The 0
-                    ' passed as the mode equals MidpointRounding.ToEven. It feeds temp16O and
-                    ' temp16T and is stored in J0001.
-                    Dim x7 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & t_nendo & "' " & "And " & "区分コード = 13", ""), 8, 0)
+                    ' Rate read for the row's year with 区分コード 13 and rounded half away from
+                    ' zero to 8 places. It feeds temp16O and temp16T and is stored in J0001.
+                    Dim x7 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & t_nendo & "' " & "And " & "区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' The "15" values are the first read column less the fifth. Example: J0011 =
                     ' 1000 and J0015 = 200 give 800. In this group the "16" value adds the seventh
                     ' column to the second.
@@ -266,9 +265,9 @@ Partial Public Class ClsKousinJ
                     ' Nine tenths of the difference, rounded to a whole number with midpoints away
                     ' from zero, plus J0037. Example: temp15E = 1235 gives 1111.5, which becomes
                     ' 1112. temp16G follows the same rule.
-                    Dim temp16E = _common.Round((temp15E * 9 / 10), 0, MidpointRounding.AwayFromZero) + t_Z0035
+                    Dim temp16E = _common.Round((temp15E * 9 / 10), 0, enmRoundType.ROUND_DOWN) + t_Z0035
                     Dim temp15G = t_Z0051 - t_Z0053
-                    Dim temp16G = _common.Round((temp15G * 9 / 10), 0, MidpointRounding.AwayFromZero) + t_Z0055 '但書
+                    Dim temp16G = _common.Round((temp15G * 9 / 10), 0, enmRoundType.ROUND_DOWN) + t_Z0055 '但書
 
                     ' Group total H sums subtotals B, E and G with the two looked-up amounts of
                     ' the first and second groups. N, R and V below follow the same pattern.
@@ -291,7 +290,7 @@ Partial Public Class ClsKousinJ
                     ' The 9/10 share and the x7 share are each rounded to a whole number before
                     ' they are added. Example: temp15O = 1000 and x7 = 0.12345678 give 900 + 123 =
                     ' 1023.
-                    Dim temp16O = _common.Round((temp15O * 9 / 10), 0, MidpointRounding.AwayFromZero) + _common.Round((temp15O * x7), 0, MidpointRounding.AwayFromZero) '但し書
+                    Dim temp16O = _common.Round((temp15O * 9 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round((temp15O * x7), 0, enmRoundType.ROUND_DOWN) '但し書
 
                     Dim temp15P = t_Z0141 - t_Z0143
                     Dim temp16P = t_Z0142 + t_Z0145
@@ -301,11 +300,10 @@ Partial Public Class ClsKousinJ
 
                     Dim temp15T = t_Z0161 - t_Z0163
                     ' 0.9 is a Double literal, so this product is worked out in Double and only
-                    ' then turned into Decimal. The mode 1 is the numeric value of
-                    ' MidpointRounding.AwayFromZero. Unlike temp16O, the 9/10 share and the x7
-                    ' share are rounded together, once. Example: temp15T = 1000 and x7 =
+                    ' then turned into Decimal, and cut off to whole units. Unlike temp16O, the
+                    ' 9/10 share and the x7 share are rounded together, once. Example: temp15T = 1000 and x7 =
                     ' 0.12345678 give 1023.45678, which becomes 1023.
-                    Dim temp16T = _common.Round(CDec(temp15T * (0.9 + x7)), 0, 1)
+                    Dim temp16T = _common.Round(CDec(temp15T * (0.9 + x7)), 0, enmRoundType.ROUND_DOWN)
 
                     Dim temp15U = t_Z0171 - t_Z0173
                     Dim temp16U = t_Z0172 + t_Z0175
@@ -405,7 +403,7 @@ Partial Public Class ClsKousinJ
                     ' Ratio of the two grand totals, rounded to 8 places. A zero temp31 writes 0
                     ' instead of dividing, since Decimal division by zero throws. Example: 1500 /
                     ' 1200 gives 1.25.
-                    updSql = updSql & "," & "J0193" & " =  " & If(temp31 = 0, 0, _common.Round(temp31_2 / temp31, 8, 0))
+                    updSql = updSql & "," & "J0193" & " =  " & If(temp31 = 0, 0, _common.Round(temp31_2 / temp31, 8, enmRoundType.ROUND_OFF))
 
                     ' Each row is updated by its own PKSEQ, so one UPDATE is sent for every row
                     ' read.

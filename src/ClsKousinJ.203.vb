@@ -84,19 +84,19 @@ Partial Public Class ClsKousinJ
                     auf_J0017 = _common.Round(Refer2("JISY08F31", "J0017", "NENDO = '" & dr("tb1_NENDO") & "'" &
                                                 " And " & "TCD" & " = " & dr("tb1_TCD") &
                                                 " And " & "HCD" & " = " & dr("tb1_HCD") &
-                                                " And " & "DIV" & " = " & dr("tb1_DIV"), ""), 4, 0)
-                    auf_J0018 = _common.Round((auf_J0011 - auf_J0014) * auf_J0017, 0, 1)
+                                                " And " & "DIV" & " = " & dr("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
+                    auf_J0018 = _common.Round((auf_J0011 - auf_J0014) * auf_J0017, 0, enmRoundType.ROUND_DOWN)
                     ' When J0011 - J0014 is zero the ratio would divide by zero, so J0019 becomes
                     ' 0. Example: J0011 = 1000, J0014 = 0, J0016 = 50 gives (700 + 50) / 1000 =
                     ' 0.75, rounded to 8 places and then multiplied by J0018.
                     auf_J0019 = If((auf_J0011 - auf_J0014) = 0, 0,
                                   _common.Round(
-                                  _common.Round(((_common.Round((auf_J0011 - auf_J0014) * 7 / 10, 0, 1) + auf_J0016) / (auf_J0011 - auf_J0014)), 8, 0) * auf_J0018, 0, 1))
-                    auf_J0020 = _common.Round(auf_J0012 * auf_J0017, 0, 1)
+                                  _common.Round(((_common.Round((auf_J0011 - auf_J0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + auf_J0016) / (auf_J0011 - auf_J0014)), 8, enmRoundType.ROUND_OFF) * auf_J0018, 0, enmRoundType.ROUND_DOWN))
+                    auf_J0020 = _common.Round(auf_J0012 * auf_J0017, 0, enmRoundType.ROUND_DOWN)
 
                     ' The rate is looked up for the record's own year under 区分コード 13.
-                    auf_J0021 = _common.Round(Refer2("基礎率", "率", "年度 = '" & auf_NENDO & "' And 区分コード = 13", ""), 8, 0)
-                    auf_J0022 = _common.Round(auf_J0018 * 7 / 10, 0, 1) + _common.Round(auf_J0018 * auf_J0021, 0, 1)
+                    auf_J0021 = _common.Round(Refer2("基礎率", "率", "年度 = '" & auf_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
+                    auf_J0022 = _common.Round(auf_J0018 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(auf_J0018 * auf_J0021, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as text, so the codes must be two-digit and zero-padded. 01
                     ' to 09 take J0022, 10 to 18 take J0019, and every other code takes J0020.
                     auf_J0023 = If(dr("tb1_DIV") >= "01" And dr("tb1_DIV") <= "09", auf_J0022, If(dr("tb1_DIV") >= "10" And dr("tb1_DIV") <= "18", auf_J0019, auf_J0020))

@@ -222,7 +222,7 @@ Partial Public Class ClsKousinJ
                     ' This is the base ratio for the row's year under 区分コード 13, rounded to 8
                     ' places. It is looked up again for each row, but it is the same for all rows
                     ' of one year. J0139 and J0169 depend on it, and it is also stored in J0001.
-                    Dim burituL As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim burituL As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
 
                     '***** シート40 *****
@@ -234,9 +234,9 @@ Partial Public Class ClsKousinJ
                     ' Seventy percent of the net figure is rounded to a whole number before J0037
                     ' is added. For example, J0031 = 1000 and J0035 = 150 give J0038 = 850, so 595
                     ' plus J0037.
-                    Dim sWK4_J0039 As Decimal = _common.Round(sWK4_J0038 * 7 / 10, 0, 1) + tb1_J0037
+                    Dim sWK4_J0039 As Decimal = _common.Round(sWK4_J0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0037
                     Dim sWK4_J0058 As Decimal = tb1_J0051 - tb1_J0055
-                    Dim sWK4_J0059 As Decimal = _common.Round(sWK4_J0058 * 7 / 10, 0, 1) + tb1_J0057
+                    Dim sWK4_J0059 As Decimal = _common.Round(sWK4_J0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0057
                     ' The sheet-40 total places JISY09F32's J1508 and J2508 between the three net
                     ' blocks. J0062 adds the matching J1509 and J2509 in the same way.
                     Dim sWK4_J0061 As Decimal = sWK4_J0018 + tb1_J1508 + sWK4_J0038 + tb1_J2508 + sWK4_J0058
@@ -257,13 +257,13 @@ Partial Public Class ClsKousinJ
                     Dim sWK5_J0121 As Decimal = sWK5_J0078 + tb1_J3508 + sWK5_J0098 + tb1_J4508 + sWK5_J0118
                     Dim sWK5_J0122 As Decimal = sWK5_J0079 + tb1_J3509 + sWK5_J0099 + tb1_J4509 + sWK5_J0119
                     Dim sWK5_J0138 As Decimal = tb1_J0131 - tb1_J0135
-                    Dim sWK5_J0139 As Decimal = _common.Round(sWK5_J0138 * 7 / 10, 0, 1) + _common.Round(sWK5_J0138 * burituL, 0, 1)
+                    Dim sWK5_J0139 As Decimal = _common.Round(sWK5_J0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(sWK5_J0138 * burituL, 0, enmRoundType.ROUND_DOWN)
                     Dim sWK5_J0148 As Decimal = tb1_J0141 - tb1_J0145
                     Dim sWK5_J0149 As Decimal = tb1_J0142 + tb1_J0147
                     Dim sWK5_J0151 As Decimal = sWK5_J0138 + sWK5_J0148
                     Dim sWK5_J0152 As Decimal = sWK5_J0139 + sWK5_J0149
                     Dim sWK5_J0168 As Decimal = tb1_J0161 - tb1_J0165
-                    Dim sWK5_J0169 As Decimal = _common.Round(CDec(sWK5_J0168 * (0.7 + burituL)), 0, 1)
+                    Dim sWK5_J0169 As Decimal = _common.Round(CDec(sWK5_J0168 * (0.7 + burituL)), 0, enmRoundType.ROUND_DOWN)
                     Dim sWK5_J0178 As Decimal = tb1_J0171 - tb1_J0175
                     Dim sWK5_J0179 As Decimal = tb1_J0172 + tb1_J0177
                     Dim sWK5_J0181 As Decimal = sWK5_J0168 + sWK5_J0178
@@ -357,7 +357,7 @@ Partial Public Class ClsKousinJ
                     ' J0193 is the amount total divided by the count total, rounded to 8 places.
                     ' For example, 3000 / 1200 gives 2.5. A zero J0191 stores 0 instead of raising
                     ' a division error.
-                    sSQLu &= ",J0193 =  " & If(dblWAR_J0191lj = 0, 0D, _common.Round(dblWAR_J0192lj / dblWAR_J0191lj, 8, 0))
+                    sSQLu &= ",J0193 =  " & If(dblWAR_J0191lj = 0, 0D, _common.Round(dblWAR_J0192lj / dblWAR_J0191lj, 8, enmRoundType.ROUND_OFF))
                     ' PKSEQ pins the update to the exact row that was read, so each read row
                     ' produces one UPDATE.
                     sSQLu += " where PKSEQ = " & r("tb1_PKSEQ") & ";"

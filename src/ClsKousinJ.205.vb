@@ -82,31 +82,31 @@ Partial Public Class ClsKousinJ
                     Dim j0017 As Decimal
                     ' The rate comes from the JISY08F111 row with the same year, prefecture,
                     ' insurer and DIV.
-                    j0017 = _common.Round(Me.Refer2("JISY08F111", "J0017", "NENDO =" & " '" & readcmd("tb1_NENDO") & "'" & " And " & "TCD" & " = " & readcmd("tb1_TCD") & " And " & "HCD" & " = " & readcmd("tb1_HCD") & " And " & "DIV" & " = " & readcmd("tb1_DIV"), ""), 4, 0)
+                    j0017 = _common.Round(Me.Refer2("JISY08F111", "J0017", "NENDO =" & " '" & readcmd("tb1_NENDO") & "'" & " And " & "TCD" & " = " & readcmd("tb1_TCD") & " And " & "HCD" & " = " & readcmd("tb1_HCD") & " And " & "DIV" & " = " & readcmd("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     '交付金基礎額
                     Dim j0018 As Decimal
                     ' Example: (100 - 20) * 1000 per person gives 80000.
-                    j0018 = _common.Round((j0011 - j0014) * j0017, 0, 1)
+                    j0018 = _common.Round((j0011 - j0014) * j0017, 0, enmRoundType.ROUND_DOWN)
                     '交付金加算額
                     Dim j0019 As Decimal
                     ' This is zero when j0011 equals j0014, so the division is skipped. Example:
                     ' j0011 100, j0014 20, j0016 10 and j0018 80000 give (64 + 10) / 80 = 0.925,
                     ' so j0019 is 74000.
-                    j0019 = If((j0011 - j0014) = 0, 0, _common.Round(_common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, 1) + j0016) / (j0011 - j0014), 8, 0) * j0018, 0, 1))
+                    j0019 = If((j0011 - j0014) = 0, 0, _common.Round(_common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + j0016) / (j0011 - j0014), 8, enmRoundType.ROUND_OFF) * j0018, 0, enmRoundType.ROUND_DOWN))
                     '交付金合計額
                     Dim j0022 As Decimal
                     ' This is the total from j0012 units at the per-person rate, and it is used
                     ' only for DIV outside 01 to 18.
-                    j0022 = _common.Round(j0012 * j0017, 0, 1)
+                    j0022 = _common.Round(j0012 * j0017, 0, enmRoundType.ROUND_DOWN)
                     '２次健診判定交付金額
                     Dim j0032 As Decimal
 
                     ' The 区分コード 13 rate is read again for each row's own year.
-                    kensin = _common.Round(Me.Refer2("基礎率", "率", "年度 = '" & w_NENDO & "'" & " And " & "区分コード = 13", ""), 8, 0)
+                    kensin = _common.Round(Me.Refer2("基礎率", "率", "年度 = '" & w_NENDO & "'" & " And " & "区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     ' This is 80% of j0018 plus j0018 times the rate. Example: 80000 with a rate
                     ' of 0.05 gives 64000 + 4000 = 68000.
-                    j0032 = _common.Round((j0018 * 8 / 10), 0, 1) + _common.Round(j0018 * kensin, 0, 1)
+                    j0032 = _common.Round((j0018 * 8 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round(j0018 * kensin, 0, enmRoundType.ROUND_DOWN)
                     ' DIV 01 to 09 stores j0032, 10 to 18 stores j0019, and any other DIV stores
                     ' j0022. Only the chosen figure is written, into J0019.
                     Dim j0021 As Decimal = If((readcmd("tb1_DIV") >= "01" And readcmd("tb1_DIV") <= "09"), j0032, (If((readcmd("tb1_DIV") >= "10" And readcmd("tb1_DIV") <= "18"), j0019, j0022)))

@@ -212,7 +212,7 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0177 As Decimal = dr("tb1_J0177")
                     ' The base rate for the record's year is the 基礎率 row with 区分コード = 13, rounded
                     ' to 8 places. It feeds J2510 and J3512 and is also written to J0001.
-                    Dim 調整済み率_控除前診療報酬 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, 0)
+                    Dim 調整済み率_控除前診療報酬 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' Each group has the same shape. The first figure is the x1 column minus the
                     ' x5 column. The second is built from the x2 column, plus the x7 column in the
                     ' first group.
@@ -221,9 +221,9 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0038 As Decimal = tb1_J0031 - tb1_J0035 '69
                     ' The 8/10 share is rounded before J0037 is added. Example: J0031 = 1,250 and
                     ' J0035 = 250 give J0038 = 1,000, so J3510 = 800 + J0037.
-                    Dim tb1_J3510 As Decimal = (_common.Round(tb1_J0038 * 8 / 10, 0, 1)) + tb1_J0037 '70 ．．．
+                    Dim tb1_J3510 As Decimal = (_common.Round(tb1_J0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN)) + tb1_J0037 '70 ．．．
                     Dim tb1_J0058 As Decimal = tb1_J0051 - tb1_J0055 '72
-                    Dim tb1_J3511 As Decimal = (_common.Round(tb1_J0058 * 8 / 10, 0, 1)) + tb1_J0057 '73 ．．．
+                    Dim tb1_J3511 As Decimal = (_common.Round(tb1_J0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN)) + tb1_J0057 '73 ．．．
                     ' The totals mix the figures worked out here with the detail amounts J1508 and
                     ' J2508, so a change to either group's first figure moves J0061.
                     Dim tb1_J0061 As Decimal = tb1_J0018 + tb1_J1508 + tb1_J0038 + tb1_J2508 + tb1_J0058 '66+1508+69+2508+72
@@ -243,7 +243,7 @@ Partial Public Class ClsKousinJ
                     ' added. J3512 rounds once over the combined factor, so the two can differ by
                     ' one unit for equal inputs. Example: J0138 = 1,000 at a rate of 0.05 gives
                     ' 800 + 50 = 850.
-                    Dim tb1_J2510 As Decimal = _common.Round(tb1_J0138 * 8 / 10, 0, 1) + _common.Round(tb1_J0138 * 調整済み率_控除前診療報酬, 0, 1) '90 ．．．
+                    Dim tb1_J2510 As Decimal = _common.Round(tb1_J0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(tb1_J0138 * 調整済み率_控除前診療報酬, 0, enmRoundType.ROUND_DOWN) '90 ．．．
                     Dim tb1_J0143 As Decimal = tb1_J0141 - tb1_J0145 '92
                     ' Unlike J3510 and J3511, no share of J0143 is taken here. The second figure
                     ' is J0142 plus J0147.
@@ -252,7 +252,7 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0149 As Decimal = tb1_J2510 + tb1_J2511 '90+93
                     Dim tb1_J0163 As Decimal = tb1_J0161 - tb1_J0165 '94
                     ' Example: J0163 = 1,000 at a rate of 0.05 gives 1,000 × 0.85 = 850.
-                    Dim tb1_J3512 As Decimal = _common.Round(tb1_J0163 * (0.8 + 調整済み率_控除前診療報酬), 0, 1) '95 ．．．
+                    Dim tb1_J3512 As Decimal = _common.Round(tb1_J0163 * (0.8 + 調整済み率_控除前診療報酬), 0, enmRoundType.ROUND_DOWN) '95 ．．．
                     Dim tb1_J0173 As Decimal = tb1_J0171 - tb1_J0175 '97
                     Dim tb1_J3513 As Decimal = tb1_J0172 + tb1_J0177 '98 ．．．
                     Dim tb1_J0168 As Decimal = tb1_J0163 + tb1_J0173 '94+97
@@ -347,7 +347,7 @@ Partial Public Class ClsKousinJ
                     straq = straq & ",J0192 =  " & tb1_J0192
                     ' The overall ratio is J0192 / J0191, rounded to 8 places. It is set to 0 when
                     ' J0191 is 0 so the division cannot fail. Example: 850 / 1,000 gives 0.85.
-                    straq = straq & ",J0193 =  " & If(tb1_J0191 = 0, 0, _common.Round(tb1_J0192 / tb1_J0191, 8, 0))
+                    straq = straq & ",J0193 =  " & If(tb1_J0191 = 0, 0, _common.Round(tb1_J0192 / tb1_J0191, 8, enmRoundType.ROUND_OFF))
 
                     ' Each record is updated by its own PKSEQ, so an error on one record leaves
                     ' earlier records as this loop wrote them.

@@ -63,10 +63,10 @@ Partial Public Class ClsKousinJ
                     Dim J0017 As Decimal = _common.Round(Refer2("JISY08F41", "J0017", "NENDO = '" & dataReader.Item("tb1_NENDO") & "'" & " And " _
                                                      & "TCD" & " = " & dataReader.Item("tb1_TCD") & " And " _
                                                      & "HCD" & " = " & dataReader.Item("tb1_HCD") & " And " _
-                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), ""), 4, 0)
+                                                     & "DIV" & " = " & dataReader.Item("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
                     ' For example, J0011 = 1000, J0014 = 200 and J0017 = 0.1234 give 98.72 before
                     ' rounding to a whole amount.
-                    Dim J0018 As Decimal = _common.Round((J0011 - J0014) * J0017, 0, 1)
+                    Dim J0018 As Decimal = _common.Round((J0011 - J0014) * J0017, 0, enmRoundType.ROUND_DOWN)
                     Dim J0018_1 As Decimal
                     ' This avoids dividing by zero in the ratio below.
                     If (J0011 - J0014) = 0 Then
@@ -75,13 +75,13 @@ Partial Public Class ClsKousinJ
                         ' This takes 80% of (J0011 - J0014) plus J0016, as a ratio of (J0011 -
                         ' J0014), applied to J0018. For example, with 800 and J0016 = 40: 640 + 40
                         ' = 680, and 680 / 800 = 0.85, so the result is 0.85 * J0018.
-                        J0018_1 = _common.Round(_common.Round((_common.Round(((J0011 - J0014) * 8) / 10, 0, 1) + J0016) / (J0011 - J0014), 8, 0) * J0018, 0, 1)
+                        J0018_1 = _common.Round(_common.Round((_common.Round(((J0011 - J0014) * 8) / 10, 0, enmRoundType.ROUND_DOWN) + J0016) / (J0011 - J0014), 8, enmRoundType.ROUND_OFF) * J0018, 0, enmRoundType.ROUND_DOWN)
                     End If
-                    Dim J0018_2 As Decimal = _common.Round(J0012 * J0017, 0, 1)
-                    Dim J0019_s As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & gﾈﾝﾄﾞtmp & "' And 区分コード = 13", ""), 8, 0)
+                    Dim J0018_2 As Decimal = _common.Round(J0012 * J0017, 0, enmRoundType.ROUND_DOWN)
+                    Dim J0019_s As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & gﾈﾝﾄﾞtmp & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' This is 80% of J0018 plus J0018 times the year's base rate for category code
                     ' 13.
-                    Dim J0019_1 As Decimal = _common.Round(J0018 * 8 / 10, 0, 1) + _common.Round(J0018 * J0019_s, 0, 1)
+                    Dim J0019_1 As Decimal = _common.Round(J0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0018 * J0019_s, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as two-digit text. "01" to "09" takes J0019_1, "10" to "18"
                     ' takes J0018_1, and every other code takes J0018_2.
                     Dim J0019 As Decimal = If(dataReader.Item("tb1_DIV") >= "01" And dataReader.Item("tb1_DIV") <= "09", J0019_1, If(dataReader.Item("tb1_DIV") >= "10" And dataReader.Item("tb1_DIV") <= "18", J0018_1, J0018_2))

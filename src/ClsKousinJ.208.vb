@@ -273,7 +273,7 @@ Partial Public Class ClsKousinJ
                     ' row even though its key depends only on NENDO.
                     Dim v_基礎率 As Decimal = DecimalRounder.Round(Refer2("基礎率", "率",
                                                   "年度 = '" & NENDO & "' " _
-                                                & "And 区分コード = 13", ""), 8, MidpointRounding.ToEven)
+                                                & "And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
 
                     ' These locals are computed before the UPDATE because the subtotals below
@@ -284,9 +284,9 @@ Partial Public Class ClsKousinJ
                     ' This is 80% of J0038, rounded to a whole number with halves away from zero,
                     ' plus J0037. Example: J0038 = 1234 gives 987.2, which rounds to 987 before
                     ' J0037 is added.
-                    Dim J0039 As Decimal = DecimalRounder.Round(J0038 * 8 / 10, 0, MidpointRounding.AwayFromZero) + J0037
+                    Dim J0039 As Decimal = DecimalRounder.Round(J0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J0037
                     Dim J0058 As Decimal = J0051 - J0055
-                    Dim J0059 As Decimal = DecimalRounder.Round(J0058 * 8 / 10, 0, MidpointRounding.AwayFromZero) + J0057
+                    Dim J0059 As Decimal = DecimalRounder.Round(J0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J0057
 
                     ' J0061 and J0062 total the five pairs of the first block. The J0021 and J0041
                     ' terms here are the J1508 and J2508 figures, not the values columns J0021 and
@@ -313,7 +313,7 @@ Partial Public Class ClsKousinJ
                     ' one from a single rounding of J0133 * (0.8 + rate) as done for J0168.
                     ' Example with rate 0.1 and J0133 = 3: 2.4 rounds to 2 and 0.3 rounds to 0,
                     ' giving 2, while 2.7 rounded once gives 3.
-                    Dim J0138 As Decimal = DecimalRounder.Round(J0133 * 8 / 10, 0, MidpointRounding.AwayFromZero) + DecimalRounder.Round(J0133 * v_基礎率, 0, MidpointRounding.AwayFromZero)
+                    Dim J0138 As Decimal = DecimalRounder.Round(J0133 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + DecimalRounder.Round(J0133 * v_基礎率, 0, enmRoundType.ROUND_DOWN)
                     Dim J0143 As Decimal = J0141 - J0145
                     Dim J0148 As Decimal = J0142 + J0147
 
@@ -323,7 +323,7 @@ Partial Public Class ClsKousinJ
                     Dim J0163 As Decimal = J0161 - J0165
                     ' 0.8 is a Double literal, so 0.8 + v_基礎率 and the product with J0163 are
                     ' evaluated as Double, not Decimal, before rounding.
-                    Dim J0168 As Decimal = DecimalRounder.Round(J0163 * (0.8 + v_基礎率), 0, MidpointRounding.AwayFromZero)
+                    Dim J0168 As Decimal = DecimalRounder.Round(J0163 * (0.8 + v_基礎率), 0, enmRoundType.ROUND_DOWN)
                     Dim J0173 As Decimal = J0171 - J0175
                     Dim J0178 As Decimal = J0172 + J0177
                     Dim J0181 As Decimal = J0163 + J0173
@@ -557,7 +557,7 @@ Partial Public Class ClsKousinJ
                     'J0192 = J0062 + J0122 + J0152 + J0182
                     sqlupd += ",J0192 =  " & J0192
                     'J0193 = J0192 / J0191
-                    sqlupd += ",J0193 =  " & If(J0191 = 0, 0, DecimalRounder.Round(J0192 / J0191, 8, MidpointRounding.ToEven))
+                    sqlupd += ",J0193 =  " & If(J0191 = 0, 0, DecimalRounder.Round(J0192 / J0191, 8, enmRoundType.ROUND_OFF))
 
                     'select ﾕｰｻﾞｰ文	: 条件文	: where PKSEQ = pid
                     sqlupd += " where PKSEQ = " & R_Reader("tb1_PKSEQ") & ";"

@@ -448,7 +448,7 @@ Partial Public Class ClsKousinJ
                     ' the method throw.
                     wkJ0041 = rs("tb2_J0041")
                     '相対指数の新計算式
-                    wkJ0044 = _common.Round(rs("tb2_J0044"), 4, 0)
+                    wkJ0044 = _common.Round(rs("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     SqlStr2 = "UPDATE JISY07011 SET "
                     SqlStr2 += " NENDO =  " & "'" & QuoteSqlText(rs("tb1_NENDO")) & "'"
                     SqlStr2 += ",TCD = " & " " & rs("tb1_TCD")
@@ -471,7 +471,7 @@ Partial Public Class ClsKousinJ
                     ' The product uses the rounded index, not the raw J0044, so J1045 follows from
                     ' the stored J1041 and J1044. For example, J0041 of 1200 and a stored index of
                     ' 1.2346 hand 1481.52 to Round.
-                    SqlStr2 += ",J1045" & wkDiv.ToString("d2") & "=" & _common.Round((wkJ0041 * wkJ0044), 0, 1)
+                    SqlStr2 += ",J1045" & wkDiv.ToString("d2") & "=" & _common.Round((wkJ0041 * wkJ0044), 0, enmRoundType.ROUND_DOWN)
 
                     SqlStr2 += " where PKSEQ = " & rs("tb1_PKSEQ") & ";"
 

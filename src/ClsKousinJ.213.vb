@@ -353,7 +353,7 @@ Partial Public Class ClsKousinJ
                     ' The unit amount is rounded once, here, and used both for J2044xx and the
                     ' product. J2045xx therefore always equals the stored count times the stored
                     ' unit amount, rounded again.
-                    Dim s_J0044 As Decimal = _common.Round(CDec(dbReader("tb2_J0044")), 4, 0)
+                    Dim s_J0044 As Decimal = _common.Round(CDec(dbReader("tb2_J0044")), 4, enmRoundType.ROUND_OFF)
 
                     ' Several work rows with the same DIV for one report row each write the same
                     ' columns, so the last one read wins.
@@ -381,7 +381,7 @@ Partial Public Class ClsKousinJ
                     ' The product is taken from the rounded unit amount, then rounded by
                     ' _common.Round with its own arguments. For example, 3 × 1500.25 = 4500.75
                     ' before this rounding.
-                    bUpdate = bUpdate & ",J2045" & iDIV.ToString("d2") & "=" & _common.Round(s_J0041 * s_J0044, 0, 1)
+                    bUpdate = bUpdate & ",J2045" & iDIV.ToString("d2") & "=" & _common.Round(s_J0041 * s_J0044, 0, enmRoundType.ROUND_DOWN)
 
                     bUpdate = bUpdate & " where PKSEQ = " & dbReader("tb1_PKSEQ") & ";"
 

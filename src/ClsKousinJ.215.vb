@@ -351,7 +351,7 @@ Partial Public Class ClsKousinJ
                     ' reported through the wrapper below.
                     Dim 診療報酬決定額 As Decimal = dr.Item("tb2_J0041")
                     Dim 点数単価 As Decimal
-                    点数単価 = _common.Round(dr.Item("tb2_J0044"), 4, 0)
+                    点数単価 = _common.Round(dr.Item("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     'データ更新
                     SQL2 = "UPDATE JISY07011 SET "
@@ -377,7 +377,7 @@ Partial Public Class ClsKousinJ
                     ' The product uses the already-rounded unit price. For example, J0041 =
                     ' 1200 and a rounded price of 10 give 12000 before the final
                     ' _common.Round.
-                    SQL2 &= ",J2045" & 入院外.ToString("d2") & "=" & _common.Round(診療報酬決定額 * 点数単価, 0, 1)
+                    SQL2 &= ",J2045" & 入院外.ToString("d2") & "=" & _common.Round(診療報酬決定額 * 点数単価, 0, enmRoundType.ROUND_DOWN)
                     SQL2 &= " where PKSEQ = " & dr.Item("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(SQL2)

@@ -376,7 +376,7 @@ Partial Public Class ClsKousinJ
                     Dim wsu As Decimal = cmd("tb2_J0041")
                     ' The rate is rounded before use, and that rounded value is both stored in
                     ' J3044 and used for the amount.
-                    Dim wbairitu As Decimal = _common.Round(cmd("tb2_J0044"), 4, 0)
+                    Dim wbairitu As Decimal = _common.Round(cmd("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     ' wDIV picks which per-type column set is written. It is formatted with two
                     ' digits, so DIV 3 gives the suffix 03 and fills J300103, J304103 and J304503.
                     ' DIV 12 would give 12, which is why tb2.DIV is capped at 7.
@@ -403,7 +403,7 @@ Partial Public Class ClsKousinJ
                     ' The amount is computed from the rate after it was passed through
                     ' _common.Round, not from the raw J0044. If the rounding of the rate changes,
                     ' the stored amounts change with it.
-                    wSet &= ",J3045" & wDIV.ToString("d2") & "=" & _common.Round(wsu * wbairitu, 0, 1)
+                    wSet &= ",J3045" & wDIV.ToString("d2") & "=" & _common.Round(wsu * wbairitu, 0, enmRoundType.ROUND_DOWN)
 
                     wSet &= " where PKSEQ = " & cmd("tb1_PKSEQ") & ";"
                     ' One UPDATE runs per work row, so a summary row can receive several updates,

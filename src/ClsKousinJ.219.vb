@@ -111,7 +111,7 @@ Partial Public Class ClsKousinJ
             If myreader.HasRows Then
                 Do While myreader.Read
                     胃カメラ更新額 = myreader("tb2_J0041")
-                    胃カメラ次年度金額 = _common.Round(myreader("tb2_J0044"), 4, 0)
+                    胃カメラ次年度金額 = _common.Round(myreader("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     UpdSql = "UPDATE JISY07012 SET "
                     ' The key columns are set to the values just read, so the row keeps them.
@@ -137,7 +137,7 @@ Partial Public Class ClsKousinJ
                     ' quoted.
                     UpdSql &= ",J4041" & index.ToString("d2") & "=" & 胃カメラ更新額
                     UpdSql &= ",J4044" & index.ToString("d2") & "=" & 胃カメラ次年度金額
-                    UpdSql &= ",J4045" & index.ToString("d2") & "=" & _common.Round(胃カメラ更新額 * 胃カメラ次年度金額, 0, 1)
+                    UpdSql &= ",J4045" & index.ToString("d2") & "=" & _common.Round(胃カメラ更新額 * 胃カメラ次年度金額, 0, enmRoundType.ROUND_DOWN)
 
                     UpdSql &= " where PKSEQ = " & myreader("tb1_PKSEQ") & ";"
 

@@ -182,7 +182,7 @@ Partial Public Class ClsKousinJ
                     Dim 保1 As Decimal = tr("tb2_J0041")
                     ' The rate is rounded to 4 places first, so the stored J2044 value and all
                     ' three products use the same rate.
-                    Dim 保2 As Decimal = _common.Round(tr("tb2_J0044"), 4, 0)
+                    Dim 保2 As Decimal = _common.Round(tr("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     Dim 食 As Decimal = tr("tb2_J0341")
                     Dim 全 As Decimal = tr("tb2_J0641")
                     strSQL = "UPDATE JISY07011 SET "
@@ -207,14 +207,14 @@ Partial Public Class ClsKousinJ
                     strSQL += ",J2044" & intDiv2.ToString("d2") & "=" & 保2
                     ' Worked example: 保1 = 1234 and 保2 = 0.1235 give 152.399, which is then
                     ' rounded to 0 places before it is stored.
-                    strSQL += ",J2045" & intDiv2.ToString("d2") & "=" & _common.Round((保1 * 保2), 0, 1)
+                    strSQL += ",J2045" & intDiv2.ToString("d2") & "=" & _common.Round((保1 * 保2), 0, enmRoundType.ROUND_DOWN)
                     strSQL += ",J2341" & intDiv2.ToString("d2") & "=" & 食
                     ' The meal amount is multiplied by the same rounded rate as the insured
                     ' amount.
-                    strSQL += ",J2345" & intDiv2.ToString("d2") & "=" & _common.Round((食 * 保2), 0, 1)
+                    strSQL += ",J2345" & intDiv2.ToString("d2") & "=" & _common.Round((食 * 保2), 0, enmRoundType.ROUND_DOWN)
                     strSQL += ",J2641" & intDiv2.ToString("d2") & "=" & 全
                     ' The total amount is also multiplied by the same rounded rate.
-                    strSQL += ",J2645" & intDiv2.ToString("d2") & "=" & _common.Round((全 * 保2), 0, 1)
+                    strSQL += ",J2645" & intDiv2.ToString("d2") & "=" & _common.Round((全 * 保2), 0, enmRoundType.ROUND_DOWN)
 
                     ' PKSEQ identifies the single row to update, so one work row never changes
                     ' more than one target row.

@@ -160,7 +160,7 @@ Partial Public Class ClsKousinJ
                     Dim w更正医療担当者負担額 As Decimal = CDec(dR3("tb2_J0041"))         '更正医療担当者負担額
                     ' The point price is rounded to 4 places first, and that rounded value is both
                     ' stored and used in every product below.
-                    Dim w点数単価 As Decimal = _common.Round(CDec(dR3("tb2_J0044")), 4, 0)         '点数単価
+                    Dim w点数単価 As Decimal = _common.Round(CDec(dR3("tb2_J0044")), 4, enmRoundType.ROUND_OFF)         '点数単価
                     Dim w更正医療件数 As Decimal = CDec(dR3("tb2_J0341"))                  '更正医療件数
                     Dim w更正医療日数 As Decimal = CDec(dR3("tb2_J0641"))                  '更正医療日数
 
@@ -191,11 +191,11 @@ Partial Public Class ClsKousinJ
                     SQL += ",J2044" + i.ToString("d2") + "=" & w点数単価
                     ' Each amount is the quantity times the rounded point price, rounded to 0
                     ' places. For example, 100 × 10.25 gives 1025.
-                    SQL += ",J2045" + i.ToString("d2") + "=" & _common.Round(w更正医療担当者負担額 * w点数単価, 0, 1)
+                    SQL += ",J2045" + i.ToString("d2") + "=" & _common.Round(w更正医療担当者負担額 * w点数単価, 0, enmRoundType.ROUND_DOWN)
                     SQL += ",J2341" + i.ToString("d2") + "=" & w更正医療件数
-                    SQL += ",J2345" + i.ToString("d2") + "=" & _common.Round(w更正医療件数 * w点数単価, 0, 1)
+                    SQL += ",J2345" + i.ToString("d2") + "=" & _common.Round(w更正医療件数 * w点数単価, 0, enmRoundType.ROUND_DOWN)
                     SQL += ",J2641" + i.ToString("d2") + "=" & w更正医療日数
-                    SQL += ",J2645" + i.ToString("d2") + "=" & _common.Round(w更正医療日数 * w点数単価, 0, 1)
+                    SQL += ",J2645" + i.ToString("d2") + "=" & _common.Round(w更正医療日数 * w点数単価, 0, enmRoundType.ROUND_DOWN)
 
                     SQL += " where PKSEQ = " & dR3("tb1_PKSEQ") & ";"
 

@@ -385,7 +385,7 @@ Partial Public Class ClsKousinJ
                     Dim 被保険者数 As Decimal = reader("tb2_J0041")
                     ' The rate is rounded to 4 decimal places before use. The stored J3044xx is
                     ' then the exact factor used in the three products below.
-                    Dim 決定率 As Decimal = _common.Round(reader("tb2_J0044"), 4, 0) ' 決定率は 小数点以下4桁
+                    Dim 決定率 As Decimal = _common.Round(reader("tb2_J0044"), 4, enmRoundType.ROUND_OFF) ' 決定率は 小数点以下4桁
                     Dim 給付費計金額 As Decimal = reader("tb2_J0341")
                     Dim 再掲居宅サービス給付費計金額 As Decimal = reader("tb2_J0641")
 
@@ -409,13 +409,13 @@ Partial Public Class ClsKousinJ
                     SQL += ",J3044" & ss.ToString("d2") & "=" & 決定率 ' J0044:　均等割決定率
                     ' Example: 1,234 insured persons at a rate of 0.1235 give 152.399, which is
                     ' rounded to whole units before it is stored.
-                    SQL += ",J3045" & ss.ToString("d2") & "=" & _common.Round(被保険者数 * 決定率, 0, 1) ' J0045：　均等割額計算値
+                    SQL += ",J3045" & ss.ToString("d2") & "=" & _common.Round(被保険者数 * 決定率, 0, enmRoundType.ROUND_DOWN) ' J0045：　均等割額計算値
 
                     SQL += ",J3341" & ss.ToString("d2") & "=" & 給付費計金額 ' J0341：給付費計金額
-                    SQL += ",J3345" & ss.ToString("d2") & "=" & _common.Round(給付費計金額 * 決定率, 0, 1) ' J0345：　均等割額計算値
+                    SQL += ",J3345" & ss.ToString("d2") & "=" & _common.Round(給付費計金額 * 決定率, 0, enmRoundType.ROUND_DOWN) ' J0345：　均等割額計算値
 
                     SQL += ",J3641" & ss.ToString("d2") & "=" & 再掲居宅サービス給付費計金額 ' J0641：再掲）居宅サービス
-                    SQL += ",J3645" & ss.ToString("d2") & "=" & _common.Round(再掲居宅サービス給付費計金額 * 決定率, 0, 1) ' J0645：再掲）　均等割額計算値
+                    SQL += ",J3645" & ss.ToString("d2") & "=" & _common.Round(再掲居宅サービス給付費計金額 * 決定率, 0, enmRoundType.ROUND_DOWN) ' J0645：再掲）　均等割額計算値
 
                     ' Each UPDATE targets a single row through PKSEQ, which comes from the reader
                     ' row currently being processed.

@@ -403,7 +403,7 @@ Partial Public Class ClsKousinJ
                     ' J4044 and used in the three products below, so the stored rate and the
                     ' derived counts agree. For example, 120 days at a rate of 1.25 gives 150
                     ' actual days. A rate of 0 gives 0 for all three counts.
-                    wm_J0044 = _common.Round(dr.Item("tb2_J0044"), 4, 0)
+                    wm_J0044 = _common.Round(dr.Item("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     wm_J0341 = dr.Item("tb2_J0341")
                     wm_J0641 = dr.Item("tb2_J0641")
 
@@ -428,16 +428,16 @@ Partial Public Class ClsKousinJ
                     sqlu += ",J4041" & idxDIV.ToString("d2") & "=" & wm_J0041            '入院：決定　日数(10^0)
                     sqlu += ",J4044" & idxDIV.ToString("d2") & "=" & wm_J0044            '入院：決定　出現率(10^-3)
                     ' The actual days are the day count times the rounded rate.
-                    sqlu += ",J4045" & idxDIV.ToString("d2") & "=" & _common.Round(wm_J0041 * wm_J0044, 0, 1) '入院：決定　実日数(10^0)
+                    sqlu += ",J4045" & idxDIV.ToString("d2") & "=" & _common.Round(wm_J0041 * wm_J0044, 0, enmRoundType.ROUND_DOWN) '入院：決定　実日数(10^0)
 
                     sqlu += ",J4341" & idxDIV.ToString("d2") & "=" & wm_J0341            '入院外：決定　件数(10^0)
                     ' The outpatient actual count uses the same inpatient rate J0044, not a
                     ' separate one.
-                    sqlu += ",J4345" & idxDIV.ToString("d2") & "=" & _common.Round(wm_J0341 * wm_J0044, 0, 1) '入院外：決定　実件数(10^0)
+                    sqlu += ",J4345" & idxDIV.ToString("d2") & "=" & _common.Round(wm_J0341 * wm_J0044, 0, enmRoundType.ROUND_DOWN) '入院外：決定　実件数(10^0)
 
                     sqlu += ",J4641" & idxDIV.ToString("d2") & "=" & wm_J0641            'COPD：決定　件数(10^0)
                     ' The COPD actual count also uses the rate J0044.
-                    sqlu += ",J4645" & idxDIV.ToString("d2") & "=" & _common.Round(wm_J0641 * wm_J0044, 0, 1) 'COPD：決定　実件数(10^0)
+                    sqlu += ",J4645" & idxDIV.ToString("d2") & "=" & _common.Round(wm_J0641 * wm_J0044, 0, enmRoundType.ROUND_DOWN) 'COPD：決定　実件数(10^0)
                     sqlu += " where PKSEQ = " & dr.Item("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(sqlu)

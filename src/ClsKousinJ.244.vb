@@ -89,7 +89,7 @@ Partial Public Class ClsKousinJ
             If dc.HasRows Then
                 While dc.Read
                     Dim J0041 As Decimal = dc("tb2_J0041")
-                    Dim J0044 As Decimal = _common.Round(dc("tb2_J0044"), 4, 0)
+                    Dim J0044 As Decimal = _common.Round(dc("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     SQLx = "UPDATE JISY07012 SET "
                     SQLx &= " NENDO =  '" & dc("tb1_NENDO") & "'"
                     SQLx &= ",TCD =  " & dc("tb1_TCD")
@@ -104,7 +104,7 @@ Partial Public Class ClsKousinJ
                     SQLx &= ",J3040" & bnDIV.ToString("d2") & "='" & dc("tb2_J0040").ToString.Replace("'", "''") & "'"
                     SQLx &= ",J3041" & bnDIV.ToString("d2") & "=" & J0041
                     SQLx &= ",J3044" & bnDIV.ToString("d2") & "=" & J0044
-                    SQLx &= ",J3045" & bnDIV.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, 1)
+                    SQLx &= ",J3045" & bnDIV.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, enmRoundType.ROUND_DOWN)
                     SQLx &= " where PKSEQ = " & dc("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(SQLx)
                 End While

@@ -370,7 +370,7 @@ Partial Public Class ClsKousinJ
                     Dim dec1 As Decimal = データリーダーNANDEY("tb2_J0041")
                     ' The rate is rounded once, before any use, so all three products and the
                     ' stored J2044 value use the same figure.
-                    Dim dec2 As Decimal = _common.Round(CType(データリーダーNANDEY("tb2_J0044"), Decimal), 4, 0)
+                    Dim dec2 As Decimal = _common.Round(CType(データリーダーNANDEY("tb2_J0044"), Decimal), 4, enmRoundType.ROUND_OFF)
                     Dim dec3 As Decimal = データリーダーNANDEY("tb2_J0341")
                     Dim dec4 As Decimal = データリーダーNANDEY("tb2_J0641")
 
@@ -396,13 +396,13 @@ Partial Public Class ClsKousinJ
                     strUpd += ",J2041" & div.ToString("d2") & "=" & dec1
                     strUpd += ",J2044" & div.ToString("d2") & "=" & dec2
                     ' Each J2x45 amount is its base amount times the rounded rate dec2, passed
-                    ' through _common.Round(…, 0, 1). For example, dec1 = 1200 and dec2 = 0.0525
+                    ' through _common.Round(…, 0, enmRoundType.ROUND_DOWN). For example, dec1 = 1200 and dec2 = 0.0525
                     ' give a product of 63 before that call.
-                    strUpd += ",J2045" & div.ToString("d2") & "=" & _common.Round(dec1 * dec2, 0, 1)
+                    strUpd += ",J2045" & div.ToString("d2") & "=" & _common.Round(dec1 * dec2, 0, enmRoundType.ROUND_DOWN)
                     strUpd += ",J2341" & div.ToString("d2") & "=" & dec3
-                    strUpd += ",J2345" & div.ToString("d2") & "=" & _common.Round(dec3 * dec2, 0, 1)
+                    strUpd += ",J2345" & div.ToString("d2") & "=" & _common.Round(dec3 * dec2, 0, enmRoundType.ROUND_DOWN)
                     strUpd += ",J2641" & div.ToString("d2") & "=" & dec4
-                    strUpd += ",J2645" & div.ToString("d2") & "=" & _common.Round(dec4 * dec2, 0, 1)
+                    strUpd += ",J2645" & div.ToString("d2") & "=" & _common.Round(dec4 * dec2, 0, enmRoundType.ROUND_DOWN)
 
                     'Where条件PKEY
                     strUpd += " where PKSEQ = " & データリーダーNANDEY("tb1_PKSEQ") & ";"

@@ -382,7 +382,7 @@ Partial Public Class ClsKousinJ
                     t041 = dr("tb2_J0041")
                     ' The rate is rounded once, before any product. J3044, J3045, J3345 and J3645
                     ' then all use the same stored rate rather than the raw work-table value.
-                    t044 = _common.Round(CDec(dr("tb2_J0044")), 4, 0)
+                    t044 = _common.Round(CDec(dr("tb2_J0044")), 4, enmRoundType.ROUND_OFF)
                     t341 = dr("tb2_J0341")
                     t641 = dr("tb2_J0641")
                     Dim sqlstr As String = "UPDATE JISY07012 SET "
@@ -410,11 +410,11 @@ Partial Public Class ClsKousinJ
                     ' The amount is count times rate, rounded by ClsCommon.Round. With t041 = 1000
                     ' and t044 = 0.1235 the product is 123.5, so the mode passed to Round decides
                     ' between 123 and 124.
-                    sqlstr += ",J3045" & div.ToString("d2") & "=" & _common.Round(t041 * t044, 0, 1)
+                    sqlstr += ",J3045" & div.ToString("d2") & "=" & _common.Round(t041 * t044, 0, enmRoundType.ROUND_DOWN)
                     sqlstr += ",J3341" & div.ToString("d2") & "=" & t341
-                    sqlstr += ",J3345" & div.ToString("d2") & "=" & _common.Round(t341 * t044, 0, 1)
+                    sqlstr += ",J3345" & div.ToString("d2") & "=" & _common.Round(t341 * t044, 0, enmRoundType.ROUND_DOWN)
                     sqlstr += ",J3641" & div.ToString("d2") & "=" & t641
-                    sqlstr += ",J3645" & div.ToString("d2") & "=" & _common.Round(t641 * t044, 0, 1)
+                    sqlstr += ",J3645" & div.ToString("d2") & "=" & _common.Round(t641 * t044, 0, enmRoundType.ROUND_DOWN)
                     sqlstr += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sqlstr)
                 End While

@@ -461,7 +461,7 @@ Partial Public Class ClsKousinJ
                     ' The rate goes through _common.Round before it is stored or multiplied. J1045
                     ' is therefore computed from the same rate written to J1044, not from the raw
                     ' J0044.
-                    decRate = _common.Round(rs1.Item("tb2_J0044"), 4, 0)
+                    decRate = _common.Round(rs1.Item("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     'Update処理
                     SQL2 = "UPDATE JISY07021 SET "
@@ -482,9 +482,9 @@ Partial Public Class ClsKousinJ
                     SQL2 = SQL2 & ",J1040" & intDiv.ToString("d2") & "='" & SqlText(rs1.Item("tb2_J0040")) & "'"
                     SQL2 = SQL2 & ",J1041" & intDiv.ToString("d2") & "=" & decWork
                     SQL2 = SQL2 & ",J1044" & intDiv.ToString("d2") & "=" & decRate
-                    ' Amount times rounded rate, passed through _common.Round(…, 0, 1). Its
+                    ' Amount times rounded rate, passed through _common.Round(…, 0, enmRoundType.ROUND_DOWN). Its
                     ' arguments differ from those used for the rate.
-                    SQL2 = SQL2 & ",J1045" & intDiv.ToString("d2") & "=" & _common.Round(decWork * decRate, 0, 1)
+                    SQL2 = SQL2 & ",J1045" & intDiv.ToString("d2") & "=" & _common.Round(decWork * decRate, 0, enmRoundType.ROUND_DOWN)
 
                     SQL2 = SQL2 & " where PKSEQ = " & rs1.Item("tb1_PKSEQ") & ";"
                     ' Each update sets only its own slot's columns plus the unchanged key columns,

@@ -359,7 +359,7 @@ Partial Public Class ClsKousinJ
                     ' A null J0041 or J0044 cannot convert to Decimal. The exception ends the loop
                     ' and is rethrown with the method name. Rows already updated stay updated.
                     j0041 = dr("tb2_J0041") '点数
-                    j0044 = _common.Round(dr("tb2_J0044"), 4, 0) '単価
+                    j0044 = _common.Round(dr("tb2_J0044"), 4, enmRoundType.ROUND_OFF) '単価
 
                     Dim sqlJ0702 As String = ""
 
@@ -386,7 +386,7 @@ Partial Public Class ClsKousinJ
                     sqlJ0702 = sqlJ0702 & ",J2044" & div.ToString("d2") & "=" & j0044
                     ' Amount is points times the already rounded price, then rounded again. For
                     ' example, 250 points at price 10 gives 2500.
-                    sqlJ0702 = sqlJ0702 & ",J2045" & div.ToString("d2") & "=" & _common.Round(j0041 * j0044, 0, 1)
+                    sqlJ0702 = sqlJ0702 & ",J2045" & div.ToString("d2") & "=" & _common.Round(j0041 * j0044, 0, enmRoundType.ROUND_DOWN)
 
                     sqlJ0702 = sqlJ0702 & " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
 

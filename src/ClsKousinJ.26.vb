@@ -404,7 +404,7 @@ Partial Public Class ClsKousinJ
                     ' The rate is rounded once, and that same value is stored in J2044xx and used
                     ' in all three products, so the stored rate and the products always agree. For
                     ' example, a count of 10 and a rate of 1.5 give 15 in J2045xx.
-                    Dim J0044 As Decimal = _common.Round(myset1!tb2_J0044, 4, 0)
+                    Dim J0044 As Decimal = _common.Round(myset1!tb2_J0044, 4, enmRoundType.ROUND_OFF)
                     Dim J0341 As Decimal = myset1!tb2_J0341
                     Dim J0641 As Decimal = myset1!tb2_J0641
 
@@ -433,11 +433,11 @@ Partial Public Class ClsKousinJ
                     strSql2 += ",J2044" & idx.ToString("d2") & "=" & J0044
                     ' The products are rounded with arguments 0 and 1, while the rate uses 4 and
                     ' 0. Changing one does not change the other.
-                    strSql2 += ",J2045" & idx.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, 1)
+                    strSql2 += ",J2045" & idx.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, enmRoundType.ROUND_DOWN)
                     strSql2 += ",J2341" & idx.ToString("d2") & "=" & J0341
-                    strSql2 += ",J2345" & idx.ToString("d2") & "=" & _common.Round(J0341 * J0044, 0, 1)
+                    strSql2 += ",J2345" & idx.ToString("d2") & "=" & _common.Round(J0341 * J0044, 0, enmRoundType.ROUND_DOWN)
                     strSql2 += ",J2641" & idx.ToString("d2") & "=" & J0641
-                    strSql2 += ",J2645" & idx.ToString("d2") & "=" & _common.Round(J0641 * J0044, 0, 1)
+                    strSql2 += ",J2645" & idx.ToString("d2") & "=" & _common.Round(J0641 * J0044, 0, enmRoundType.ROUND_DOWN)
 
                     strSql2 += " where PKSEQ = " & myset1!tb1_PKSEQ & ";"
 

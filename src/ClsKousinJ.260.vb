@@ -357,7 +357,7 @@ Partial Public Class ClsKousinJ
                     J0041 = reader.Item("tb2_J0041")
                     ' The rate is rounded to 4 decimal places once. That rounded value is both
                     ' stored and used for the amount, so the two stay consistent.
-                    J0044 = _common.Round(CDec(reader.Item("tb2_J0044")), 4, 0)
+                    J0044 = _common.Round(CDec(reader.Item("tb2_J0044")), 4, enmRoundType.ROUND_OFF)
                     wSql = "UPDATE JISY07021 SET "
                     wSql &= " NENDO = " & " '" & CStr(reader.Item("tb1_NENDO") & "").Replace("'", "''") & "'"
                     wSql &= ",TCD = " & " " & reader.Item("tb1_TCD")
@@ -378,7 +378,7 @@ Partial Public Class ClsKousinJ
                     wSql &= ",J2044" & iChar.ToString("d2") & "=" & J0044
                     ' The amount is the count times the already rounded rate, rounded to 0 decimal
                     ' places. For example, a count of 120 and a rate of 0.1250 give 15.
-                    wSql &= ",J2045" & iChar.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, 1)
+                    wSql &= ",J2045" & iChar.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, enmRoundType.ROUND_DOWN)
                     wSql &= " where PKSEQ = " & reader.Item("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(wSql)
                 Loop

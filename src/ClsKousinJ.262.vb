@@ -311,7 +311,7 @@ Partial Public Class ClsKousinJ
                     ' A DBNull in J0041 or J0044 fails the Decimal conversion and ends the whole
                     ' loop through the Catch.
                     tb2_j0041 = r.Item("tb2_J0041")
-                    tb2_j0044 = _common.Round(r.Item("tb2_J0044"), 4, 0)
+                    tb2_j0044 = _common.Round(r.Item("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     sql2 = "UPDATE JISY07022 SET "
                     sql2 &= " NENDO =  '" & EscapeLiteral(r.Item("tb1_NENDO")) & "'"
@@ -335,7 +335,7 @@ Partial Public Class ClsKousinJ
                     ' J3045 is computed from J0044 after the first _common.Round, so it follows
                     ' the stored J3044 rather than the raw work value. For example, J0041 = 3 and
                     ' a stored J3044 of 1.2345 give 3.7035 before the second rounding.
-                    sql2 &= ",J3045" & tb2_Div.ToString("d2") & "=" & _common.Round(tb2_j0041 * tb2_j0044, 0, 1)
+                    sql2 &= ",J3045" & tb2_Div.ToString("d2") & "=" & _common.Round(tb2_j0041 * tb2_j0044, 0, enmRoundType.ROUND_DOWN)
 
                     sql2 &= " where PKSEQ = " & r.Item("tb1_PKSEQ") & ";"
 

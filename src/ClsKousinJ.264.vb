@@ -117,7 +117,7 @@ Partial Public Class ClsKousinJ
                     Dim rate1 As Decimal = ds("tb2_J0041")
                     ' rate2 is rounded here, before it is stored and before the product, so J4045
                     ' uses the rounded value and not the raw J0044. rate1 is used as read.
-                    Dim rate2 As Decimal = _common.Round(ds("tb2_J0044"), 4, 0)
+                    Dim rate2 As Decimal = _common.Round(ds("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     ' UPDATEコマンド発行
                     sqlstr = "UPDATE JISY07022 SET "
@@ -141,7 +141,7 @@ Partial Public Class ClsKousinJ
                     sqlstr &= ",J4044" & n.ToString("d2") & "=" & rate2
                     ' The product is rounded only after multiplying, so rate1 1.5 and rate2 0.1234
                     ' give 0.1851 before this rounding.
-                    sqlstr &= ",J4045" & n.ToString("d2") & "=" & _common.Round(rate1 * rate2, 0, 1)
+                    sqlstr &= ",J4045" & n.ToString("d2") & "=" & _common.Round(rate1 * rate2, 0, enmRoundType.ROUND_DOWN)
                     ' PKSEQ ties each update to the exact summary row read.
                     sqlstr &= " where PKSEQ = " & ds("tb1_PKSEQ") & ";"
 

@@ -447,7 +447,7 @@ Partial Public Class ClsKousinJ
                     ' A null J0041 cannot be converted to Decimal and ends the method through the
                     ' Catch.
                     J0041 = readDr("tb2_J0041")
-                    J0044 = _common.Round(readDr("tb2_J0044"), 4, 0)
+                    J0044 = _common.Round(readDr("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     'データ更新クエリー作成②
                     sqlU = "UPDATE JISY07021 SET "
@@ -473,7 +473,7 @@ Partial Public Class ClsKousinJ
                     sqlU += ",J2044" & tb2_DIV.ToString("d2") & "=" & J0044
                     ' J2045 is J0041 times the already rounded J0044, rounded again; for example
                     ' 12 × 1.25 = 15 before the second rounding.
-                    sqlU += ",J2045" & tb2_DIV.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, 1)
+                    sqlU += ",J2045" & tb2_DIV.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, enmRoundType.ROUND_DOWN)
 
                     sqlU += " where PKSEQ = " & readDr("tb1_PKSEQ") & ";"
 

@@ -114,7 +114,7 @@ Partial Public Class ClsKousinJ
                     ' J3045, so the stored price and the total agree. Example: J0041 = 12 and
                     ' J0044 = 1234.5 give 12 × 1234.5 = 14814.0 before the final _common.Round(…,
                     ' 0, 1).
-                    J0044 = _common.Round(reader.Item("tb2_J0044"), 4, 0)
+                    J0044 = _common.Round(reader.Item("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     sql = "UPDATE JISY07022 SET "
                     ' The key columns are written back with the values just read. Quotes in CHKKEY
                     ' are doubled so the literal stays one SQL string.
@@ -137,7 +137,7 @@ Partial Public Class ClsKousinJ
 
                     sql += ",J3041" & nZero2.ToString("d2") & "=" & CStr(J0041)    '受診者数
                     sql += ",J3044" & nZero2.ToString("d2") & "=" & CStr(J0044)    '平均単価
-                    sql += ",J3045" & nZero2.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, 1)    '合計金額
+                    sql += ",J3045" & nZero2.ToString("d2") & "=" & _common.Round(J0041 * J0044, 0, enmRoundType.ROUND_DOWN)    '合計金額
                     ' Each row is updated on its own by its PKSEQ while the reader stays open over
                     ' the select.
                     sql += " where PKSEQ = " & reader.Item("tb1_PKSEQ") & ";"

@@ -63,8 +63,8 @@ Partial Public Class ClsKousinJ
 
                     ' Each part is rounded on its own before summing, so the amount can differ
                     ' from rounding b times the unit rate once.
-                    wTanka1 = _common.Round(b1 * wJ0017, 0, 1)
-                    wTanka2 = _common.Round(b2 * wJ0017, 0, 1)
+                    wTanka1 = _common.Round(b1 * wJ0017, 0, enmRoundType.ROUND_DOWN)
+                    wTanka2 = _common.Round(b2 * wJ0017, 0, enmRoundType.ROUND_DOWN)
                     wTanka = wTanka1 + wTanka2
 
                     sql = "insert into JISY07WK("

@@ -78,8 +78,8 @@ Partial Public Class ClsKousinJ
                     ' Each part is multiplied by the burden ratio and rounded on its own before
                     ' the parts are added. wKingaku can therefore differ from rounding
                     ' wtargetMonkingaku times the ratio once.
-                    Dim SeikyuTignnoKingaku As Decimal = _common.Round(tempIchigaTaisyou * wFutankenri, 0, 1)
-                    Dim nonSeikyuTignnoKingaku As Decimal = _common.Round(tempInchigaTaisyou * wFutankenri, 0, 1)
+                    Dim SeikyuTignnoKingaku As Decimal = _common.Round(tempIchigaTaisyou * wFutankenri, 0, enmRoundType.ROUND_DOWN)
+                    Dim nonSeikyuTignnoKingaku As Decimal = _common.Round(tempInchigaTaisyou * wFutankenri, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wKingaku As Decimal = SeikyuTignnoKingaku + nonSeikyuTignnoKingaku
 
@@ -211,8 +211,8 @@ Partial Public Class ClsKousinJ
                     '金額
                     Dim wFutankenri As Decimal = CDec(dr("tb1_J0017") + 0)
 
-                    Dim SeikyuTignnoKingaku As Decimal = _common.Round(tempIchigaTaisyou * wFutankenri, 0, 1)
-                    Dim nonSeikyuTignnoKingaku As Decimal = _common.Round(tempInchigaTaisyou * wFutankenri, 0, 1)
+                    Dim SeikyuTignnoKingaku As Decimal = _common.Round(tempIchigaTaisyou * wFutankenri, 0, enmRoundType.ROUND_DOWN)
+                    Dim nonSeikyuTignnoKingaku As Decimal = _common.Round(tempInchigaTaisyou * wFutankenri, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wKingaku As Decimal = SeikyuTignnoKingaku + nonSeikyuTignnoKingaku
 

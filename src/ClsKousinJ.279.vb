@@ -89,8 +89,8 @@ Partial Public Class ClsKousinJ
                     Dim rate As Decimal = reader("tb1_J0017") + 0
                     ' Each part is rounded on its own before the parts are added, so J0045 is the
                     ' sum of two rounded values and can differ from rounding decTotal * rate once.
-                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * rate, 0, 1) '点数
-                    Dim dblJTensu2 As Decimal = _common.Round(decJumi * rate, 0, 1) '点数
+                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * rate, 0, enmRoundType.ROUND_DOWN) '点数
+                    Dim dblJTensu2 As Decimal = _common.Round(decJumi * rate, 0, enmRoundType.ROUND_DOWN) '点数
 
                     Dim dblJTtl As Decimal = dblJTensu1 + dblJTensu2 '点数
 
@@ -223,7 +223,7 @@ Partial Public Class ClsKousinJ
 
                     Dim decTotal As Decimal = decTokutei + decJumi
                     Dim rate As Decimal = reader("tb1_J0017") + 0
-                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * rate, 0, 1) '点数
+                    Dim dblJTensu1 As Decimal = _common.Round(decTokutei * rate, 0, enmRoundType.ROUND_DOWN) '点数
                     Dim dblJTensu2 As Decimal = 0 '点数
 
                     Dim dblJTtl As Decimal = dblJTensu1 + dblJTensu2 '点数

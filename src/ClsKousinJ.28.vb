@@ -423,7 +423,7 @@ Partial Public Class ClsKousinJ
                     ' J0044 is rounded once and the same value is both stored in J3044xx and used
                     ' as the multiplier for all three products, so the stored rate and the
                     ' products always agree.
-                    lngKingakuA = _common.Round(odrJ("tb2_J0044"), 4, 0)
+                    lngKingakuA = _common.Round(odrJ("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     lngKingakuA1 = odrJ("tb2_J0341")
                     lngKingakuA2 = odrJ("tb2_J0641")
@@ -454,18 +454,18 @@ Partial Public Class ClsKousinJ
                     sqlstr &= ",J3041" & z.ToString("d2") & "=" & lngKingaku
                     sqlstr &= ",J3044" & z.ToString("d2") & "=" & lngKingakuA
                     ' Worked example: J0041 = 1000 and a rounded rate of 0.1234 give 123.4 before
-                    ' the final _common.Round(…, 0, 1).
-                    sqlstr &= ",J3045" & z.ToString("d2") & "=" & _common.Round(lngKingaku * lngKingakuA, 0, 1)
+                    ' the final _common.Round(…, 0, enmRoundType.ROUND_DOWN).
+                    sqlstr &= ",J3045" & z.ToString("d2") & "=" & _common.Round(lngKingaku * lngKingakuA, 0, enmRoundType.ROUND_DOWN)
 
                     '退職
                     sqlstr &= ",J3341" & z.ToString("d2") & "=" & lngKingakuA1
                     ' Uses the same rounded rate as J3045xx. Only the base amount changes, to
                     ' J0341.
-                    sqlstr &= ",J3345" & z.ToString("d2") & "=" & _common.Round(lngKingakuA1 * lngKingakuA, 0, 1)
+                    sqlstr &= ",J3345" & z.ToString("d2") & "=" & _common.Round(lngKingakuA1 * lngKingakuA, 0, enmRoundType.ROUND_DOWN)
 
                     sqlstr &= ",J3641" & z.ToString("d2") & "=" & lngKingakuA2
                     ' Same rounded rate again, applied to J0641.
-                    sqlstr &= ",J3645" & z.ToString("d2") & "=" & _common.Round(lngKingakuA2 * lngKingakuA, 0, 1)
+                    sqlstr &= ",J3645" & z.ToString("d2") & "=" & _common.Round(lngKingakuA2 * lngKingakuA, 0, enmRoundType.ROUND_DOWN)
 
                     sqlstr &= " where PKSEQ = " & odrJ("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sqlstr)

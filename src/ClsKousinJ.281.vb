@@ -170,7 +170,7 @@ Partial Public Class ClsKousinJ
                     j0041 = objReader("tb2_J0041")
                     ' J0044 is the only value rounded, to four decimal places, before it is
                     ' written; J0041 and J0045 go in as read.
-                    j0044 = _common.Round(objReader("tb2_J0044"), 4, 0)
+                    j0044 = _common.Round(objReader("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     j0045 = objReader("tb2_J0045")
                     '----- 2013.04a 追加終了 -----
 

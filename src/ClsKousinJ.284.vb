@@ -159,7 +159,7 @@ Partial Public Class ClsKousinJ
                     JJJ0010_J0041 = myreader("tb2_J0041")           '共通審査分(BE+BF)の件数
                     ' Only this value goes through _common.Round before it is stored. The other
                     ' figures are copied as read.
-                    JJJ0010_J0044 = _common.Round(myreader("tb2_J0044"), 4, 0)
+                    JJJ0010_J0044 = _common.Round(myreader("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     JJJ0010_J0045 = myreader("tb2_J0045")
                     ''共通                                                                                                                                                    '更新SQLの生成

@@ -87,8 +87,8 @@ Partial Public Class ClsKousinJ
                     ' Each source's points are rounded on their own before they are added, so the
                     ' total can differ from rounding the combined count times points. For example,
                     ' 12 counts at 150 points gives 1800.
-                    WK_TENKEI = _common.Round(WK_KEIJ * WK_SEIKYUTEN, 0, 1)
-                    WK_TENKEN = _common.Round(WK_KDEN * WK_SEIKYUTEN, 0, 1)
+                    WK_TENKEI = _common.Round(WK_KEIJ * WK_SEIKYUTEN, 0, enmRoundType.ROUND_DOWN)
+                    WK_TENKEN = _common.Round(WK_KDEN * WK_SEIKYUTEN, 0, enmRoundType.ROUND_DOWN)
                     WK_SEIKYU_T = WK_TENKEI + WK_TENKEN
 
                     wSQL = "insert into JISY07WK("

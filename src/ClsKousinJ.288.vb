@@ -150,7 +150,7 @@ Partial Public Class ClsKousinJ
                 While SqlRd.Read
 
                     一般 = SqlRd("tb2_J0041")
-                    保険料率 = _common.Round(SqlRd("tb2_J0044"), 4, 0)
+                    保険料率 = _common.Round(SqlRd("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     介護 = SqlRd("tb2_J0045")
 
                     ' Key columns and the J3042, J3047 and J3048 groups are written back with the

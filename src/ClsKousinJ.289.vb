@@ -114,9 +114,9 @@ Partial Public Class ClsKousinJ
                     Dim j0017 As Decimal = tb1("tb1_J0017") + 0
 
                     '①食事療養本人負担額（月遅れ当月分②を含む）＝②×⑧
-                    j_1 = _common.Round(j1_1 * j0017, 0, 1)
+                    j_1 = _common.Round(j1_1 * j0017, 0, enmRoundType.ROUND_DOWN)
                     '②食事療養入院時食事療養費＝③×⑧
-                    j_2 = _common.Round(j1_2 * j0017, 0, 1)
+                    j_2 = _common.Round(j1_2 * j0017, 0, enmRoundType.ROUND_DOWN)
 
                     sql = "insert into JISY07WK("
                     sql = sql + "  NENDO"

@@ -129,7 +129,7 @@ Partial Public Class ClsKousinJ
                     A = dr("tb2_J0041") '申請額
                     ' Only the personal amount passes through _common.Round. A and C are written
                     ' exactly as read.
-                    B = _common.Round(dr("tb2_J0044"), 4, 0) '本人支出額(小数点以下四捨五入) 
+                    B = _common.Round(dr("tb2_J0044"), 4, enmRoundType.ROUND_OFF) '本人支出額(小数点以下四捨五入) 
                     C = dr("tb2_J0045") '事業者負担額(小数点以下四捨五入)　　不具合№59 2022/04/22
 
 

@@ -555,9 +555,9 @@ Partial Public Class ClsKousinJ
                     ' The ratios below give 0 when the divisor is 0, because Decimal division by
                     ' zero throws and would stop the whole run. For example, 計5対2合計 = 150 over
                     ' 計1対0被保険者数 = 1000 is 0.15 before _common.Round gets the arguments 3 and 1.
-                    VALUE0 = VALUE0 & ",J5213 = " & " " & If(計1対0被保険者数 = 0, 0D, _common.Round(計5対2合計 / 計1対0被保険者数, 3, 1))
-                    VALUE0 = VALUE0 & ",J5218 = " & " " & If(計1対1適用事業所数 = 0, 0D, _common.Round(計5対7合計 / 計1対1適用事業所数, 3, 1))
-                    VALUE0 = VALUE0 & ",J5220 = " & " " & If(計1対2適用単位数 = 0, 0D, _common.Round(計5対9合計 / 計1対2適用単位数, 3, 1))
+                    VALUE0 = VALUE0 & ",J5213 = " & " " & If(計1対0被保険者数 = 0, 0D, _common.Round(計5対2合計 / 計1対0被保険者数, 3, enmRoundType.ROUND_DOWN))
+                    VALUE0 = VALUE0 & ",J5218 = " & " " & If(計1対1適用事業所数 = 0, 0D, _common.Round(計5対7合計 / 計1対1適用事業所数, 3, enmRoundType.ROUND_DOWN))
+                    VALUE0 = VALUE0 & ",J5220 = " & " " & If(計1対2適用単位数 = 0, 0D, _common.Round(計5対9合計 / 計1対2適用単位数, 3, enmRoundType.ROUND_DOWN))
                     ' J1191 through J5191 are each the sum of the same-named column in JISY07012
                     ' and JISY07022. Like the admission counts, they are overwritten rather than
                     ' added to.

@@ -82,8 +82,8 @@ Partial Public Class ClsKousinJ
                     ' step.
                     Dim ﾌﾞｯｶD001 As Decimal
                     Dim ﾌﾞｯｶD002 As Decimal
-                    ﾌﾞｯｶD001 = _common.Round(ﾍｲｾｲD001 * D0017, 0, 1)
-                    ﾌﾞｯｶD002 = _common.Round(ﾍｲｾｲD002 * D0017, 0, 1)
+                    ﾌﾞｯｶD001 = _common.Round(ﾍｲｾｲD001 * D0017, 0, enmRoundType.ROUND_DOWN)
+                    ﾌﾞｯｶD002 = _common.Round(ﾍｲｾｲD002 * D0017, 0, enmRoundType.ROUND_DOWN)
 
                     Dim ﾌﾞｯｶD01 As Decimal
                     ﾌﾞｯｶD01 = ﾌﾞｯｶD001 + ﾌﾞｯｶD002

@@ -149,7 +149,7 @@ Partial Public Class ClsKousinJ
                     Dim WK_J0041 As Decimal = CType(reader("tb2_J0041"), Decimal)
                     ' Only J0044 is rounded, to four decimal places. J0041 and J0045 are saved as
                     ' read.
-                    Dim WK_J0044 As Decimal = _common.Round(CType(reader("tb2_J0044"), Decimal), 4, 0)
+                    Dim WK_J0044 As Decimal = _common.Round(CType(reader("tb2_J0044"), Decimal), 4, enmRoundType.ROUND_OFF)
                     Dim WK_J0045 As Decimal = CType(reader("tb2_J0045"), Decimal)
                     strSQL = "UPDATE JISY07031 SET "
                     ' Appending "" turns the value into a string before single quotes are doubled

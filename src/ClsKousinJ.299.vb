@@ -120,8 +120,8 @@ Partial Public Class ClsKousinJ
                     ' Each part is rounded on its own and then added. With a rate value of 0.75,
                     ' 1,001 and 1,001 give 750 + 750 = 1,500, not 1,501 from rounding 1,501.5
                     ' once.
-                    Dim jg1 As Decimal = _common.Round(jgn1 * rate, 0, 1)
-                    Dim jg2 As Decimal = _common.Round(jgn2 * rate, 0, 1)
+                    Dim jg1 As Decimal = _common.Round(jgn1 * rate, 0, enmRoundType.ROUND_DOWN)
+                    Dim jg2 As Decimal = _common.Round(jgn2 * rate, 0, enmRoundType.ROUND_DOWN)
                     Dim jg As Decimal = jg1 + jg2
                     sqlstr = "insert into JISY07WK("
                     '年度

@@ -127,7 +127,7 @@ Partial Public Class ClsKousinJ
                     Dim wJ0041 As Decimal = dr1("tb2_J0041")
                     ' J0044 goes through _common.Round before it is stored, while J0041 and J0045
                     ' are copied as read.
-                    Dim wJ0044 As Decimal = _common.Round(dr1("tb2_J0044"), 4, 0)
+                    Dim wJ0044 As Decimal = _common.Round(dr1("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     Dim wJ0045 As Decimal = dr1("tb2_J0045")
 
                     ' The key columns and the J3042xx, J3047xx and J3048xx columns are set back to

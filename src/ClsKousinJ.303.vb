@@ -273,9 +273,9 @@ Partial Public Class ClsKousinJ
                     ' from failing. Otherwise it goes through _common.Round to 3 decimals; for
                     ' example J5212 = 1500 and J0011 = 400 gives 3.75. J5218 and J5220 use the
                     ' same guard with J0015 and J0024.
-                    sSQL = sSQL & ",J5213 =  " & If(wk_J0011 = 0, 0, _common.Round(J5212 / wk_J0011, 3, 1)) ' V02_0451
-                    sSQL = sSQL & ",J5218 =  " & If(wk_J0015 = 0, 0, _common.Round(J5217 / wk_J0015, 3, 1)) ' V02_0451
-                    sSQL = sSQL & ",J5220 =  " & If(wk_J0024 = 0, 0, _common.Round(J5219 / wk_J0024, 3, 1)) ' V02_0451
+                    sSQL = sSQL & ",J5213 =  " & If(wk_J0011 = 0, 0, _common.Round(J5212 / wk_J0011, 3, enmRoundType.ROUND_DOWN)) ' V02_0451
+                    sSQL = sSQL & ",J5218 =  " & If(wk_J0015 = 0, 0, _common.Round(J5217 / wk_J0015, 3, enmRoundType.ROUND_DOWN)) ' V02_0451
+                    sSQL = sSQL & ",J5220 =  " & If(wk_J0024 = 0, 0, _common.Round(J5219 / wk_J0024, 3, enmRoundType.ROUND_DOWN)) ' V02_0451
                     ' J2191, J3191 and J5191 are the sums of the same column in JISY07012 and
                     ' JISY07022. Nothing from this row contributes to them.
                     sSQL = sSQL & ",J2191 =  " & Refer2("JISY07012", "J2191", "NENDO = '" & tmpReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tmpReader("tb1_TCD") & " And " & "HCD" & " = " & tmpReader("tb1_HCD") & " And " & "DIV" & " = " & "01", "") + Refer2("JISY07022", "J2191", "NENDO = '" & tmpReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & tmpReader("tb1_TCD") & " And " & "HCD" & " = " & tmpReader("tb1_HCD") & " And " & "DIV" & " = " & "01", "") ' V1.15

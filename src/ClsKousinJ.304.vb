@@ -121,38 +121,38 @@ Partial Public Class ClsKousinJ
                     Dim J5432 As Decimal = dataReader1("tb1_J5432")
 
                     ' 計算項目の算出
-                    Dim J5253 As Decimal = If(J5251 = 0, 0, _common.Round(J5252 / J5251, 12, 1))
-                    Dim J5293 As Decimal = If(J5291 = 0, 0, _common.Round(J5292 / J5291, 12, 1))
-                    Dim J5333 As Decimal = If(J5331 = 0, 0, _common.Round(J5332 / J5331, 12, 1))
-                    Dim J5443 As Decimal = If(J5441 = 0, 0, _common.Round(J5442 / J5441, 12, 1))
-                    Dim J5232 As Decimal = _common.Round(J5242 * J5253, 0, 1)
-                    Dim J5451 As Decimal = _common.Round(J5321 * J5333, 0, 1)
+                    Dim J5253 As Decimal = If(J5251 = 0, 0, _common.Round(J5252 / J5251, 12, enmRoundType.ROUND_DOWN))
+                    Dim J5293 As Decimal = If(J5291 = 0, 0, _common.Round(J5292 / J5291, 12, enmRoundType.ROUND_DOWN))
+                    Dim J5333 As Decimal = If(J5331 = 0, 0, _common.Round(J5332 / J5331, 12, enmRoundType.ROUND_DOWN))
+                    Dim J5443 As Decimal = If(J5441 = 0, 0, _common.Round(J5442 / J5441, 12, enmRoundType.ROUND_DOWN))
+                    Dim J5232 As Decimal = _common.Round(J5242 * J5253, 0, enmRoundType.ROUND_DOWN)
+                    Dim J5451 As Decimal = _common.Round(J5321 * J5333, 0, enmRoundType.ROUND_DOWN)
                     ' Each amount is split into a rounded ratio share and its remainder, so the
                     ' two parts always add back to the source. For example, with J5321 = 1000 and
                     ' J5333 = 0.25, J5451 = 250 and J5301 = 750.
                     Dim J5301 As Decimal = J5321 - J5451
-                    Dim J5452 As Decimal = _common.Round(J5322 * J5333, 0, 1)
+                    Dim J5452 As Decimal = _common.Round(J5322 * J5333, 0, enmRoundType.ROUND_DOWN)
                     Dim J5302 As Decimal = J5322 - J5452
-                    Dim J5471 As Decimal = _common.Round(J5281 * J5293, 0, 1)
+                    Dim J5471 As Decimal = _common.Round(J5281 * J5293, 0, enmRoundType.ROUND_DOWN)
                     ' J5472 is three quarters of J5282 × J5293, and J5262 is the rest of that
                     ' rounded product, so together they add up to it exactly. For example, with
                     ' J5282 = 1000 and J5293 = 0.5 the product is 500, J5472 = 375, J5262 = 125
                     ' and J5263 = 500.
-                    Dim J5472 As Decimal = _common.Round(J5282 * J5293 * 3 / 4, 0, 1)
+                    Dim J5472 As Decimal = _common.Round(J5282 * J5293 * 3 / 4, 0, enmRoundType.ROUND_DOWN)
                     Dim J5261 As Decimal = J5281 - J5471
-                    Dim J5262 As Decimal = _common.Round(J5282 * J5293, 0, 1) - J5472
+                    Dim J5262 As Decimal = _common.Round(J5282 * J5293, 0, enmRoundType.ROUND_DOWN) - J5472
                     Dim J5263 As Decimal = J5282 - J5472 - J5262
-                    Dim J5381 As Decimal = _common.Round(J5391 * J5443, 0, 1)
+                    Dim J5381 As Decimal = _common.Round(J5391 * J5443, 0, enmRoundType.ROUND_DOWN)
                     Dim J5371 As Decimal = J5391 - J5381
-                    Dim J5382 As Decimal = _common.Round(J5392 * J5443, 0, 1)
+                    Dim J5382 As Decimal = _common.Round(J5392 * J5443, 0, enmRoundType.ROUND_DOWN)
                     Dim J5372 As Decimal = J5392 - J5382
-                    Dim J5411 As Decimal = _common.Round(J5421 * J5443, 0, 1)
+                    Dim J5411 As Decimal = _common.Round(J5421 * J5443, 0, enmRoundType.ROUND_DOWN)
                     Dim J5401 As Decimal = J5421 - J5411
-                    Dim J5412 As Decimal = _common.Round(J5422 * J5443, 0, 1)
+                    Dim J5412 As Decimal = _common.Round(J5422 * J5443, 0, enmRoundType.ROUND_DOWN)
                     Dim J5402 As Decimal = J5422 - J5412
                     ' This is J5431's share of J5431 + J5432. When both are 0 the share is 0, so
                     ' J5434 is written as 1.
-                    Dim J5433 As Decimal = If(J5431 + J5432 = 0, 0, _common.Round(J5431 / (J5431 + J5432), 12, 1))
+                    Dim J5433 As Decimal = If(J5431 + J5432 = 0, 0, _common.Round(J5431 / (J5431 + J5432), 12, enmRoundType.ROUND_DOWN))
 
                     sSQL = "UPDATE JISY07041 SET " '効率指数・成長指数
                     ' Decimals are turned into text using the current culture, so the decimal

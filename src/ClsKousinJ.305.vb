@@ -111,12 +111,12 @@ Partial Public Class ClsKousinJ
                     ' J0231 is the sum of the values written to J0211 and J0221; J0331 and J0531
                     ' follow the same pattern.
                     SQL = SQL & "," & "J0231" & " = " & " " & WK_J2215 + WK_J2191 & ""
-                    SQL = SQL & "," & "J0232" & " = " & " " & _common.Round(Refer2("JISY0812A", "J0193", "NENDO = '" & DR.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & DR.Item("tb1_TCD") & " And " & "HCD" & " = " & DR.Item("tb1_HCD"), ""), 8, 0) & ""
+                    SQL = SQL & "," & "J0232" & " = " & " " & _common.Round(Refer2("JISY0812A", "J0193", "NENDO = '" & DR.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & DR.Item("tb1_TCD") & " And " & "HCD" & " = " & DR.Item("tb1_HCD"), ""), 8, enmRoundType.ROUND_OFF) & ""
                     SQL = SQL & "," & "J0233" & " = " & " " & WK_J0192 & ""
                     SQL = SQL & "," & "J0311" & " = " & " " & WK_J3215 & ""
                     SQL = SQL & "," & "J0321" & " = " & " " & WK_J3191 & ""
                     SQL = SQL & "," & "J0331" & " = " & " " & WK_J3215 + WK_J3191 & ""
-                    SQL = SQL & "," & "J0332" & " = " & " " & _common.Round(Refer2("JISY08A", "J0193", "NENDO = '" & DR.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & DR.Item("tb1_TCD") & " And " & "HCD" & " = " & DR.Item("tb1_HCD"), ""), 8, 0) & ""
+                    SQL = SQL & "," & "J0332" & " = " & " " & _common.Round(Refer2("JISY08A", "J0193", "NENDO = '" & DR.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & DR.Item("tb1_TCD") & " And " & "HCD" & " = " & DR.Item("tb1_HCD"), ""), 8, enmRoundType.ROUND_OFF) & ""
                     SQL = SQL & "," & "J0333" & " = " & " " & WK_J0193 & ""
                     SQL = SQL & "," & "J0511" & " = " & " " & WK_J5215 & ""
                     SQL = SQL & "," & "J0521" & " = " & " " & WK_J5191 & ""
@@ -124,7 +124,7 @@ Partial Public Class ClsKousinJ
                     ' A zero base writes 0 instead of dividing, because a Decimal divide by zero
                     ' would throw and abort the whole run. For example, J0192 = 2, J0193 = 1,
                     ' J5215 = 5 and J5191 = 3 give 3 / 8 = 0.375 before rounding.
-                    SQL = SQL & "," & "J0532" & " = " & " " & If(WK_J5215_J5191 = 0, 0D, _common.Round(WK_J0192_J0193_J0194 / WK_J5215_J5191, 8, 0)) & ""
+                    SQL = SQL & "," & "J0532" & " = " & " " & If(WK_J5215_J5191 = 0, 0D, _common.Round(WK_J0192_J0193_J0194 / WK_J5215_J5191, 8, enmRoundType.ROUND_OFF)) & ""
                     SQL = SQL & "," & "J0533" & " = " & " " & WK_J0192_J0193_J0194 & ""
                     SQL = SQL & "," & "J0051" & " = " & " " & WK_J0151_J0154 & ""
                     SQL = SQL & "," & "J0061" & " = " & " " & WK_J0162 & ""

@@ -90,12 +90,12 @@ Partial Public Class ClsKousinJ
                     strUpdateSql = strUpdateSql & " J0211 =  " & J0211
                     strUpdateSql = strUpdateSql & ",J0221 =  " & J0221
                     strUpdateSql = strUpdateSql & ",J0231 =  " & (J0211 + J0221)
-                    strUpdateSql = strUpdateSql & ",J0232 =  " & _common.Round(Refer2("JISY0912A", "J0193", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD"), ""), 8, 0)
+                    strUpdateSql = strUpdateSql & ",J0232 =  " & _common.Round(Refer2("JISY0912A", "J0193", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD"), ""), 8, enmRoundType.ROUND_OFF)
                     strUpdateSql = strUpdateSql & ",J0233 =  " & J0333
                     strUpdateSql = strUpdateSql & ",J0311 =  " & J0313
                     strUpdateSql = strUpdateSql & ",J0321 =  " & J0323
                     strUpdateSql = strUpdateSql & ",J0331 =  " & (J0313 + J0323)
-                    strUpdateSql = strUpdateSql & ",J0332 =  " & _common.Round(Refer2("JISY08B", "J0193", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD"), ""), 8, 0)
+                    strUpdateSql = strUpdateSql & ",J0332 =  " & _common.Round(Refer2("JISY08B", "J0193", "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr1("tb1_TCD") & " And " & "HCD" & " = " & dr1("tb1_HCD"), ""), 8, enmRoundType.ROUND_OFF)
                     strUpdateSql = strUpdateSql & ",J0333 =  " & J0333_2
                     ' The target columns are one step off from the local names. J0521 (from J5215)
                     ' goes to J0511, J0531 (from J5191) goes to J0521, and their sum goes to
@@ -105,10 +105,10 @@ Partial Public Class ClsKousinJ
                     strUpdateSql = strUpdateSql & ",J0531 =  " & J0523
                     ' The zero check keeps an insurer with no counts from dividing by zero; the
                     ' rate is written as 0 instead. For example, 150 / 600 gives 0.25.
-                    strUpdateSql = strUpdateSql & ",J0532 =  " & If(J0523 = 0, 0, _common.Round(J0533 / J0523, 8, 0))
+                    strUpdateSql = strUpdateSql & ",J0532 =  " & If(J0523 = 0, 0, _common.Round(J0533 / J0523, 8, enmRoundType.ROUND_OFF))
                     strUpdateSql = strUpdateSql & ",J0533 =  " & J0533
                     strUpdateSql = strUpdateSql & ",J0631 =  " & J0633
-                    strUpdateSql = strUpdateSql & ",J0632 =  " & If(J0633 = 0, 0, _common.Round(J0613 / J0633, 8, 0))
+                    strUpdateSql = strUpdateSql & ",J0632 =  " & If(J0633 = 0, 0, _common.Round(J0613 / J0633, 8, enmRoundType.ROUND_OFF))
 
                     strUpdateSql = strUpdateSql & " where "
 

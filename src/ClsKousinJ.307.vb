@@ -91,20 +91,20 @@ Partial Public Class ClsKousinJ
                     決定 = dr("tb1_J0013") '54.4.13
                     不能 = dr("tb1_J0014") '54.4.13
 
-                    その他直験髄按灸鍼柔骨指電変温マ訪広小充算 = _common.Round(CDec(dr("tb1_J0081")), 9, 0)
+                    その他直験髄按灸鍼柔骨指電変温マ訪広小充算 = _common.Round(CDec(dr("tb1_J0081")), 9, enmRoundType.ROUND_OFF)
                     ' When J0901 is 1, the stored J0031 is kept as entered by hand. Otherwise the
                     ' four case counts are summed and multiplied by the rounded rate, for example
                     ' (10 + 2 + 1 + 3) × 125 = 2000, then rounded again.
-                    Dim 算定額1 As Decimal = If(dr("tb1_J0901") = 1, dr("tb1_J0031"), _common.Round((振込 + 返送 + 不能 + 決定) * その他直験髄按灸鍼柔骨指電変温マ訪広小充算, 9, 0))
+                    Dim 算定額1 As Decimal = If(dr("tb1_J0901") = 1, dr("tb1_J0031"), _common.Round((振込 + 返送 + 不能 + 決定) * その他直験髄按灸鍼柔骨指電変温マ訪広小充算, 9, enmRoundType.ROUND_OFF))
 
-                    Dim その他直験飲非航 As Decimal = _common.Round(CDec(dr("tb1_J0082")), 9, 0)
-                    Dim 算定額2 As Decimal = If(dr("tb1_J0902") = 1, dr("tb1_J0032"), _common.Round((振込 + 返送 + 不能 + 決定) * その他直験飲非航, 9, 0))
+                    Dim その他直験飲非航 As Decimal = _common.Round(CDec(dr("tb1_J0082")), 9, enmRoundType.ROUND_OFF)
+                    Dim 算定額2 As Decimal = If(dr("tb1_J0902") = 1, dr("tb1_J0032"), _common.Round((振込 + 返送 + 不能 + 決定) * その他直験飲非航, 9, enmRoundType.ROUND_OFF))
 
-                    Dim その他艇自車緊上冠弁 As Decimal = _common.Round(CDec(dr("tb1_J0083")), 9, 0)
-                    Dim 算定額3 As Decimal = If(dr("tb1_J0903") = 1, dr("tb1_J0033"), _common.Round((振込 + 返送 + 不能 + 決定) * その他艇自車緊上冠弁, 9, 0))
+                    Dim その他艇自車緊上冠弁 As Decimal = _common.Round(CDec(dr("tb1_J0083")), 9, enmRoundType.ROUND_OFF)
+                    Dim 算定額3 As Decimal = If(dr("tb1_J0903") = 1, dr("tb1_J0033"), _common.Round((振込 + 返送 + 不能 + 決定) * その他艇自車緊上冠弁, 9, enmRoundType.ROUND_OFF))
 
-                    Dim その他食茶文阪タ宿寄 As Decimal = _common.Round(CDec(dr("tb1_J0084")), 9, 0)
-                    Dim 算定額4 As Decimal = If(dr("tb1_J0904") = 1, dr("tb1_J0034"), _common.Round((振込 + 返送 + 不能 + 決定) * その他食茶文阪タ宿寄, 9, 0))
+                    Dim その他食茶文阪タ宿寄 As Decimal = _common.Round(CDec(dr("tb1_J0084")), 9, enmRoundType.ROUND_OFF)
+                    Dim 算定額4 As Decimal = If(dr("tb1_J0904") = 1, dr("tb1_J0034"), _common.Round((振込 + 返送 + 不能 + 決定) * その他食茶文阪タ宿寄, 9, enmRoundType.ROUND_OFF))
 
                     Dim 内容変更1 As Decimal = dr("tb1_J0041")
                     Dim 内容変更2 As Decimal = dr("tb1_J0042")

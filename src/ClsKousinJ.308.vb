@@ -137,8 +137,8 @@ Partial Public Class ClsKousinJ
                     ' Yearly counts become monthly counts using rounding mode 1 of _common.Round.
                     ' For example, 1,230 / 12 = 102.5 before rounding. The result selects the tier
                     ' row where SH <= count <= EH.
-                    Dim work_J0021 As Decimal = _common.Round((w_J0021 / 12), 0, 1)
-                    Dim work_J0101 As Decimal = _common.Round((w_J0101 / 12), 0, 1)
+                    Dim work_J0021 As Decimal = _common.Round((w_J0021 / 12), 0, enmRoundType.ROUND_DOWN)
+                    Dim work_J0101 As Decimal = _common.Round((w_J0101 / 12), 0, enmRoundType.ROUND_DOWN)
 
                     ' When dr2 = 1 the four category codes are forced to 0 and saved that way. A
                     ' blank J0023_A or J0132 also counts as 0.
@@ -156,7 +156,7 @@ Partial Public Class ClsKousinJ
                     ' and it is added to the base amount. For example, with SH 100, width 10,
                     ' count 125 and 500 per step, the result is round(2.5) × 500. A width of 0
                     ' gives 0 and avoids dividing by zero.
-                    Dim w_J0023_A_減額 As Decimal = If(w_J0023_A_シーリング <> 0, _common.Round(((work_J0021 - w_J0023_A_区分) / w_J0023_A_シーリング), 0, 1) * w_J0023_A_別表, 0)
+                    Dim w_J0023_A_減額 As Decimal = If(w_J0023_A_シーリング <> 0, _common.Round(((work_J0021 - w_J0023_A_区分) / w_J0023_A_シーリング), 0, enmRoundType.ROUND_DOWN) * w_J0023_A_別表, 0)
 
                     ' The amount is only recomputed when it is 0 or when the monthly count differs
                     ' from the stored J0031. Otherwise the stored amount is kept, so an unchanged
@@ -170,7 +170,7 @@ Partial Public Class ClsKousinJ
                     Dim w_J0024_別表 As Decimal = If((w_J0023_A >= 1 And w_J0023_A <= 7), Refer2("別表06", "加算金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0024_ & " And " & "SH" & " <= " & work_J0021 & " And " & "EH" & " >= " & work_J0021, ""), 0)
                     Dim w_J0024_シーリング As Decimal = If((w_J0023_A >= 1 And w_J0023_A <= 7), Refer2("別表06", "増加被保険者", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0024_ & " And " & "SH" & " <= " & work_J0021 & " And " & "EH" & " >= " & work_J0021, ""), 0)
                     Dim w_J0024_区分 As Decimal = If((w_J0023_A >= 1 And w_J0023_A <= 7), Refer2("別表06", "SH", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0024_ & " And " & "SH" & " <= " & work_J0021 & " And " & "EH" & " >= " & work_J0021, ""), 0)
-                    Dim w_J0024_減額 As Decimal = If(w_J0024_シーリング <> 0, _common.Round(((work_J0021 - w_J0024_区分) / w_J0024_シーリング), 0, 1) * w_J0024_別表, 0)
+                    Dim w_J0024_減額 As Decimal = If(w_J0024_シーリング <> 0, _common.Round(((work_J0021 - w_J0024_区分) / w_J0024_シーリング), 0, enmRoundType.ROUND_DOWN) * w_J0024_別表, 0)
 
                     ' When dr2 = 1 the stored J0024 is kept as is. Otherwise an amount exists only
                     ' for codes 1 to 7, and it follows the same recompute-or-keep rule as J0022.
@@ -182,7 +182,7 @@ Partial Public Class ClsKousinJ
                     Dim w_J0034_別表 As Decimal = If((w_J0034 >= 1 And w_J0034 <= 4), Refer2("別表06", "加算金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0034_ & " And " & "SH" & " <= " & work_J0021 & " And " & "EH" & " >= " & work_J0021, ""), 0)
                     Dim w_J0034_シーリング As Decimal = If((w_J0034 >= 1 And w_J0034 <= 4), Refer2("別表06", "増加被保険者", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0034_ & " And " & "SH" & " <= " & work_J0021 & " And " & "EH" & " >= " & work_J0021, ""), 0)
                     Dim w_J0034_区分 As Decimal = If((w_J0034 >= 1 And w_J0034 <= 4), Refer2("別表06", "SH", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0034_ & " And " & "SH" & " <= " & work_J0021 & " And " & "EH" & " >= " & work_J0021, ""), 0)
-                    Dim w_J0034_減額 As Decimal = If(w_J0034_シーリング <> 0, _common.Round(((work_J0021 - w_J0034_区分) / w_J0034_シーリング), 0, 1) * w_J0034_別表, 0)
+                    Dim w_J0034_減額 As Decimal = If(w_J0034_シーリング <> 0, _common.Round(((work_J0021 - w_J0034_区分) / w_J0034_シーリング), 0, enmRoundType.ROUND_DOWN) * w_J0034_別表, 0)
 
                     Dim w_J0035_A As Decimal = If(dr2 = 1, dr("tb1_J0035_A"), If((w_J0034 >= 1 And w_J0034 <= 4), If((dr("tb1_J0035_A") = 0 Or dr("tb1_J0031") <> work_J0021), Refer2("別表06", "金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0034_ & " And " & "SH" & " <= " & work_J0021 & " And " & "EH" & " >= " & work_J0021, "") + w_J0034_減額, dr("tb1_J0035_A")), 0))
 
@@ -191,7 +191,7 @@ Partial Public Class ClsKousinJ
                     Dim w_J0131_ As Decimal = Refer2("別表07", "加算金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = 0" & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, "")
                     Dim w_J0131_シーリング As Decimal = Refer2("別表07", "増加被保険者", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = 0" & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, "")
                     Dim w_J0131_区分 As Decimal = Refer2("別表07", "SH", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = 0" & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, "")
-                    Dim w_J0131_減額 As Decimal = If(w_J0131_シーリング <> 0, _common.Round(((work_J0101 - w_J0131_区分) / w_J0131_シーリング), 0, 1) * w_J0131_, 0)
+                    Dim w_J0131_減額 As Decimal = If(w_J0131_シーリング <> 0, _common.Round(((work_J0101 - w_J0131_区分) / w_J0131_シーリング), 0, enmRoundType.ROUND_DOWN) * w_J0131_, 0)
 
                     Dim w_J0131 As Decimal = If((dr("tb1_J0131") = 0 Or dr("tb1_J0111") <> work_J0101), Refer2("別表07", "金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = 0" & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, "") + w_J0131_減額, dr("tb1_J0131"))
 
@@ -200,7 +200,7 @@ Partial Public Class ClsKousinJ
                     Dim w_J0134_別表 As Decimal = If((w_J0132 >= 1 And w_J0132 <= 7), Refer2("別表07", "加算金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0134_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, ""), 0)
                     Dim w_J0134_シーリング As Decimal = If((w_J0132 >= 1 And w_J0132 <= 7), Refer2("別表07", "増加被保険者", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0134_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, ""), 0)
                     Dim w_J0134_区分 As Decimal = If((w_J0132 >= 1 And w_J0132 <= 7), Refer2("別表07", "SH", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0134_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, ""), 0)
-                    Dim w_J0134_減額 As Decimal = If(w_J0134_シーリング <> 0, _common.Round(((work_J0101 - w_J0134_区分) / w_J0134_シーリング), 0, 1) * w_J0134_別表, 0)
+                    Dim w_J0134_減額 As Decimal = If(w_J0134_シーリング <> 0, _common.Round(((work_J0101 - w_J0134_区分) / w_J0134_シーリング), 0, enmRoundType.ROUND_DOWN) * w_J0134_別表, 0)
 
                     Dim w_J0133 As Decimal = If(dr2 = 1, dr("tb1_J0133"), If((w_J0132 >= 1 And w_J0132 <= 7), If((dr("tb1_J0133") = 0 Or dr("tb1_J0111") <> work_J0101), Refer2("別表07", "金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0134_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, "") + w_J0134_減額, dr("tb1_J0133")), 0))
 
@@ -209,7 +209,7 @@ Partial Public Class ClsKousinJ
                     Dim w_J0136_別表 As Decimal = If((w_J0136 >= 1 And w_J0136 <= 4), Refer2("別表07", "加算金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0136_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, ""), 0)
                     Dim w_J0136_シーリング As Decimal = If((w_J0136 >= 1 And w_J0136 <= 4), Refer2("別表07", "増加被保険者", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0136_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, ""), 0)
                     Dim w_J0136_区分 As Decimal = If((w_J0136 >= 1 And w_J0136 <= 4), Refer2("別表07", "SH", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0136_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, ""), 0)
-                    Dim w_J0136_減額 As Decimal = If(w_J0136_シーリング <> 0, _common.Round(((work_J0101 - w_J0136_区分) / w_J0136_シーリング), 0, 1) * w_J0136_別表, 0)
+                    Dim w_J0136_減額 As Decimal = If(w_J0136_シーリング <> 0, _common.Round(((work_J0101 - w_J0136_区分) / w_J0136_シーリング), 0, enmRoundType.ROUND_DOWN) * w_J0136_別表, 0)
 
                     Dim w_J0137 As Decimal = If(dr2 = 1, dr("tb1_J0137"), If((w_J0136 >= 1 And w_J0136 <= 4), If((dr("tb1_J0137") = 0 Or dr("tb1_J0111") <> work_J0101), Refer2("別表07", "金額", "NENDO ='" & dr("tb1_NENDO") & "'" & " And " & "DIV = 2" & " And " & "区分 = " & w_J0136_ & " And " & "SH" & " <= " & work_J0101 & " And " & "EH" & " >= " & work_J0101, "") + w_J0136_減額, dr("tb1_J0137")), 0))
 
@@ -223,7 +223,7 @@ Partial Public Class ClsKousinJ
                     ' The eligible total is capped at J0051 + J0141 from JISY041, then multiplied
                     ' by the rate as a percentage. For example, a total of 1,000,000 with a cap of
                     ' 900,000 and a rate of 80 gives 720,000.
-                    Dim w_J0139_ As Decimal = If(w_J0039 > w_J0051_J0052, _common.Round((w_J0051_J0052 * wj0160) / 100, 0, 1), _common.Round((w_J0039 * wj0160) / 100, 0, 1))
+                    Dim w_J0139_ As Decimal = If(w_J0039 > w_J0051_J0052, _common.Round((w_J0051_J0052 * wj0160) / 100, 0, enmRoundType.ROUND_DOWN), _common.Round((w_J0039 * wj0160) / 100, 0, enmRoundType.ROUND_DOWN))
 
                     ' The new JISY12-based total is compared with the total of the stored
                     ' counterparts.

@@ -98,14 +98,14 @@ Partial Public Class ClsKousinJ
                     調整対象人数 = Refer2("JISY08F121", "J0017", "NENDO = " & "'" & Rs("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs("tb1_TCD") & " And " & "HCD" & " = " & Rs("tb1_HCD") & " And " & "DIV" & " = " & Rs("tb1_DIV"), "")
 
                     If 入力フラグ = 0 Then
-                        調整対象点数 = _common.Round((定時 - 単価) * 調整対象人数, 0, 1)
+                        調整対象点数 = _common.Round((定時 - 単価) * 調整対象人数, 0, enmRoundType.ROUND_DOWN)
                     Else
                         調整対象点数 = Rs("tb1_J0018")
                     End If
                     ' Example: with 点数 1000, 食事回数 2, 人数 10 and 基礎率 0.05, the amount is 700 - 20 +
                     ' 50 = 730.
                     If 入力フラグ = 0 Then
-                        調整対象額 = _common.Round((調整対象点数 * 7) / 10, 0, 1) - _common.Round(食事回数 * 調整対象人数, 0, 1) + _common.Round(調整対象点数 * 基礎率, 0, 1)
+                        調整対象額 = _common.Round((調整対象点数 * 7) / 10, 0, enmRoundType.ROUND_DOWN) - _common.Round(食事回数 * 調整対象人数, 0, enmRoundType.ROUND_DOWN) + _common.Round(調整対象点数 * 基礎率, 0, enmRoundType.ROUND_DOWN)
                     Else
                         調整対象額 = Rs("tb1_J0019")
                     End If
@@ -114,13 +114,13 @@ Partial Public Class ClsKousinJ
                     ' per-point ratio is rounded to 8 places before it is multiplied by 点数.
                     If 入力フラグ = 0 Then
                         '20150430 不具合_1134 基礎率計算しないように修正
-                        保健事業実施対象額 = _common.Round(If(定時 - 単価 = 0, 0D, _common.Round((_common.Round(((定時 - 単価) * 7) / 10, 0, 1) - 食事回数 + 予備2) / (定時 - 単価), 8, 0) * 調整対象点数), 0, 1)
+                        保健事業実施対象額 = _common.Round(If(定時 - 単価 = 0, 0D, _common.Round((_common.Round(((定時 - 単価) * 7) / 10, 0, enmRoundType.ROUND_DOWN) - 食事回数 + 予備2) / (定時 - 単価), 8, enmRoundType.ROUND_OFF) * 調整対象点数), 0, enmRoundType.ROUND_DOWN)
                     Else
                         保健事業実施対象額 = Rs("tb1_J0019")
                     End If
 
                     If 入力フラグ = 0 Then
-                        助成交付調整対象額 = _common.Round(随時 * 調整対象人数, 0, 1)
+                        助成交付調整対象額 = _common.Round(随時 * 調整対象人数, 0, enmRoundType.ROUND_DOWN)
                     Else
                         助成交付調整対象額 = Rs("tb1_J0019")
                     End If

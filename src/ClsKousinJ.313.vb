@@ -317,7 +317,7 @@ Partial Public Class ClsKousinJ
 
                     'Ｊ0039 （釧路 : 13)入力フラグ02 が 0 の時
                     Dim j0039 As Decimal = If(R_Reader("tb1_入力フラグ02") = 0,
-                                            _common.Round(j0038 * 7 / 10, 0, 1) - j0034 + j0037,
+                                            _common.Round(j0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - j0034 + j0037,
                                             R_Reader("tb1_J0039"))
 
                     'J0058 （釧路 : 13) 入力フラグ03 が 0 の時
@@ -327,7 +327,7 @@ Partial Public Class ClsKousinJ
 
                     'Ｊ0059 （釧路 : 13)入力フラグ03 が 0 の時
                     Dim j0059 As Decimal = If(R_Reader("tb1_入力フラグ03") = 0,
-                                              _common.Round(j0058 * 7 / 10, 0, 1) - j0054 + j0057,
+                                              _common.Round(j0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - j0054 + j0057,
                                               R_Reader("tb1_J0059"))
 
                     ' J0061 must be summed after the flag-dependent values above, so that kept
@@ -387,7 +387,7 @@ Partial Public Class ClsKousinJ
                     ' J0134 + 150. With fractional parts this can differ by 1 from rounding the
                     ' combined rate once, as J0169 does.
                     Dim j0139 As Decimal = If(R_Reader("tb1_入力フラグ07") = 0,
-                                              _common.Round(j0138 * 7 / 10, 0, 1) - j0134 + _common.Round(j0138 * j0001, 0, 1),
+                                              _common.Round(j0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - j0134 + _common.Round(j0138 * j0001, 0, enmRoundType.ROUND_DOWN),
                                               R_Reader("tb1_J0139"))
 
                     ' Flag 08 governs J0148 and J0149. When it is 0, J0149 is J0142 plus J0147,
@@ -416,7 +416,7 @@ Partial Public Class ClsKousinJ
 
                     'Ｊ0169 （釧路 : 13)入力フラグ09 が 0 の時
                     Dim j0169 As Decimal = If(R_Reader("tb1_入力フラグ09") = 0,
-                                              _common.Round(CDec(j0168 * (0.7 + j0001)), 0, 1),
+                                              _common.Round(CDec(j0168 * (0.7 + j0001)), 0, enmRoundType.ROUND_DOWN),
                                               R_Reader("tb1_J0169"))
 
                     ' Flag 10 governs J0178 and J0179, following the same rule as flag 08.
@@ -739,7 +739,7 @@ Partial Public Class ClsKousinJ
                     ' J0193 is the ratio J0192 / J0191, rounded to 8 places. A zero J0191 stores
                     ' 0, because Decimal division by zero would throw. For example, 250 / 1000
                     ' stores 0.25.
-                    Sql += ",J0193 = " & " " & If(j0191 = 0, 0, _common.Round(j0192 / j0191, 8, 0))
+                    Sql += ",J0193 = " & " " & If(j0191 = 0, 0, _common.Round(j0192 / j0191, 8, enmRoundType.ROUND_OFF))
 
                     ' PKSEQ limits the UPDATE to the row just read, so the key must stay in the
                     ' select list.

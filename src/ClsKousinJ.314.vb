@@ -76,18 +76,18 @@ Partial Public Class ClsKousinJ
                     w1_J0017 = Refer2("JISY08F21F", "J0017", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "")
 
                     '給付費(18)
-                    w1_J0018 = _common.Round((w1_J0011 - w1_J0014) * w1_J0017, 0, 1)
+                    w1_J0018 = _common.Round((w1_J0011 - w1_J0014) * w1_J0017, 0, enmRoundType.ROUND_DOWN)
 
                     wTouki = Refer2("基礎率", "率", "年度 = '" & wNyugaku & "' And 区分コード = 13", "")
 
                     ' Each part is rounded before the sum, so the total can differ by 1 from
                     ' rounding once. The rate is 基礎率 区分コード 13 for the row's year.
-                    wJ0019_01_15 = _common.Round(w1_J0018 * 8 / 10, 0, 1) + _common.Round(w1_J0018 * wTouki, 0, 1)
+                    wJ0019_01_15 = _common.Round(w1_J0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(w1_J0018 * wTouki, 0, enmRoundType.ROUND_DOWN)
                     ' Division is skipped when claimed minus re-claimed points is zero. Example:
                     ' J0011 1000, J0014 0, J0016 50 gives (800 + 50) / 1000 = 0.85, kept to 8
                     ' decimals, then applied to J0018.
-                    wJ0019_16_30 = _common.Round(If(w1_J0011 - w1_J0014 = 0, 0, _common.Round((_common.Round((w1_J0011 - w1_J0014) * 8 / 10, 0, 1) + w1_J0016) / (w1_J0011 - w1_J0014), 8, 0) * w1_J0018), 0, 1)
-                    wJ0019_Other = _common.Round(w1_J0012 * w1_J0017, 0, 1)
+                    wJ0019_16_30 = _common.Round(If(w1_J0011 - w1_J0014 = 0, 0, _common.Round((_common.Round((w1_J0011 - w1_J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + w1_J0016) / (w1_J0011 - w1_J0014), 8, enmRoundType.ROUND_OFF) * w1_J0018), 0, enmRoundType.ROUND_DOWN)
+                    wJ0019_Other = _common.Round(w1_J0012 * w1_J0017, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text, so the ranges rely on two-digit codes such as "01"
                     ' and "16".

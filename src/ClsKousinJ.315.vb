@@ -72,7 +72,7 @@ Partial Public Class ClsKousinJ
 
 
                     ' The SANTEI base is (J0011 - J0014) times J0017, rounded to a whole number.
-                    Dim tokuteikojinSANTEI As Decimal = _common.Round((shotokuwaritsuki - tokuteitaisyou) * J0017, 0, 1) '20160810
+                    Dim tokuteikojinSANTEI As Decimal = _common.Round((shotokuwaritsuki - tokuteitaisyou) * J0017, 0, enmRoundType.ROUND_DOWN) '20160810
 
                     ' The base rate comes from 基礎率 for the row's year with 区分コード 13. It is looked
                     ' up again for every row.
@@ -80,15 +80,15 @@ Partial Public Class ClsKousinJ
 
                     ' Each part is rounded separately before adding. For example, SANTEI 1000 with
                     ' a rate of 0.05 gives 800 + 50 = 850.
-                    Dim zenki_tanka As Decimal = _common.Round(tokuteikojinSANTEI * 8 / 10, 0, 1) + _common.Round(tokuteikojinSANTEI * 基礎率, 0, 1) '20160810
+                    Dim zenki_tanka As Decimal = _common.Round(tokuteikojinSANTEI * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(tokuteikojinSANTEI * 基礎率, 0, enmRoundType.ROUND_DOWN) '20160810
 
                     ' The zero check on J0011 - J0014 avoids dividing by zero. The ratio is kept
                     ' to 8 decimals before it scales SANTEI. For example, a difference of 1000 and
                     ' J0016 of 50 give (800 + 50) / 1000 = 0.85.
                     Dim kouki_tanka As Decimal = _common.Round(If((shotokuwaritsuki - tokuteitaisyou) = 0, 0, _
-                                           _common.Round((_common.Round((shotokuwaritsuki - tokuteitaisyou) * 8 / 10, 0, 1) + tokuteikojinhosi) / _
-                                                      (shotokuwaritsuki - tokuteitaisyou), 8, 0) * tokuteikojinSANTEI), 0, 1)
-                    Dim T1 As Decimal = _common.Round(shotokuwarituragae * J0017, 0, 1)
+                                           _common.Round((_common.Round((shotokuwaritsuki - tokuteitaisyou) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + tokuteikojinhosi) / _
+                                                      (shotokuwaritsuki - tokuteitaisyou), 8, enmRoundType.ROUND_OFF) * tokuteikojinSANTEI), 0, enmRoundType.ROUND_DOWN)
+                    Dim T1 As Decimal = _common.Round(shotokuwarituragae * J0017, 0, enmRoundType.ROUND_DOWN)
                     ' DIV "01"-"15" takes zenki_tanka, "16"-"30" takes kouki_tanka, and anything
                     ' else takes T1. These ranges assume two-digit, zero-padded codes.
                     Dim TOKUTEI As Decimal = If(objReader("tb1_DIV") >= "01" And objReader("tb1_DIV") <= "15", zenki_tanka, If(objReader("tb1_DIV") >= "16" And objReader("tb1_DIV") <= "30", kouki_tanka, T1))

@@ -88,18 +88,18 @@ Partial Public Class ClsKousinJ
                                & " And " & "DIV" & " = " & dataReader("tb1_DIV"), "")
                     ' Example: J0011 = 1000, J0014 = 200 and J0017 = 0.5 give (1000 - 200) * 0.5 =
                     ' 400.
-                    N_調整額 = _common.Round((N_J0011 - N_J0014) * N_J0017, 0, 1)
+                    N_調整額 = _common.Round((N_J0011 - N_J0014) * N_J0017, 0, enmRoundType.ROUND_DOWN)
                     ' The rate depends only on the fiscal year, with 区分コード fixed at 13.
                     N_率 = Refer2("基礎率", "率", "年度 = '" & N_Nendo & "'" & " And " & "区分コード" & " = " & "13", "")
-                    N_負担額10 = _common.Round(N_調整額 * 9 / 10, 0, 1) _
-                               + _common.Round(N_調整額 * N_率, 0, 1)
+                    N_負担額10 = _common.Round(N_調整額 * 9 / 10, 0, enmRoundType.ROUND_DOWN) _
+                               + _common.Round(N_調整額 * N_率, 0, enmRoundType.ROUND_DOWN)
 
                     ' When J0011 equals J0014 the result is 0, which avoids dividing by zero. The
                     ' ratio is rounded to 8 places before it is applied. Example: J0011 - J0014 =
                     ' 800 and J0016 = 100 give (720 + 100) / 800 = 1.025, and 1.025 * 400 = 410.
                     N_負担額18 = _common.Round(If(N_J0011 - N_J0014 = 0, 0, _
-                               _common.Round((_common.Round((N_J0011 - N_J0014) * 9 / 10, 0, 1) + N_J0016) / (N_J0011 - N_J0014), 8, 0) * N_調整額), 0, 1)
-                    N_負担額oth = _common.Round((N_J0012 * N_J0017), 0, 1)
+                               _common.Round((_common.Round((N_J0011 - N_J0014) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + N_J0016) / (N_J0011 - N_J0014), 8, enmRoundType.ROUND_OFF) * N_調整額), 0, enmRoundType.ROUND_DOWN)
+                    N_負担額oth = _common.Round((N_J0012 * N_J0017), 0, enmRoundType.ROUND_DOWN)
 
                     ' All three amounts are computed for every row, but DIV picks the one stored.
                     ' DIV "01" to "09" uses 負担額10 and "10" to "18" uses 負担額18. Any other DIV uses

@@ -72,20 +72,20 @@ Partial Public Class ClsKousinJ
                                                                         "DIV" & " = " & myReader1.Item("tb1_DIV"), "")       '＜一般医療費＞　　（再掲）受診率（74歳以下）        
 
                     ' Example: (1000 - 100) * 0.5 = 450.
-                    Dim J0018 As Decimal = _common.Round((J0011 - J0014) * J0017, 0, 1)  '＜一般医療費＞①該当者数＝一般医療費額×⑥率（74歳以下）
+                    Dim J0018 As Decimal = _common.Round((J0011 - J0014) * J0017, 0, enmRoundType.ROUND_DOWN)  '＜一般医療費＞①該当者数＝一般医療費額×⑥率（74歳以下）
                     ' ⑦率
                     Dim J0007 As Decimal = Refer2("基礎率", "率", "年度 = '" & 年度 & "'" & " And 区分コード = 13", "")
                     ' 70% of J0018 and J0018 times the rate are rounded separately before adding.
                     ' Example: J0018 450 and rate 0.1 give 315 + 45 = 360.
                     Dim J0008 As Decimal = _
-                        _common.Round(J0018 * 7 / 10, 0, 1) + _common.Round(J0018 * J0007, 0, 1)
+                        _common.Round(J0018 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0018 * J0007, 0, enmRoundType.ROUND_DOWN)
                     ' Zero when J0011 - J0014 is 0, which avoids dividing by zero. Otherwise the
                     ' ratio (70% of the base plus J0016) / base is rounded to 8 places and applied
                     ' to J0018. Example: base 900, J0016 90, J0018 450 gives (630 + 90) / 900 =
                     ' 0.8, times 450 = 360.
                     Dim J0015det As Decimal = _common.Round(
-                                            If((J0011 - J0014) = 0, 0, _common.Round((_common.Round((J0011 - J0014) * 7 / 10, 0, 1) + J0016) / (J0011 - J0014), 8, 0) * J0018), 0, 1)
-                    Dim J0009 As Decimal = _common.Round(J0012 * J0017, 0, 1)  '〔該当者の一般医療費（全体）うち、
+                                            If((J0011 - J0014) = 0, 0, _common.Round((_common.Round((J0011 - J0014) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + J0016) / (J0011 - J0014), 8, enmRoundType.ROUND_OFF) * J0018), 0, enmRoundType.ROUND_DOWN)
+                    Dim J0009 As Decimal = _common.Round(J0012 * J0017, 0, enmRoundType.ROUND_DOWN)  '〔該当者の一般医療費（全体）うち、
                     ' DIV "01" to "09" stores J0008, "10" to "18" stores J0015det, and every other
                     ' DIV stores J0009.
                     Dim J0019 As Decimal = If(myReader1.Item("tb1_DIV") >= "01" And myReader1.Item("tb1_DIV") <= "09", J0008,

@@ -297,13 +297,13 @@ Partial Public Class ClsKousinJ
                     Dim wk身体障害者短期入所計_JISY08KF732_修正前請求分 As Decimal = wk身体障害者短期入所収入額 - wk身体障害者短期入所レセプト返戻額
 
                     '身体障害者短期入所_減額認定適用者数_修正前請求分
-                    Dim wk身体障害者短期入所_減額認定適用者数_修正前請求分 As Decimal = _common.Round((wk身体障害者短期入所計_JISY08KF732_修正前請求分) * 7 / 10, 0, 1) + wk身体障害者短期入所査定減
+                    Dim wk身体障害者短期入所_減額認定適用者数_修正前請求分 As Decimal = _common.Round((wk身体障害者短期入所計_JISY08KF732_修正前請求分) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + wk身体障害者短期入所査定減
 
                     '身体障害者施設入所支援計_JISY08KF732_修正前請求分
                     Dim wk身体障害者施設入所支援計_JISY08KF732_修正前請求分 As Decimal = wk身体障害者施設入所支援収入額 - wk身体障害者施設入所支援レセプト返戻額
 
                     '身体障害者施設入所支援_減額認定適用者数_修正前請求分
-                    Dim wk身体障害者施設入所支援_減額認定適用者数_修正前請求分 As Decimal = _common.Round((wk身体障害者施設入所支援計_JISY08KF732_修正前請求分) * 7 / 10, 0, 1) + wk身体障害者施設入所支援査定減
+                    Dim wk身体障害者施設入所支援_減額認定適用者数_修正前請求分 As Decimal = _common.Round((wk身体障害者施設入所支援計_JISY08KF732_修正前請求分) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + wk身体障害者施設入所支援査定減
 
                     '小計1_修正前請求分
                     Dim wk小計1_修正前請求分 As Decimal = wk断端義手義足計_JISY08KF732_修正前請求分 + wk断端義手義足食事療養標準負担額 + wk身体障害者短期入所計_JISY08KF732_修正前請求分 + wk身体障害者短期入所食事療養標準負担額 + wk身体障害者施設入所支援計_JISY08KF732_修正前請求分
@@ -339,7 +339,7 @@ Partial Public Class ClsKousinJ
                     Dim wk身体障害者更生医療計_修正前請求分 As Decimal = wk身体障害者更生医療収入額 - wk身体障害者更生医療レセプト返戻額
 
                     '身体障害者更生医療_更生医療減額認定所有者_修正前請求分
-                    Dim wk身体障害者更生医療_更生医療減額認定所有者_修正前請求分 As Decimal = _common.Round((wk身体障害者更生医療計_修正前請求分) * 7 / 10, 0, 1) + _common.Round((wk身体障害者更生医療計_修正前請求分) * 総合戻り率, 0, 1)
+                    Dim wk身体障害者更生医療_更生医療減額認定所有者_修正前請求分 As Decimal = _common.Round((wk身体障害者更生医療計_修正前請求分) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round((wk身体障害者更生医療計_修正前請求分) * 総合戻り率, 0, enmRoundType.ROUND_DOWN)
 
                     '精神通院_精神通院公費減額認定所有者_修正前請求分
                     Dim wk精神通院_精神通院公費減額認定所有者_修正前請求分 As Decimal = wk精神通院収入額 - wk精神通院レセプト返戻額
@@ -357,7 +357,7 @@ Partial Public Class ClsKousinJ
                     Dim wk育成医療計_修正前請求分 As Decimal = wk育成医療収入額 - wk育成医療レセプト返戻額
 
                     '育成医療_育成医療自立支援医療費減額認定所有者_修正前請求分
-                    Dim wk育成医療_育成医療自立支援医療費減額認定所有者_修正前請求分 As Decimal = _common.Round(CDec((wk育成医療計_修正前請求分) * (0.7 + 総合戻り率)), 0, 1)
+                    Dim wk育成医療_育成医療自立支援医療費減額認定所有者_修正前請求分 As Decimal = _common.Round(CDec((wk育成医療計_修正前請求分) * (0.7 + 総合戻り率)), 0, enmRoundType.ROUND_DOWN)
 
                     '療養介護医療_療養減額認定所有者_修正前請求分
                     Dim wk療養介護医療_療養減額認定所有者_修正前請求分 As Decimal = wk療養介護医療収入額 - wk療養介護医療レセプト返戻額
@@ -571,7 +571,7 @@ Partial Public Class ClsKousinJ
                     ' division by zero. For example, 250 / 1,000 gives 0.25. Returns are
                     ' subtracted and review changes can be negative, and nothing here clamps the
                     ' ratio to the range 0 to 1.
-                    UpdSql &= ",J0193 =  " & If(wk合計_修正前請求分 = 0, 0, _common.Round(wk合計_修正前返戻未収分 / wk合計_修正前請求分, 8, 0))
+                    UpdSql &= ",J0193 =  " & If(wk合計_修正前請求分 = 0, 0, _common.Round(wk合計_修正前返戻未収分 / wk合計_修正前請求分, 8, enmRoundType.ROUND_OFF))
 
                     UpdSql += " where PKSEQ = " & rcdJISY08K7.Item("tb1_PKSEQ") & ";"
                     ' The UPDATE runs inside the read loop, one statement per row, while the

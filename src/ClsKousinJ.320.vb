@@ -61,17 +61,17 @@ Partial Public Class ClsKousinJ
                         "HCD" & " = " & OdbcDsj1("tb1_HCD") & _
                         " And " & _
                         "DIV" & " = " & OdbcDsj1("tb1_DIV"), "")
-                    Dim 人数の率分 As Decimal = _common.Round((被保険者数 - 軽減者数) * 率, 0, 1)
+                    Dim 人数の率分 As Decimal = _common.Round((被保険者数 - 軽減者数) * 率, 0, enmRoundType.ROUND_DOWN)
                     Dim 基礎率 As Decimal = [Refer2]("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", "")
                     ' The two parts are rounded separately before adding, which can differ by one
                     ' from rounding their sum.
-                    Dim 金額 As Decimal = _common.Round(人数の率分 * 8 / 10, 0, 1) + _common.Round(人数の率分 * 基礎率, 0, 1)
+                    Dim 金額 As Decimal = _common.Round(人数の率分 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(人数の率分 * 基礎率, 0, enmRoundType.ROUND_DOWN)
                     ' Guarded so a record with 被保険者数 equal to 軽減者数 yields 0 instead of dividing by
                     ' zero. Example: 被保険者数 100, 軽減者数 20, カット数 6 and 率 0.5 give 人数の率分 40 and ratio
                     ' (64 + 6) / 80 = 0.875, so 35.
-                    Dim 法施行時特例減額 As Decimal = _common.Round(If(被保険者数 - 軽減者数 = 0, 0, _common.Round((_common.Round((被保険者数 - 軽減者数) * 8 / 10, 0, 1) + カット数) / (被保険者数 - 軽減者数), 8, 0) * 人数の率分), 0, 1)
+                    Dim 法施行時特例減額 As Decimal = _common.Round(If(被保険者数 - 軽減者数 = 0, 0, _common.Round((_common.Round((被保険者数 - 軽減者数) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + カット数) / (被保険者数 - 軽減者数), 8, enmRoundType.ROUND_OFF) * 人数の率分), 0, enmRoundType.ROUND_DOWN)
                     ' Uses 該当者数 rather than the count net of 軽減者数.
-                    Dim 特特 As Decimal = _common.Round(該当者数 * 率, 0, 1)
+                    Dim 特特 As Decimal = _common.Round(該当者数 * 率, 0, enmRoundType.ROUND_DOWN)
                     Dim 特例計の金額 As Decimal
                     ' Records whose DIV is outside both ranges get 特特. DIV is compared against
                     ' two-digit bounds, so a value written without the leading zero is ranged

@@ -225,9 +225,9 @@ Partial Public Class ClsKousinJ
                     Dim J70_J0038 As Decimal = J70_J0031 - J70_J0035 'Ａ
                     ' Example: A = 1234 gives 1234 * 8 / 10 = 987.2. That is rounded by
                     ' _common.Round, and J0037 is then added. J0059 uses the same form.
-                    Dim J70_J0039 As Decimal = _common.Round(J70_J0038 * 8 / 10, 0, 1) + J70_J0037 'Ｂ
+                    Dim J70_J0039 As Decimal = _common.Round(J70_J0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J70_J0037 'Ｂ
                     Dim J70_J0058 As Decimal = J70_J0051 - J70_J0055 'Ａ
-                    Dim J70_J0059 As Decimal = _common.Round(J70_J0058 * 8 / 10, 0, 1) + J70_J0057 'Ｂ
+                    Dim J70_J0059 As Decimal = _common.Round(J70_J0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J70_J0057 'Ｂ
                     ' This block total adds both subtotals A and both supplementary 08 values.
                     ' J0062 adds the B values and the 09 values in the same order.
                     Dim J70_J0061 As Decimal = J70_J0018 + J70_J1508 + J70_J0038 + J70_J2508 + J70_J0058 '男　標準報酬
@@ -247,7 +247,7 @@ Partial Public Class ClsKousinJ
                     ' This rounds the 0.8 share and the rate share separately and then adds them,
                     ' while J0168 rounds once on (0.8 + rate). The two results need not match for
                     ' the same input.
-                    Dim J70_J0138 As Decimal = _common.Round(J70_J0133 * 8 / 10, 0, 1) + _common.Round(J70_J0133 * J70_Ritsu, 0, 1)
+                    Dim J70_J0138 As Decimal = _common.Round(J70_J0133 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J70_J0133 * J70_Ritsu, 0, enmRoundType.ROUND_DOWN)
                     Dim J70_J0143 As Decimal = J70_J0141 - J70_J0145 'Ａ
                     Dim J70_J0148 As Decimal = J70_J0142 + J70_J0147 'Ｂ
                     Dim J70_J0151 As Decimal = J70_J0133 + J70_J0143
@@ -257,7 +257,7 @@ Partial Public Class ClsKousinJ
                     Dim J70_J0163 As Decimal = J70_J0161 - J70_J0165 'Ａ
                     ' 0.8 is a Double literal, so this product is worked out in Double rather than
                     ' Decimal before _common.Round sees it.
-                    Dim J70_J0168 As Decimal = _common.Round(J70_J0163 * (0.8 + J70_Ritsu), 0, 1)
+                    Dim J70_J0168 As Decimal = _common.Round(J70_J0163 * (0.8 + J70_Ritsu), 0, enmRoundType.ROUND_DOWN)
                     Dim J70_J0173 As Decimal = J70_J0171 - J70_J0175 'Ａ
                     Dim J70_J0178 As Decimal = J70_J0172 + J70_J0177 'Ｂ
                     Dim J70_J0181 As Decimal = J70_J0163 + J70_J0173
@@ -355,7 +355,7 @@ Partial Public Class ClsKousinJ
                     UPDATE_sql &= ",J0192 =  " & J70_J0192
                     ' The zero check keeps Decimal division from throwing. The ratio is rounded
                     ' with 8 passed as the digit argument. Example: 1500 / 6000 becomes 0.25.
-                    UPDATE_sql &= ",J0193 =  " & If(J70_J0191 = 0, 0, _common.Round(J70_J0192 / J70_J0191, 8, 0))
+                    UPDATE_sql &= ",J0193 =  " & If(J70_J0191 = 0, 0, _common.Round(J70_J0192 / J70_J0191, 8, enmRoundType.ROUND_OFF))
 
                     ' Each row is updated by its own PKSEQ as it is read. Rows already written
                     ' stay updated if a later row fails.

@@ -76,15 +76,15 @@ Partial Public Class ClsKousinJ
                     '被保険者数
                     Dim wkJ0017 As Decimal = Refer2("JISY08F41", "J0017", "NENDO = '" & J070115FReader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & J070115FReader("tb1_TCD") & " And " & "HCD" & " = " & J070115FReader("tb1_HCD") & " And " & "DIV" & " = " & J070115FReader("tb1_DIV"), "")
                     '収入計
-                    Dim nyu1 As Decimal = _common.Round(((sasiki - tosoc) * wkJ0017), 0, 1)
+                    Dim nyu1 As Decimal = _common.Round(((sasiki - tosoc) * wkJ0017), 0, enmRoundType.ROUND_DOWN)
                     '率
                     Dim wkJ00h As Decimal = Refer2("基礎率", "率", "年度 = '" & J0011 & "' And 区分コード = 13", "")
                     '収入計（８／１０＋率）
-                    Dim nyuhi As Decimal = _common.Round((nyu1 * 8 / 10), 0, 1) + _common.Round((nyu1 * wkJ00h), 0, 1)
+                    Dim nyuhi As Decimal = _common.Round((nyu1 * 8 / 10), 0, enmRoundType.ROUND_DOWN) + _common.Round((nyu1 * wkJ00h), 0, enmRoundType.ROUND_DOWN)
                     '収入計（実支出-投薬_調剤）
-                    Dim nyuj As Decimal = _common.Round(If((sasiki - tosoc) = 0, 0, _common.Round(((_common.Round(((sasiki - tosoc) * 8 / 10), 0, 1) + sijs) / (sasiki - tosoc)), 8, 0) * nyu1), 0, 1)
+                    Dim nyuj As Decimal = _common.Round(If((sasiki - tosoc) = 0, 0, _common.Round(((_common.Round(((sasiki - tosoc) * 8 / 10), 0, enmRoundType.ROUND_DOWN) + sijs) / (sasiki - tosoc)), 8, enmRoundType.ROUND_OFF) * nyu1), 0, enmRoundType.ROUND_DOWN)
                     '見込み額
-                    Dim Jyukyu As Decimal = _common.Round(sirr * wkJ0017, 0, 1)
+                    Dim Jyukyu As Decimal = _common.Round(sirr * wkJ0017, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as text, so this relies on two-digit zero-padded codes. 01
                     ' to 09 take nyuhi (3000 * 8/10 = 2400 plus round(3000 * rate)). 10 to 18 take
                     ' nyuj. Every other code takes J0012 times the insured count.

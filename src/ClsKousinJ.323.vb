@@ -254,9 +254,9 @@ Partial Public Class ClsKousinJ
                     ' The net amount is scaled by 8/10, rounded to whole units, and J0037 is then
                     ' added. For example, J0031 = 1000 and J0035 = 150 give J0038 = 850, which
                     ' scales to 680, and J0039 = 680 + J0037.
-                    Dim tb1_J0039 As Decimal = _common.Round((tb1_J0038 * 8) / 10, 0, 1) + tb1_J0037
+                    Dim tb1_J0039 As Decimal = _common.Round((tb1_J0038 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0037
                     Dim tb1_J0058 As Decimal = tb1_J0051 - tb1_J0055
-                    Dim tb1_J0059 As Decimal = _common.Round((tb1_J0058 * 8) / 10, 0, 1) + tb1_J0057
+                    Dim tb1_J0059 As Decimal = _common.Round((tb1_J0058 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0057
                     ' Block total over five subgroups, made of three computed nets and two
                     ' detail-table figures. J0062 sums the matching second values in the same way.
                     Dim tb1_J0061 As Decimal = tb1_J0018 + tb1_J0028_F + tb1_J0038 + tb1_J0048_F + tb1_J0058
@@ -277,7 +277,7 @@ Partial Public Class ClsKousinJ
                     ' The 8/10 share and the wrate share are rounded separately and then added.
                     ' J0169 instead rounds the combined factor once, so the two can differ by one
                     ' unit for the same base and rate.
-                    Dim tb1_J0139 As Decimal = _common.Round(tb1_J0138 * 8 / 10, 0, 1) + _common.Round(tb1_J0138 * wrate, 0, 1)
+                    Dim tb1_J0139 As Decimal = _common.Round(tb1_J0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(tb1_J0138 * wrate, 0, enmRoundType.ROUND_DOWN)
                     Dim tb1_J0148 As Decimal = tb1_J0141 - tb1_J0145
                     ' This is a plain sum with no 8/10 scaling, unlike J0139 above.
                     Dim tb1_J0149 As Decimal = tb1_J0142 + tb1_J0147
@@ -288,7 +288,7 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0168 As Decimal = tb1_J0161 - tb1_J0165
                     ' The single rounding here is the counterpart of the split rounding in J0139,
                     ' so keep the two forms distinct if either is edited.
-                    Dim tb1_J0169 As Decimal = _common.Round(tb1_J0168 * (0.8 + wrate), 0, 1)
+                    Dim tb1_J0169 As Decimal = _common.Round(tb1_J0168 * (0.8 + wrate), 0, enmRoundType.ROUND_DOWN)
                     Dim tb1_J0178 As Decimal = tb1_J0171 - tb1_J0175
                     Dim tb1_J0179 As Decimal = tb1_J0172 + tb1_J0177
                     Dim tb1_J0181 As Decimal = tb1_J0168 + tb1_J0178
@@ -408,7 +408,7 @@ Partial Public Class ClsKousinJ
                     ' J0193 is the ratio of the two grand totals, rounded to 8 decimal places. It
                     ' is written as 0 when J0191 is 0, which keeps the division from failing. For
                     ' example, J0192 = 1500 and J0191 = 2000 give 0.75.
-                    SqlString &= ",J0193 =  " & CStr(If(tb1_J0191 = 0, 0, _common.Round(tb1_J0192 / tb1_J0191, 8, 0)))
+                    SqlString &= ",J0193 =  " & CStr(If(tb1_J0191 = 0, 0, _common.Round(tb1_J0192 / tb1_J0191, 8, enmRoundType.ROUND_OFF)))
 
                     ' PKSEQ identifies the single row to update. The UPDATE runs while the reader
                     ' is still positioned on that row.

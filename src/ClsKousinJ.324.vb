@@ -95,21 +95,21 @@ Partial Public Class ClsKousinJ
                     Dim w_J0017 As Decimal = Refer2("JISY08F121", "J0017", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), "")
                     ' 2018/06/26 標準報酬改定対応 ADD START
                     '標準報酬月額
-                    Dim w_J0018 As Decimal = If(w_NewFlg = 0, _common.Round((w_J0011 - w_J0014) * w_J0017, 0, 1), dr.Item("tb1_J0018"))
+                    Dim w_J0018 As Decimal = If(w_NewFlg = 0, _common.Round((w_J0011 - w_J0014) * w_J0017, 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_J0018"))
                     '当月総額(変動分のみ)
                     Dim w_J0019 As Decimal
                     ' Example with J0018=2000, J0161=100, J0017=2 and rate 0.1: 1400 - 200 + 200 =
                     ' 1400.
-                    w_J0019 = If(w_NewFlg = 0, _common.Round(((w_J0018 * 7) / 10), 0, 1) - _common.Round(w_J0161 * w_J0017, 0, 1) + _common.Round(w_J0018 * w_Rate, 0, 1), dr.Item("tb1_J0019"))
+                    w_J0019 = If(w_NewFlg = 0, _common.Round(((w_J0018 * 7) / 10), 0, enmRoundType.ROUND_DOWN) - _common.Round(w_J0161 * w_J0017, 0, enmRoundType.ROUND_DOWN) + _common.Round(w_J0018 * w_Rate, 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_J0019"))
                     '健康保険分（介護非該当者）
                     Dim w_J0019_1 As Decimal
                     ' The zero check avoids dividing by J0011-J0014. The ratio is rounded to 8
                     ' places before scaling. Example with J0011=1000, J0014=0, J0161=100, J0016=50
                     ' and J0018=2000: (700-100+50)/1000 = 0.65, and 0.65*2000 = 1300.
-                    w_J0019_1 = If(w_NewFlg = 0, _common.Round(If((w_J0011 - w_J0014) = 0, 0, (_common.Round(((_common.Round(((w_J0011 - w_J0014) * 7) / 10, 0, 1) - w_J0161 + w_J0016) / (w_J0011 - w_J0014)), 8, 0) * w_J0018)), 0, 1), dr.Item("tb1_J0019"))
+                    w_J0019_1 = If(w_NewFlg = 0, _common.Round(If((w_J0011 - w_J0014) = 0, 0, (_common.Round(((_common.Round(((w_J0011 - w_J0014) * 7) / 10, 0, enmRoundType.ROUND_DOWN) - w_J0161 + w_J0016) / (w_J0011 - w_J0014)), 8, enmRoundType.ROUND_OFF) * w_J0018)), 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_J0019"))
                     '介護保険者分（介護非該当者）
                     Dim w_J0019_2 As Decimal
-                    w_J0019_2 = If(w_NewFlg = 0, _common.Round((w_J0012 * w_J0017), 0, 1), dr.Item("tb1_J0019"))
+                    w_J0019_2 = If(w_NewFlg = 0, _common.Round((w_J0012 * w_J0017), 0, enmRoundType.ROUND_DOWN), dr.Item("tb1_J0019"))
 
                     Dim w_J0019_3 As Decimal
                     ' DIV picks the amount written to J0019: 01–15 the total, 16–30 the health

@@ -435,7 +435,7 @@ Partial Public Class ClsKousinJ
                         ' Decimal × 7 / 10 stays Decimal, and ties round away from zero. Example:
                         ' J0038 = 15 gives 10.5, which rounds to 11; then subtract J0034 and add
                         ' J0037. J0038 = −15 gives −11.
-                        AA7102_J0039 = _common.Round((AA7102_J0038 * 7 / 10), 0, MidpointRounding.AwayFromZero) - AA7102_J0034 + AA7102_J0037
+                        AA7102_J0039 = _common.Round((AA7102_J0038 * 7 / 10), 0, enmRoundType.ROUND_DOWN) - AA7102_J0034 + AA7102_J0037
                     Else
                         AA7102_J0039 = dataReader("tb1_J0039")
                     End If
@@ -449,7 +449,7 @@ Partial Public Class ClsKousinJ
 
                     '(59)
                     If dataReader("tb1_入力フラグ03") = 0 Then
-                        AA7102_J0059 = _common.Round((AA7102_J0058 * 7 / 10), 0, MidpointRounding.AwayFromZero) - AA7102_J0054 + AA7102_J0057
+                        AA7102_J0059 = _common.Round((AA7102_J0058 * 7 / 10), 0, enmRoundType.ROUND_DOWN) - AA7102_J0054 + AA7102_J0057
                     Else
                         AA7102_J0059 = dataReader("tb1_J0059")
                     End If
@@ -522,7 +522,7 @@ Partial Public Class ClsKousinJ
                         ' Each part is rounded on its own before being added. Example: J0138 =
                         ' 1005, J0134 = 200, r1 = 0.1 give round(703.5) = 704, then 704 − 200 =
                         ' 504, plus round(100.5) = 101, so 605.
-                        AA7102_J0139 = (_common.Round((AA7102_J0138 * 7 / 10), 0, MidpointRounding.AwayFromZero) - AA7102_J0134) + _common.Round(AA7102_J0138 * r1, 0, MidpointRounding.AwayFromZero)
+                        AA7102_J0139 = (_common.Round((AA7102_J0138 * 7 / 10), 0, enmRoundType.ROUND_DOWN) - AA7102_J0134) + _common.Round(AA7102_J0138 * r1, 0, enmRoundType.ROUND_DOWN)
                     Else
                         AA7102_J0139 = dataReader("tb1_J0139")
                     End If
@@ -561,7 +561,7 @@ Partial Public Class ClsKousinJ
                         ' Decimal as the 7/10 lines are. It is rounded once over the combined
                         ' factor, unlike (139), which rounds the 7/10 part and the r1 part
                         ' separately. Example: J0168 = 1005 and r1 = 0.1 give 1005 × 0.8 = 804.
-                        AA7102_J0169 = _common.Round(AA7102_J0168 * (0.7 + r1), 0, MidpointRounding.AwayFromZero)
+                        AA7102_J0169 = _common.Round(AA7102_J0168 * (0.7 + r1), 0, enmRoundType.ROUND_DOWN)
                     Else
                         AA7102_J0169 = dataReader("tb1_J0169")
                     End If
@@ -600,7 +600,7 @@ Partial Public Class ClsKousinJ
                     Else
                         ' The ratio is kept to 8 places with banker's rounding, so a tie goes to
                         ' the even digit. Example: J0192 = 2 and J0191 = 3 give 0.66666667.
-                        AA7102_J0193 = _common.Round(AA7102_J0192 / AA7102_J0191, 8, MidpointRounding.ToEven)
+                        AA7102_J0193 = _common.Round(AA7102_J0192 / AA7102_J0191, 8, enmRoundType.ROUND_OFF)
                     End If
 
                     strUpdateSQL = "UPDATE JISY08K7 SET "

@@ -84,23 +84,23 @@ Partial Public Class ClsKousinJ
                 Dim J0018 As Decimal
                 ' This is the eligible count multiplied by the unit amount. Example: (100 - 10) ×
                 ' 1.5 = 135.
-                J0018 = _common.Round((資格件数 - 減免件数) * J0017, 0, 1)
+                J0018 = _common.Round((資格件数 - 減免件数) * J0017, 0, enmRoundType.ROUND_DOWN)
 
                 Dim 率 As Decimal
                 率 = Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", "")
 
                 Dim 確定額 As Decimal
-                確定額 = _common.Round((J0018 * 8) / 10, 0, 1) + _common.Round((J0018 * 率), 0, 1)
+                確定額 = _common.Round((J0018 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round((J0018 * 率), 0, enmRoundType.ROUND_DOWN)
 
                 ' When 資格件数 equals 減免件数 the result is 0, which avoids dividing by zero. Otherwise
                 ' the ratio is kept to 8 places before it is multiplied. Example: 90 eligible and
                 ' 0 不支給件数 give 72 / 90 = 0.8, and 0.8 × 135 = 108.
                 Dim 拠出率 As Decimal
-                拠出率 = _common.Round(If((資格件数 - 減免件数) = 0, 0, _common.Round((_common.Round((資格件数 - 減免件数) * 8 / 10, 0, 1) + 不支給件数) _
-                        / (資格件数 - 減免件数), 8, 0) * J0018), 0, 1)
+                拠出率 = _common.Round(If((資格件数 - 減免件数) = 0, 0, _common.Round((_common.Round((資格件数 - 減免件数) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + 不支給件数) _
+                        / (資格件数 - 減免件数), 8, enmRoundType.ROUND_OFF) * J0018), 0, enmRoundType.ROUND_DOWN)
 
                 Dim 保留額 As Decimal
-                保留額 = _common.Round(給付件数 * J0017, 0, 1)
+                保留額 = _common.Round(給付件数 * J0017, 0, enmRoundType.ROUND_DOWN)
 
                 Dim J0019 As Decimal
                 ' DIV 01 to 15 stores 確定額, DIV 16 to 30 stores 拠出率, and every other DIV stores

@@ -87,7 +87,7 @@ Partial Public Class ClsKousinJ
                                   & " And " & "DIV" & " = " & dtrK1("tb1_DIV"), "")
 
                     ' For example, J0011 = 1200, J0014 = 200 and J0017 = 1.5 give 1500.
-                    J0090A = _common.Round(((J0011_D - J0014) * J0017), 0, 1)
+                    J0090A = _common.Round(((J0011_D - J0014) * J0017), 0, enmRoundType.ROUND_DOWN)
 
                     ' The rate is the 基礎率 row for this record's year with 区分コード 13.
                     J0091A = Refer2("基礎率", "率",
@@ -96,16 +96,16 @@ Partial Public Class ClsKousinJ
 
                     ' Eighty percent of J0090A plus J0090A times the base rate. For example,
                     ' J0090A = 1000 and a rate of 0.05 give 800 + 50 = 850.
-                    J0095 = _common.Round(J0090A * 8 / 10, 0, 1) + _common.Round((J0090A * J0091A), 0, 1)
+                    J0095 = _common.Round(J0090A * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round((J0090A * J0091A), 0, enmRoundType.ROUND_DOWN)
                     ' A zero base (J0011 - J0014 = 0) yields 0 rather than dividing by zero. For
                     ' example, a base of 1000 with J0016 = 50 gives (800 + 50) / 1000 = 0.85, and
                     ' 0.85 times J0090A.
                     J0095A = _common.Round(If((J0011_D - J0014) = 0, 0D,
-                                              _common.Round((_common.Round((J0011_D - J0014) * 8 / 10, 0, 1) + J0016) / (J0011_D - J0014), 8, 0) * J0090A), 0, 1)
+                                              _common.Round((_common.Round((J0011_D - J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + J0016) / (J0011_D - J0014), 8, enmRoundType.ROUND_OFF) * J0090A), 0, enmRoundType.ROUND_DOWN)
 
                     Dim J0091B As Decimal
 
-                    J0091B = _common.Round((J0012_D2 * J0017), 0, 1)
+                    J0091B = _common.Round((J0012_D2 * J0017), 0, enmRoundType.ROUND_DOWN)
 
                     Dim J0090 As Decimal
 

@@ -72,16 +72,16 @@ Partial Public Class ClsKousinJ
                         ""
                         )
                     ' Example: j0011 = 1000, j0014 = 200 and j0017 = 0.5 give 400.
-                    Dim j0018 As Decimal = _common.Round((j0011 - j0014) * j0017, 0, 1)
+                    Dim j0018 As Decimal = _common.Round((j0011 - j0014) * j0017, 0, enmRoundType.ROUND_DOWN)
                     Dim tmp As Decimal = Refer2("基礎率", "率", "年度 = '" & nendo & "' And 区分コード = 13", "")
                     ' The 9/10 share and the rate share are rounded separately, then added.
                     ' Example: j0018 = 400 and tmp = 0.05 give 360 + 20 = 380.
-                    Dim j0012_1 As Decimal = _common.Round(j0018 * 9 / 10, 0, 1) + _common.Round(j0018 * tmp, 0, 1)
+                    Dim j0012_1 As Decimal = _common.Round(j0018 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(j0018 * tmp, 0, enmRoundType.ROUND_DOWN)
                     ' When j0011 equals j0014, the result is forced to 0 so the division below
                     ' never divides by zero. The ratio is rounded to 8 places before it is
                     ' multiplied by j0018.
-                    Dim j0012_2 As Decimal = _common.Round(If(j0011 - j0014 = 0, 0, _common.Round((_common.Round((j0011 - j0014) * 9 / 10, 0, 1) + j0016) / (j0011 - j0014), 8, 0) * j0018), 0, 1)
-                    Dim j0012_3 As Decimal = _common.Round(j0012 * j0017, 0, 1)
+                    Dim j0012_2 As Decimal = _common.Round(If(j0011 - j0014 = 0, 0, _common.Round((_common.Round((j0011 - j0014) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + j0016) / (j0011 - j0014), 8, enmRoundType.ROUND_OFF) * j0018), 0, enmRoundType.ROUND_DOWN)
+                    Dim j0012_3 As Decimal = _common.Round(j0012 * j0017, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as text, so the ranges hold only for two-digit zero-padded
                     ' codes. "01"–"09" takes j0012_1, "10"–"18" takes j0012_2, and any other code
                     ' takes j0012_3.

@@ -282,10 +282,10 @@ Partial Public Class ClsKousinJ
                     ' Takes 90 percent of the difference and rounds half away from zero before
                     ' J0037 is added. Example: a J0033 of 1,235 gives 1,111.5, which rounds to
                     ' 1,112.
-                    J0039 = _common.Round(J0033 * 9 / 10, 0, MidpointRounding.AwayFromZero) + tb1_J0037
+                    J0039 = _common.Round(J0033 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0037
 
                     J0053 = tb1_J0051 - tb1_J0055
-                    J0059 = _common.Round(J0053 * 9 / 10, 0, MidpointRounding.AwayFromZero) + tb1_J0057
+                    J0059 = _common.Round(J0053 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0057
 
                     ' Left-hand total of the three difference blocks plus the companion J1508 and
                     ' J2508 amounts. J0062 is the matching total built from J0019, J0039, J0059,
@@ -309,7 +309,7 @@ Partial Public Class ClsKousinJ
                     ' rounds once on the combined factor, so the same amount can come out
                     ' differently. Example: 15 with a rate of 0.1 gives 14 + 2 = 16 here but 15 at
                     ' J0169.
-                    J0139 = _common.Round(J0136_1 * 9 / 10, 0, MidpointRounding.AwayFromZero) + _common.Round(J0136_1 * inKSrate, 0, MidpointRounding.AwayFromZero)
+                    J0139 = _common.Round(J0136_1 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0136_1 * inKSrate, 0, enmRoundType.ROUND_DOWN)
                     J0146_1 = tb1_J0141 - tb1_J0145
                     J0149 = tb1_J0142 + tb1_J0147
                     J0151 = J0136_1 + J0146_1
@@ -318,7 +318,7 @@ Partial Public Class ClsKousinJ
                     J0162_1 = tb1_J0161 - tb1_J0165
                     ' 0.9 is a Double literal, so the factor and the product are computed as
                     ' Double before rounding, unlike the Decimal arithmetic used for J0139.
-                    J0169 = _common.Round(J0162_1 * (0.9 + inKSrate), 0, MidpointRounding.AwayFromZero)
+                    J0169 = _common.Round(J0162_1 * (0.9 + inKSrate), 0, enmRoundType.ROUND_DOWN)
                     J0172_1 = tb1_J0171 - tb1_J0175
                     J0176_1 = tb1_J0172 + tb1_J0177
                     J0181 = J0162_1 + J0172_1
@@ -416,7 +416,7 @@ Partial Public Class ClsKousinJ
                     strSQL &= ",J0192 =  " & J0192
                     ' Ratio of J0192 to J0191, which is 0 when J0191 is 0, rounded to 8 places
                     ' with ties to even. Example: 2,000 / 3,000 = 0.6666… is stored as 0.66666667.
-                    strSQL &= ",J0193 =  " & If(J0191 = 0, 0, _common.Round(J0192 / J0191, 8, MidpointRounding.ToEven))
+                    strSQL &= ",J0193 =  " & If(J0191 = 0, 0, _common.Round(J0192 / J0191, 8, enmRoundType.ROUND_OFF))
 
                     ' Each record is updated by its PKSEQ alone while the reader over the same
                     ' table is still open.

@@ -179,22 +179,22 @@ Partial Public Class ClsKousinJ
 
                     '2015/02/20 給料反映なし
                     '１級　J0018 ＝ 標準報酬月額合計(J0011)	－	給料反映なし額(4)	
-                    Dim w0047 As Decimal = If(w0192 = 0, _common.Round((w0004 - w0008) * w0045, 0, 1), dr("tb1_J0018"))
+                    Dim w0047 As Decimal = If(w0192 = 0, _common.Round((w0004 - w0008) * w0045, 0, enmRoundType.ROUND_DOWN), dr("tb1_J0018"))
 
                     ' This is 7/10 of w0047, minus J0161 times the rate, plus w0047 times the 基礎率
                     ' for 区分コード 13. Each part is rounded separately before they are combined.
                     Dim w0048 As Decimal = If(w0192 = 0,
-                           _common.Round(w0047 * 7 / 10, 0, 1) - _common.Round((w0007) * w0045, 0, 1) + _common.Round(w0047 * w0044, 0, 1),
+                           _common.Round(w0047 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - _common.Round((w0007) * w0045, 0, enmRoundType.ROUND_DOWN) + _common.Round(w0047 * w0044, 0, enmRoundType.ROUND_DOWN),
                                                dr("tb1_J0019"))
 
                     ' When J0011 equals J0014 the base is zero, so the result is 0 rather than a
                     ' division by zero. The ratio is rounded to 8 places before it is applied to
                     ' w0047.
                     Dim w0049 As Decimal = If(w0192 = 0,
-                                _common.Round(If(w0004 - w0008 = 0, 0, _common.Round(((_common.Round((w0004 - w0008) * 7 / 10, 0, 1) - w0007 + w0010) / (w0004 - w0008)), 8, 0) * w0047), 0, 1),
+                                _common.Round(If(w0004 - w0008 = 0, 0, _common.Round(((_common.Round((w0004 - w0008) * 7 / 10, 0, enmRoundType.ROUND_DOWN) - w0007 + w0010) / (w0004 - w0008)), 8, enmRoundType.ROUND_OFF) * w0047), 0, enmRoundType.ROUND_DOWN),
                                                 dr("tb1_J0019"))
 
-                    Dim w0050 As Decimal = If(w0192 = 0, _common.Round(w0005 * w0045, 0, 1), dr("tb1_J0019"))
+                    Dim w0050 As Decimal = If(w0192 = 0, _common.Round(w0005 * w0045, 0, enmRoundType.ROUND_DOWN), dr("tb1_J0019"))
 
                     ' DIV 01 to 15 takes w0048, 16 to 30 takes w0049, and any other DIV takes
                     ' w0050.

@@ -75,7 +75,7 @@ Partial Public Class ClsKousinJ
                     ' 1000.
                     wk1 = Refer2("JISY08F31", "J0017", "NENDO" & " = " & "'" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "")
                     '公費　ヌ
-                    wk4 = _common.Round((tougetuLC01 - hoyouritu1) * wk1, 0, 1)
+                    wk4 = _common.Round((tougetuLC01 - hoyouritu1) * wk1, 0, enmRoundType.ROUND_DOWN)
                     ' Rate with 区分コード 13 for the row's year; ワ rounds 7/10 of wk4 and the rate
                     ' share separately, e.g. wk4 1000, rate 0.05 gives 700 + 50 = 750.
                     ss = "基礎率"
@@ -83,12 +83,12 @@ Partial Public Class ClsKousinJ
                     st = "年度 = '" & taisyoym & "' And 区分コード = 13"
                     ss2 = Refer2(ss, s, st, "")
                     'ワ
-                    wk2 = _common.Round(wk4 * 7 / 10, 0, 1) + _common.Round(wk4 * ss2, 0, 1)
+                    wk2 = _common.Round(wk4 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(wk4 * ss2, 0, enmRoundType.ROUND_DOWN)
 
                     '請求額（公費）　ヲ
-                    wk3 = _common.Round(If(tougetuLC01 - hoyouritu1 = 0, 0D, _common.Round((_common.Round((tougetuLC01 - hoyouritu1) * 7 / 10, 0, 1) + km) / (tougetuLC01 - hoyouritu1), 8, 0) * wk4), 0, 1)
+                    wk3 = _common.Round(If(tougetuLC01 - hoyouritu1 = 0, 0D, _common.Round((_common.Round((tougetuLC01 - hoyouritu1) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + km) / (tougetuLC01 - hoyouritu1), 8, enmRoundType.ROUND_OFF) * wk4), 0, enmRoundType.ROUND_DOWN)
                     '国保　ヨ
-                    wk5 = _common.Round(kairyouLC02 * wk1, 0, 1)
+                    wk5 = _common.Round(kairyouLC02 * wk1, 0, enmRoundType.ROUND_DOWN)
 
                     '請求額（国保）　ヲ
                     wk7 = If(dr("tb1_DIV") >= "01" And dr("tb1_DIV") <= "09", wk2, If(dr("tb1_DIV") >= "10" And dr("tb1_DIV") <= "18", wk3, wk5))

@@ -266,11 +266,11 @@ Partial Public Class ClsKousinJ
                     'J0038=J0031-J0035
                     Dim J0038 As Decimal = J0031 - J0035
                     'J0039=ROUND(J0038*7/10,0)+J0037
-                    Dim J0039 As Decimal = _common.Round(J0038 * 7 / 10, 0, 1) + J0037
+                    Dim J0039 As Decimal = _common.Round(J0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + J0037
                     'J0058=J0051-J0055
                     Dim J0058 As Decimal = J0051 - J0055
                     'J0059=ROUND(J0058*7/10,0)+J0057
-                    Dim J0059 As Decimal = _common.Round(J0058 * 7 / 10, 0, 1) + J0057
+                    Dim J0059 As Decimal = _common.Round(J0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + J0057
                     'J0061=J0018+J1508+J0038+J2508+J0058
                     Dim J0061 As Decimal = J0018 + J1508 + J0038 + J2508 + J0058
                     'J0062=J0019+J1509+J0039+J2509+J0059
@@ -296,7 +296,7 @@ Partial Public Class ClsKousinJ
                     'J0138=J0131-J0135
                     Dim J0138 As Decimal = J0131 - J0135
                     'J0139=ROUND(J0138*7/10,0)+ROUND(J0138*基礎率,0)
-                    Dim J0139 As Decimal = _common.Round(J0138 * 7 / 10, 0, 1) + _common.Round(J0138 * WORK1, 0, 1)
+                    Dim J0139 As Decimal = _common.Round(J0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0138 * WORK1, 0, enmRoundType.ROUND_DOWN)
 
                     'J0148=J0141-J0145
                     Dim J0148 As Decimal = J0141 - J0145
@@ -310,7 +310,7 @@ Partial Public Class ClsKousinJ
                     'J0168=J0161-J0165
                     Dim J0168 As Decimal = J0161 - J0165
                     'J0169=ROUND(J0168*(7/10+基礎率),0)
-                    Dim J0169 As Decimal = _common.Round(J0168 * (7 / 10 + WORK1), 0, 1)
+                    Dim J0169 As Decimal = _common.Round(J0168 * (7 / 10 + WORK1), 0, enmRoundType.ROUND_DOWN)
 
                     'J0178=J0171-J0175
                     Dim J0178 As Decimal = J0171 - J0175
@@ -431,7 +431,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio J0192 / J0191 is kept to 8 decimal places; for example 700 / 1000
                     ' stores 0.7. If evaluates only the chosen branch, so a zero J0191 stores 0
                     ' and never divides.
-                    sSQL += ",J0193 =  " & If(J0191 = 0, 0D, _common.Round(J0192 / J0191, 8, 0))
+                    sSQL += ",J0193 =  " & If(J0191 = 0, 0D, _common.Round(J0192 / J0191, 8, enmRoundType.ROUND_OFF))
 
                     ' The update is keyed on the row's own PKSEQ, so each pass changes exactly the
                     ' row just read.

@@ -88,7 +88,7 @@ Partial Public Class ClsKousinJ
 
                     ' E.g. (1000 - 200) * 0.5 = 400.
                     Dim 一部負担持病棟 As Decimal
-                    一部負担持病棟 = _common.Round((医科診療報酬 - 自己負担額) * 療養費率, 0, 1)
+                    一部負担持病棟 = _common.Round((医科診療報酬 - 自己負担額) * 療養費率, 0, enmRoundType.ROUND_DOWN)
 
                     Dim 一般の率 As Decimal
                     一般の率 = Refer2("基礎率", "率", "年度 = '" & wDate & "'" & " And " & "区分コード" & " = 13", "")
@@ -96,17 +96,17 @@ Partial Public Class ClsKousinJ
                     ' Each part is rounded separately before adding. E.g. 1000 at rate 0.05 gives
                     ' 800 + 50 = 850.
                     Dim 入院時生活療養費 As Decimal
-                    入院時生活療養費 = _common.Round(一部負担持病棟 * 8 / 10, 0, 1) + _common.Round(一部負担持病棟 * 一般の率, 0, 1)
+                    入院時生活療養費 = _common.Round(一部負担持病棟 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(一部負担持病棟 * 一般の率, 0, enmRoundType.ROUND_DOWN)
 
                     ' Zero when medical fee minus self-pay is zero, so no division by zero.
                     ' Otherwise the ratio is rounded with 8 as the digits argument before scaling.
                     ' E.g. 1000 - 200 = 800; 640 + massage 60 = 700; 700 / 800 = 0.875; times 400
                     ' gives 350.
                     Dim 保険外併用療養費 As Decimal
-                    保険外併用療養費 = _common.Round(If((医科診療報酬 - 自己負担額) = 0, 0, _common.Round((_common.Round(((医科診療報酬 - 自己負担額) * 8 / 10), 0, 1) + 療養費マッサージ) / (医科診療報酬 - 自己負担額), 8, 0) * 一部負担持病棟), 0, 1)
+                    保険外併用療養費 = _common.Round(If((医科診療報酬 - 自己負担額) = 0, 0, _common.Round((_common.Round(((医科診療報酬 - 自己負担額) * 8 / 10), 0, enmRoundType.ROUND_DOWN) + 療養費マッサージ) / (医科診療報酬 - 自己負担額), 8, enmRoundType.ROUND_OFF) * 一部負担持病棟), 0, enmRoundType.ROUND_DOWN)
 
                     Dim 療養費 As Decimal
-                    療養費 = _common.Round(歯科診療報酬 * 療養費率, 0, 1)
+                    療養費 = _common.Round(歯科診療報酬 * 療養費率, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text, so codes must be two-digit and zero-padded.
                     ' "01"-"09" take the inpatient amount, "10"-"18" the combined-care amount, and

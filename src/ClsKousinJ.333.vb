@@ -232,9 +232,9 @@ Partial Public Class ClsKousinJ
                     Dim wj0038 As Decimal = wj0031 - wj0035
                     ' Example: J0031 = 1000 and J0035 = 200 give J0038 = 800. 80% of that is 640,
                     ' so J0039 = 640 + J0037. J0059 follows the same rule.
-                    Dim wj0039 As Decimal = _common.Round(wj0038 * 8 / 10, 0, 1) + wj0037
+                    Dim wj0039 As Decimal = _common.Round(wj0038 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + wj0037
                     Dim wj0058 As Decimal = wj0051 - wj0055
-                    Dim wj0059 As Decimal = _common.Round(wj0058 * 8 / 10, 0, 1) + wj0057
+                    Dim wj0059 As Decimal = _common.Round(wj0058 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + wj0057
                     ' Section total of the three differences J0018, J0038 and J0058 plus the
                     ' supplementary J1508 and J2508. J0062 adds the matching amounts in the same
                     ' pattern.
@@ -262,7 +262,7 @@ Partial Public Class ClsKousinJ
                     ' The 80% share and the base-rate share are rounded separately and then added,
                     ' unlike J0169, which rounds once. Merging them into one rounding can shift
                     ' the result by one unit.
-                    Dim wj0139 As Decimal = _common.Round(wj0138 * 8 / 10, 0, 1) + _common.Round(wj0138 * w_基礎率, 0, 1)
+                    Dim wj0139 As Decimal = _common.Round(wj0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(wj0138 * w_基礎率, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wj0148 As Decimal = wj0141 - wj0145
                     Dim wj0149 As Decimal = wj0142 + wj0147
@@ -274,7 +274,7 @@ Partial Public Class ClsKousinJ
                     ' 0.8 is a Double literal, so this multiplier is formed in Double, whereas the
                     ' 8 / 10 form used elsewhere stays Decimal. Example: J0168 = 1000 with a rate
                     ' of 0.05 gives 1000 × 0.85 = 850.
-                    Dim wj0169 As Decimal = _common.Round(wj0168 * (0.8 + w_基礎率), 0, 1)
+                    Dim wj0169 As Decimal = _common.Round(wj0168 * (0.8 + w_基礎率), 0, enmRoundType.ROUND_DOWN)
 
                     Dim wj0178 As Decimal = wj0171 - wj0175
                     Dim wj0179 As Decimal = wj0172 + wj0177
@@ -391,7 +391,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio is written as 0 when J0191 is 0, because Decimal division by zero
                     ' throws. If evaluates only the chosen branch, so the division is never
                     ' attempted in that case. Example: 1200 / 1500 gives 0.8 at eight decimals.
-                    SQLtxt &= ",J0193 =  " & If(wj0191 = 0, 0, _common.Round(wj0192 / wj0191, 8, 0))
+                    SQLtxt &= ",J0193 =  " & If(wj0191 = 0, 0, _common.Round(wj0192 / wj0191, 8, enmRoundType.ROUND_OFF))
 
                     ' None of the columns read as inputs is written back. Running this again over
                     ' unchanged data, including JISY08KF732 and 基礎率, therefore reproduces the same

@@ -53,16 +53,16 @@ Partial Public Class ClsKousinJ
                     Dim dJ0017 As Decimal = Refer2("JISY08F41", "J0017", "NENDO" & " = '" & rd.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & rd.Item("tb1_TCD") & " And " & "HCD" & " = " & rd.Item("tb1_HCD") & " And " & "DIV" & " = " & rd.Item("tb1_DIV"), "")
                     ' For example, J0011 = 1000, J0014 = 200 and J0017 = 0.5 give 400 before
                     ' rounding.
-                    Dim dJ0018 As Decimal = _common.Round((wkJ0011 - wkJ0014) * dJ0017, 0, 1)
+                    Dim dJ0018 As Decimal = _common.Round((wkJ0011 - wkJ0014) * dJ0017, 0, enmRoundType.ROUND_DOWN)
                     ' 2012/01/27
                     Dim dJ0014 As Decimal = Refer2("基礎率", "率", "年度" & " = '" & wkNendo & "'" & " And " & "区分コード" & " = 13", "")
                     ' Each part is rounded on its own before adding. With dJ0018 = 400 and a 区分コード
                     ' 13 rate of 0.1, this is 320 + 40 = 360.
-                    Dim INP0001 As Decimal = _common.Round((dJ0018 * 8) / 10, 0, 1) + _common.Round((dJ0018 * dJ0014), 0, 1)
+                    Dim INP0001 As Decimal = _common.Round((dJ0018 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round((dJ0018 * dJ0014), 0, enmRoundType.ROUND_DOWN)
                     ' When J0011 equals J0014 this yields 0 instead of dividing by zero. The ratio
                     ' is rounded to 8 places before it is multiplied.
-                    Dim INP0002 As Decimal = _common.Round(If((wkJ0011 - wkJ0014) = 0, 0D, _common.Round((_common.Round(((wkJ0011 - wkJ0014) * 8) / 10, 0, 1) + wkJ0016) / (wkJ0011 - wkJ0014), 8, 0) * dJ0018), 0, 1)
-                    Dim INP0003 As Decimal = _common.Round(wkJ0012 * dJ0017, 0, 1)
+                    Dim INP0002 As Decimal = _common.Round(If((wkJ0011 - wkJ0014) = 0, 0D, _common.Round((_common.Round(((wkJ0011 - wkJ0014) * 8) / 10, 0, enmRoundType.ROUND_DOWN) + wkJ0016) / (wkJ0011 - wkJ0014), 8, enmRoundType.ROUND_OFF) * dJ0018), 0, enmRoundType.ROUND_DOWN)
+                    Dim INP0003 As Decimal = _common.Round(wkJ0012 * dJ0017, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV "01" to "09" takes INP0001, "10" to "18" takes INP0002, and any other
                     ' DIV takes INP0003.

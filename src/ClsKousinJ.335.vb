@@ -256,12 +256,12 @@ Partial Public Class ClsKousinJ
                     ' Decimal arithmetic is used throughout, so 8/10 is exact. J0033 = 12,347
                     ' gives 9,877.6, which rounds to 9,878, and J0037 is added only after
                     ' rounding.
-                    J0039 = _common.Round(J0033 * 8 / 10, 0, MidpointRounding.AwayFromZero) + tb1_J0037
+                    J0039 = _common.Round(J0033 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0037
                     Dim J0059 As Decimal '御請求額　退職者
                     J0059 = tb1_J0051 - tb1_J0055
                     Dim J0059_ As Decimal '差引決定額（退職者）
                     ' Same 8/10 rule as J0039, with J0057 added after rounding.
-                    J0059_ = _common.Round(J0059 * 8 / 10, 0, MidpointRounding.AwayFromZero) + tb1_J0057
+                    J0059_ = _common.Round(J0059 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0057
                     Dim J0061 As Decimal
                     ' Sums the three computed billing amounts and the two detail figures J0028 and
                     ' J0048. J0062 below sums the matching decided amounts.
@@ -295,7 +295,7 @@ Partial Public Class ClsKousinJ
                     ' sum can therefore fall one below a single rounding of the combined rate.
                     ' With a rate of 0.05, J0133 = 1,009 gives 807.2 → 807 plus 50.45 → 50, so
                     ' 857, where the J0169 form gives 858.
-                    J0139 = _common.Round(J0133 * 8 / 10, 0, MidpointRounding.AwayFromZero) + _common.Round(J0133 * J1301, 0, MidpointRounding.AwayFromZero)
+                    J0139 = _common.Round(J0133 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0133 * J1301, 0, enmRoundType.ROUND_DOWN)
                     Dim J0143 As Decimal
                     Dim J0147 As Decimal
                     Dim J0151 As Decimal
@@ -315,7 +315,7 @@ Partial Public Class ClsKousinJ
                     ' rounding. One rounding over the combined rate can also differ by one from
                     ' the split rounding used for J0139. With a rate of 0.05, J0163 = 1,009 gives
                     ' 857.65, which rounds to 858.
-                    J0169 = _common.Round(CDec(J0163 * (0.8 + J1301)), 0, MidpointRounding.AwayFromZero)
+                    J0169 = _common.Round(CDec(J0163 * (0.8 + J1301)), 0, enmRoundType.ROUND_DOWN)
                     Dim J0173 As Decimal
                     Dim J0177 As Decimal
                     Dim J0181 As Decimal
@@ -413,7 +413,7 @@ Partial Public Class ClsKousinJ
                     ' A zero J0191 writes 0 instead of dividing. Otherwise the ratio keeps 8
                     ' places with banker's rounding, unlike the AwayFromZero amounts. 857 / 1,009
                     ' = 0.849355797… is written as 0.84935580.
-                    UPD_SQL = UPD_SQL & ",J0193 =  " & If(J0191 = 0, 0D, _common.Round(J0192 / J0191, 8, MidpointRounding.ToEven)) & ""
+                    UPD_SQL = UPD_SQL & ",J0193 =  " & If(J0191 = 0, 0D, _common.Round(J0192 / J0191, 8, enmRoundType.ROUND_OFF)) & ""
                     ' Each row is updated by its own PKSEQ, so only rows returned by the select
                     ' are touched, with one UPDATE each.
                     UPD_SQL = UPD_SQL & " where PKSEQ = " & objReader("tb1_PKSEQ") & ";"

@@ -69,7 +69,7 @@ Partial Public Class ClsKousinJ
                     Dim sqlUpdate As String = "UPDATE JISY10公 SET "
                     ' Half of J0081 goes to Round with 0 and 1, e.g. J0081 = 7 gives 3.5 before
                     ' rounding.
-                    sqlUpdate += " J0082 =  " & _common.Round(k * 1 / 2, 0, 1)
+                    sqlUpdate += " J0082 =  " & _common.Round(k * 1 / 2, 0, enmRoundType.ROUND_DOWN)
                     sqlUpdate += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"
                     ' The inner reader is closed before the update is run.
                     Reader2.Dispose()

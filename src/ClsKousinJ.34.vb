@@ -275,10 +275,10 @@ Partial Public Class ClsKousinJ
                     ' This must come after J0038 because it uses that result, whether J0038 was
                     ' recomputed or kept. For example, J0038 = 1000, J0034 = 200 and J0037 = 50
                     ' give 700 - 200 + 50 = 550.
-                    Dim tb1_J0039 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ02") = 0, (_common.Round(tb1_J0038 * 7 / 10, 0, 1) - tb1_J0034) + tb1_J0037, ObjectDataReader.Item("tb1_J0039")) '小計b
+                    Dim tb1_J0039 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ02") = 0, (_common.Round(tb1_J0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - tb1_J0034) + tb1_J0037, ObjectDataReader.Item("tb1_J0039")) '小計b
 
                     Dim tb1_J0058 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ03") = 0, tb1_J0051 - tb1_J0055, ObjectDataReader.Item("tb1_J0058")) '小計c
-                    Dim tb1_J0059 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ03") = 0, (_common.Round(tb1_J0058 * 7 / 10, 0, 1) - tb1_J0054) + tb1_J0057, ObjectDataReader.Item("tb1_J0059")) '小計c
+                    Dim tb1_J0059 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ03") = 0, (_common.Round(tb1_J0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - tb1_J0054) + tb1_J0057, ObjectDataReader.Item("tb1_J0059")) '小計c
 
                     ' The section A total combines this row's a, b and c subtotals with
                     ' J1508/J1509 and J2508/J2509 from JISY08KF712. Both columns use the same
@@ -306,7 +306,7 @@ Partial Public Class ClsKousinJ
                     ' The 7/10 part and the RitsuAge part are rounded separately here, while J0169
                     ' rounds once over the combined factor. With J0138 = 1000 and RitsuAge = 0.05
                     ' this gives 700 - J0134 + 50.
-                    Dim tb1_J0139 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ07") = 0, _common.Round(tb1_J0138 * 7 / 10, 0, 1) - tb1_J0134 + _common.Round(tb1_J0138 * RitsuAge, 0, 1), ObjectDataReader.Item("tb1_J0139")) '小計c  'A勤務率計算用率
+                    Dim tb1_J0139 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ07") = 0, _common.Round(tb1_J0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN) - tb1_J0134 + _common.Round(tb1_J0138 * RitsuAge, 0, enmRoundType.ROUND_DOWN), ObjectDataReader.Item("tb1_J0139")) '小計c  'A勤務率計算用率
 
                     Dim tb1_J0148 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ08") = 0, tb1_J0141 - tb1_J0145, ObjectDataReader.Item("tb1_J0148")) '小計c
                     Dim tb1_J0149 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ08") = 0, tb1_J0142 + tb1_J0147, ObjectDataReader.Item("tb1_J0149")) '小計c
@@ -319,7 +319,7 @@ Partial Public Class ClsKousinJ
                     Dim tb1_J0168 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ09") = 0, tb1_J0161 - tb1_J0165, ObjectDataReader.Item("tb1_J0168")) '小計c
                     ' This rounds J0168 × (0.7 + RitsuAge) once. With J0168 = 1000 and RitsuAge =
                     ' 0.05 the result is 750.
-                    Dim tb1_J0169 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ09") = 0, _common.Round(tb1_J0168 * (0.7 + RitsuAge), 0, 1), ObjectDataReader.Item("tb1_J0169")) 'A勤務率計算用率
+                    Dim tb1_J0169 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ09") = 0, _common.Round(tb1_J0168 * (0.7 + RitsuAge), 0, enmRoundType.ROUND_DOWN), ObjectDataReader.Item("tb1_J0169")) 'A勤務率計算用率
 
                     Dim tb1_J0178 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ10") = 0, tb1_J0171 - tb1_J0175, ObjectDataReader.Item("tb1_J0178")) '小計c
                     Dim tb1_J0179 As Decimal = If(ObjectDataReader.Item("tb1_入力フラグ10") = 0, tb1_J0172 + tb1_J0177, ObjectDataReader.Item("tb1_J0179")) '小計c
@@ -424,7 +424,7 @@ Partial Public Class ClsKousinJ
                     ' This is the ratio of the two grand totals, rounded to 8 decimals. It is
                     ' written as 0 when J0191 is 0, so the division never runs on a zero total.
                     ' For example, 1500 / 2000 gives 0.75.
-                    strupdate &= ",J0193 =  " & If(tb1_JF_1 = 0, 0, _common.Round(tb1_JF_2 / tb1_JF_1, 8, 0))
+                    strupdate &= ",J0193 =  " & If(tb1_JF_1 = 0, 0, _common.Round(tb1_JF_2 / tb1_JF_1, 8, enmRoundType.ROUND_OFF))
 
                     ' PKSEQ identifies the row. Each row is written with its own statement while
                     ' the reader is still open.

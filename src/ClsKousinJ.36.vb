@@ -73,14 +73,14 @@ Partial Public Class ClsKousinJ
                     j0017 = Refer2("JISY08F221", "J0017", "NENDO = '" & dr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr("tb1_TCD") & " And " & "HCD" & " = " & dr("tb1_HCD") & " And " & "DIV" & " = " & dr("tb1_DIV"), "")   '補助率
                     ' The 補助率 comes from the JISY08F221 row with the same NENDO, TCD, HCD and DIV.
                     ' For example, (1000 - 200) * 0.5 = 400.
-                    j0013 = _common.Round((j0011 - j0014) * j0017, 0, 1)                        '決算額＿標準報酬額補正後当年度
+                    j0013 = _common.Round((j0011 - j0014) * j0017, 0, enmRoundType.ROUND_DOWN)                        '決算額＿標準報酬額補正後当年度
 
                     '負担率計算
                     Dim c As Decimal = Refer2("基礎率", "率", "年度 = '" & y & "'" & " And " & "区分コード = 13", "")
                     ' d1 is 8/10 of j0013. With j0013 = 400, d1 = 320.
-                    Dim d1 As Decimal = _common.Round(j0013 * 8 / 10, 0, 1)
+                    Dim d1 As Decimal = _common.Round(j0013 * 8 / 10, 0, enmRoundType.ROUND_DOWN)
                     ' c is the 基礎率 for the record's year with 区分コード 13.
-                    Dim d2 As Decimal = _common.Round(j0013 * c, 0, 1)
+                    Dim d2 As Decimal = _common.Round(j0013 * c, 0, enmRoundType.ROUND_DOWN)
                     j0018 = d1 + d2
 
                     Dim e1 As Decimal
@@ -91,11 +91,11 @@ Partial Public Class ClsKousinJ
                     Else
                         ' e1 is a ratio kept to 8 places. For example, j0011 - j0014 = 1000 and
                         ' j0016 = 50 give (800 + 50) / 1000 = 0.85.
-                        e1 = _common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, 1) + j0016) / (j0011 - j0014), 8, 0)
+                        e1 = _common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + j0016) / (j0011 - j0014), 8, enmRoundType.ROUND_OFF)
                     End If
-                    Dim e2 As Decimal = _common.Round(e1 * j0013, 0, 1)
+                    Dim e2 As Decimal = _common.Round(e1 * j0013, 0, enmRoundType.ROUND_DOWN)
                     ' Only the 任意継続者 amount is used here, at the same 補助率.
-                    Dim e3 As Decimal = _common.Round(j0012 * j0017, 0, 1)
+                    Dim e3 As Decimal = _common.Round(j0012 * j0017, 0, enmRoundType.ROUND_DOWN)
 
                     Dim j0019 As Decimal
                     ' DIV is compared as text with inclusive bounds, so the ranges hold only for

@@ -78,16 +78,16 @@ Partial Public Class ClsKousinJ
 
                     ' The J0014 count is taken off J0011 before the rate is applied. Example:
                     ' (1000 - 200) * 0.05 = 40.
-                    Dim J0018 As Decimal = _common.Round((w_総数_J0011 - w_強化対象_J0014) * w_率_J0017, 0, 1)
+                    Dim J0018 As Decimal = _common.Round((w_総数_J0011 - w_強化対象_J0014) * w_率_J0017, 0, enmRoundType.ROUND_DOWN)
                     Dim w_率_J0018 As Decimal = Refer2("基礎率", "率", "年度 = '" & w_年度 & "' And 区分コード = 13", "")
                     ' J0019_1 is nine tenths of J0018 plus J0018 times the category 13 base rate,
                     ' each part rounded on its own.
-                    Dim J0019_1 As Decimal = _common.Round(J0018 * 9 / 10, 0, 1) + _common.Round(J0018 * w_率_J0018, 0, 1)
+                    Dim J0019_1 As Decimal = _common.Round(J0018 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0018 * w_率_J0018, 0, enmRoundType.ROUND_DOWN)
                     ' The check on J0011 - J0014 avoids dividing by zero. The ratio is rounded to
                     ' 8 digits before it scales J0018. Example: with 800, J0016 = 50 and J0018 =
                     ' 40, (720 + 50) / 800 = 0.9625, and 0.9625 * 40 = 38.5 before rounding.
-                    Dim J0020 As Decimal = _common.Round(If((w_総数_J0011 - w_強化対象_J0014) = 0, 0, _common.Round(((_common.Round((w_総数_J0011 - w_強化対象_J0014) * 9 / 10, 0, 1) + w_対象者_J0016) / (w_総数_J0011 - w_強化対象_J0014)), 8, 0) * J0018), 0, 1)
-                    Dim J0016 As Decimal = _common.Round(w_強化対象_J0015 * w_率_J0017, 0, 1)
+                    Dim J0020 As Decimal = _common.Round(If((w_総数_J0011 - w_強化対象_J0014) = 0, 0, _common.Round(((_common.Round((w_総数_J0011 - w_強化対象_J0014) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + w_対象者_J0016) / (w_総数_J0011 - w_強化対象_J0014)), 8, enmRoundType.ROUND_OFF) * J0018), 0, enmRoundType.ROUND_DOWN)
+                    Dim J0016 As Decimal = _common.Round(w_強化対象_J0015 * w_率_J0017, 0, enmRoundType.ROUND_DOWN)
 
                     'リターンする値の代入
                     Dim J0019 = If((r("tb1_DIV") >= "01" And r("tb1_DIV") <= "09"), J0019_1,

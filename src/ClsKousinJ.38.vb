@@ -366,14 +366,14 @@ Partial Public Class ClsKousinJ
                     w_JC_SK1 = w_JC_MC - w_JC_MG
                     Dim w_JC_SK2 As Decimal
                     ' The 決定 subtotal is 9/10 of the 調定 subtotal, rounded, plus the 本算定減額 amount.
-                    ' For example, a subtotal of 12345 gives 11110.5 before _common.Round(…, 0, 1)
+                    ' For example, a subtotal of 12345 gives 11110.5 before _common.Round(…, 0, enmRoundType.ROUND_DOWN)
                     ' is applied. 長期 uses the same formula.
-                    w_JC_SK2 = _common.Round(w_JC_SK1 * 9 / 10, 0, 1) + w_JC_MI
+                    w_JC_SK2 = _common.Round(w_JC_SK1 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + w_JC_MI
                     '長期 小計
                     Dim w_JD_SK1 As Decimal
                     w_JD_SK1 = w_JD_ME - w_JD_MI
                     Dim w_JD_SK2 As Decimal
-                    w_JD_SK2 = _common.Round(w_JD_SK1 * 9 / 10, 0, 1) + w_JD_MK
+                    w_JD_SK2 = _common.Round(w_JD_SK1 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + w_JD_MK
                     '一般・長期 計
                     Dim w_JK_GK1 As Decimal
                     ' This total mixes local subtotals with the lookup values w_RITU (J1508) and
@@ -413,9 +413,9 @@ Partial Public Class ClsKousinJ
                     Dim w_NA_SK2 As Decimal
                     ' The 9/10 part and the base-rate part are rounded separately and then added.
                     ' For example, with a subtotal of 1001 and a rate of 0.055, 900.9 and 55.055
-                    ' are each passed through _common.Round(…, 0, 1) on their own. Merging them
+                    ' are each passed through _common.Round(…, 0, enmRoundType.ROUND_DOWN) on their own. Merging them
                     ' into one rounding, as the 再掲退職Ａ line does, can shift the result by one.
-                    w_NA_SK2 = _common.Round(w_NA_SK1 * 9 / 10, 0, 1) + _common.Round(w_NA_SK1 * w_KISORITU, 0, 1)
+                    w_NA_SK2 = _common.Round(w_NA_SK1 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(w_NA_SK1 * w_KISORITU, 0, enmRoundType.ROUND_DOWN)
                     '総合計Ｂ 小計
                     Dim w_NB_SK1 As Decimal
                     w_NB_SK1 = w_NB11 - w_NB13
@@ -435,7 +435,7 @@ Partial Public Class ClsKousinJ
                     ' Here 0.9 and the base rate are added first and the product is rounded once,
                     ' unlike the 総合計Ａ line. Because 0.9 is a Double literal, this product is
                     ' evaluated in Double and converted back to Decimal afterwards.
-                    w_NL_SK2 = _common.Round(w_NL_SK1 * (0.9 + w_KISORITU), 0, 1)
+                    w_NL_SK2 = _common.Round(w_NL_SK1 * (0.9 + w_KISORITU), 0, enmRoundType.ROUND_DOWN)
                     '再掲退職Ｂ 小計
                     Dim w_NM_SK1 As Decimal
                     w_NM_SK1 = w_NM11 - w_NM13
@@ -659,7 +659,7 @@ Partial Public Class ClsKousinJ
                     ' The overall ratio is J0192 / J0191 rounded to 8 places, for example 950 /
                     ' 1000 = 0.95. If() evaluates only the chosen branch, so a zero 調定 total
                     ' stores 0 instead of dividing by zero.
-                    strUpd = strUpd & ",J0193 =  " & If(w_ALL_GK1 = 0, 0, _common.Round(w_ALL_GK2 / w_ALL_GK1, 8, 0))
+                    strUpd = strUpd & ",J0193 =  " & If(w_ALL_GK1 = 0, 0, _common.Round(w_ALL_GK2 / w_ALL_GK1, 8, enmRoundType.ROUND_OFF))
                     ' PKSEQ alone identifies the row to update, so each record is written
                     ' independently of the others.
                     strUpd += " where PKSEQ = " & drJ("tb1_PKSEQ") & ";"

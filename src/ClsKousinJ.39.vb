@@ -67,14 +67,14 @@ Partial Public Class ClsKousinJ
                     Dim wJ00171 As Decimal = Refer2("JISY08F31", "J0017", "NENDO = '" & Rs1.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & Rs1.Item("tb1_TCD") & " And " & "HCD" & " = " & Rs1.Item("tb1_HCD") & " And " & "DIV" & " = " & Rs1.Item("tb1_DIV"), "")
 
                     ''①
-                    Dim wkJ0012 As Decimal = _common.Round((wJ00111 - wJ00141) * wJ00171, 0, 1)
+                    Dim wkJ0012 As Decimal = _common.Round((wJ00111 - wJ00141) * wJ00171, 0, enmRoundType.ROUND_DOWN)
                     '●算定区分毎の事務費率
                     Dim wkJimuhi As Decimal = Refer2("基礎率", "率", "年度 = '" & wNENDO1 & "' And " & "区分コード = 13", "")
                     ''②
-                    Dim wkJimuhi1 As Decimal = _common.Round(wkJ0012 * 7 / 10, 0, 1) + _common.Round(wkJ0012 * wkJimuhi, 0, 1)
+                    Dim wkJimuhi1 As Decimal = _common.Round(wkJ0012 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(wkJ0012 * wkJimuhi, 0, enmRoundType.ROUND_DOWN)
                     ' ''③
-                    Dim wkJ0013a As Decimal = _common.Round(If(wJ00111 - wJ00141 = 0, 0, _common.Round((_common.Round((wJ00111 - wJ00141) * 7 / 10, 0, 1) + wJ00161) / (wJ00111 - wJ00141), 8, 0) * wkJ0012), 0, 1)
-                    Dim wkJ0013b As Decimal = _common.Round(wJ00121 * wJ00171, 0, 1)
+                    Dim wkJ0013a As Decimal = _common.Round(If(wJ00111 - wJ00141 = 0, 0, _common.Round((_common.Round((wJ00111 - wJ00141) * 7 / 10, 0, enmRoundType.ROUND_DOWN) + wJ00161) / (wJ00111 - wJ00141), 8, enmRoundType.ROUND_OFF) * wkJ0012), 0, enmRoundType.ROUND_DOWN)
+                    Dim wkJ0013b As Decimal = _common.Round(wJ00121 * wJ00171, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as text: "01" to "09" take the fee from ②, "10" to "18" take
                     ' the ratio-based amount from ③, and any other DIV takes J0012 times the rate.
                     ' ③ yields 0 when J0011 equals J0014, which avoids dividing by zero.

@@ -91,41 +91,41 @@ Partial Public Class ClsKousinJ
 
                     ' The factor is applied before rounding. For example, a base of 1000 gives
                     ' 320, and a base of 1001 gives 320.32 before _common.Round.
-                    Dim wJ0042 As Decimal = _common.Round(wJ0041 * 32 / 100, 0, 1)
+                    Dim wJ0042 As Decimal = _common.Round(wJ0041 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wJ0051 As Decimal = Refer2("JISY10公", "J0071", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber) & " And DIV = 00", "") +
                                  Refer2("JISY10公", "J0071", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber) & " And DIV = 01", "")
                     ' This row uses 40%, unlike the 32% rows. J0142 uses 36% and J0202 uses 34%.
-                    Dim wJ0052 As Decimal = _common.Round(wJ0051 * 40 / 100, 0, 1)
+                    Dim wJ0052 As Decimal = _common.Round(wJ0051 * 40 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wJ0091 As Decimal = Refer2("JISY07001C公", "J5211", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber), "")
-                    Dim wJ0092 As Decimal = _common.Round(wJ0091 * 32 / 100, 0, 1)
+                    Dim wJ0092 As Decimal = _common.Round(wJ0091 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wJ0141 As Decimal = Refer2("JISY10A公", "J0533", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber), "")
-                    Dim wJ0142 As Decimal = _common.Round(wJ0141 * 36 / 100, 0, 1)
+                    Dim wJ0142 As Decimal = _common.Round(wJ0141 * 36 / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim wJ0151 As Decimal = Refer2("JISY10B公", "J0533", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber), "")
-                    Dim wJ0152 As Decimal = _common.Round(wJ0151 * 40 / 100, 0, 1)
+                    Dim wJ0152 As Decimal = _common.Round(wJ0151 * 40 / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim wJ0101 As Decimal = Refer2("JISY07001C公", "J5225", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber), "")
-                    Dim wJ0102 As Decimal = _common.Round(wJ0101 * 32 / 100, 0, 1)
+                    Dim wJ0102 As Decimal = _common.Round(wJ0101 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
                     ' J0111/J0112 mirror J0101/J0102. J0111 is written from wJ0101 below, and this
                     ' line copies the rounded value.
                     Dim wJ0112 As Decimal = wJ0102
                     Dim wJ0161 As Decimal = Refer2("JISY07001C公", "J5241-J5331", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber), "")
-                    Dim wJ0162 As Decimal = _common.Round(wJ0161 * 32 / 100, 0, 1)
+                    Dim wJ0162 As Decimal = _common.Round(wJ0161 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim wJ0191 As Decimal = Refer2("JISY07001C公", "J5252-J5332", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber), "")
-                    Dim wJ0192 As Decimal = _common.Round(wJ0191 * 32 / 100, 0, 1)
+                    Dim wJ0192 As Decimal = _common.Round(wJ0191 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
                     ' This sums parts that are already rounded, so J0172 stays equal to J0162 +
                     ' J0192 as written. Rounding 32% of J0161 + J0191 instead could differ by one
                     ' unit.
                     Dim wJ0172 As Decimal = wJ0162 + wJ0192
                     Dim wJ0121 As Decimal = Refer2("JISY07001C公", "J5212", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber), "")
-                    Dim wJ0122 As Decimal = _common.Round(wJ0121 * 32 / 100, 0, 1)
+                    Dim wJ0122 As Decimal = _common.Round(wJ0121 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
                     ' Like J0172, this is the sum of the rounded J0092 and J0122, not the rounding
                     ' of a summed base.
                     Dim wJ0132 As Decimal = wJ0092 + wJ0122
                     Dim wJ0201 As Decimal = Refer2("JISY10公", "J0533", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber) & " And DIV = 02", "") +
                                  Refer2("JISY10公", "J0533", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber) & " And DIV = 03", "")
-                    Dim wJ0202 As Decimal = _common.Round(wJ0201 * 34 / 100, 0, 1)
+                    Dim wJ0202 As Decimal = _common.Round(wJ0201 * 34 / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim wJ0301 As Decimal = Refer2("JISY10公", "J0561", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber) & " And DIV = 00", "") +
                                  Refer2("JISY10公", "J0561", "NENDO = '" & FiscalYear & "' And TCD = " & CStr(PrefectureNumber) & " And HCD = " & CStr(InsurerNumber) & " And DIV = 01", "")
 
@@ -170,7 +170,7 @@ Partial Public Class ClsKousinJ
                     sSql += ",J0201 =  " & wJ0201
                     sSql += ",J0202 =  " & wJ0202
                     sSql += ",J0301 =  " & wJ0301
-                    sSql += ",J0302 =  " & _common.Round(wJ0301 * 32 / 100, 0, 1)
+                    sSql += ",J0302 =  " & _common.Round(wJ0301 * 32 / 100, 0, enmRoundType.ROUND_DOWN)
 
 
                     tdr.Dispose()

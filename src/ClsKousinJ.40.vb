@@ -318,9 +318,9 @@ Partial Public Class ClsKousinJ
                     ' This is the 70 % share of the J0038 difference, made whole by _common.Round
                     ' with mode 1, plus J0037. J0038 = 1000 gives 700 + J0037. J0059 follows the
                     ' same rule.
-                    wkJ0039 = _common.Round(wkJ0038 * 7 / 10, 0, 1) + wkJ0037
+                    wkJ0039 = _common.Round(wkJ0038 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + wkJ0037
                     wkJ0058 = wkJ0051 - wkJ0055
-                    wkJ0059 = _common.Round(wkJ0058 * 7 / 10, 0, 1) + wkJ0057
+                    wkJ0059 = _common.Round(wkJ0058 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + wkJ0057
                     ' This must come after J0018, J0038 and J0058 are set. It mixes this row's
                     ' differences with the JISY08KF732 figures, and J0062 does the same with the
                     ' share columns.
@@ -341,7 +341,7 @@ Partial Public Class ClsKousinJ
                     ' With J0138 = 5 and a rate of 0.1 the parts are 3.5 and 0.5, each rounded on
                     ' its own. The result can differ by one from rounding their sum of 4.0 once,
                     ' as J0169 does.
-                    wkJ0139 = _common.Round(wkJ0138 * 7 / 10, 0, 1) + _common.Round(wkJ0138 * wk割率, 0, 1)
+                    wkJ0139 = _common.Round(wkJ0138 * 7 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(wkJ0138 * wk割率, 0, enmRoundType.ROUND_DOWN)
                     wkJ0148 = wkJ0141 - wkJ0145
                     wkJ0149 = wkJ0142 + wkJ0147
                     wkJ0151 = wkJ0138 + wkJ0148
@@ -350,7 +350,7 @@ Partial Public Class ClsKousinJ
                     ' 0.7 is a Double literal, so 0.7 + wk割率 and the product are Double values
                     ' before rounding, while the other shares here use Decimal. Unlike J0139, the
                     ' 70 % share and the rate share are rounded together, once.
-                    wkJ0169 = _common.Round(wkJ0168 * (0.7 + wk割率), 0, 1)
+                    wkJ0169 = _common.Round(wkJ0168 * (0.7 + wk割率), 0, enmRoundType.ROUND_DOWN)
                     wkJ0178 = wkJ0171 - wkJ0175
                     wkJ0179 = wkJ0172 + wkJ0177
                     wkJ0181 = wkJ0168 + wkJ0178
@@ -444,7 +444,7 @@ Partial Public Class ClsKousinJ
                     ' When J0191 is 0 the ratio is stored as 0, because a Decimal division by zero
                     ' would throw DivideByZeroException. Otherwise it is rounded to 8 places:
                     ' J0192 = 750 and J0191 = 1000 give 0.75.
-                    strUPDATE &= ",J0193 =  " & If(wkJ0191 = 0, 0D, _common.Round(wkJ0192 / wkJ0191, 8, 0))
+                    strUPDATE &= ",J0193 =  " & If(wkJ0191 = 0, 0D, _common.Round(wkJ0192 / wkJ0191, 8, enmRoundType.ROUND_OFF))
 
                     ' Each row is updated on its own by PKSEQ while Jdr is still open on the
                     ' selection.

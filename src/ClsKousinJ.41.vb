@@ -94,27 +94,27 @@ Partial Public Class ClsKousinJ
                                                 , "")
 
                     ' For example, J0011 = 10000, J0014 = 2000 and 基礎率 = 0.5 give J0018 = 4000.
-                    SV_J0018 = _common.Round(((SV_J0011 - SV_J0014) * SV_基礎率), 0, 1)                     ' 　療養費　＝　（療養の給付等に要した費用‐食事代相当）×　基礎率
+                    SV_J0018 = _common.Round(((SV_J0011 - SV_J0014) * SV_基礎率), 0, enmRoundType.ROUND_DOWN)                     ' 　療養費　＝　（療養の給付等に要した費用‐食事代相当）×　基礎率
 
                     率 = Refer2("基礎率", "率", "年度 = '" & tb1_NENDO & "' And 区分コード = 13", "")
                     '
                     ' 　診療報酬額   ＝（療養費 * 8 ）/ 10  + （療養費 * 率）
                     ' 　高額療養費　＝（（療養の給付等に要した費用‐食事代相当) * 8 ）/ 10 + 高額　診療＋食事の額 )/(療養の給付等に要した費用‐食事代相当) * 療養費
                     ' 　移送　　　　＝　入院時の食事代　*　基礎率
-                    診療報酬額 = _common.Round(SV_J0018 * 8 / 10, 0, 1) _
-                                + _common.Round(SV_J0018 * 率, 0, 1)
+                    診療報酬額 = _common.Round(SV_J0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN) _
+                                + _common.Round(SV_J0018 * 率, 0, enmRoundType.ROUND_DOWN)
 
                     ' 2013/07/25高額６－２＝０円
                     If (SV_J0011 - SV_J0014) = 0 Then
                         高確診療報酬額 = 0
                     Else
-                        高確診療報酬額 = _common.Round((_common.Round((SV_J0011 - SV_J0014) * 8 / 10, 0, 1) _
-                            + SV_J0016) / (SV_J0011 - SV_J0014), 8, 0) * SV_J0018
+                        高確診療報酬額 = _common.Round((_common.Round((SV_J0011 - SV_J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) _
+                            + SV_J0016) / (SV_J0011 - SV_J0014), 8, enmRoundType.ROUND_OFF) * SV_J0018
                     End If
-                    高確診療報酬額 = _common.Round(高確診療報酬額, 0, 1)
+                    高確診療報酬額 = _common.Round(高確診療報酬額, 0, enmRoundType.ROUND_DOWN)
                     '
 
-                    健保移送_割合内訳 = _common.Round(SV_J0012 * SV_基礎率, 0, 1)
+                    健保移送_割合内訳 = _common.Round(SV_J0012 * SV_基礎率, 0, enmRoundType.ROUND_DOWN)
 
                     ' 2013/07/25 診療　は入院ステータスの場合　８－３　高額＋食生　高額
                     ' 2013/08/21 診療　は入院ステータスの場合　７－３　高額＋食生

@@ -385,9 +385,9 @@ Partial Public Class ClsKousinJ
                     ' The share is 8/10 of the difference, rounded to whole units, plus J0037. A
                     ' difference of 12345 gives 9876 before J0037 is added. J0059 follows the same
                     ' rule.
-                    dr1_J0039_1 = _common.Round(dr1_J0038_1 * 8 / 10, 0, 1) + dr1_J0037
+                    dr1_J0039_1 = _common.Round(dr1_J0038_1 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + dr1_J0037
                     dr1_J0058_1 = dr1_J0051 - dr1_J0055
-                    dr1_J0059_1 = _common.Round(dr1_J0058_1 * 8 / 10, 0, 1) + dr1_J0057
+                    dr1_J0059_1 = _common.Round(dr1_J0058_1 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + dr1_J0057
 
                     ' The J1508 and J2508 lookups are added into this total and are also written
                     ' to J0028 and J0048. Both uses take the same variable, so the stored part and
@@ -414,7 +414,7 @@ Partial Public Class ClsKousinJ
 
                     ' The 8/10 share and the rate share are rounded to whole units one at a time,
                     ' then added. With J0138 = 1000 and a rate of 0.05 this gives 800 + 50 = 850.
-                    dr1_J0139_1 = _common.Round(dr1_J0138_1 * 8 / 10, 0, 1) + _common.Round(dr1_J0138_1 * dr1_J0001, 0, 1)
+                    dr1_J0139_1 = _common.Round(dr1_J0138_1 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(dr1_J0138_1 * dr1_J0001, 0, enmRoundType.ROUND_DOWN)
 
                     dr1_J0148_1 = dr1_J0141 - dr1_J0145              '額
                     dr1_J0149_1 = dr1_J0142 + dr1_J0147
@@ -428,7 +428,7 @@ Partial Public Class ClsKousinJ
                     ' J0139 the two parts are rounded separately. So equal inputs can differ by
                     ' one between J0139 and J0169. Because 0.8 is a Double literal, this product
                     ' is evaluated in Double, whereas 8 / 10 elsewhere stays in Decimal.
-                    dr1_J0169_1 = _common.Round(dr1_J0168_1 * (0.8 + dr1_J0001), 0, 1)
+                    dr1_J0169_1 = _common.Round(dr1_J0168_1 * (0.8 + dr1_J0001), 0, enmRoundType.ROUND_DOWN)
 
                     dr1_J0178_1 = dr1_J0171 - dr1_J0175              '額
                     dr1_J0179_1 = dr1_J0172 + dr1_J0177
@@ -547,7 +547,7 @@ Partial Public Class ClsKousinJ
                     ' The ratio is set to 0 when the grand total J0191 is zero, which keeps the
                     ' division from failing. Otherwise it is rounded to 8 decimals. For example,
                     ' 850 / 1000 stores 0.85.
-                    strwq += ",J0193 = " & " " & If(dr1_J0191_1 = 0, 0, _common.Round(dr1_J0192_1 / dr1_J0191_1, 8, 0))
+                    strwq += ",J0193 = " & " " & If(dr1_J0191_1 = 0, 0, _common.Round(dr1_J0192_1 / dr1_J0191_1, 8, enmRoundType.ROUND_OFF))
 
                     ' Each row is updated by its own PKSEQ while the reader is still being read.
                     ' Rows updated before a failure keep their new values.

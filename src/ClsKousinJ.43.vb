@@ -84,22 +84,22 @@ Partial Public Class ClsKousinJ
                                    & "DIV" & " = " & dr.Item("tb1_DIV"), "")
                         ' Example: J0011 1000, J0014 200 and J0017 1.05 give (1000 - 200) * 1.05 =
                         ' 840.
-                        g_伸び率 = _common.Round(((tb1_J0011 - tb1_J0014) * J0017), 0, 1)
+                        g_伸び率 = _common.Round(((tb1_J0011 - tb1_J0014) * J0017), 0, enmRoundType.ROUND_DOWN)
 
                         J0025 = Refer2("基礎率", "率", "年度 = " & "'" & tb1_NENDO & "'" & " And " _
                        & "区分コード" & " = " & "13", "")
 
                         ' Both parts are rounded separately before adding. Example: growth 840 and
                         ' rate 0.1 give 672 + 84 = 756.
-                        g_給付見込額 = _common.Round((g_伸び率 * 8) / 10, 0, 1) + _common.Round(g_伸び率 * J0025, 0, 1)
+                        g_給付見込額 = _common.Round((g_伸び率 * 8) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(g_伸び率 * J0025, 0, enmRoundType.ROUND_DOWN)
 
                         ' A zero J0011 - J0014 gives 0 instead of dividing by zero. The ratio is
                         ' rounded to 8 places before it is multiplied. Example: 800 and J0016 100
                         ' give (640 + 100) / 800 = 0.925, and 0.925 * 840 = 777.
                         g_給付見込額10_18 = _common.Round(If(tb1_J0011 - tb1_J0014 = 0, 0D,
-                                                _common.Round((_common.Round((tb1_J0011 - tb1_J0014) * 8 / 10, 0, 1) + tb1_J0016) / (tb1_J0011 - tb1_J0014), 8, 0) * g_伸び率), 0, 1)
+                                                _common.Round((_common.Round((tb1_J0011 - tb1_J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0016) / (tb1_J0011 - tb1_J0014), 8, enmRoundType.ROUND_OFF) * g_伸び率), 0, enmRoundType.ROUND_DOWN)
 
-                        g_給付見込額その他 = _common.Round(tb1_J0012 * J0017, 0, 1)
+                        g_給付見込額その他 = _common.Round(tb1_J0012 * J0017, 0, enmRoundType.ROUND_DOWN)
 
                         ' DIV 01 to 09 takes the general estimate, 10 to 18 the ratio estimate,
                         ' and any other DIV takes J0012 * J0017.

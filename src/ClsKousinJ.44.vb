@@ -243,11 +243,11 @@ Partial Public Class ClsKousinJ
                     ' This takes 80% rounded half away from zero to a whole number, then adds
                     ' J0037. For example, J0021 = 1,237 gives 989.6, which becomes 990. With
                     ' -1,237 it becomes -990.
-                    Dim wk_J0022 As Decimal = _common.Round(wk_J0021 * 8 / 10, 0, MidpointRounding.AwayFromZero) + wk_J0037
+                    Dim wk_J0022 As Decimal = _common.Round(wk_J0021 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + wk_J0037
 
                     Dim wk_J0041 As Decimal = wk_J0051 - wk_J0055
 
-                    Dim wk_J0042 As Decimal = _common.Round(wk_J0041 * 8 / 10, 0, MidpointRounding.AwayFromZero) + wk_J0057
+                    Dim wk_J0042 As Decimal = _common.Round(wk_J0041 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + wk_J0057
 
                     ' The section total combines the three local differences with the two
                     ' companion F figures. Each term must already be computed, so these lines stay
@@ -280,7 +280,7 @@ Partial Public Class ClsKousinJ
                     ' from rounding the combined rate once. For example, with J0138 = 1,003 and
                     ' rate 0.1, this gives 802 + 100 = 902, while rounding 1,003 × 0.9 once gives
                     ' 903.
-                    Dim wk_J0139 As Decimal = _common.Round(wk_J0138 * 8 / 10, 0, MidpointRounding.AwayFromZero) + _common.Round(wk_J0138 * wk_率, 0, MidpointRounding.AwayFromZero)
+                    Dim wk_J0139 As Decimal = _common.Round(wk_J0138 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(wk_J0138 * wk_率, 0, enmRoundType.ROUND_DOWN)
 
                     Dim wk_J0148 As Decimal = wk_J0141 - wk_J0145
 
@@ -295,7 +295,7 @@ Partial Public Class ClsKousinJ
                     ' Here the 80% and the base rate are added before multiplying and rounded
                     ' once, unlike J0139. Because 0.8 is a Double literal, this product is
                     ' computed in Double rather than Decimal.
-                    Dim wk_J0169 As Decimal = _common.Round(wk_J0168 * (0.8 + wk_率), 0, MidpointRounding.AwayFromZero)
+                    Dim wk_J0169 As Decimal = _common.Round(wk_J0168 * (0.8 + wk_率), 0, enmRoundType.ROUND_DOWN)
 
                     Dim wk_J0178 As Decimal = wk_J0171 - wk_J0175
 
@@ -405,7 +405,7 @@ Partial Public Class ClsKousinJ
                     ' The cost ratio is 0 when the grand total J0191 is zero, so the division
                     ' never runs on zero. Otherwise it is rounded to 8 places with banker's
                     ' rounding. For example, 902 / 1,003 = 0.8993020937… becomes 0.89930209.
-                    SQLSTRING += ",J0193 =  " & If(wk_J0191 = 0, 0, _common.Round(wk_J0192 / wk_J0191, 8, MidpointRounding.ToEven))
+                    SQLSTRING += ",J0193 =  " & If(wk_J0191 = 0, 0, _common.Round(wk_J0192 / wk_J0191, 8, enmRoundType.ROUND_OFF))
 
                     ' PKSEQ targets exactly the row just read, so each row read is written back
                     ' once.

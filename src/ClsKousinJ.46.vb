@@ -253,7 +253,7 @@ Partial Public Class ClsKousinJ
                     mySql += ",J2044" & JigyoNum.ToString("d2") & "=" & objcmd("tb2_J0044")
                     ' /// 2011/09/12 端数処理
                     mySql += ",J2045" & JigyoNum.ToString("d2") & "=" & _
-                                        String.Format("{0:###########0}", _common.Round(objcmd("tb2_J0041") * objcmd("tb2_J0044"), 0, 1))
+                                        String.Format("{0:###########0}", _common.Round(objcmd("tb2_J0041") * objcmd("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     mySql += " where PKSEQ = " & objcmd("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(mySql)

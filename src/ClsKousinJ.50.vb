@@ -245,7 +245,7 @@ Partial Public Class ClsKousinJ
                     ' and formatted with no grouping separators. For example, 12 × 350 gives
                     ' 4200. This is recomputed here rather than read from the work table's
                     ' J0045.
-                    Sql += ",J1045" & Where分.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr_tg1("tb2_J0041") * dr_tg1("tb2_J0044"), 0, 1)) '--- 18.04 ADD
+                    Sql += ",J1045" & Where分.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr_tg1("tb2_J0041") * dr_tg1("tb2_J0044"), 0, enmRoundType.ROUND_DOWN)) '--- 18.04 ADD
                     ' Each work row updates exactly one summary row, identified by PKSEQ.
                     Sql += " where PKSEQ = " & dr_tg1("tb1_PKSEQ") & ";" '--- 18.06 Upd tb1_J100615 →tb1_PKSEQ
 

@@ -230,7 +230,7 @@ Partial Public Class ClsKousinJ
                     ' mode 1, then formatted with no separators or decimals, and a zero result
                     ' still prints "0". For example 3 × 1234.5 gives 3703.5 before rounding. The
                     ' multiplication runs on the raw field values before CDec converts the result.
-                    sql2 = sql2 & ",J2045" & no.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(CDec(Rs("tb2_J0041") * Rs("tb2_J0044")), 0, 1))        '2020/05/12 ***
+                    sql2 = sql2 & ",J2045" & no.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(CDec(Rs("tb2_J0041") * Rs("tb2_J0044")), 0, enmRoundType.ROUND_DOWN))        '2020/05/12 ***
                     sql2 += " where PKSEQ = " & Rs("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sql2)
                 Loop

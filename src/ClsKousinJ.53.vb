@@ -434,7 +434,7 @@ Partial Public Class ClsKousinJ
                     ' This stores the amount as unit price × quantity rounded to 0 decimals by
                     ' _common.Round with mode 1. For example, 150 × 3 = 450 is written as 450. The
                     ' format gives at least one digit, no separators and no decimals.
-                    sSql2 &= ",J3045" & naibuu.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(CDec(myAdapter("tb2_J0041") * myAdapter("tb2_J0044")), 0, 1))
+                    sSql2 &= ",J3045" & naibuu.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(CDec(myAdapter("tb2_J0041") * myAdapter("tb2_J0044")), 0, enmRoundType.ROUND_DOWN))
 
                     ' If two work rows share the same DIV for one row, the later UPDATE overwrites
                     ' the earlier one, and the reader's row order decides which wins.

@@ -160,7 +160,7 @@ Partial Public Class ClsKousinJ
                     ' The stored value is the product of J0041 and J0044 after _common.Round. The
                     ' format gives digits only, with no group separators and at least one digit.
                     ' For example, 12.5 * 4 = 50 is written as 50.
-                    strSQL += ",J4045" & DIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(r("tb2_J0041") * r("tb2_J0044"), 0, 1)) & ""
+                    strSQL += ",J4045" & DIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(r("tb2_J0041") * r("tb2_J0044"), 0, enmRoundType.ROUND_DOWN)) & ""
 
                     ' PKSEQ limits each UPDATE to the one annual row joined. If several work rows
                     ' share a DIV, the last one read overwrites the others.

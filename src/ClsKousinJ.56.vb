@@ -487,9 +487,9 @@ Partial Public Class ClsKousinJ
                     ' denominator does not raise a division error and abort the run. The quotient
                     ' is passed to _common.Round with 3 and 1. For example, J5212 = 1234 over
                     ' J0011 = 500 gives 2.468.
-                    up_sql &= ",J5213 =  " & If(jisy07001_J0011T = 0, 0, _common.Round(n_J5212 / jisy07001_J0011T, 3, 1))
-                    up_sql &= ",J5218 =  " & If(jisy07001_J0015T = 0, 0, _common.Round(n_J5217 / jisy07001_J0015T, 3, 1))
-                    up_sql &= ",J5220 =  " & If(jisy07001_J0022T = 0, 0, _common.Round(n_J5219 / jisy07001_J0022T, 3, 1))
+                    up_sql &= ",J5213 =  " & If(jisy07001_J0011T = 0, 0, _common.Round(n_J5212 / jisy07001_J0011T, 3, enmRoundType.ROUND_DOWN))
+                    up_sql &= ",J5218 =  " & If(jisy07001_J0015T = 0, 0, _common.Round(n_J5217 / jisy07001_J0015T, 3, enmRoundType.ROUND_DOWN))
+                    up_sql &= ",J5220 =  " & If(jisy07001_J0022T = 0, 0, _common.Round(n_J5219 / jisy07001_J0022T, 3, enmRoundType.ROUND_DOWN))
                     ' J5191 is the sum of J1191 to J4191 of the same row, for example 10 + 20 + 5
                     ' + 0 = 35. Whatever J5191 held before is overwritten.
                     up_sql &= ",J5191 =  " & houkatusuke_ari + houkatusuke_nasi + houkatuki_ari + houkatuki_nasi

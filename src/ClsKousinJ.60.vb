@@ -187,7 +187,7 @@ Partial Public Class ClsKousinJ
                     SQL1 = SQL1 & ",J2044" & tb2_DIV.ToString("d2") & "=" & dataReader("tb2_J0044")
 
                     '実施価格
-                    SQL1 = SQL1 & ",J2045" & tb2_DIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dataReader("tb2_J0041") * dataReader("tb2_J0044"), 0, 1))
+                    SQL1 = SQL1 & ",J2045" & tb2_DIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dataReader("tb2_J0041") * dataReader("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
 
                     ' Each UPDATE targets one row by its PKSEQ and runs while the reader is still
                     ' open.

@@ -410,7 +410,7 @@ Partial Public Class ClsKousinJ
                     ' zero product print as 0 instead of an empty string, which would leave the
                     ' SET clause without a value. Example: J0041 1500 and J0044 3 give 4500,
                     ' written as J304503=4500 for DIV 3.
-                    SQL = SQL & ",J3045" & siki2.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(drd("tb2_J0041") * drd("tb2_J0044"), 0, 1))
+                    SQL = SQL & ",J3045" & siki2.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(drd("tb2_J0041") * drd("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     SQL += " where PKSEQ = " & drd("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(SQL)
                 End While

@@ -348,11 +348,11 @@ Partial Public Class ClsKousinJ
                     ' A zero denominator writes 0, because Decimal division by zero throws
                     ' DivideByZeroException. For example, J5212 = 1500 and J0011 = 1200 give 1.25,
                     ' stored to three decimals.
-                    wsql = wsql & ",J5213 =  " & If(J0011 = 0, 0, _common.Round(J5212 / J0011, 3, 1))                      '_J5213
+                    wsql = wsql & ",J5213 =  " & If(J0011 = 0, 0, _common.Round(J5212 / J0011, 3, enmRoundType.ROUND_DOWN))                      '_J5213
                     ' A zero J0015 writes 0 instead of dividing.
-                    wsql = wsql & ",J5218 =  " & If(J0015 = 0, 0, _common.Round(J5217 / J0015, 3, 1))                    '_J5218
+                    wsql = wsql & ",J5218 =  " & If(J0015 = 0, 0, _common.Round(J5217 / J0015, 3, enmRoundType.ROUND_DOWN))                    '_J5218
                     ' A zero J0022 writes 0 instead of dividing.
-                    wsql = wsql & ",J5220 =  " & If(J0022 = 0, 0, _common.Round(J5219 / J0022, 3, 1))                    '_J5220
+                    wsql = wsql & ",J5220 =  " & If(J0022 = 0, 0, _common.Round(J5219 / J0022, 3, enmRoundType.ROUND_DOWN))                    '_J5220
                     ' J2215 and gouken_J5215 are summed before concatenation.
                     wsql = wsql & ",J5215 =  " & Refer2("JISY07001", "J2215",
                         "NENDO = '" & dr1("tb1_NENDO") & "'" & " And " &

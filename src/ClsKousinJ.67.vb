@@ -222,7 +222,7 @@ Partial Public Class ClsKousinJ
                     ' J1045 is J0041 times J0044, rounded by _common.Round to 0 decimals. The
                     ' format has no grouping and no decimals, so 1200 * 0.9 = 1080 is written as
                     ' "1080" and zero as "0".
-                    sql = sql & ",J1045" & I.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(findData1("tb2_J0041") * findData1("tb2_J0044"), 0, 1))
+                    sql = sql & ",J1045" & I.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(findData1("tb2_J0041") * findData1("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     ' The update is keyed by PKSEQ. Each joined work row sets only the columns for
                     ' its own DIV, so rows for different DIVs fill different columns of the same
                     ' record.

@@ -444,7 +444,7 @@ Partial Public Class ClsKousinJ
                     ' J2045 gets quantity times unit price, rounded by _common.Round to 0 digits.
                     ' For example, 12 × 150 gives 1800, which is written as 1800. The format uses
                     ' no group separators and always prints at least one digit.
-                    str2 &= ",J2045" & jﾐ_DIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(drJL1("tb2_J0041") * drJL1("tb2_J0044"), 0, 1))
+                    str2 &= ",J2045" & jﾐ_DIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(drJL1("tb2_J0041") * drJL1("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     str2 += " where PKSEQ = " & drJL1("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(str2)
 #End Region

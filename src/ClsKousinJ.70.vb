@@ -133,7 +133,7 @@ Partial Public Class ClsKousinJ
 					sqlu &= ",J3044" + sDIV.ToString("d2") + "=" & reader("tb2_J0044")
 					' The yen amount is J0041 times J0044, rounded to 0 decimals by _common.Round.
 					' It is written as a bare integer with no separators, e.g. 12 × 3 gives 36.
-					sqlu &= ",J3045" & sDIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(reader("tb2_J0041") * reader("tb2_J0044"), 0, 1)) 'J304501-09(保健事業健診後期高齢者額（円）)
+					sqlu &= ",J3045" & sDIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(reader("tb2_J0041") * reader("tb2_J0044"), 0, enmRoundType.ROUND_DOWN)) 'J304501-09(保健事業健診後期高齢者額（円）)
 					sqlu &= " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
 					_database.ExecuteSql(sqlu)
 				End While

@@ -375,7 +375,7 @@ Partial Public Class ClsKousinJ
                     ' and 1. The result is printed with no separators or decimal point, and the
                     ' trailing 0 in the format guarantees at least one digit. A result of 0 prints
                     ' as "0", and 1234567 prints as "1234567".
-                    sql1 &= ",J4045" & i.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, 1))
+                    sql1 &= ",J4045" & i.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
 
                     sql1 += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
 

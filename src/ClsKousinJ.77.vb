@@ -132,7 +132,7 @@ Partial Public Class ClsKousinJ
                     ' J2045xx is J0041 times J0044 rounded to a whole number. For example, 12.5 *
                     ' 3 = 37.5 before rounding. The format prints at least one digit and no
                     ' decimals.
-                    strSql += ",J2045" & i_div.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, 1))
+                    strSql += ",J2045" & i_div.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     ' Each statement updates the single row with this PKSEQ.
                     strSql += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
 

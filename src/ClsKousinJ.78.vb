@@ -393,7 +393,7 @@ Partial Public Class ClsKousinJ
                     ' "0". Both work fields must hold non-null numbers for the multiplication to
                     ' succeed.
                     strSQL2 += ",J3045" & iDIV.ToString("d2") & "=" _
-                                       & String.Format("{0:###########0}", _common.Round(CDec(myReader("tb2_J0041") * myReader("tb2_J0044")), 0, 1))
+                                       & String.Format("{0:###########0}", _common.Round(CDec(myReader("tb2_J0041") * myReader("tb2_J0044")), 0, enmRoundType.ROUND_DOWN))
                     ' Like J06004更32, the row just read is addressed by its PKSEQ, so a report row
                     ' joined to several work rows is updated once per division.
                     strSQL2 += " where PKSEQ = " & myReader("tb1_PKSEQ") & ";"

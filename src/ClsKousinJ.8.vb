@@ -163,7 +163,7 @@ Partial Public Class ClsKousinJ
                     ' The rate is rounded once here, and this same value is both stored and
                     ' multiplied into all three premiums. Stored rate times stored base therefore
                     ' reproduces each stored premium.
-                    Dim WK_E As Decimal = _common.Round(dr.Item("tb2_J0044"), 4, 0)        '保険料率
+                    Dim WK_E As Decimal = _common.Round(dr.Item("tb2_J0044"), 4, enmRoundType.ROUND_OFF)        '保険料率
                     Dim WK_7 As Decimal = dr.Item("tb2_J0341")       '標準報酬額
                     Dim WK_C As Decimal = dr.Item("tb2_J0641")       '標準賞与額
                     SQLtxt = "UPDATE JISY07011 SET "
@@ -184,11 +184,11 @@ Partial Public Class ClsKousinJ
                     SQLtxt += ",J2044" & J.ToString("d2") & "=" & WK_E
                     ' Premium is count times rounded rate, rounded again to a whole amount. For
                     ' example, 120 × 0.0512 = 6.144 before that rounding.
-                    SQLtxt += ",J2045" & J.ToString("d2") & "=" & _common.Round(WK_4 * WK_E, 0, 1)
+                    SQLtxt += ",J2045" & J.ToString("d2") & "=" & _common.Round(WK_4 * WK_E, 0, enmRoundType.ROUND_DOWN)
                     SQLtxt += ",J2341" & J.ToString("d2") & "=" & WK_7
-                    SQLtxt += ",J2345" & J.ToString("d2") & "=" & _common.Round(WK_7 * WK_E, 0, 1)
+                    SQLtxt += ",J2345" & J.ToString("d2") & "=" & _common.Round(WK_7 * WK_E, 0, enmRoundType.ROUND_DOWN)
                     SQLtxt += ",J2641" & J.ToString("d2") & "=" & WK_C
-                    SQLtxt += ",J2645" & J.ToString("d2") & "=" & _common.Round(WK_C * WK_E, 0, 1)
+                    SQLtxt += ",J2645" & J.ToString("d2") & "=" & _common.Round(WK_C * WK_E, 0, enmRoundType.ROUND_DOWN)
                     SQLtxt += " where PKSEQ = " & dr.Item("tb1_PKSEQ") & ";"
                     ' The key columns are rewritten with the values just read, so only the month's
                     ' figure columns actually change.

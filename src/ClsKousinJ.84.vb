@@ -220,7 +220,7 @@ Partial Public Class ClsKousinJ
                     ' J1045 gets J0041 times J0044, rounded by _common.Round to 0 decimals and
                     ' written as plain digits with no group separators. For example, 550 × 3 gives
                     ' 1650.
-                    strSQLUPD += ",J1045" + keep_Div.ToString("d2") + "=" + String.Format("{0:###########0}", _common.Round(CType(myDR1("tb2_J0041") * myDR1("tb2_J0044"), Decimal), 0, 1)) ''20220518
+                    strSQLUPD += ",J1045" + keep_Div.ToString("d2") + "=" + String.Format("{0:###########0}", _common.Round(CType(myDR1("tb2_J0041") * myDR1("tb2_J0044"), Decimal), 0, enmRoundType.ROUND_DOWN)) ''20220518
 
                     strSQLUPD += " where PKSEQ = " & myDR1("tb1_PKSEQ") & ";"
 

@@ -381,7 +381,7 @@ Partial Public Class ClsKousinJ
                     ' with no group separators and at least one digit. For example, a rounded
                     ' value of 1234 is written as 1234, and a rounded value of 0 is written as 0.
                     ' The value goes into the same division's J2045 column.
-                    WK &= ",J2045" & dv.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(rss.Item("tb2_J0041") * rss.Item("tb2_J0044"), 0, 1))
+                    WK &= ",J2045" & dv.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(rss.Item("tb2_J0041") * rss.Item("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     WK += " where PKSEQ = " & rss.Item("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(WK)
 

@@ -142,7 +142,7 @@ Partial Public Class ClsKousinJ
                     updtxt += ",J3044" & seq.ToString("d2") & "=" & rs("tb2_J0044")
                     ' The slot total is the rounded product written as an integer without
                     ' grouping, e.g. J0041 1200 and J0044 3 give 3600.
-                    updtxt += ",J3045" & seq.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(rs("tb2_J0041") * rs("tb2_J0044"), 0, 1))
+                    updtxt += ",J3045" & seq.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(rs("tb2_J0041") * rs("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     updtxt += " where PKSEQ = " & rs("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(updtxt)

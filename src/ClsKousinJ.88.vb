@@ -366,7 +366,7 @@ Partial Public Class ClsKousinJ
                     ' decimal places. The format prints it with no grouping and no decimals, and
                     ' always at least one digit. For example, 120 times 1.5 is written as 180, and
                     ' a zero product as 0.
-                    strSQL2 = strSQL2 + ",J4045" + div.ToString("d2") + "=" & String.Format("{0:###########0}", _common.Round(CDec(reader.Item("tb2_J0041") * reader.Item("tb2_J0044")), 0, 1))
+                    strSQL2 = strSQL2 + ",J4045" + div.ToString("d2") + "=" & String.Format("{0:###########0}", _common.Round(CDec(reader.Item("tb2_J0041") * reader.Item("tb2_J0044")), 0, enmRoundType.ROUND_DOWN))
 
                     ' Each joined row issues its own UPDATE keyed by PKSEQ. A target row matched
                     ' by several staging rows is therefore updated once per row.

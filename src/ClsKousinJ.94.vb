@@ -183,7 +183,7 @@ Partial Public Class ClsKousinJ
                     ' J1045 is the product of J0041 and J0044 passed through _common.Round. It is
                     ' written with no decimal places and no group separators, and zero is written
                     ' as "0". Before rounding, 550 times 3 is 1650.
-                    strSQL &= ",J1045" & D.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, 1))
+                    strSQL &= ",J1045" & D.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     strSQL += " where PKSEQ = " & dr("tb1_PKSEQ") & ";"
 
                     _database.ExecuteSql(strSQL)

@@ -368,7 +368,7 @@ Partial Public Class ClsKousinJ
                     ' and formatted with no decimal point. For example, a count of 12 and a unit
                     ' amount of 350 store 4200; a zero product prints as "0", not as an empty
                     ' value.
-                    wkSQL += ",J2045" & lngDIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr.Item("tb2_J0041") * dr.Item("tb2_J0044"), 0, 1))
+                    wkSQL += ",J2045" & lngDIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr.Item("tb2_J0041") * dr.Item("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     wkSQL += " where PKSEQ = " & dr.Item("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(wkSQL)
                 Loop

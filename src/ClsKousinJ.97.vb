@@ -131,7 +131,7 @@ Partial Public Class ClsKousinJ
                     strSQL += ",J3044" & intDIV.ToString("d2") & "=" & dr("tb2_J0044")
                     ' J3045 stores the rounded product of J0041 and J0044, formatted with at least
                     ' one digit and no separators, e.g. 12 × 3.5 = "42".
-                    strSQL += ",J3045" & intDIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, 1))
+                    strSQL += ",J3045" & intDIV.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(dr("tb2_J0041") * dr("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
 
                     ' The update is keyed on PKSEQ, so each joined row changes exactly one
                     ' JISY07002B row.

@@ -342,7 +342,7 @@ Partial Public Class ClsKousinJ
                     ' arguments 0 and 1, as plain digits with no decimal point or group
                     ' separators. At least one digit is always written, so a zero product gives 0.
                     ' For example, 1200 times 1.5 gives 1800, written as 1800.
-                    sqlUPD += ",J4045" & divNo.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(rs("tb2_J0041") * rs("tb2_J0044"), 0, 1))
+                    sqlUPD += ",J4045" & divNo.ToString("d2") & "=" & String.Format("{0:###########0}", _common.Round(rs("tb2_J0041") * rs("tb2_J0044"), 0, enmRoundType.ROUND_DOWN))
                     sqlUPD += " where PKSEQ = " & rs("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(sqlUPD)
                 End While

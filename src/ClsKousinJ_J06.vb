@@ -216,7 +216,7 @@ Partial Public Class ClsKousinJ
                     Dim th_sisuu As Decimal = dr("tb2_J0041")
                     ' Only the unit price is rounded here. The three amounts below multiply this
                     ' rounded value, so each stored amount derives from the stored price.
-                    Dim th_kingaku As Decimal = _common.Round(dr("tb2_J0044"), 4, 0)
+                    Dim th_kingaku As Decimal = _common.Round(dr("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
                     Dim th_ninzu As Decimal = dr("tb2_J0341")
                     Dim th_hiyou As Decimal = dr("tb2_J0641")
 
@@ -250,14 +250,14 @@ Partial Public Class ClsKousinJ
                         strSQLup += ",J1041" & intDiv.ToString("d2") & "=" & th_sisuu
                         strSQLup += ",J1044" & intDiv.ToString("d2") & "=" & th_kingaku
                         strSQLup += ",J1045" & intDiv.ToString("d2") & "=" _
-                              & _common.Round(th_sisuu * th_kingaku, 0, 1)
+                              & _common.Round(th_sisuu * th_kingaku, 0, enmRoundType.ROUND_DOWN)
                         strSQLup += ",J1341" & intDiv.ToString("d2") & "=" & th_ninzu
                         strSQLup += ",J1345" & intDiv.ToString("d2") & "=" _
-                              & _common.Round(th_ninzu * th_kingaku, 0, 1)
+                              & _common.Round(th_ninzu * th_kingaku, 0, enmRoundType.ROUND_DOWN)
 
                         strSQLup += ",J1641" & intDiv.ToString("d2") & "=" & th_hiyou
                         strSQLup += ",J1645" & intDiv.ToString("d2") & "=" _
-                              & _common.Round(th_hiyou * th_kingaku, 0, 1)
+                              & _common.Round(th_hiyou * th_kingaku, 0, enmRoundType.ROUND_DOWN)
 
                         strSQLup += " where " _
                                           & "PKSEQ = " & dr("tb1_PKSEQ") & ";"

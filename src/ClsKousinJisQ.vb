@@ -70,10 +70,10 @@ Partial Public Class ClsKousinJ
                     Dim 退職被保険者等再算定額 As Decimal = r.Item("tb1_J0016")
 
                     '賦課係数
-                    Dim 賦課係数 As Decimal = _common.Round(Me.Refer2("JISY08F21C", "J0017", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), ""), 4, 0)
+                    Dim 賦課係数 As Decimal = _common.Round(Me.Refer2("JISY08F21C", "J0017", "NENDO = '" & r.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & r.Item("tb1_TCD") & " And " & "HCD" & " = " & r.Item("tb1_HCD") & " And " & "DIV" & " = " & r.Item("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
                     '上記以外の標準報酬月額計
-                    Dim ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計 As Decimal = _common.Round((ﾋｮｳｼﾞｭﾝ_月額_合計 - 難病_外来_賦課合計) * 賦課係数, 0, 1)
+                    Dim ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計 As Decimal = _common.Round((ﾋｮｳｼﾞｭﾝ_月額_合計 - 難病_外来_賦課合計) * 賦課係数, 0, enmRoundType.ROUND_DOWN)
                     '40歳未満の退職被保険者等の上限
                     Dim 退職被保険者_40歳_年金の計算 As Decimal
 
@@ -84,17 +84,17 @@ Partial Public Class ClsKousinJ
                     If ﾋｮｳｼﾞｭﾝ_月額_合計 - 難病_外来_賦課合計 = 0 Then
                         退職被保険者_40歳_年金の計算 = 0
                     Else
-                        退職被保険者_40歳_年金の計算 = _common.Round(_common.Round((_common.Round((ﾋｮｳｼﾞｭﾝ_月額_合計 - 難病_外来_賦課合計) * 9 / 10, 0, 1) + 退職被保険者等再算定額) / (ﾋｮｳｼﾞｭﾝ_月額_合計 - 難病_外来_賦課合計), 8, 0) * ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計, 0, 1)
+                        退職被保険者_40歳_年金の計算 = _common.Round(_common.Round((_common.Round((ﾋｮｳｼﾞｭﾝ_月額_合計 - 難病_外来_賦課合計) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + 退職被保険者等再算定額) / (ﾋｮｳｼﾞｭﾝ_月額_合計 - 難病_外来_賦課合計), 8, enmRoundType.ROUND_OFF) * ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計, 0, enmRoundType.ROUND_DOWN)
                     End If
 
 
                     '賞与の額
-                    Dim ｼｮｳｷﾞｮｳ_額 As Decimal = Me._common.Round(標準賞与_額 * 賦課係数, 0, 1)
+                    Dim ｼｮｳｷﾞｮｳ_額 As Decimal = Me._common.Round(標準賞与_額 * 賦課係数, 0, enmRoundType.ROUND_DOWN)
 
                     '基礎係数(13)
-                    Dim 基礎係数_13 As Decimal = Me._common.Round(Me.Refer2("基礎率", "率", "年度" & " = '" & ﾈﾝﾄﾞ & "'" & " And " & "区分コード" & " = 13", ""), 8, 0)
+                    Dim 基礎係数_13 As Decimal = Me._common.Round(Me.Refer2("基礎率", "率", "年度" & " = '" & ﾈﾝﾄﾞ & "'" & " And " & "区分コード" & " = 13", ""), 8, enmRoundType.ROUND_OFF)
                     '40歳未満の退職被保険者等の年金分の上限
-                    Dim 賦課_40歳未満_退職被保険者等_年金 As Decimal = _common.Round(ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計 * 9 / 10, 0, 1) + _common.Round(ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計 * 基礎係数_13, 0, 1)
+                    Dim 賦課_40歳未満_退職被保険者等_年金 As Decimal = _common.Round(ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(ﾋｮｳｼﾞｭﾝ_月額_上記以外の標準報酬月額計 * 基礎係数_13, 0, enmRoundType.ROUND_DOWN)
 
 
                     '適用区分

@@ -77,21 +77,21 @@ Partial Public Class ClsKousinJ
                     ' Each share is a fixed percentage of its base, rounded by _common.Round to
                     ' zero decimals. At 32%, a base of 1000 gives 320. The rates used are 32, 40,
                     ' 36 and 34.
-                    Dim J0013 As Decimal = _common.Round((J00531 * 32) / 100, 0, 1)
-                    Dim J05333 As Decimal = _common.Round((J00711 * 40) / 100, 0, 1)
-                    Dim J0021 As Decimal = _common.Round((J52111 * 32) / 100, 0, 1)
-                    Dim J0032 As Decimal = _common.Round((J0533_2 * 36) / 100, 0, 1)
-                    Dim J0033 As Decimal = _common.Round((J0533_3 * 40) / 100, 0, 1)
-                    Dim J0041 As Decimal = _common.Round((J52251 * 32) / 100, 0, 1)
+                    Dim J0013 As Decimal = _common.Round((J00531 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim J05333 As Decimal = _common.Round((J00711 * 40) / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim J0021 As Decimal = _common.Round((J52111 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim J0032 As Decimal = _common.Round((J0533_2 * 36) / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim J0033 As Decimal = _common.Round((J0533_3 * 40) / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim J0041 As Decimal = _common.Round((J52251 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
                     ' J0024 is the J0041 share under another name, so that share counts once in
                     ' the J0011 total.
                     Dim J0024 As Decimal = J0041
-                    Dim J0051 As Decimal = _common.Round((J52411 * 32) / 100, 0, 1)
-                    Dim J0052 As Decimal = _common.Round((J52521 * 32) / 100, 0, 1)
+                    Dim J0051 As Decimal = _common.Round((J52411 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
+                    Dim J0052 As Decimal = _common.Round((J52521 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim J05312 As Decimal = J0051 + J0052
-                    Dim J0043 As Decimal = _common.Round((J52121 * 32) / 100, 0, 1)
+                    Dim J0043 As Decimal = _common.Round((J52121 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
                     Dim J0022 As Decimal = J0021 + J0043
-                    Dim J05313 As Decimal = _common.Round((J05331_2 * 34) / 100, 0, 1)
+                    Dim J05313 As Decimal = _common.Round((J05331_2 * 34) / 100, 0, enmRoundType.ROUND_DOWN)
                     ' J05321 is the same sum that is written to J0011. J0031 is therefore J0011
                     ' plus J0021, and the sum written on J0011 must stay in step with this one.
                     Dim J05321 As Decimal = J0013 + J05313 + J0032 + J0033 + J0024 + J05312 + J0022
@@ -134,7 +134,7 @@ Partial Public Class ClsKousinJ
                     SQLtxt = SQLtxt & ",J0202 =  " & J05313
                     SQLtxt = SQLtxt & ",J0301 =  " & J05611
                     ' J0302 is rounded here and not kept, so no other column reuses it.
-                    SQLtxt = SQLtxt & ",J0302 =  " & _common.Round((J05611 * 32) / 100, 0, 1)
+                    SQLtxt = SQLtxt & ",J0302 =  " & _common.Round((J05611 * 32) / 100, 0, enmRoundType.ROUND_DOWN)
                     ' PKSEQ picks out exactly the row just read. Each row gets its own UPDATE
                     ' while the reader is still open.
                     SQLtxt += " where PKSEQ = " & dataReader("tb1_PKSEQ") & ";"

@@ -109,14 +109,14 @@ Partial Public Class ClsKousinJ
                     ' The amount is rounded to whole yen, formatted with separators, then
                     ' converted back to Decimal by the assignment. Example: (J0011 - J0014) =
                     ' 1,000,000 at rate 0.5 gives 500,000.
-                    v_J0018 = String.Format("{0:###,###,###,##0}", _common.Round((v_J0011 - v_J0014) * v_調整率, 0, 1))
+                    v_J0018 = String.Format("{0:###,###,###,##0}", _common.Round((v_J0011 - v_J0014) * v_調整率, 0, enmRoundType.ROUND_DOWN))
 
                     Dim v_一時金額13 As Decimal                          '一時金額
                     ' 80% of the lump-sum amount, e.g. 500,000 gives 400,000.
-                    v_一時金額13 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0018 * 8 / 10, 0, 1))
+                    v_一時金額13 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN))
 
                     Dim v_一時審査支払手数料分 As Decimal                          '一時審査支払手数料分
-                    v_一時審査支払手数料分 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0018 * v_J0017, 0, 1))
+                    v_一時審査支払手数料分 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0018 * v_J0017, 0, enmRoundType.ROUND_DOWN))
 
                     Dim v_J0019 As Decimal
                     v_J0019 = v_一時金額13 + v_一時審査支払手数料分
@@ -124,7 +124,7 @@ Partial Public Class ClsKousinJ
                     Dim v_高額金額1 As Decimal '高額金額１
                     ' 80% of the net medical cost plus the refund, e.g. 1,000,000 and 20,000 give
                     ' 820,000.
-                    v_高額金額1 = String.Format("{0:###,###,###,##0}", _common.Round((v_J0011 - v_J0014) * 8 / 10, 0, 1) + v_J0016)
+                    v_高額金額1 = String.Format("{0:###,###,###,##0}", _common.Round((v_J0011 - v_J0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + v_J0016)
 
                     Dim v_J0020 As Decimal '単価
                     ' A zero net medical cost would divide by zero below, so the unit price is set
@@ -134,15 +134,15 @@ Partial Public Class ClsKousinJ
                     Else
                         ' The unit price keeps eight decimal places so that high-cost amount 2
                         ' stays close to high-cost amount 1.
-                        v_J0020 = String.Format("{0:###,###,###,##0.00000000}", _common.Round(v_高額金額1 / (v_J0011 - v_J0014), 8, 0))
+                        v_J0020 = String.Format("{0:###,###,###,##0.00000000}", _common.Round(v_高額金額1 / (v_J0011 - v_J0014), 8, enmRoundType.ROUND_OFF))
 
                     End If
 
                     Dim v_J0021 As Decimal '高額金額2
-                    v_J0021 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0020 * v_J0018, 0, 1))
+                    v_J0021 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0020 * v_J0018, 0, enmRoundType.ROUND_DOWN))
 
                     Dim v_調整交付金額 As Decimal '調整交付金額
-                    v_調整交付金額 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0012 * v_調整率, 0, 1))
+                    v_調整交付金額 = String.Format("{0:###,###,###,##0}", _common.Round(v_J0012 * v_調整率, 0, enmRoundType.ROUND_DOWN))
 
                     Dim w_J0021 As Decimal                          '高額金額2
 

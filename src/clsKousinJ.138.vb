@@ -235,9 +235,9 @@ Partial Public Class ClsKousinJ
                     ' added. Example: J0038 = 1,237 gives 989.6, which rounds to 990, and -1,237
                     ' gives -990. The conversion relies on the current culture reading "," as a
                     ' group separator.
-                    Dim J0039 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0038 * 8) / 10, 0, MidpointRounding.AwayFromZero)) + J0037  '100分の80
+                    Dim J0039 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0038 * 8) / 10, 0, enmRoundType.ROUND_DOWN)) + J0037  '100分の80
                     Dim J0058 As Decimal = J0051 - J0055
-                    Dim J0059 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0058 * 8) / 10, 0, MidpointRounding.AwayFromZero)) + J0057  '100分の80
+                    Dim J0059 As Decimal = String.Format("{0:###,###,###,##0}", _common.Round((J0058 * 8) / 10, 0, enmRoundType.ROUND_DOWN)) + J0057  '100分の80
                     Dim J0061 As Decimal = J0018 + J0028 + J0038 + J0048 + J0058
                     Dim J0062 As Decimal = J0019 + J0029 + J0039 + J0049 + J0059
                     Dim J0078 As Decimal = J0071 - J0075
@@ -256,8 +256,8 @@ Partial Public Class ClsKousinJ
                     ' can differ by one. Example with J0001 = 0.1 and a difference of 3: 2.4
                     ' rounds to 2 and 0.3 rounds to 0, giving 2 here, but the one-step form rounds
                     ' 2.7 to 3.
-                    Dim J0139Base As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((J0138 * 8) / 10, 0, MidpointRounding.AwayFromZero)))  '100分の80
-                    Dim J0139Extra As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0138 * J0001, 0, MidpointRounding.AwayFromZero)))
+                    Dim J0139Base As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round((J0138 * 8) / 10, 0, enmRoundType.ROUND_DOWN)))  '100分の80
+                    Dim J0139Extra As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(J0138 * J0001, 0, enmRoundType.ROUND_DOWN)))
                     Dim J0139 As Decimal = J0139Base + J0139Extra
                     Dim J0148 As Decimal = J0141 - J0145
                     Dim J0149 As Decimal = J0142 + J0147
@@ -267,7 +267,7 @@ Partial Public Class ClsKousinJ
                     ' 0.8 is a Double literal, so this product is evaluated as Double and then
                     ' converted with CDec before rounding. Example: J0168 = 1,000 and J0001 = 0.05
                     ' give 850.
-                    Dim J0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(J0168 * (0.8 + J0001)), 0, MidpointRounding.AwayFromZero)))  '100分の80
+                    Dim J0169 As Decimal = CDec(String.Format("{0:###,###,###,##0}", _common.Round(CDec(J0168 * (0.8 + J0001)), 0, enmRoundType.ROUND_DOWN)))  '100分の80
                     Dim J0178 As Decimal = J0171 - J0175
                     Dim J0179 As Decimal = J0172 + J0177
                     Dim J0181 As Decimal = J0168 + J0178
@@ -363,7 +363,7 @@ Partial Public Class ClsKousinJ
                     ' operator evaluates only the branch it picks, so when J0191 is 0 no division
                     ' happens and 0 is written. Example: 2,500 / 3,000 gives 0.83333333.
                     SqlTxt += ",J0193 =  " & If((J0191 = 0), 0, _
-                             String.Format("{0:###########0.00000000}", _common.Round(J0192 / J0191, 8, MidpointRounding.ToEven)))
+                             String.Format("{0:###########0.00000000}", _common.Round(J0192 / J0191, 8, enmRoundType.ROUND_OFF)))
                     ' Each row is addressed by the PKSEQ read in the same loop, so only the row
                     ' just read is changed.
                     SqlTxt += " where PKSEQ = " & R_Reader("tb1_PKSEQ") & ";"

@@ -255,7 +255,7 @@ Partial Public Class ClsKousinJ
                     ' One base rate per fiscal year, category 13, is shared by every row in
                     ' the loop. It is stored in J0001 and feeds both j0139 and j0169, so a
                     ' missing or changed rate alters both figures.
-                    Dim j1501 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & our_nendo & "' And 区分コード = 13", ""), 8, 0)
+                    Dim j1501 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & our_nendo & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
 
                     Dim jc As Decimal = our_J0011 - our_J0015
                     Dim jd As Decimal = our_J0012 + our_J0017
@@ -264,11 +264,11 @@ Partial Public Class ClsKousinJ
                     ' This is 70% of the net amount, rounded, plus J0037. Example: jh = 1000
                     ' gives 700 + J0037. The first block (jd) takes J0012 without this
                     ' weighting.
-                    Dim j0039 As Decimal = _common.Round((jh * 7) / 10, 0, 1) + our_J0037
+                    Dim j0039 As Decimal = _common.Round((jh * 7) / 10, 0, enmRoundType.ROUND_DOWN) + our_J0037
 
                     Dim jj As Decimal = our_J0051 - our_J0055
                     ' The same 70% weighting as j0039, applied to the J005x block.
-                    Dim j0059 As Decimal = _common.Round((jj * 7) / 10, 0, 1) + our_J0057
+                    Dim j0059 As Decimal = _common.Round((jj * 7) / 10, 0, enmRoundType.ROUND_DOWN) + our_J0057
 
                     ' First group total: the net amounts of the J001x, J003x and J005x blocks
                     ' plus the supplementary J1508 and J2508. j0062 adds the matching second
@@ -293,7 +293,7 @@ Partial Public Class ClsKousinJ
                     Dim jp As Decimal = our_J0131 - our_J0135
                     ' The fixed 7/10 share and the base-rate share are rounded separately and
                     ' then added. Example: jp = 1000 and j1501 = 0.05 give 700 + 50 = 750.
-                    Dim j0139 As Decimal = _common.Round((jp * 7) / 10, 0, 1) + _common.Round(jp * j1501, 0, 1)
+                    Dim j0139 As Decimal = _common.Round((jp * 7) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(jp * j1501, 0, enmRoundType.ROUND_DOWN)
 
                     Dim jr As Decimal = our_J0141 - our_J0145
                     Dim js As Decimal = our_J0142 + our_J0147
@@ -307,7 +307,7 @@ Partial Public Class ClsKousinJ
                     ' the combined factor, whereas j0139 rounds the 0.7 share and the rate
                     ' share separately. For the same input the two forms can differ by one
                     ' unit, so keep each form as it is.
-                    Dim j0169 As Decimal = _common.Round(jo31 * (0.7 + j1501), 0, 1)
+                    Dim j0169 As Decimal = _common.Round(jo31 * (0.7 + j1501), 0, enmRoundType.ROUND_DOWN)
 
                     Dim jo33 As Decimal = our_J0171 - our_J0175
                     Dim jo34 As Decimal = our_J0172 + our_J0177
@@ -421,7 +421,7 @@ Partial Public Class ClsKousinJ
                     ' The coefficient is the ratio of the two income totals. It is zero when
                     ' j0191 is zero, so a report with no amounts never divides by zero.
                     ' Example: j0191 = 4000 and j0192 = 3000 give 0.75.
-                    strSQL2 &= ",J0193 =  " & If(j0191 = 0, 0, _common.Round(j0192 / j0191, 8, 0)) & ""
+                    strSQL2 &= ",J0193 =  " & If(j0191 = 0, 0, _common.Round(j0192 / j0191, 8, enmRoundType.ROUND_OFF)) & ""
 
                     strSQL2 += " where PKSEQ = " & reader("tb1_PKSEQ") & ";"
 

@@ -48,23 +48,23 @@ Partial Public Class ClsKousinJ
                     Dim J0004_月別概算精算額 As Decimal = CDec(dr.Item("tb1_J0015"))
                     Dim J0005_翌月以降概算精算額 As Decimal = CDec(dr.Item("tb1_J0016"))
 
-                    Dim J0017_決算分定率分分担率 As Decimal = _common.Round(Refer2("JISY08F21C", "J0017", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), ""), 4, 0)
+                    Dim J0017_決算分定率分分担率 As Decimal = _common.Round(Refer2("JISY08F21C", "J0017", "NENDO = '" & dr.Item("tb1_NENDO") & "'" & " And " & "TCD" & " = " & dr.Item("tb1_TCD") & " And " & "HCD" & " = " & dr.Item("tb1_HCD") & " And " & "DIV" & " = " & dr.Item("tb1_DIV"), ""), 4, enmRoundType.ROUND_OFF)
 
                     ' E.g. J0001 1,000,000, J0003 400,000 and rate 0.2500 give 150,000.
-                    Dim J0018_決算年度納付金額 As Decimal = _common.Round((J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額) * J0017_決算分定率分分担率, 0, 1)
+                    Dim J0018_決算年度納付金額 As Decimal = _common.Round((J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額) * J0017_決算分定率分分担率, 0, enmRoundType.ROUND_DOWN)
 
                     ' A zero difference between J0001 and J0003 gives 0 here instead of dividing
                     ' by zero. E.g. a difference of 600,000 and J0005 of 60,000 give (540,000 +
                     ' 60,000) / 600,000 = 1, so the result equals J0018.
-                    Dim J0019_前期納付金額の特別加算額 As Decimal = If(J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額 = 0, 0D, _common.Round(_common.Round((_common.Round((J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額) * 9 / 10, 0, 1) + J0005_翌月以降概算精算額) / (J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額), 8, 0) * J0018_決算年度納付金額, 0, 1))
+                    Dim J0019_前期納付金額の特別加算額 As Decimal = If(J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額 = 0, 0D, _common.Round(_common.Round((_common.Round((J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額) * 9 / 10, 0, enmRoundType.ROUND_DOWN) + J0005_翌月以降概算精算額) / (J0001_決算分定率連合会療養給付費等納付金 - J0003_当初概算精算額), 8, enmRoundType.ROUND_OFF) * J0018_決算年度納付金額, 0, enmRoundType.ROUND_DOWN))
 
-                    Dim J0019_内政管掌分 As Decimal = _common.Round(J0002_決算分定率連合会療養給付費等納付金の内政管掌健康保険法関連分 * J0017_決算分定率分分担率, 0, 1)
+                    Dim J0019_内政管掌分 As Decimal = _common.Round(J0002_決算分定率連合会療養給付費等納付金の内政管掌健康保険法関連分 * J0017_決算分定率分分担率, 0, enmRoundType.ROUND_DOWN)
 
-                    Dim 率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", ""), 8, 0)
+                    Dim 率 As Decimal = _common.Round(Refer2("基礎率", "率", "年度 = '" & 年度 & "' And 区分コード = 13", ""), 8, enmRoundType.ROUND_OFF)
                     ' Both parts are rounded separately, so the sum can differ by one from
                     ' rounding the total. E.g. J0018 150,000 and rate 0.05 give 135,000 + 7,500 =
                     ' 142,500.
-                    Dim J0019_決算年度納付金額計_E105 As Decimal = _common.Round(J0018_決算年度納付金額 * 9 / 10, 0, 1) + _common.Round(J0018_決算年度納付金額 * 率, 0, 1)
+                    Dim J0019_決算年度納付金額計_E105 As Decimal = _common.Round(J0018_決算年度納付金額 * 9 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(J0018_決算年度納付金額 * 率, 0, enmRoundType.ROUND_DOWN)
 
                     ' DIV is compared as text, so codes must be two characters. 01–09 takes the
                     ' E105 total, 10–18 the special addition, and any other DIV the 内政管掌 share.

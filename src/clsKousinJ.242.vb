@@ -370,7 +370,7 @@ Partial Public Class ClsKousinJ
                     intRYO = dbDR("tb2_J0041")
                     ' The ratio is rounded to four places before it is both stored and multiplied,
                     ' so the stored J2044 and J2045 always agree with each other.
-                    dcmRYOKNTP = _common.Round(dbDR("tb2_J0044"), 4, 0)
+                    dcmRYOKNTP = _common.Round(dbDR("tb2_J0044"), 4, enmRoundType.ROUND_OFF)
 
                     '-----------------------------------------------------------------------------
                     '        自己負担額集計表-２更新
@@ -395,7 +395,7 @@ Partial Public Class ClsKousinJ
                     strUpd &= ",J2044" & intDIV.ToString("d2") & "=" & dcmRYOKNTP
                     ' Worked example: J0041 of 12345 and a ratio of 0.3 give 3703.5, which
                     ' _common.Round with mode 1 turns into a whole amount.
-                    strUpd &= ",J2045" & intDIV.ToString("d2") & "=" & _common.Round(intRYO * dcmRYOKNTP, 0, 1)
+                    strUpd &= ",J2045" & intDIV.ToString("d2") & "=" & _common.Round(intRYO * dcmRYOKNTP, 0, enmRoundType.ROUND_DOWN)
                     strUpd &= " where PKSEQ = " & dbDR("tb1_PKSEQ") & ";"
                     _database.ExecuteSql(strUpd)
                 End While

@@ -161,7 +161,7 @@ Partial Public Class ClsKousinJ
                     Tb2_J0041 = dbLastRead.Item("tb2_J0041")       '件数
                     ' Only J0044 passes through _common.Round before storage; J0041 and J0045 are
                     ' stored as read.
-                    Tb2_J0044 = _common.Round(CDec(dbLastRead.Item("tb2_J0044")), 4, 0)
+                    Tb2_J0044 = _common.Round(CDec(dbLastRead.Item("tb2_J0044")), 4, enmRoundType.ROUND_OFF)
                     Tb2_J0045 = dbLastRead.Item("tb2_J0045")       '金額
 
                     '更新準備

@@ -251,15 +251,15 @@ Partial Public Class ClsKousinJ
                     Dim x3 As Decimal = tb1_J0011 - tb1_J0015
                     Dim x4 As Decimal = tb1_J0012 + tb1_J0017
                     Dim wJ0035 As Decimal = tb1_J0031 - tb1_J0035
-                    ' Nine tenths of the net, passed through _common.Round(…, 0, 1), plus J0037.
+                    ' Nine tenths of the net, passed through _common.Round(…, 0, enmRoundType.ROUND_DOWN), plus J0037.
                     ' Example: a net of 1,234 gives 1,110.6 before rounding, and with J0037 = 50
                     ' the stored value is that rounded figure plus 50. wJ0035 is written to J0038
                     ' and wJ0038 to J0039, so the local names do not match their target columns.
-                    Dim wJ0038 As Decimal = _common.Round((wJ0035 * 9) / 10, 0, 1) + tb1_J0037
+                    Dim wJ0038 As Decimal = _common.Round((wJ0035 * 9) / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0037
                     Dim wJ0058 As Decimal = tb1_J0051 - tb1_J0055
                     ' Same nine-tenths rule as wJ0038, applied to the J0051 group; the results are
                     ' written to J0058 and J0059.
-                    Dim wJ0059 As Decimal = _common.Round((wJ0058 * 9) / 10, 0, 1) + tb1_J0057
+                    Dim wJ0059 As Decimal = _common.Round((wJ0058 * 9) / 10, 0, enmRoundType.ROUND_DOWN) + tb1_J0057
                     ' First-section subtotal: the J0011, J0031 and J0051 nets plus J1508 and J2508
                     ' from JISY08KF722. J2212 is the matching adjusted subtotal. Both are stored
                     ' in J0061 and J0062 and also feed J1011 and J1012, so any change here moves
@@ -281,7 +281,7 @@ Partial Public Class ClsKousinJ
                     ' at rate 0.05 gives 904.5 and 50.25, each rounded on its own. wJ0168 below
                     ' instead rounds 1,005 × 0.95 = 954.75 once, so the two styles can differ by
                     ' one unit.
-                    Dim wJ0138 As Decimal = _common.Round((wJ0135 * 9) / 10, 0, 1) + _common.Round(wJ0135 * J1706, 0, 1)
+                    Dim wJ0138 As Decimal = _common.Round((wJ0135 * 9) / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(wJ0135 * J1706, 0, enmRoundType.ROUND_DOWN)
                     Dim wJ0143 As Decimal = tb1_J0141 - tb1_J0145
                     Dim wJ0148 As Decimal = tb1_J0142 + tb1_J0147
                     Dim J3711 As Decimal = wJ0135 + wJ0143
@@ -289,7 +289,7 @@ Partial Public Class ClsKousinJ
                     Dim wJ0165 As Decimal = tb1_J0161 - tb1_J0165
                     ' 0.9 is a Double literal, so this product is evaluated as Double rather than
                     ' Decimal before rounding.
-                    Dim wJ0168 As Decimal = _common.Round(wJ0165 * (0.9 + J1706), 0, 1)
+                    Dim wJ0168 As Decimal = _common.Round(wJ0165 * (0.9 + J1706), 0, enmRoundType.ROUND_DOWN)
                     Dim wJ0173 As Decimal = tb1_J0171 - tb1_J0175
                     Dim wJ0178 As Decimal = tb1_J0172 + tb1_J0177
                     Dim J3713 As Decimal = wJ0165 + wJ0173
@@ -426,9 +426,9 @@ Partial Public Class ClsKousinJ
                     x &= ",J0191 =  " & J1011
                     x &= ",J0192 =  " & J1012
                     ' Ratio of the adjusted grand total to the base grand total, passed through
-                    ' _common.Round(…, 8, 0). A zero J1011 stores 0 instead of dividing, because
+                    ' _common.Round(…, 8, enmRoundType.ROUND_OFF). A zero J1011 stores 0 instead of dividing, because
                     ' Decimal division by zero throws. Example: 900 / 1,000 is stored as 0.9.
-                    x &= ",J0193 =  " & If(J1011 = 0, 0, _common.Round(J1012 / J1011, 8, 0))
+                    x &= ",J0193 =  " & If(J1011 = 0, 0, _common.Round(J1012 / J1011, 8, enmRoundType.ROUND_OFF))
                     ' PKSEQ alone selects the target, so each row read gets exactly its own
                     ' update. The reader is still open while this statement runs.
                     x += " where PKSEQ = " & objReader("tb1_PKSEQ") & ";"

@@ -49,15 +49,15 @@ Partial Public Class ClsKousinJ
                     Dim j0016 As Decimal = CDec(reader("tb1_J0016"))
                     Dim j0017 As Decimal = Refer2("JISY08F21F", "J0017", "NENDO = '" & reader("tb1_NENDO") & "'" & " And " & "TCD" & " = " & reader("tb1_TCD") & " And " & "HCD" & " = " & reader("tb1_HCD") & " And " & "DIV" & " = " & reader("tb1_DIV"), "")
                     ' For example, (100 - 20) * 0.3 = 24.
-                    Dim j0018 As Decimal = _common.Round((j0011 - j0014) * j0017, 0, 1)
+                    Dim j0018 As Decimal = _common.Round((j0011 - j0014) * j0017, 0, enmRoundType.ROUND_DOWN)
                     Dim baseRate As Decimal = Refer2("基礎率", "率", "年度 = '" & nendo & "' And 区分コード = 13", "")
                     ' Each part is rounded on its own: J0018 100 at rate 0.05 gives 80 + 5 = 85.
-                    Dim amountLow As Decimal = _common.Round(j0018 * 8 / 10, 0, 1) + _common.Round(j0018 * baseRate, 0, 1)
+                    Dim amountLow As Decimal = _common.Round(j0018 * 8 / 10, 0, enmRoundType.ROUND_DOWN) + _common.Round(j0018 * baseRate, 0, enmRoundType.ROUND_DOWN)
                     ' Returns 0 when J0011 - J0014 is 0, so there is no division by zero. The
                     ' ratio is rounded to 8 places before scaling: base 100, J0016 20 gives (80 +
                     ' 20) / 100 = 1, times J0018.
-                    Dim amountMiddle As Decimal = _common.Round(If(j0011 - j0014 = 0, 0D, _common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, 1) + j0016) / (j0011 - j0014), 8, 0) * j0018), 0, 1)
-                    Dim amountHigh As Decimal = _common.Round(j0012 * j0017, 0, 1)
+                    Dim amountMiddle As Decimal = _common.Round(If(j0011 - j0014 = 0, 0D, _common.Round((_common.Round((j0011 - j0014) * 8 / 10, 0, enmRoundType.ROUND_DOWN) + j0016) / (j0011 - j0014), 8, enmRoundType.ROUND_OFF) * j0018), 0, enmRoundType.ROUND_DOWN)
+                    Dim amountHigh As Decimal = _common.Round(j0012 * j0017, 0, enmRoundType.ROUND_DOWN)
                     ' DIV is compared as text, so it only works for two-digit zero-padded codes.
                     ' 01–15 takes the low amount, 16–30 the middle amount, and anything else the
                     ' high amount.
