@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0_53.aspx.vb" Inherits="BRINOVAN.GC0印53" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0印53.aspx.vb" Inherits="BRINOVAN.GC0印53" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>GC0印53</title></head>

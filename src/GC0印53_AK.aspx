@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0_53_AK.aspx.vb" Inherits="BRINOVAN.GC0印53_AK" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0印53_AK.aspx.vb" Inherits="BRINOVAN.GC0印53_AK" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>GC0印53_AK</title></head>

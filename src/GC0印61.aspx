@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0_61.aspx.vb" Inherits="BRINOVAN.GC0印61" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0印61.aspx.vb" Inherits="BRINOVAN.GC0印61" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>GC0印61</title></head>

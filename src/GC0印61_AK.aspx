@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0_61_AK.aspx.vb" Inherits="BRINOVAN.GC0印61_AK" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="GC0印61_AK.aspx.vb" Inherits="BRINOVAN.GC0印61_AK" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>GC0印61_AK</title></head>

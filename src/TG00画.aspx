@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="TG00_.aspx.vb" Inherits="BRINOVAN.TG00画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="TG00画.aspx.vb" Inherits="BRINOVAN.TG00画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>TG00画</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="TGFD_.aspx.vb" Inherits="BRINOVAN.TGFD印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="TGFD印.aspx.vb" Inherits="BRINOVAN.TGFD印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>TGFD印</title></head>

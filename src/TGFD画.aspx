@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="TGFD_.2.aspx.vb" Inherits="BRINOVAN.TGFD画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="TGFD画.aspx.vb" Inherits="BRINOVAN.TGFD画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>TGFD画</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.aspx.vb" Inherits="BRINOVAN.事業登録" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="事業登録.aspx.vb" Inherits="BRINOVAN.事業登録" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>事業登録</title></head>

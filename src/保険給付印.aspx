@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____.22.aspx.vb" Inherits="BRINOVAN.保険給付印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="保険給付印.aspx.vb" Inherits="BRINOVAN.保険給付印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>保険給付印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="______.aspx.vb" Inherits="BRINOVAN.保険給付月印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="保険給付月印.aspx.vb" Inherits="BRINOVAN.保険給付月印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>保険給付月印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="HOKEN05_00101.aspx.vb" Inherits="BRINOVAN.保険給付画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="保険給付画.aspx.vb" Inherits="BRINOVAN.保険給付画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>保険給付画</title></head>

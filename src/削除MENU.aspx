@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="__MENU.aspx.vb" Inherits="BRINOVAN.削除MENU" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="削除MENU.aspx.vb" Inherits="BRINOVAN.削除MENU" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>削除MENU</title></head>

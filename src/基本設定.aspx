@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.2.aspx.vb" Inherits="BRINOVAN.基本設定" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="基本設定.aspx.vb" Inherits="BRINOVAN.基本設定" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>基本設定</title></head>

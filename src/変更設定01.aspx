@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____01.2.aspx.vb" Inherits="BRINOVAN.変更設定01" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="変更設定01.aspx.vb" Inherits="BRINOVAN.変更設定01" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>変更設定01</title></head>

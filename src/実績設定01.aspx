@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____01.10.aspx.vb" Inherits="BRINOVAN.実績設定01" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="実績設定01.aspx.vb" Inherits="BRINOVAN.実績設定01" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>実績設定01</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.21.aspx.vb" Inherits="BRINOVAN.徴収金印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="徴収金印.aspx.vb" Inherits="BRINOVAN.徴収金印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>徴収金印</title></head>

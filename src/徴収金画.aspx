@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="A0200TIKIN.aspx.vb" Inherits="BRINOVAN.徴収金画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="徴収金画.aspx.vb" Inherits="BRINOVAN.徴収金画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>徴収金画</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="__MENU.2.aspx.vb" Inherits="BRINOVAN.更新MENU" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="更新MENU.aspx.vb" Inherits="BRINOVAN.更新MENU" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>更新MENU</title></head>

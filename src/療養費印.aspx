@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.22.aspx.vb" Inherits="BRINOVAN.療養費印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="療養費印.aspx.vb" Inherits="BRINOVAN.療養費印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>療養費印</title></head>

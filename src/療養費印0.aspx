@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____0.aspx.vb" Inherits="BRINOVAN.療養費印0" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="療養費印0.aspx.vb" Inherits="BRINOVAN.療養費印0" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>療養費印0</title></head>

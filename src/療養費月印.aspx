@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____.23.aspx.vb" Inherits="BRINOVAN.療養費月印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="療養費月印.aspx.vb" Inherits="BRINOVAN.療養費月印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>療養費月印</title></head>

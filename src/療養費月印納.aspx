@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="______.2.aspx.vb" Inherits="BRINOVAN.療養費月印納" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="療養費月印納.aspx.vb" Inherits="BRINOVAN.療養費月印納" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>療養費月印納</title></head>

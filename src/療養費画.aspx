@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.11.aspx.vb" Inherits="BRINOVAN.療養費画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="療養費画.aspx.vb" Inherits="BRINOVAN.療養費画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>療養費画</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____cs.aspx.vb" Inherits="BRINOVAN.移送費印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="移送費印.aspx.vb" Inherits="BRINOVAN.移送費印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>移送費印</title></head>

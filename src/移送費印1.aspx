@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____1.2.aspx.vb" Inherits="BRINOVAN.移送費印1" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="移送費印1.aspx.vb" Inherits="BRINOVAN.移送費印1" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>移送費印1</title></head>

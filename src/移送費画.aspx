@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.17.aspx.vb" Inherits="BRINOVAN.移送費画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="移送費画.aspx.vb" Inherits="BRINOVAN.移送費画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>移送費画</title></head>

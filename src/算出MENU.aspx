@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="__MENU.3.aspx.vb" Inherits="BRINOVAN.算出MENU" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="算出MENU.aspx.vb" Inherits="BRINOVAN.算出MENU" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>算出MENU</title></head>

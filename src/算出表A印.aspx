@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="___A_.aspx.vb" Inherits="BRINOVAN.算出表A印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="算出表A印.aspx.vb" Inherits="BRINOVAN.算出表A印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>算出表A印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="___B_.aspx.vb" Inherits="BRINOVAN.算出表B印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="算出表B印.aspx.vb" Inherits="BRINOVAN.算出表B印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>算出表B印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="__MENU.4.aspx.vb" Inherits="BRINOVAN.補助MENU" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="補助MENU.aspx.vb" Inherits="BRINOVAN.補助MENU" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>補助MENU</title></head>

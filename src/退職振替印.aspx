@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____.24.aspx.vb" Inherits="BRINOVAN.退職振替印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="退職振替印.aspx.vb" Inherits="BRINOVAN.退職振替印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>退職振替印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="BRINOVAN.2.aspx.vb" Inherits="BRINOVAN.退職振替画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="退職振替画.aspx.vb" Inherits="BRINOVAN.退職振替画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>退職振替画</title></head>

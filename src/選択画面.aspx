@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.18.aspx.vb" Inherits="BRINOVAN.選択画面" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="選択画面.aspx.vb" Inherits="BRINOVAN.選択画面" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>選択画面</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="__MENU.5.aspx.vb" Inherits="BRINOVAN.集計MENU" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="集計MENU.aspx.vb" Inherits="BRINOVAN.集計MENU" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>集計MENU</title></head>

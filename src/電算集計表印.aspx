@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="______.4.aspx.vb" Inherits="BRINOVAN.電算集計表印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="電算集計表印.aspx.vb" Inherits="BRINOVAN.電算集計表印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>電算集計表印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="______.5.aspx.vb" Inherits="BRINOVAN.食事差額月印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="食事差額月印.aspx.vb" Inherits="BRINOVAN.食事差額月印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>食事差額月印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_______.3.aspx.vb" Inherits="BRINOVAN.食事差額月印減" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="食事差額月印減.aspx.vb" Inherits="BRINOVAN.食事差額月印減" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>食事差額月印減</title></head>

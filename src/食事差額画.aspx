@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="HS_TGSJ.aspx.vb" Inherits="BRINOVAN.食事差額画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="食事差額画.aspx.vb" Inherits="BRINOVAN.食事差額画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>食事差額画</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____.26.aspx.vb" Inherits="BRINOVAN.高介合算印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="高介合算印.aspx.vb" Inherits="BRINOVAN.高介合算印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>高介合算印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="______.6.aspx.vb" Inherits="BRINOVAN.高介合算月印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="高介合算月印.aspx.vb" Inherits="BRINOVAN.高介合算月印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>高介合算月印</title></head>

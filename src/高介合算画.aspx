@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.19.aspx.vb" Inherits="BRINOVAN.高介合算画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="高介合算画.aspx.vb" Inherits="BRINOVAN.高介合算画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>高介合算画</title></head>

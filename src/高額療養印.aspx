@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____.27.aspx.vb" Inherits="BRINOVAN.高額療養印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="高額療養印.aspx.vb" Inherits="BRINOVAN.高額療養印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>高額療養印</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="______.7.aspx.vb" Inherits="BRINOVAN.高額療養月印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="高額療養月印.aspx.vb" Inherits="BRINOVAN.高額療養月印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>高額療養月印</title></head>

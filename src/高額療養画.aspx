@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="____.20.aspx.vb" Inherits="BRINOVAN.高額療養画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="高額療養画.aspx.vb" Inherits="BRINOVAN.高額療養画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>高額療養画</title></head>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____A1_2.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表A1印2" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="ﾁｪｯｸ表A1印2.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表A1印2" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>ﾁｪｯｸ表A1印2</title></head>

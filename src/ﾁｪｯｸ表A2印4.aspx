@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____A2_4.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表A2印4" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="ﾁｪｯｸ表A2印4.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表A2印4" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>ﾁｪｯｸ表A2印4</title></head>

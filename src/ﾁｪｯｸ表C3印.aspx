@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____C3_.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表C3印" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="ﾁｪｯｸ表C3印.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表C3印" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>ﾁｪｯｸ表C3印</title></head>

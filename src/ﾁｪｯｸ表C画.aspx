@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="_____C_.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表C画" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="ﾁｪｯｸ表C画.aspx.vb" Inherits="BRINOVAN.ﾁｪｯｸ表C画" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><meta charset="utf-8" /><title>ﾁｪｯｸ表C画</title></head>

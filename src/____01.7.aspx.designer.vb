@@ -1,4 +1,0 @@
-Partial Public Class 実績設定01
-    Inherits System.Web.UI.Page
-    
-End Class
