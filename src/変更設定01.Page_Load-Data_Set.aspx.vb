@@ -537,6 +537,7 @@ Partial Public Class 変更設定01
                     ' throws, so a lookup screen must store IDs that exist here.
                     CType(FindControl(_selection.gSelItem1), TextBox).Text = _selection.gSelData1
                     CType(FindControl(_selection.gSelItem2), TextBox).Text = _selection.gSelData2
+                    _selection.gSelData1 = ""       '反映した選択を続く選択画面へ持ち越さない
                     '大文字の場合
                     If _selection.gSelItem1.IndexOf("大CD") >= 0 Then
                         Dim idx As Integer

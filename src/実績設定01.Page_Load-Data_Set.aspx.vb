@@ -502,6 +502,7 @@ Partial Public Class 実績設定01
                 If _selection.gSelData1 <> vbNullString Then
                     CType(FindControl(_selection.gSelItem1), TextBox).Text = _selection.gSelData1
                     CType(FindControl(_selection.gSelItem2), TextBox).Text = _selection.gSelData2
+                    _selection.gSelData1 = ""       '反映した選択を続く選択画面へ持ち越さない
                     If _selection.gSelItem1.IndexOf("大CD") >= 0 Then
                         ' Val reads the leading digits left after the prefix is removed, so
                         ' "大CD03" gives 3. The Double it returns is narrowed to Integer.

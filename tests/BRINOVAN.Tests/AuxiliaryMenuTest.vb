@@ -221,6 +221,25 @@ Public Class AuxiliaryMenuTest
     End Sub
 
     <Fact>
+    Public Sub 設定画面は大区分を選んだあと中区分を選ばずに登録すると中区分を元のまま残す()
+        For Each column In {"変更申請", "実績報告"}
+            行4で(column, "01", "01",
+                Sub()
+                    Dim web As WebSession = 補助MENU(1)
+                    web.PostBack(column & "コード")
+                    web.PostBack("コード設定04")
+                    web.ChooseOnSelectionScreen(1)
+                    Assert.Equal("02", WebSession.InputValue(web.Html, "大CD04"))
+                    ' 続いて開く中区分の選択画面では選ばずに、登録する
+                    Dim html As String = web.PostBack("登録ボタン")
+                    Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
+                    Assert.Equal("01", WebSession.InputValue(html, "中CD04"))
+                    Assert.Equal("01", WebSession.Scalar("select " & column & "_中CD from 地単事業設定" & 行4))
+                End Sub)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub 選択画面の調整率は大中区分の一般分の小区分を示し選ぶと小区分と調整率を返す()
         行4で("変更申請", "01", "01",
             Sub()
