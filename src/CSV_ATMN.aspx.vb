@@ -727,7 +727,7 @@ Public Class CSV_ATMN
             '作業フォルダを作成
             System.IO.Directory.CreateDirectory(ﾜｰｸﾊﾟｽ & "\" & 作業ﾌｫﾙﾀﾞ)
 
-            cn.Database.Connect("kokuho", "kokuho", "kokuho", -1)
+            cn.Database.Connect("kokuho")
             cnOpen = True
             cn.CheckCount = 0
             cn.AKICNTLOT(ﾜｰｸﾊﾟｽ & "/" & 作業ﾌｫﾙﾀﾞ & "/AKICNTL.CSV", w開始年度, w都道府県番号, w保険者番号)
@@ -943,7 +943,7 @@ Public Class CSV_ATMN
                 Exit Function
             End If
 
-            cn.Database.Connect("kokuho", "kokuho", "kokuho", -1)
+            cn.Database.Connect("kokuho")
             cnOpen = True
             cn.Database.BeginTransaction()
             tn = True

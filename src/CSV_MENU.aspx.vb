@@ -297,7 +297,7 @@ Public Class CSV_MENU
         Dim ret As Boolean = False
 
         Try
-            odb.ConnectKyo("klkyo", "kokuho", "kokuho", -1)
+            odb.ConnectKyo("klkyo")
             strSQL = ""
             strSQL = strSQL & " select"
             strSQL = strSQL & " KLHEN"

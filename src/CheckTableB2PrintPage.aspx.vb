@@ -94,7 +94,7 @@ Partial Public Class CheckTableB2PrintPage
         ' the handlers below.
         sql = Sql_Select_Set()
         Try
-            sops.Connect("kokuho", "kokuho", "kokuho", -1)
+            sops.Connect("kokuho")
             ds = sops.ExecuteSql3(sql, -1)
 
             ' Reset clears any earlier report definition and data sources before the new path and

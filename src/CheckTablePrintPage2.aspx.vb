@@ -85,7 +85,7 @@ Public Class CheckTablePrintPage2
 
         strSQL = Sql_Select_Set()
         Try
-            odbc_db.Connect("kokuho", "kokuho", "kokuho", -1)
+            odbc_db.Connect("kokuho")
             ds = odbc_db.ExecuteSql3(strSQL, -1)
 
             ' Reset clears any earlier report definition and data sources, so the single source

@@ -69,7 +69,7 @@ Partial Public Class CheckTableReportPage
         sql = Sql_Select_Set()
 
         Try
-            OdbcDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            OdbcDb.Connect("kokuho")
 
             'オーナー権限でﾃﾞｰﾀの読込み
             MyDataSet = OdbcDb.ExecuteSql3(sql, -1)

@@ -221,9 +221,9 @@ Public Class ClsCommon
 
         Try
             If pDsn = "" Then
-                MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+                MyDb.Connect("kokuho")
             Else
-                MyDb.Connect(pDsn, "kokuho", "kokuho", -1)
+                MyDb.Connect(pDsn)
             End If
 
             If Not isComp Then
@@ -301,9 +301,9 @@ Public Class ClsCommon
 
         Try
             If pDsn = "" Then
-                MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+                MyDb.Connect("kokuho")
             Else
-                MyDb.Connect(pDsn, "kokuho", "kokuho", -1)
+                MyDb.Connect(pDsn)
             End If
 
             myReader = MyDb.ExecuteSql2(sql, -1)
@@ -348,7 +348,7 @@ Public Class ClsCommon
 
         ' Oracle接続
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             '表の読み込み・表示
             Dim myReader As OdbcDataReader = MyDb.ExecuteSql2(sql, -1)
@@ -395,7 +395,7 @@ Public Class ClsCommon
 
         ' Oracle接続
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             '表の読み込み・表示
             Dim myReader As OdbcDataReader = MyDb.ExecuteSql2(sql, -1)
@@ -442,7 +442,7 @@ Public Class ClsCommon
 
         ' Oracle接続
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             '表の読み込み・表示
             Dim myReader As OdbcDataReader = MyDb.ExecuteSql2(sql, -1)
@@ -487,7 +487,7 @@ Public Class ClsCommon
             & " AND EDATE >= '" & QuoteText(pDate) & "';"
 
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             myReader = MyDb.ExecuteSql2(sql, -1)
 
@@ -539,7 +539,7 @@ Public Class ClsCommon
             & " AND EDATE >= '" & QuoteText(pDate) & "';"
 
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             myReader = MyDb.ExecuteSql2(sql, -1)
 
@@ -583,7 +583,7 @@ Public Class ClsCommon
             & " AND EDATE >= '" & QuoteText(pDate) & "';"
 
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             myReader = MyDb.ExecuteSql2(sql, -1)
 
@@ -621,7 +621,7 @@ Public Class ClsCommon
             & " AND EDATE >= '" & QuoteText(pDate) & "';"
 
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
             myReader = MyDb.ExecuteSql2(sql, -1)
 
             If myReader.HasRows Then
@@ -730,7 +730,7 @@ Public Class ClsCommon
 
             sql = "select tcd from " & pTable & strData & ";"
 
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
             myReader = MyDb.ExecuteSql2(sql, -1)
 
             If myReader.HasRows Then
@@ -839,7 +839,7 @@ Public Class ClsCommon
 
         Try
             ' Oracle接続
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             'データ追加
             MyDb.ExecuteSql(sql, -1)
@@ -873,7 +873,7 @@ Public Class ClsCommon
 
         Try
             ' Oracle接続
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             'データ追加
             MyDb.ExecuteSql(sql, -1)
@@ -931,7 +931,7 @@ Public Class ClsCommon
 
         Try
             ' Oracle接続
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
 
             'データ追加
             MyDb.ExecuteSql(sql, -1)
@@ -972,9 +972,9 @@ Public Class ClsCommon
         Try
 
             If pDsn = "" Then
-                MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+                MyDb.Connect("kokuho")
             Else
-                MyDb.Connect(pDsn, "kokuho", "kokuho", -1)
+                MyDb.Connect(pDsn)
             End If
 
             myReader = MyDb.ExecuteSql2(sql, -1)

@@ -33,7 +33,7 @@ Public Class ClsCommon2
         wstrSQL = wstrSQL & ";"
 
         Try
-            cnDB.Connect(DataSourceName, "kokuho", "kokuho", -1)
+            cnDB.Connect(DataSourceName)
 
             If sts = False Then
                 dt = cnDB.GetSchema(pTable.ToLower)
@@ -124,7 +124,7 @@ Public Class ClsCommon2
         wstrSQL = wstrSQL & ";"
 
         Try
-            cnDB.Connect(DataSourceName, "kokuho", "kokuho", -1)
+            cnDB.Connect(DataSourceName)
 
             myReader = cnDB.ExecuteSql2(wstrSQL, -1)
             If myReader.HasRows Then
@@ -155,7 +155,7 @@ Public Class ClsCommon2
         wstrSQL = "SELECT * FROM GENGO Where SDATE <= '" & Replace(pDate, "'", "''") & "' AND EDATE >= '" & Replace(pDate, "'", "''") & "';"
 
         Try
-            cnDB.Connect(DataSourceName, "kokuho", "kokuho", -1)
+            cnDB.Connect(DataSourceName)
 
             myReader = cnDB.ExecuteSql2(wstrSQL, -1)
             If myReader.HasRows Then
@@ -195,7 +195,7 @@ Public Class ClsCommon2
             wstrSQL = "SELECT * FROM GENGO Where SDATE <= '" & pDate.Replace("'", "''") & "' AND EDATE >= '" & pDate.Replace("'", "''") & "';"
 
             Try
-                cnDB.Connect(DataSourceName, "kokuho", "kokuho", -1)
+                cnDB.Connect(DataSourceName)
 
                 myReader = cnDB.ExecuteSql2(wstrSQL, -1)
                 If myReader.HasRows Then
@@ -232,7 +232,7 @@ Public Class ClsCommon2
         wstrSQL = "SELECT * FROM GENGO2 Where SDATE <= '" & Replace(pDate, "'", "''") & "' AND EDATE >= '" & Replace(pDate, "'", "''") & "';"
 
         Try
-            cnDB.Connect(DataSourceName, "kokuho", "kokuho", -1)
+            cnDB.Connect(DataSourceName)
 
             myReader = cnDB.ExecuteSql2(wstrSQL, -1)
             If myReader.HasRows Then
@@ -262,7 +262,7 @@ Public Class ClsCommon2
         wstrSQL = "SELECT * FROM GENGO Where SDATE <= '" & Replace(pDate, "'", "''") & "' AND EDATE >= '" & Replace(pDate, "'", "''") & "';"
 
         Try
-            cnDB.Connect(DataSourceName, "kokuho", "kokuho", -1)
+            cnDB.Connect(DataSourceName)
 
             myReader = cnDB.ExecuteSql2(wstrSQL, -1)
             If myReader.HasRows Then

@@ -479,7 +479,7 @@ Partial Public Class ClsKousinC
 
         Try
 
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             sqlda = db.ExecuteSql2(strSQL, -1)
 

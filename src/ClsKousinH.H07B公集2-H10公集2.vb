@@ -320,7 +320,7 @@ Partial Public Class ClsKousinH
         cmdSelect = cmdSelect & ";"
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             myReader = db.ExecuteSql2(cmdSelect, -1)
 
             If myReader.HasRows Then

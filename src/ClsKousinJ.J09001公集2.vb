@@ -321,7 +321,7 @@ Partial Public Class ClsKousinJ
         sql = sql + ";"
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             isConnected = True
             'SQL実行 select
 

@@ -25,7 +25,7 @@ Partial Public Class ClsKousin更新
 
         Try
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
             _isConnected = True
             Open = True
 

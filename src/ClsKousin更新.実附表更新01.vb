@@ -232,7 +232,7 @@ Partial Public Class ClsKousin更新
         If pCond <> "" Then SQL = SQL & " Where " & pCond
         SQL = SQL & ";"
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
 
             hReader = db.ExecuteSql2(SQL, -1)
@@ -266,7 +266,7 @@ Partial Public Class ClsKousin更新
         If pCond <> "" Then SQL = SQL & " Where " & pCond
         SQL = SQL & ";"
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
 
             hReader = db.ExecuteSql2(SQL, -1)

@@ -294,7 +294,7 @@ Partial Public Class ClsKousin月年
 
         Try
             ' Uses its own connection rather than _database and disconnects after reading.
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             '指定されたSELECT文を実行する
             reader = db.ExecuteSql2(strSQL, -1)
 

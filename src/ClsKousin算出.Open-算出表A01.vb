@@ -21,7 +21,7 @@ Partial Public Class ClsKousin算出
 
         Try
 
-            Call _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            Call _database.Connect("kokuho")
             _isConnected = True
             Open = True
 

@@ -324,7 +324,7 @@ Partial Public Class ClsKousin算出
         sqlStr = sqlStr & ";"
         Try
 
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             ' データアクセス
             accessor = db.ExecuteSql2(sqlStr, -1)
 
@@ -370,7 +370,7 @@ Partial Public Class ClsKousin算出
         sqlStr = sqlStr & ";"
         Try
 
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             ' データアクセス
             accessor = db.ExecuteSql2(sqlStr, -1)
 

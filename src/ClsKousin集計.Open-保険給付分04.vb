@@ -21,7 +21,7 @@ Partial Public Class ClsKousin集計
         ' so False never reaches the caller.
         Open = False
         Try
-            Call _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            Call _database.Connect("kokuho")
             ' _isConnected is set only after Connect returns.
             _isConnected = True
             Open = True

@@ -316,7 +316,7 @@ Partial Public Class ClsKousin集計
         End If
         SQL &= ";"
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             myMakeReader = db.ExecuteSql2(SQL, -1)
             If myMakeReader.HasRows Then
                 myMakeReader.Read()
@@ -349,7 +349,7 @@ Partial Public Class ClsKousin集計
         End If
         SQL &= ";"
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             myMakeReader = db.ExecuteSql2(SQL, -1)
             If myMakeReader.HasRows Then
                 myMakeReader.Read()

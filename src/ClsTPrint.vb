@@ -44,7 +44,7 @@ Partial Public Class ClsTPrint
         Try
             PdfPath = ConfigurationManager.AppSettings("PdfPath")
             PdfUrl = ConfigurationManager.AppSettings("PdfUrl")
-            _database.Connect(DataSourceName, "kokuho", "kokuho", -1)
+            _database.Connect(DataSourceName)
             _common.DataSourceName = DataSourceName
             _isConnected = True
             rc = True

@@ -32,7 +32,7 @@ Public Class DatabaseGateway
     Public Function Open() As Boolean
         Open = False
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             ' The flag is set only after Connect returns, so a failed connect leaves it False.
             ConFlg = True
             Open = True

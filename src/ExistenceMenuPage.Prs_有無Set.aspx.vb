@@ -50,7 +50,7 @@ Partial Public Class ExistenceMenuPage
 
         Try
             ''データベースへのコネクション確立
-            dbSFn.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbSFn.Connect("kokuho")
             '' Select
             dbReader = dbSFn.ExecuteSql2(strSQL, -1)
             ' Only the first matching row is read, and any further rows with the same keys are

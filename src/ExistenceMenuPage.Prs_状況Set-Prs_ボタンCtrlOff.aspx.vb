@@ -39,7 +39,7 @@ Partial Public Class ExistenceMenuPage
         Next
 
         Try
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
             ' MyFlg becomes True only after Connect returns, so a failed connect skips Disconnect
             ' in Finally.
             MyFlg = True

@@ -78,7 +78,7 @@ Public Class GC0印53
         ' stay ahead of the general Exception Catch, or every successful download would also show
         ' an error alert.
         Try
-            DbConText.Connect("kokuho", "kokuho", "kokuho", -1)
+            DbConText.Connect("kokuho")
 
             'データセットへ取得データ格納
             ds = DbConText.ExecuteSql3(sSqlStr, -1)

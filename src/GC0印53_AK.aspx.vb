@@ -65,7 +65,7 @@ Public Class GC0印53_AK
         Dim dsrep As New ReportDataSource
         Dim selectSql As String = Sql_Select_Set()
         Try
-            cnDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            cnDb.Connect("kokuho")
             ds = cnDb.ExecuteSql3(selectSql, -1)
 
             ' Reset drops any earlier report definition and data sources, so the single Add below

@@ -96,7 +96,7 @@ Public Class GC0印61
 
         Try
 
-            oDbDef.Connect("kokuho", "kokuho", "kokuho", -1)
+            oDbDef.Connect("kokuho")
 
             oDs = oDbDef.ExecuteSql3(LSSQL, -1, LSVALUES.ToArray())
 

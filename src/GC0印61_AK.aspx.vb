@@ -95,7 +95,7 @@ Public Class GC0印61_AK
 
         Try
 
-            oDbDef.Connect("kokuho", "kokuho", "kokuho", -1)
+            oDbDef.Connect("kokuho")
 
             oDs = oDbDef.ExecuteSql3(LSSQL, -1)
 

@@ -42,7 +42,7 @@ Public Class InsurerChangeManager
         Open = False
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             ConFlg = True
             Open = True
 

@@ -33,7 +33,7 @@ Public Class InsurerMasterSync
             ' -------------------------------
             ' Database接続
             ' -------------------------------
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             ' ConFlg is set only after Connect returns, so it stays False if connecting throws.
             ConFlg = True
 

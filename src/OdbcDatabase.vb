@@ -5,10 +5,8 @@
 Public Class OdbcDatabase
     Implements IDisposable
 
-    'Dsn 省略時の既定値
+    'Dsn 省略時の既定値（ユーザ・パスワードは Dsn の設定 config/odbc.ini から読む）
     Protected Const 既定DSN As String = "kokuho"
-    Protected Const 既定ユーザ As String = "kokuho"
-    Protected Const 既定パスワード As String = "kokuho"
 
     Private _connection As OdbcConnection
     Private _transaction As OdbcTransaction
@@ -18,24 +16,24 @@ Public Class OdbcDatabase
     ' 接続（既定の Dsn）
     '------------------------------------------------------------
     Public Sub Connect()
-        Connect(既定DSN, 既定ユーザ, 既定パスワード, -1)
+        Connect(既定DSN, "", "", -1)
     End Sub
 
     '------------------------------------------------------------
     ' 接続（Dsn 指定）
     '------------------------------------------------------------
     Public Sub Connect(ByVal pDsn As String)
-        Connect(pDsn, 既定ユーザ, 既定パスワード, -1)
+        Connect(pDsn, "", "", -1)
     End Sub
 
     '------------------------------------------------------------
-    ' 接続（Dsn、ユーザ、パスワード、タイムアウト秒 -1:既定）
+    ' 接続（Dsn、ユーザ、パスワード、タイムアウト秒 -1:既定）ユーザ "" は Dsn の設定のまま
     '------------------------------------------------------------
     Public Sub Connect(ByVal pDsn As String, ByVal pUser As String, ByVal pPassword As String, ByVal pTimeout As Integer)
         Try
             Disconnect()
             If pDsn = "" Then pDsn = 既定DSN
-            _connection = New OdbcConnection("DSN=" & pDsn & ";UID=" & pUser & ";PWD=" & pPassword & ";")
+            _connection = New OdbcConnection("DSN=" & pDsn & ";" & If(pUser = "", "", "UID=" & pUser & ";PWD=" & pPassword & ";"))
             If pTimeout >= 0 Then _connection.ConnectionTimeout = pTimeout
             _timeout = pTimeout
             _connection.Open()
@@ -47,14 +45,14 @@ Public Class OdbcDatabase
     '------------------------------------------------------------
     ' 共通（klkyo）データベースへの接続
     '------------------------------------------------------------
-    Public Sub ConnectKyo(ByVal pDsn As String, ByVal pUser As String, ByVal pPassword As String, ByVal pTimeout As Integer)
+    Public Sub ConnectKyo(ByVal pDsn As String, Optional ByVal pUser As String = "", Optional ByVal pPassword As String = "", Optional ByVal pTimeout As Integer = -1)
         Connect(pDsn, pUser, pPassword, pTimeout)
     End Sub
 
     '------------------------------------------------------------
     ' 接続（接続そのものを返す。呼び出し側で Close）
     '------------------------------------------------------------
-    Public Function Connect2(ByVal pDsn As String, ByVal pUser As String, ByVal pPassword As String, ByVal pTimeout As Integer) As OdbcConnection
+    Public Function Connect2(ByVal pDsn As String, Optional ByVal pUser As String = "", Optional ByVal pPassword As String = "", Optional ByVal pTimeout As Integer = -1) As OdbcConnection
         Connect(pDsn, pUser, pPassword, pTimeout)
         Return _connection
     End Function

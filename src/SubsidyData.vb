@@ -1174,7 +1174,7 @@ Public Class SubsidyData
 
         Try
 
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             myRecordset = db.ExecuteSql2(SQL, -1)
 
@@ -1219,7 +1219,7 @@ Public Class SubsidyData
 
         Try
 
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             myRecordset = db.ExecuteSql2(SQL, -1)
 

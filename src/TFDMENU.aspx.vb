@@ -759,7 +759,7 @@ Public Class TFDMENU
 
             wTUKI = 処理対象年月.Text & "/01"
 
-            FD.Database.Connect("kokuho", "kokuho", "kokuho", -1)
+            FD.Database.Connect("kokuho")
             FC_open = True
 
             FD.RecordCount = 0
@@ -968,7 +968,7 @@ Public Class TFDMENU
 
             wTUKI = 処理対象年月.Text & "/01"
 
-            FD.Database.Connect("kokuho", "kokuho", "kokuho", -1)
+            FD.Database.Connect("kokuho")
 
             FC_open = True
 

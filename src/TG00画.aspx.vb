@@ -278,7 +278,7 @@ Public Class TG00画
         Next
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             dr = db.ExecuteSql2(sql, -1)
             ' Only the first matching row is read, and only flg0101 to flg0110 are used. With no
             ' row, every set shows 無 and all flags stay 0, so print mode enables no button.

@@ -94,7 +94,7 @@ Public Class TGFD印
         Try
 
             '支所データのDB接続
-            odb.Connect("kokuho", "kokuho", "kokuho", -1)
+            odb.Connect("kokuho")
 
             dsReportData = odb.ExecuteSql3(selStmt, -1)
 

@@ -15,7 +15,7 @@ Partial Public Class TGFD画
         'SQL文のセット
         strSQL = Sql_Select_Set()
         Try
-            g.Connect("kokuho", "kokuho", "kokuho", -1)                 'DB接続
+            g.Connect("kokuho")                 'DB接続
             rs = g.ExecuteSql2(strSQL, -1, fiscalMonth, prefectureCode, insurerCode, _division)
             If rs.HasRows Then
                 rs.Read()

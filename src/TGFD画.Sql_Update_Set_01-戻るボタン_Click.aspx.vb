@@ -222,7 +222,7 @@ Partial Public Class TGFD画
         Array.Copy(_updateCheck, wUpdChk, 9)
 
         Try
-            g.Connect("kokuho", "kokuho", "kokuho", -1)  'DB接続
+            g.Connect("kokuho")  'DB接続
             g.BeginTransaction()                                            'トランザクション開始
             Data_Update(g)                                                'TFPDDATA更新
             Dim s As New ClsKousin月年(g)
@@ -294,7 +294,7 @@ Partial Public Class TGFD画
             Dim wsql As String
             wsql = "Delete From TFPDDATA Where TUKI ='" & fiscalMonth & "' And TCD = " & prefectureCode & " And HCD = " & insurerCode & " And DIV = " & _division & ";"
             If _common.Refer2("地単有無表", wID, "TUKI ='" & fiscalMonth & "' And TCD = " & prefectureCode & " And HCD = " & insurerCode & " And DIV = 0", "") = 0 Then
-                cn.Connect("kokuho", "kokuho", "kokuho", -1)
+                cn.Connect("kokuho")
                 Try
                     cn.ExecuteSql5(wsql, -1)
                 Finally

@@ -445,7 +445,7 @@ Public Class TKOUSHIN
         Try
 
             '統計情報ファイルのデータを取得
-            OdbcDB.Connect(DataSource, "kokuho", "kokuho", -1)         ''DB接続
+            OdbcDB.Connect(DataSource)         ''DB接続
             Tyokubo = OdbcDB.ExecuteSql2(Sql, -1)              ''SQL発行
 
             ' With no matching row nothing is written. This method only updates and never inserts.
@@ -502,7 +502,7 @@ Public Class TKOUSHIN
         Try
 
             '統計情報ファイルのデータを取得
-            OdbcDB.Connect(DataSource, "kokuho", "kokuho", -1)         ''DB接続
+            OdbcDB.Connect(DataSource)         ''DB接続
             Tyokubo = OdbcDB.ExecuteSql2(Sql, -1)              ''SQL発行
 
             If Tyokubo.HasRows = True Then
@@ -552,7 +552,7 @@ Public Class TKOUSHIN
         Try
 
             '統計情報ファイルのデータを取得
-            OdbcDB.Connect(DataSource, "kokuho", "kokuho", -1)         ''DB接続
+            OdbcDB.Connect(DataSource)         ''DB接続
             Tyokubo = OdbcDB.ExecuteSql2(Sql, -1)              ''SQL発行
 
             If Tyokubo.HasRows = True Then

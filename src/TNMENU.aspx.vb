@@ -395,7 +395,7 @@ Public Class MenuPage
 
         Try
 
-            dbo.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbo.Connect("kokuho")
 
             wDr = dbo.ExecuteSql2(strSQL, -1)
 
@@ -600,7 +600,7 @@ Public Class MenuPage
 
         Try
 
-            dbo.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbo.Connect("kokuho")
             dbc_f = True
             wDr = dbo.ExecuteSql2(strSQL, -1)
 

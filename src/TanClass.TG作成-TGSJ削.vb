@@ -35,7 +35,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " and " & " NOT EXISTS(SELECT HCD FROM 地単状況F WHERE HCD = tb1.HCD and TUKI = ? and TCD = tb1.TCD and DIV = 'G')"
             STRsql = STRsql & ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
 
             dr1 = _database.ExecuteSql2(STRsql, -1, gTCD, gHCD, gTUKI)               'SQL実行（Reader取得）
             If dr1.HasRows Then
@@ -107,7 +107,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " AND DIV = 'G'"
             STRsql = STRsql & ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
 
             dr1 = _database.ExecuteSql2(STRsql, -1, gTUKI, gTCD, gHCD)
             If dr1.HasRows Then
@@ -165,7 +165,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " AND t1.HCD = ?"
             STRsql = STRsql & " AND DIV = 'G'"
             STRsql = STRsql & ";"
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
             dr1 = _database.ExecuteSql2(STRsql, -1, gTUKI, gTCD, gHCD)
             If dr1.HasRows Then
                 Do While dr1.Read()
@@ -211,7 +211,7 @@ Partial Public Class TanClass
             sql &= "  WHERE t1.TUKI = ?" & " AND t1.TCD = ?" & " AND t1.HCD = ?" & " AND DIV = 'G'"
             sql &= ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
             dr = _database.ExecuteSql2(sql, -1, gTUKI, gTCD, gHCD)
             If dr.HasRows = True Then
                 While dr.Read
@@ -251,7 +251,7 @@ Partial Public Class TanClass
             sql &= "  WHERE t1.TUKI BETWEEN ?" & " AND ?" & " AND t1.TCD = ?" & " AND t1.HCD = ?" & " AND DIV = 'G'"
             sql &= ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
             dr = _database.ExecuteSql2(sql, -1, gSTUKI, gETUKI, gTCD, gHCD)
             If dr.HasRows = True Then
                 While dr.Read

@@ -37,7 +37,7 @@ Partial Public Class TanClass
 
             ' The connection opened here is always closed and disposed in the Finally block,
             ' including when the select or an update throws.
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
 
             dbReader = _database.ExecuteSql2(sql, -1)
 

@@ -13,7 +13,7 @@ Partial Public Class TanClass
             sql &= "  WHERE t1.NENDO =" & "'" & gNENDO & "'" & " AND t1.TCD = " & gTCD & " AND t1.HCD = " & gHCD & " AND DIV = 'N'"
             sql &= ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
             dr = _database.ExecuteSql2(sql, -1)
             If dr.HasRows = True Then
                 While dr.Read
@@ -51,7 +51,7 @@ Partial Public Class TanClass
             sql &= "  WHERE t1.NENDO =" & "'" & gNENDO & "'" & " AND t1.TCD = " & gTCD & " AND t1.HCD = " & gHCD & " AND DIV = 'N'"
             sql &= ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
             dr = _database.ExecuteSql2(sql, -1)
             If dr.HasRows = True Then
                 While dr.Read
@@ -90,7 +90,7 @@ Partial Public Class TanClass
             sql &= "  WHERE t1.NENDO BETWEEN " & "'" & gSNENDO & "'" & " AND " & "'" & gENENDO & "'" & " AND t1.TCD = " & gTCD & " AND t1.HCD = " & gHCD & " AND DIV = 'N'"
             sql &= ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
             dr = _database.ExecuteSql2(sql, -1)
             If dr.HasRows = True Then
                 While dr.Read
@@ -255,7 +255,7 @@ Partial Public Class TanClass
         sql2 = "Select * FROM GENGO Where SDATE <= '" & Replace(pDate, "'", "''") & "' AND EDATE >= '" & Replace(pDate, "'", "''") & "';"
 
         Try
-            db2.Connect("kokuho", "kokuho", "kokuho", -1)
+            db2.Connect("kokuho")
             dr = db2.ExecuteSql2(sql2, -1)
 
             If dr.HasRows = True Then

@@ -38,7 +38,7 @@ Partial Public Class TanClass
             strSQL += " where tb1.NENDO ='" & gNENDO & "' and tb1.TCD = " & gTCD & " and tb1.HCD = " & gHCD & " and tb1.DIV = 2"
             strSQL += ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
 
             odReader = _database.ExecuteSql2(strSQL, -1)
 

@@ -28,7 +28,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " where tb1.NENDO between '" & gSNENDO & "' and '" & gENENDO & "' and tb1.TCD = " & gTCD & " and tb1.HCD = " & gHCD & " and tb1.DIV = 2"
             STRsql = STRsql & ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
 
             dr1 = _database.ExecuteSql2(STRsql, -1)               'SQL実行（Reader取得）
             ' With no matching rows nothing is updated, and the method still returns True.
@@ -233,7 +233,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " and " & " NOT EXISTS(SELECT HCD FROM 地単状況F WHERE HCD = tb1.HCD and NENDO = '" & gNENDO & "' and TCD = tb1.TCD and DIV = 'N')"
             STRsql = STRsql & ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
 
             dr1 = _database.ExecuteSql2(STRsql, -1)               'SQL実行（Reader取得）
             If dr1.HasRows Then
@@ -307,7 +307,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " AND DIV = 'N'"
             STRsql = STRsql & ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
 
             dr1 = _database.ExecuteSql2(STRsql, -1)
             If dr1.HasRows Then
@@ -372,7 +372,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " AND t1.HCD = " & gHCD
             STRsql = STRsql & " AND DIV = 'N'"
             STRsql = STRsql & ";"
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
             dr1 = _database.ExecuteSql2(STRsql, -1)
             If dr1.HasRows Then
                 Do While dr1.Read()

@@ -50,7 +50,7 @@ Partial Public Class TanClass
             STRsql = STRsql & " and " & " NOT EXISTS(SELECT HCD FROM 地単有無表 WHERE HCD = tb1.HCD and " & pKey & " = ? and TCD = tb1.TCD and DIV = ?)"
             STRsql = STRsql & ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)         'データベースオープン
+            _database.Connect("kokuho")         'データベースオープン
 
             dr1 = _database.ExecuteSql2(STRsql, -1, gTCD, gHCD, pDate, pDIV)               'SQL実行（Reader取得）
             If dr1.HasRows Then
@@ -138,7 +138,7 @@ Partial Public Class TanClass
             sql += " where tb1.TUKI between ? and ? and tb1.TCD = ? and tb1.HCD = ? and tb1.DIV = 0"
             sql += ";"
 
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
 
             dbReader = _database.ExecuteSql2(sql, -1, pSTUKI, pETUKI, gTCD, gHCD)
             If dbReader.HasRows Then

@@ -32,7 +32,7 @@ Partial Public Class TanClass
 
             ' The connection is opened inside Try so that Finally closes it even when the select
             ' fails.
-            _database.Connect("kokuho", "kokuho", "kokuho", -1)
+            _database.Connect("kokuho")
             dbReader = _database.ExecuteSql2(wSQL, -1)
             '取得データ分ループ
             If dbReader.HasRows = True Then

@@ -193,7 +193,7 @@ Public Class 事業登録
         Try
 
             '接続
-            Call db.Connect("kokuho", "kokuho", "kokuho", -1)
+            Call db.Connect("kokuho")
 
             '検索
             Rd = db.ExecuteSql2(Sql, -1)
@@ -670,7 +670,7 @@ Public Class 事業登録
 
             Try
                 'DBオープン
-                db.Connect("kokuho", "kokuho", "kokuho", -1)
+                db.Connect("kokuho")
                 ' The update and the re-read share one transaction. If either throws, the catch
                 ' rolls both back, and the screen is not refreshed from half-saved data.
                 db.BeginTransaction()

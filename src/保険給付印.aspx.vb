@@ -98,7 +98,7 @@ Partial Public Class 保険給付印
 
         Try
 
-            dbif.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbif.Connect("kokuho")
             dts = dbif.ExecuteSql3(Sql, -1)
 
             ' 呼び出し元のレポートを指定

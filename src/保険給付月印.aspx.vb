@@ -88,7 +88,7 @@ Public Class 保険給付月印
 
         Try
 
-            odb.Connect("kokuho", "kokuho", "kokuho", -1)   'DB接続
+            odb.Connect("kokuho")   'DB接続
 
             ds1 = odb.ExecuteSql3(strSQL, -1)
 

@@ -241,7 +241,7 @@ Partial Public Class 保険給付画
         Dim wkclick As String = 戻るボタン.OnClientClick
 
         Try
-            db1.Connect("kokuho", "kokuho", "kokuho", -1)
+            db1.Connect("kokuho")
             ' Both writes and the reload below share this transaction.
             db1.BeginTransaction()
 
@@ -339,7 +339,7 @@ Partial Public Class 保険給付画
             If _common.Refer2("地単有無表", flg, "TUKI ='" & yearMonth & "' And TCD = " & prefectureNumber & " And HCD = " & insurerNumber & " And DIV = 1", "") = 0 Then
                 ' The connection is opened only when rows are to be deleted, and closed and
                 ' disposed right after.
-                db1.Connect("kokuho", "kokuho", "kokuho", -1)
+                db1.Connect("kokuho")
                 ' Runs outside any transaction.
                 db1.ExecuteSql5(sql, -1)
                 db1.Disconnect()

@@ -30,7 +30,7 @@ Partial Public Class 保険給付画
         sql = Sql_Select_Set()
 
         Try
-            cn.Connect("kokuho", "kokuho", "kokuho", -1)
+            cn.Connect("kokuho")
             dr = cn.ExecuteSql2(sql, -1)
 
             'データが取得できた時

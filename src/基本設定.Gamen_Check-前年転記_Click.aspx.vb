@@ -361,7 +361,7 @@ Partial Public Class 基本設定
 
         Try
 
-            con.Connect("kokuho", "kokuho", "kokuho", -1)
+            con.Connect("kokuho")
 
             ' The settings update, both rate updates and the reload all share this transaction. An
             ' exception in any of them rolls all of them back.

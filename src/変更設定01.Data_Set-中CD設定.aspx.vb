@@ -280,7 +280,7 @@ Partial Public Class 変更設定01
         Session("Select") = Nothing
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             db.BeginTransaction()
 
             Call Data_Update(db)

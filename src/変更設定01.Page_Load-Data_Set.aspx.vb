@@ -608,7 +608,7 @@ Partial Public Class 変更設定01
         strSQL = Sql_Select_Set()
 
         Try
-            DBA.Connect("kokuho", "kokuho", "kokuho", -1)
+            DBA.Connect("kokuho")
             dbREADER = DBA.ExecuteSql2(strSQL, -1)
             If dbREADER.HasRows Then
                 While dbREADER.Read()

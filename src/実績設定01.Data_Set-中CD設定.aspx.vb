@@ -336,7 +336,7 @@ Partial Public Class 実績設定01
         Try
             '更新処理
             '接続オープン
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             'トランザクション開始
             db.BeginTransaction()

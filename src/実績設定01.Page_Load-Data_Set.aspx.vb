@@ -570,7 +570,7 @@ Partial Public Class 実績設定01
 
         Try
 
-            odbcDB.Connect("kokuho", "kokuho", "kokuho", -1)
+            odbcDB.Connect("kokuho")
 
             dbReader = odbcDB.ExecuteSql2(strSQL, -1)
 

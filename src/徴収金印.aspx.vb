@@ -87,7 +87,7 @@ Public Class 徴収金印
 
         Try
 
-            db_processing.Connect("kokuho", "kokuho", "kokuho", -1)
+            db_processing.Connect("kokuho")
             ds = db_processing.ExecuteSql3(strSQL, -1)
 
             ' Reset clears the previous report definition and data sources, so the single Add

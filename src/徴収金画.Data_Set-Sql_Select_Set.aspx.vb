@@ -16,7 +16,7 @@ Partial Public Class 徴収金画
         strSQL = Sql_Select_Set()
         Try
             '接続
-            dbcIf.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbcIf.Connect("kokuho")
             '取得データセット処理
             rs = dbcIf.ExecuteSql2(strSQL, -1, yearMonth, todofukenNumber, hokenshaNumber, _divisionCode)
             If rs.HasRows Then

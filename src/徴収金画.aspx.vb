@@ -287,7 +287,7 @@ Partial Public Class 徴収金画
         ' as saved for the back button. It is done before the commit, and the Catch puts it back.
         Try
             '接続
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
             'BeginTran
             MyDb.BeginTransaction()
             '更新処理1
@@ -379,7 +379,7 @@ Partial Public Class 徴収金画
             If _common.Refer2("地単有無表", tblName, "TUKI ='" & yearMonth & "' And TCD = " & todofukenNumber & " And HCD = " & hokenshaNumber & " And DIV = 1", "") = 0 Then
                 ' Reached only when Refer2 on 地単有無表 returns 0 for the flag table row with DIV = 1.
                 ' Otherwise the partly entered data stays, and only the cancel is logged.
-                MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+                MyDb.Connect("kokuho")
                 MyDb.ExecuteSql5(Del_Sql, -1)
                 MyDb.Disconnect()
                 MyDb.Dispose()

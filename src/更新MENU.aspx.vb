@@ -1061,7 +1061,7 @@ Public Class 更新MENU
 
         Try
 
-            con.ConnectKyo("klkyo", "kokuho", "kokuho", -1)
+            con.ConnectKyo("klkyo")
 
             sql = ""
             sql += " select"

@@ -67,7 +67,7 @@ Public Class 療養費印
         strSQL = Sql_Select_Set()
         Try
             ''==============DB接続===========
-            MyDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDb.Connect("kokuho")
             ds = MyDb.ExecuteSql3(strSQL, -1)
 
             ''=================================

@@ -70,7 +70,7 @@ Public Class 療養費印0
         strSQL1 = Sql_Select_Set()
 
         Try
-            cn.Connect("kokuho", "kokuho", "kokuho", -1)
+            cn.Connect("kokuho")
 
             ds1 = cn.ExecuteSql3(strSQL1, -1)
 

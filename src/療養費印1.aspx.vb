@@ -99,7 +99,7 @@ Public Class 療養費印1
         sql = Sql_Select_Set()
 
         Try
-            dbif.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbif.Connect("kokuho")
             ds = dbif.ExecuteSql3(sql, -1)           'SQL実行
 
             ' Reset clears any earlier report definition and data sources before the new path and

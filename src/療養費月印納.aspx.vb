@@ -83,7 +83,7 @@ Public Class 療養費月印納
         '　データベース操作処理呼び出し
         Try
             '　データベースオープン
-            gODBC.Connect("kokuho", "kokuho", "kokuho", -1)
+            gODBC.Connect("kokuho")
             dst = gODBC.ExecuteSql3(s_sql, -1)        'データセットの読み込み
             ReportViewer1.Reset()
             ReportViewer1.LocalReport.ReportPath = gAfile & "療養費月印納.rdlc"

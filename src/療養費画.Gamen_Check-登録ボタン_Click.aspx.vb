@@ -423,7 +423,7 @@ Partial Public Class 療養費画
             ' and logs.
             Try
                 'データベース接続
-                DB.Connect("kokuho", "kokuho", "kokuho", -1)
+                DB.Connect("kokuho")
 
                 ' トランザクション開始
                 DB.BeginTransaction()

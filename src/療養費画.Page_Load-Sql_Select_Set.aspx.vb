@@ -421,7 +421,7 @@ Partial Public Class 療養費画
 
         strSQL = Sql_Select_Set()
         Try
-            dbcls.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbcls.Connect("kokuho")
             dbReader = dbcls.ExecuteSql2(strSQL, -1)
 
             ' At most one row is read, because the key of month, TCD, HCD and DIV should select

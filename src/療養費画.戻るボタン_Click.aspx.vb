@@ -62,7 +62,7 @@ Partial Public Class 療養費画
             & " And HCD = " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ _
             & " And DIV = 1", "") = 0 Then  '共通が無登録の場合に削除
 
-                wDBA.Connect("kokuho", "kokuho", "kokuho", -1)
+                wDBA.Connect("kokuho")
                 wDBA.ExecuteSql5(wSql, -1)
                 wDBA.Disconnect()
                 wDBA.Dispose()

@@ -75,7 +75,7 @@ Public Class 移送費印0
         wSql = Sql_Select_Set()
 
         Try
-            wDBA.Connect("kokuho", "kokuho", "kokuho", -1)
+            wDBA.Connect("kokuho")
             wDs = wDBA.ExecuteSql3(wSql, -1)
 
             'ReportViewer1 設定

@@ -76,7 +76,7 @@ Partial Public Class 移送費印1
         sql = Sql_Select_Set()
         Try
             'データベース接続オープン
-            dbCls.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbCls.Connect("kokuho")
 
             '印刷処理
             ds = dbCls.ExecuteSql3(sql, -1)

@@ -99,7 +99,7 @@ Public Class 移送費月印 : Inherits System.Web.UI.Page
         Dim strSP As String = Sql_Select_Set()
 
         Try
-            dbif.Connect("kokuho", "kokuho", "kokuho", -1)          ' DB接続
+            dbif.Connect("kokuho")          ' DB接続
 
             '********************************************************************
             '保健者ﾒｲﾝﾃﾞｰﾀﾃｰﾌﾞﾙから必要データを取得する

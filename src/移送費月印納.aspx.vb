@@ -65,7 +65,7 @@ Public Class 移送費月印納
         sql = Sql_Select_Set()          '実行するSQL文取り出し
         Try
             '接続１  左が接続名 中央がログイン名 右がパスワード
-            odbc_.Connect("kokuho", "kokuho", "kokuho", -1)
+            odbc_.Connect("kokuho")
             L_dst = odbc_.ExecuteSql3(sql, -1)            'SELECT 文実行
 
             '帳票出力に渡すための準備

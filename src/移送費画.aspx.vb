@@ -184,7 +184,7 @@ Public Class 移送費画
 
         jSql = Sql_Select_Set()
         Try
-            db_process.Connect("kokuho", "kokuho", "kokuho", -1)           'ODBCデータベースをオープン
+            db_process.Connect("kokuho")           'ODBCデータベースをオープン
             Rs = db_process.ExecuteSql2(jSql, -1)
             ' With no row, the fields keep their markup values and the read token is not
             ' refreshed.
@@ -545,7 +545,7 @@ Public Class 移送費画
         Dim bk_OnClientClick As String = 戻るボタン.OnClientClick
 
         Try
-            db_process.Connect("kokuho", "kokuho", "kokuho", -1)           'ODBCデータベースをオープン
+            db_process.Connect("kokuho")           'ODBCデータベースをオープン
 
             ' The update and the re-read share one transaction, so the screen and the token are
             ' refreshed from the row as written before it is committed.
@@ -632,7 +632,7 @@ Public Class 移送費画
             ' row of this screen is deleted only when that flag is 0.
             If cm.Refer2("地単有無表", FlgName, "TUKI ='" & gﾈﾝｹﾞﾂ & "'" & " And TCD = " & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " And HCD = " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " And DIV = 1", "") = 0 Then
                 'データがない場合、移送費を削除する。
-                db_process.Connect("kokuho", "kokuho", "kokuho", -1)           'ODBCデータベースをオープン
+                db_process.Connect("kokuho")           'ODBCデータベースをオープン
                 db_process.ExecuteSql5(jSql, -1)
                 db_process.Disconnect()
                 db_process.Dispose()

@@ -388,7 +388,7 @@ Public Class 算出MENU
 
         Try
             'データベース接続
-            Call MyOdbc.ConnectKyo("klkyo", "kokuho", "kokuho", -1)
+            Call MyOdbc.ConnectKyo("klkyo")
             'データ抽出
             Mysql = ""
             Mysql = Mysql & " select"

@@ -56,7 +56,7 @@ Partial Public Class 算出表A印
 
         Try
 
-            objDB.Connect("kokuho", "kokuho", "kokuho", -1)
+            objDB.Connect("kokuho")
 
             objDr = objDB.ExecuteSql3(strSql, -1, gValues.ToArray())
             ' Reset clears the previous report definition and data sources before the path and

@@ -82,7 +82,7 @@ Partial Public Class 算出表B印
 
         Try
 
-            objDB.Connect("kokuho", "kokuho", "kokuho", -1)
+            objDB.Connect("kokuho")
 
             objDr = objDB.ExecuteSql3(strSql, -1)
             ' Reset clears the previous report definition and data sources before the path and

@@ -96,7 +96,7 @@ Public Class 退職振替印
 
         Try
             'DB接続
-            MyDB.Connect("kokuho", "kokuho", "kokuho", -1)
+            MyDB.Connect("kokuho")
 
             'SQLの実行
             Ds = MyDB.ExecuteSql3(strSQL, -1)

@@ -48,7 +48,7 @@ Partial Public Class 退職振替画
         sql = Sql_Select_Set()
         Try
 
-            ODBC.Connect("kokuho", "kokuho", "kokuho", -1)                     'データベースオープン
+            ODBC.Connect("kokuho")                     'データベースオープン
             dr = ODBC.ExecuteSql2(sql, -1)                                                'データリーダ取得
             '画面項目設定
             If dr.HasRows Then

@@ -173,7 +173,7 @@ Partial Public Class 退職振替画
             Array.Copy(_updateCheckFlags, wupdchk, 9)
             Dim wclick As String = 戻るボタン.OnClientClick
             Try
-                OdbcDb.Connect("kokuho", "kokuho", "kokuho", -1)
+                OdbcDb.Connect("kokuho")
                 OdbcDb.BeginTransaction()
 
                 Data_Update(OdbcDb)
@@ -328,7 +328,7 @@ Partial Public Class 退職振替画
             ' The record is deleted only when the lookup of the UpdName flag in 地単有無表 for DIV = 2
             ' returns 0.
             If _common.Refer2("地単有無表", UpdName, "NENDO =" & "'" & fiscalYear & "'" & " And TCD = " & prefectureNumber & " And HCD = " & hokenshaNumber & " And DIV = 2", "") = 0 Then
-                OdbcDb.Connect("kokuho", "kokuho", "kokuho", -1)
+                OdbcDb.Connect("kokuho")
                 OdbcDb.ExecuteSql5(Sql, -1)
                 OdbcDb.Disconnect()
                 OdbcDb.Dispose()

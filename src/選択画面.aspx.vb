@@ -41,7 +41,7 @@ Partial Public Class 選択画面
         Call GridView1.Columns.Clear()
 
         Try
-            Db = OdbcDb.Connect2("kokuho", "kokuho", "kokuho", -1)
+            Db = OdbcDb.Connect2("kokuho")
             Cmd = Db.CreateCommand
             Adp = New System.Data.Odbc.OdbcDataAdapter(Cmd)
             Cmd.CommandText = wSql1

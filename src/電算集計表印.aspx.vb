@@ -98,7 +98,7 @@ Public Class 電算集計表印
         Dim sql As String = Sql_Select_Set()
 
         Try
-            dbsql.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbsql.Connect("kokuho")
 
             ds = dbsql.ExecuteSql3(sql, -1)
             ' Reset clears any earlier report definition and data sources. Without it, the

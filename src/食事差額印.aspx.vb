@@ -84,7 +84,7 @@ Partial Public Class 食事差額印
 
         Try
 
-            getCon.Connect("kokuho", "kokuho", "kokuho", -1)
+            getCon.Connect("kokuho")
 
             dataset = getCon.ExecuteSql3(strSql, -1)
 

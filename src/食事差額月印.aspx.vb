@@ -101,7 +101,7 @@ Public Class 食事差額月印
         Try
 
             'Odbc接続
-            objDbIf.Connect("kokuho", "kokuho", "kokuho", -1)
+            objDbIf.Connect("kokuho")
             'Select実行
             ds = objDbIf.ExecuteSql3(sqlSelect, -1)
 

@@ -100,7 +100,7 @@ Public Class 食事差額月印減
         Try
 
             'Odbc接続
-            objDbIf.Connect("kokuho", "kokuho", "kokuho", -1)
+            objDbIf.Connect("kokuho")
             'Select実行
             ds = objDbIf.ExecuteSql3(sqlSelect, -1)
 

@@ -379,7 +379,7 @@ Public Class 食事差額画
         strSQL = Sql_Select_Set()
         Try
             '接続
-            dbcIf.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbcIf.Connect("kokuho")
             '取得データセット処理
             rs = dbcIf.ExecuteSql2(strSQL, -1)
             '取得件数が０件の場合、
@@ -1332,7 +1332,7 @@ Public Class 食事差額画
             Array.Copy(gupdchk, gupdtmp, 9)
             Dim clicktmp As String = 戻るボタン.OnClientClick
             Try
-                db.Connect("kokuho", "kokuho", "kokuho", -1)
+                db.Connect("kokuho")
                 ' The update and the reload run in one transaction on one connection, so a failure
                 ' in either rolls both back.
                 db.BeginTransaction()
@@ -1415,7 +1415,7 @@ Public Class 食事差額画
             ' deleted. Otherwise the row is kept even though the entry was cancelled.
             Dim dTmp As Decimal = cm.Refer2("地単有無表", strTable, "TUKI ='" & gﾈﾝｹﾞﾂ & "'" & " And TCD = " & gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ & " And HCD = " & gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ & " And DIV = 1", "")
             If dTmp = 0 Then
-                dbKoumu.Connect("kokuho", "kokuho", "kokuho", -1)
+                dbKoumu.Connect("kokuho")
                 dbKoumu.ExecuteSql5(strSql, -1)
                 dbKoumu.Disconnect()
                 dbKoumu.Dispose()

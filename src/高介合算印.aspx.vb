@@ -93,7 +93,7 @@ Public Class 高介合算印
         ' write an alert after the PDF bytes.
         Try
             '  データベースへ接続
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             '  データの取得
             ds = db.ExecuteSql3(sql_reportcs1, -1)

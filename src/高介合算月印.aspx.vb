@@ -82,7 +82,7 @@ Public Class 高介合算月印
         Dim sqlstr As String = Sql_Select_Set()
         Try
             '   データベース接続 
-            db_BRINOVAN.Connect("kokuho", "kokuho", "kokuho", -1)
+            db_BRINOVAN.Connect("kokuho")
 
             'データ取得
             ds_BRINOVAN = db_BRINOVAN.ExecuteSql3(sqlstr, -1)

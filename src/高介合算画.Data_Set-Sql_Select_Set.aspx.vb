@@ -25,7 +25,7 @@ Partial Public Class 高介合算画
         strSql = Sql_Select_Set()
 
         Try
-            cn.Connect("kokuho", "kokuho", "kokuho", -1)
+            cn.Connect("kokuho")
 
             dr = cn.ExecuteSql2(strSql, -1)
 

@@ -261,7 +261,7 @@ Partial Public Class 高介合算画
 
             ' Opening the connection inside Try means a connect failure also goes through the
             ' rollback, log and Disconnect path.
-            odbc.Connect("kokuho", "kokuho", "kokuho", -1)
+            odbc.Connect("kokuho")
             odbc.BeginTransaction()
 
             ' The back button's client script is cleared only once Data_Update returns without
@@ -355,7 +355,7 @@ Partial Public Class 高介合算画
             ' The delete runs only when Refer2 returns 0 for flag column hyoji on the DIV = 1 row
             ' of 地単有無表 for the same month, prefecture and insurer.
             If _common.Refer2("地単有無表", hyoji, "TUKI ='" & yearMonth & "' And TCD = " & prefectureNumber & " And HCD = " & insurerNumber & " And DIV = 1", "") = 0 Then '全体データがない
-                ODBC.Connect("kokuho", "kokuho", "kokuho", -1)
+                ODBC.Connect("kokuho")
                 ODBC.ExecuteSql5(strTukiSql, -1)
                 ODBC.Disconnect()
                 ODBC.Dispose()

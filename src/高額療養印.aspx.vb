@@ -89,7 +89,7 @@ Partial Public Class 高額療養印
         Dim strSql As String = Sql_Select_Set()
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             ds = db.ExecuteSql3(strSql, -1)
 

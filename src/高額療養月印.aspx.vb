@@ -83,7 +83,7 @@ Public Class 高額療養月印
         Dim strSql As String = Sql_Select_Set()
         Try
             '*データベースに接続する
-            oDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            oDb.Connect("kokuho")
             oDs = oDb.ExecuteSql3(strSql, -1)
             '帳票を表示
             Me.ReportViewer1.Reset()

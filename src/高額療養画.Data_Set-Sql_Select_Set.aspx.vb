@@ -22,7 +22,7 @@ Partial Public Class 高額療養画
 
         Try
             ' This connection is local to the method, and nothing here shares it with Data_Update.
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             dbReader = db.ExecuteSql2(Sql, -1)
             ' Read and Gamen_Set run only when a row exists. Only the first row is used even if

@@ -230,7 +230,7 @@ Partial Public Class 高額療養画
         Array.Copy(_updateCheck, Save_gupdchk, 9)
 
         Try
-            dbif.Connect("kokuho", "kokuho", "kokuho", -1)
+            dbif.Connect("kokuho")
 
             dbif.BeginTransaction()             'トランザクション開始
 
@@ -348,7 +348,7 @@ Partial Public Class 高額療養画
                             & " And HCD = " & insurerNumber _
                             & " And DIV = " & 1, "") = 0 Then
                 '有無表に対象データが無い場合
-                dbif.Connect("kokuho", "kokuho", "kokuho", -1)
+                dbif.Connect("kokuho")
                 dbif.ExecuteSql5(DelSql, -1)
                 dbif.Disconnect()
                 dbif.Dispose()

@@ -83,7 +83,7 @@ Public Class ﾁｪｯｸ表A1印2
 
         Try
             '*データベースに接続する
-            oDb.Connect("kokuho", "kokuho", "kokuho", -1)
+            oDb.Connect("kokuho")
             oDs = oDb.ExecuteSql3(strSql, -1)
             '帳票を表示
             Me.ReportViewer1.Reset()

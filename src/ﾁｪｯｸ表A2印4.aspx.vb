@@ -81,7 +81,7 @@ Partial Public Class ﾁｪｯｸ表A2印4
         SqlStr = Sql_Select_Set()
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             'データ取得
             ds = db.ExecuteSql3(SqlStr, -1)

@@ -71,7 +71,7 @@ Public Class ﾁｪｯｸ表C1印2
         Dim Sqlst As String = Sql_Select_Set()
 
         Try
-            CLogic.Connect("kokuho", "kokuho", "kokuho", -1)
+            CLogic.Connect("kokuho")
             PDataSet = CLogic.ExecuteSql3(Sqlst, -1)
 
             ReportViewer1.Reset()

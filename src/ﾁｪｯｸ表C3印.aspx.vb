@@ -99,7 +99,7 @@ Public Class ﾁｪｯｸ表C3印
         strSQL = Sql_Select_Set()
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
 
             ds = db.ExecuteSql3(strSQL, -1)
 

@@ -131,7 +131,7 @@ Partial Public Class ﾁｪｯｸ表C画
         strSQL = Sql_Select_Set()
 
         Try
-            db.Connect("kokuho", "kokuho", "kokuho", -1)
+            db.Connect("kokuho")
             Rd = db.ExecuteSql2(strSQL, -1)
             If (Rd.HasRows) Then
                 Rd.Read()
