@@ -45,10 +45,10 @@ Partial Public Class ClsKousinH
             If R1.HasRows Then
                 While R1.Read
                     ' DIV is compared as text, so it must be two digits with a leading zero. Rows
-                    ' 01–15 and 31–45 read CD1, and rows 16–30 and 46–60 read CD2, each with the
-                    ' offset written in the field text. Any other DIV gives an empty code.
+                    ' 01–15 and 31–45 read CD1, and rows 16–30 and 46–60 read CD2, each numbered by
+                    ' DIV less the offset, e.g. DIV 17 reads CD22. Any other DIV gives an empty code.
                     TID = If(R1("tb1_DIV") >= "01" And R1("tb1_DIV") <= "15",
-                            Refer("地単コード", "CD1Rd!tb1_DIV-00",
+                            Refer("地単コード", "CD1" & (R1("tb1_DIV") - 0),
                             "NENDO = '" & R1("tb1_NENDO") & "'" &
                             " And " & "TCD" & " = " & R1("tb1_TCD") &
                             " And " & "HCD" & " = " & R1("tb1_HCD") &
@@ -56,7 +56,7 @@ Partial Public Class ClsKousinH
                             " And " & "DIV" & " = " & "2", ""
                             ),
                         If(R1("tb1_DIV") >= "16" And R1("tb1_DIV") <= "30",
-                            Refer("地単コード", "CD2Rd!tb1_DIV-15",
+                            Refer("地単コード", "CD2" & (R1("tb1_DIV") - 15),
                             "NENDO = '" & R1("tb1_NENDO") & "'" &
                             " And " & "TCD" & " = " & R1("tb1_TCD") &
                             " And " & "HCD" & " = " & R1("tb1_HCD") &
@@ -64,7 +64,7 @@ Partial Public Class ClsKousinH
                             " And " & "DIV" & " = " & "2", ""
                             ),
                         If(R1("tb1_DIV") >= "31" And R1("tb1_DIV") <= "45",
-                            Refer("地単コード", "CD1Rd!tb1_DIV-30",
+                            Refer("地単コード", "CD1" & (R1("tb1_DIV") - 30),
                             "NENDO = '" & R1("tb1_NENDO") & "'" &
                             " And " & "TCD" & " = " & R1("tb1_TCD") &
                             " And " & "HCD" & " = " & R1("tb1_HCD") &
@@ -72,7 +72,7 @@ Partial Public Class ClsKousinH
                             " And " & "DIV" & " = " & "2", ""
                             ),
                         If(R1("tb1_DIV") >= "46" And R1("tb1_DIV") <= "60",
-                        Refer("地単コード", "CD2Rd!tb1_DIV-45",
+                        Refer("地単コード", "CD2" & (R1("tb1_DIV") - 45),
                         "NENDO = '" & R1("tb1_NENDO") & "'" &
                         " And " & "TCD" & " = " & R1("tb1_TCD") &
                         " And " & "HCD" & " = " & R1("tb1_HCD") &
@@ -84,7 +84,7 @@ Partial Public Class ClsKousinH
                     ' Keep this expression identical to the TID one above. H0001 is looked up
                     ' again here, while H0002 to H0004 and H0017 come from TID.
                     S &= " H0001 =  '" & Replace(If(R1("tb1_DIV") >= "01" And R1("tb1_DIV") <= "15",
-                        Refer("地単コード", "CD1Rd!tb1_DIV-00",
+                        Refer("地単コード", "CD1" & (R1("tb1_DIV") - 0),
                         "NENDO = '" & R1("tb1_NENDO") & "'" &
                         " And " & "TCD" & " = " & R1("tb1_TCD") &
                         " And " & "HCD" & " = " & R1("tb1_HCD") &
@@ -92,7 +92,7 @@ Partial Public Class ClsKousinH
                         " And " & "DIV" & " = " & "2", ""
                         ),
                     If(R1("tb1_DIV") >= "16" And R1("tb1_DIV") <= "30",
-                        Refer("地単コード", "CD2Rd!tb1_DIV-15",
+                        Refer("地単コード", "CD2" & (R1("tb1_DIV") - 15),
                         "NENDO = '" & R1("tb1_NENDO") & "'" &
                         " And " & "TCD" & " = " & R1("tb1_TCD") &
                         " And " & "HCD" & " = " & R1("tb1_HCD") &
@@ -100,7 +100,7 @@ Partial Public Class ClsKousinH
                         " And " & "DIV" & " = " & "2", ""
                         ),
                     If(R1("tb1_DIV") >= "31" And R1("tb1_DIV") <= "45",
-                        Refer("地単コード", "CD1Rd!tb1_DIV-30",
+                        Refer("地単コード", "CD1" & (R1("tb1_DIV") - 30),
                         "NENDO = '" & R1("tb1_NENDO") & "'" &
                         " And " & "TCD" & " = " & R1("tb1_TCD") &
                         " And " & "HCD" & " = " & R1("tb1_HCD") &
@@ -108,7 +108,7 @@ Partial Public Class ClsKousinH
                         " And " & "DIV" & " = " & "2", ""
                         ),
                     If(R1("tb1_DIV") >= "46" And R1("tb1_DIV") <= "60",
-                    Refer("地単コード", "CD2Rd!tb1_DIV-45",
+                    Refer("地単コード", "CD2" & (R1("tb1_DIV") - 45),
                     "NENDO = '" & R1("tb1_NENDO") & "'" &
                     " And " & "TCD" & " = " & R1("tb1_TCD") &
                     " And " & "HCD" & " = " & R1("tb1_HCD") &

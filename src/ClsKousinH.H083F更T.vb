@@ -51,13 +51,13 @@ Partial Public Class ClsKousinH
                     Dim h0001 As String
                     'H0001 -- 地単コード
                     h0001 = If(sr("tb1_DIV") >= "01" And sr("tb1_DIV") <= "09", _
-                                          Refer("地単コード", "CD1Rd!tb1_DIV-" & "00", "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
+                                          Refer("地単コード", "CD1" & (sr("tb1_DIV") - 0), "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
                                      If(sr("tb1_DIV") >= "10" And sr("tb1_DIV") <= "18", _
-                                          Refer("地単コード", "CD2Rd!tb1_DIV-" & "09", "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
+                                          Refer("地単コード", "CD2" & (sr("tb1_DIV") - 9), "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
                                      If(sr("tb1_DIV") >= "19" And sr("tb1_DIV") <= "27", _
-                                          Refer("地単コード", "CD1Rd!tb1_DIV-" & "18", "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
+                                          Refer("地単コード", "CD1" & (sr("tb1_DIV") - 18), "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
                                      If(sr("tb1_DIV") >= "28" And sr("tb1_DIV") <= "36", _
-                                          Refer("地単コード", "CD2Rd!tb1_DIV-" & "27", "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
+                                          Refer("地単コード", "CD2" & (sr("tb1_DIV") - 27), "NENDO = '" & sr("tb1_NENDO") & "'" & " And " & "TCD" & " = " & sr("tb1_TCD") & " And " & "HCD" & " = " & sr("tb1_HCD") & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "3", ""), _
                                      ""))))
                     sqlup = "UPDATE HENY09F31 SET "
                     sqlup = sqlup + " H0001 =  '" & Replace(h0001, "'", "''") & "'"

@@ -45,24 +45,24 @@ Partial Public Class ClsKousinH
 
                     Dim strH0001 As String
                     strH0001 = If(rsA!tb1_DIV >= "01" And rsA!tb1_DIV <= "09",
-                        Refer("地単コード", "CD1Rd!tb1_DIV-00", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD1" & (rsA!tb1_DIV - 0), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "10" And rsA!tb1_DIV <= "18",
-                        Refer("地単コード", "CD2Rd!tb1_DIV-09", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD2" & (rsA!tb1_DIV - 9), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "19" And rsA!tb1_DIV <= "27",
-                        Refer("地単コード", "CD1Rd!tb1_DIV-18", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD1" & (rsA!tb1_DIV - 18), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "28" And rsA!tb1_DIV <= "36",
-                        Refer("地単コード", "CD2Rd!tb1_DIV-27", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD2" & (rsA!tb1_DIV - 27), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         ""))))
 
                     strSQL = "UPDATE HENY09F41 SET "
                     strSQL &= " H0001 =  '" & Replace(If(rsA!tb1_DIV >= "01" And rsA!tb1_DIV <= "09",
-                        Refer("地単コード", "CD1Rd!tb1_DIV-00", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD1" & (rsA!tb1_DIV - 0), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "10" And rsA!tb1_DIV <= "18",
-                        Refer("地単コード", "CD2Rd!tb1_DIV-09", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD2" & (rsA!tb1_DIV - 9), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "19" And rsA!tb1_DIV <= "27",
-                        Refer("地単コード", "CD1Rd!tb1_DIV-18", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD1" & (rsA!tb1_DIV - 18), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         If(rsA!tb1_DIV >= "28" And rsA!tb1_DIV <= "36",
-                        Refer("地単コード", "CD2Rd!tb1_DIV-27", "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
+                        Refer("地単コード", "CD2" & (rsA!tb1_DIV - 27), "NENDO = '" & rsA!tb1_NENDO & "'" & " And " & "TCD" & " = " & rsA!tb1_TCD & " And " & "HCD" & " = " & rsA!tb1_HCD & " And " & "HJKBN" & " = " & "1" & " And " & "DIV" & " = " & "4", ""),
                         "")))), "'", "''") & "'"
                     strSQL &= ",H0002 =  '" & Replace(Mid(strH0001, 2, 2), "'", "''") & "'"
                     strSQL &= ",H0003 =  '" & Replace(Mid(strH0001, 4, 2), "'", "''") & "'"
