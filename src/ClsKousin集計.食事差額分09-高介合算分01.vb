@@ -251,11 +251,11 @@ Partial Public Class ClsKousin集計
                     strSQL = strSQL & " values("
                     strSQL = strSQL & " " & "'" & dr.Item("tb1_NENDO") & "'"
                     strSQL = strSQL & "," & "'" & dr.Item("tb1_TUKI") & "'"
-                    ' The reduction row dates TUKI_S three months before TUKI, where the other
-                    ' categories use two. A June TUKI gives a March TUKI_S. A day past the end of
-                    ' the target month moves to that month's last day, so the 31st of May becomes
+                    ' The reduction row dates TUKI_S two months before TUKI, as the other
+                    ' categories do. A June TUKI gives an April TUKI_S. A day past the end of
+                    ' the target month moves to that month's last day, so the 30th of April becomes
                     ' the last day of February.
-                    strSQL = strSQL & "," & "'" & DateAdd("m", -3, dr.Item("tb1_TUKI")) & "'"
+                    strSQL = strSQL & "," & "'" & DateAdd("m", -2, dr.Item("tb1_TUKI")) & "'"
                     strSQL = strSQL & "," & dr.Item("tb1_TCD")
                     strSQL = strSQL & "," & dr.Item("tb1_HCD")
                     strSQL = strSQL & "," & 2

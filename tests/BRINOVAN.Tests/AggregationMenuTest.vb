@@ -52,6 +52,20 @@ Public Class AggregationMenuTest
     End Sub
 
     <Fact>
+    Public Sub 食事差額の減免額は他の内訳と同じく二月前を開始月とする()
+        Dim web As WebSession = OpenMenu(2)
+        web.ChooseOnSelectionScreen(1, "選択ボタン1")
+        web.SelectRadio("集計表選択", "集計表選択1")
+        web.ChooseOnSelectionScreen(1, "選択ボタン2")
+        web.ChooseOnSelectionScreen(0, "選択ボタン3")
+        web.PostBack("印刷ボタン")
+        Dim text As String = web.GetPdf("食事差額月印減.aspx")
+        ' 6月の行の TUKI_S は 4月（食事差額分00-10 と同じ二月前）
+        Assert.Contains("4100", text)
+        Assert.Contains("年 4月", text)
+    End Sub
+
+    <Fact>
     Public Sub 内訳を選び直して小区分が空のまま印刷すると条件エラーを示す()
         Dim web As WebSession = OpenMenu(2)
         web.ChooseOnSelectionScreen(1, "選択ボタン2")
