@@ -341,6 +341,9 @@ Partial Public Class PelneniaTransferCsvExporter
                     SQL = SQL & ","
                 Next
 
+                For cNT As Integer = 95 To 97
+                    If WORK_CSV(cNT).TrimEnd.Replace("""", "").Equals("") = True Then WORK_CSV(cNT) = "0"
+                Next
                 SQL = SQL & "TOTAL01 = " & SqlNumber(WORK_CSV(95))  '総数1
                 SQL = SQL & ",TOTAL02 = " & SqlNumber(WORK_CSV(96))  '総数2
                 SQL = SQL & ",TOTAL03 = " & SqlNumber(WORK_CSV(97))  '総数3

@@ -363,6 +363,32 @@ Public Class AuxiliaryMenuTest
     End Sub
 
     <Fact>
+    Public Sub CSV_ATMNの入力は総数の空いた地単有無表の行をフラグと同じく0で読み込む()
+        Dim lzh As Byte() = 出力する(CSV_ATMN(1))
+        ' AMST010.CSV を総数1-3 の空いた行に差し替える
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "auxtest_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            File.WriteAllBytes(Path.Combine(dir, "titan_data.lzh"), lzh)
+            File.WriteAllText(Path.Combine(dir, "AMST010.CSV"), """20010101"",""        "",5,001,2" & String.Concat(Enumerable.Repeat(",1", 90)) & ",,," & vbCrLf)
+            Process.Start(New ProcessStartInfo("jlha", "a titan_data.lzh AMST010.CSV") With {.WorkingDirectory = dir, .UseShellExecute = False}).WaitForExit()
+            lzh = File.ReadAllBytes(Path.Combine(dir, "titan_data.lzh"))
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+        Try
+            Dim web As WebSession = CSV_ATMN(1)
+            入力ファイルを送る(web, "titan_data.lzh", lzh)
+            確認する(web, "読込処理")
+            web.PostBack("Button3")
+            Assert.Equal("「地単事業」データ入力処理が完了しました。", WebSession.InputValue(web.Html, "MSG_STR"))
+            Assert.Equal(0, CInt(WebSession.Scalar("select TOTAL03 from 地単有無表 where NENDO = '2001/01/01' and HCD = 1 and FLG0320 = 1")))
+        Finally
+            WebSession.Execute("delete from 地単有無表 where NENDO = '2001/01/01'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CSV_ATMNの入力はLZHでないファイルと他の保険者のデータを断りButton4で送ったファイルを消す()
         Dim web As WebSession = CSV_ATMN(2)
         入力ファイルを送る(web, "titan_data.csv", {1, 2, 3})
