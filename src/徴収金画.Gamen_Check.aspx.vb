@@ -213,8 +213,8 @@ Partial Public Class 徴収金画
 
         '社会福祉その他：金額
         Cell41.Text = StrConv(Cell41.Text, VbStrConv.Narrow)
-        ' Row 4x: Cell41 is summed into Cell51. Cell43, Cell44 and Cell45 give Cell46 and are
-        ' summed into Cell53, Cell54 and Cell55.
+        ' Row 4x: Cell41 is summed into Cell51 and Cell42 into Cell52. Cell43, Cell44 and Cell45
+        ' give Cell46 and are summed into Cell53, Cell54 and Cell55.
         If Not IsNumeric(Cell41.Text) Then
             Cell41.Text = 0
             If Not Changed_Flg Then
@@ -1670,7 +1670,7 @@ Partial Public Class 徴収金画
         Cell51.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell11.Text) + Decimal.Parse(Cell21.Text) + Decimal.Parse(Cell31.Text) + Decimal.Parse(Cell41.Text))
 
         '本税("課税事業"＋"その他")：差引超過額
-        Cell52.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell12.Text) + Decimal.Parse(Cell22.Text) + Decimal.Parse(Cell32.Text))
+        Cell52.Text = String.Format("{0:###,###,##0}", Decimal.Parse(Cell12.Text) + Decimal.Parse(Cell22.Text) + Decimal.Parse(Cell32.Text) + Decimal.Parse(Cell42.Text))
 
         '現年度課税分：調定額
         Cell53.Text = String.Format("{0:###,###,###,##0}", Decimal.Parse(Cell13.Text) + Decimal.Parse(Cell23.Text) + Decimal.Parse(Cell33.Text) + Decimal.Parse(Cell43.Text))

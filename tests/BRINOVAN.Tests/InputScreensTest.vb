@@ -77,13 +77,16 @@ Public Class InputScreensTest
     Public Sub 徴収金画は登録で合計を計算して保存し開き直すと示し戻るでTGMENUへ()
         Using New Keep("徴収金")
             Dim web As WebSession = OpenScreen("徴収01", "徴収金画.aspx")
-            Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Cell11", "1200"}, {"Cell21", "３４"}})
+            Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {
+                {"Cell11", "1200"}, {"Cell21", "３４"}, {"Cell12", "1000"}, {"Cell42", "56"}})
             Assert.Contains("入力したデータを登録しました。", WebSession.Alerts(html))
             Assert.Equal("1,234", Box(html, "Cell51"))
+            Assert.Equal("1,056", Box(html, "Cell52"))
             Dim r As DataRow = Row("徴収金", 1)
             Assert.Equal(1200D, CDec(r("T11")))
             Assert.Equal(34D, CDec(r("T21")))
             Assert.Equal(1234D, CDec(r("T51")))
+            Assert.Equal(1056D, CDec(r("T52")))
             Assert.NotEqual("", CStr(r("UPDCHK")))
 
             web.PostBack("戻るボタン")
