@@ -21,17 +21,19 @@ Partial Public Class TGFD画
         ' the final block call Focus on it without a null check.
         Dim errControl As TextBox = Nothing
 
-        ' Narrowing has to come before IsNumeric and Decimal.Parse, because Decimal.Parse reads
+        ' Narrowing has to come before Decimal.TryParse and Decimal.Parse, because both read
         ' only ASCII digits. Full-width input such as "１２３４" must become "1234" first. Full-width
         ' signs, commas and periods are narrowed as well, so "－１，０００" becomes "-1,000". The
         ' narrowed text is written back even when the check below fails, though the reset then
         ' replaces it.
         Item11Input.Text = StrConv(Item11Input.Text, VbStrConv.Narrow)
-        ' An empty box fails this test, because IsNumeric of an empty string is False. A box left
-        ' blank is treated as an error, reset to 0 and can take the focus, just like text with
+        ' An empty box fails this test, because Decimal.TryParse of an empty string is False. A box
+        ' left blank is treated as an error, reset to 0 and can take the focus, just like text with
         ' letters in it. Text that already has group separators, such as "1,234" from an earlier
-        ' pass, passes here. Leading and trailing spaces around the digits are accepted.
-        If Not IsNumeric(Item11Input.Text) Then
+        ' pass, passes here. Leading and trailing spaces around the digits are accepted. The test
+        ' takes what CDec below can convert (signs, separators, "￥", exponents) and refuses a
+        ' number too large for a Decimal, such as "1e30", so that it never throws.
+        If Not Decimal.TryParse(Item11Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ' The bad entry is thrown away and replaced with "0" (the Integer is converted to its
             ' string). "0" passes this same check on the next call. So pressing save again without
             ' editing gets through with zero for this box. The reset is what the user sees as the
@@ -48,8 +50,8 @@ Partial Public Class TGFD画
             ' Reformats with group separators and no decimal places. For example, "1234567"
             ' becomes "1,234,567" and "-5000" becomes "-5,000". "0" stays "0", because the final 0
             ' placeholder keeps a lone zero from turning into an empty string. Any fractional part
-            ' is rounded off, so "12.6" is shown as "13". Only whether the text is numeric is
-            ' tested; sign and size are not limited here. Decimal.Parse accepts the separators
+            ' is rounded off, so "12.6" is shown as "13". Only whether the text is a Decimal is
+            ' tested; sign and size are not limited further. Decimal.Parse accepts the separators
             ' this format writes, so running the check again on its own output gives the same
             ' text.
             Item11Input.Text = String.Format("{0:###,###,##0}", CDec(Item11Input.Text))
@@ -58,7 +60,7 @@ Partial Public Class TGFD画
         ' reformat. A box added to the page is only checked if it gets its own block here. Its
         ' place among the blocks decides whether it gets the focus when several boxes fail.
         Item12Input.Text = StrConv(Item12Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item12Input.Text) Then
+        If Not Decimal.TryParse(Item12Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item12Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -68,7 +70,7 @@ Partial Public Class TGFD画
             Item12Input.Text = String.Format("{0:###,###,##0}", CDec(Item12Input.Text))
         End If
         Item13Input.Text = StrConv(Item13Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item13Input.Text) Then
+        If Not Decimal.TryParse(Item13Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item13Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -83,7 +85,7 @@ Partial Public Class TGFD画
             Item13Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item13Input.Text))
         End If
         Item21Input.Text = StrConv(Item21Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item21Input.Text) Then
+        If Not Decimal.TryParse(Item21Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item21Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -93,7 +95,7 @@ Partial Public Class TGFD画
             Item21Input.Text = String.Format("{0:###,###,##0}", CDec(Item21Input.Text))
         End If
         Item22Input.Text = StrConv(Item22Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item22Input.Text) Then
+        If Not Decimal.TryParse(Item22Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item22Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -103,7 +105,7 @@ Partial Public Class TGFD画
             Item22Input.Text = String.Format("{0:###,###,##0}", CDec(Item22Input.Text))
         End If
         Item23Input.Text = StrConv(Item23Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item23Input.Text) Then
+        If Not Decimal.TryParse(Item23Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item23Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -113,7 +115,7 @@ Partial Public Class TGFD画
             Item23Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item23Input.Text))
         End If
         Item31Input.Text = StrConv(Item31Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item31Input.Text) Then
+        If Not Decimal.TryParse(Item31Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item31Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -123,7 +125,7 @@ Partial Public Class TGFD画
             Item31Input.Text = String.Format("{0:###,###,##0}", CDec(Item31Input.Text))
         End If
         Item32Input.Text = StrConv(Item32Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item32Input.Text) Then
+        If Not Decimal.TryParse(Item32Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item32Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -133,7 +135,7 @@ Partial Public Class TGFD画
             Item32Input.Text = String.Format("{0:###,###,##0}", CDec(Item32Input.Text))
         End If
         Item33Input.Text = StrConv(Item33Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item33Input.Text) Then
+        If Not Decimal.TryParse(Item33Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item33Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -143,7 +145,7 @@ Partial Public Class TGFD画
             Item33Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item33Input.Text))
         End If
         Item41Input.Text = StrConv(Item41Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item41Input.Text) Then
+        If Not Decimal.TryParse(Item41Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item41Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -153,7 +155,7 @@ Partial Public Class TGFD画
             Item41Input.Text = String.Format("{0:###,###,##0}", CDec(Item41Input.Text))
         End If
         Item42Input.Text = StrConv(Item42Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item42Input.Text) Then
+        If Not Decimal.TryParse(Item42Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item42Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -163,7 +165,7 @@ Partial Public Class TGFD画
             Item42Input.Text = String.Format("{0:###,###,##0}", CDec(Item42Input.Text))
         End If
         Item43Input.Text = StrConv(Item43Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item43Input.Text) Then
+        If Not Decimal.TryParse(Item43Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item43Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -177,7 +179,7 @@ Partial Public Class TGFD画
         ' these boxes fail, the one earlier in this sequence gets the focus, even if its number is
         ' higher.
         Item54Input.Text = StrConv(Item54Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item54Input.Text) Then
+        If Not Decimal.TryParse(Item54Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item54Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -187,7 +189,7 @@ Partial Public Class TGFD画
             Item54Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item54Input.Text))
         End If
         Item57Input.Text = StrConv(Item57Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item57Input.Text) Then
+        If Not Decimal.TryParse(Item57Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item57Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -197,7 +199,7 @@ Partial Public Class TGFD画
             Item57Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item57Input.Text))
         End If
         Item55Input.Text = StrConv(Item55Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item55Input.Text) Then
+        If Not Decimal.TryParse(Item55Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item55Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -207,7 +209,7 @@ Partial Public Class TGFD画
             Item55Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item55Input.Text))
         End If
         Item56Input.Text = StrConv(Item56Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item56Input.Text) Then
+        If Not Decimal.TryParse(Item56Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item56Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -219,7 +221,7 @@ Partial Public Class TGFD画
         ' The Elderly boxes are checked in plain order, 1 to 8. Boxes 1 and 2 use the shorter
         ' pattern and 3 to 8 the longer one, which gives the same output.
         ElderlyInput1.Text = StrConv(ElderlyInput1.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput1.Text) Then
+        If Not Decimal.TryParse(ElderlyInput1.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput1.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -229,7 +231,7 @@ Partial Public Class TGFD画
             ElderlyInput1.Text = String.Format("{0:###,###,##0}", CDec(ElderlyInput1.Text))
         End If
         ElderlyInput2.Text = StrConv(ElderlyInput2.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput2.Text) Then
+        If Not Decimal.TryParse(ElderlyInput2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput2.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -239,7 +241,7 @@ Partial Public Class TGFD画
             ElderlyInput2.Text = String.Format("{0:###,###,##0}", CDec(ElderlyInput2.Text))
         End If
         ElderlyInput3.Text = StrConv(ElderlyInput3.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput3.Text) Then
+        If Not Decimal.TryParse(ElderlyInput3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput3.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -249,7 +251,7 @@ Partial Public Class TGFD画
             ElderlyInput3.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput3.Text))
         End If
         ElderlyInput4.Text = StrConv(ElderlyInput4.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput4.Text) Then
+        If Not Decimal.TryParse(ElderlyInput4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput4.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -259,7 +261,7 @@ Partial Public Class TGFD画
             ElderlyInput4.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput4.Text))
         End If
         ElderlyInput5.Text = StrConv(ElderlyInput5.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput5.Text) Then
+        If Not Decimal.TryParse(ElderlyInput5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput5.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -269,7 +271,7 @@ Partial Public Class TGFD画
             ElderlyInput5.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput5.Text))
         End If
         ElderlyInput6.Text = StrConv(ElderlyInput6.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput6.Text) Then
+        If Not Decimal.TryParse(ElderlyInput6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput6.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -279,7 +281,7 @@ Partial Public Class TGFD画
             ElderlyInput6.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput6.Text))
         End If
         ElderlyInput7.Text = StrConv(ElderlyInput7.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput7.Text) Then
+        If Not Decimal.TryParse(ElderlyInput7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput7.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -289,7 +291,7 @@ Partial Public Class TGFD画
             ElderlyInput7.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput7.Text))
         End If
         ElderlyInput8.Text = StrConv(ElderlyInput8.Text, VbStrConv.Narrow)
-        If Not IsNumeric(ElderlyInput8.Text) Then
+        If Not Decimal.TryParse(ElderlyInput8.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ElderlyInput8.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -299,7 +301,7 @@ Partial Public Class TGFD画
             ElderlyInput8.Text = String.Format("{0:###,###,###,##0}", CDec(ElderlyInput8.Text))
         End If
         Item71Input.Text = StrConv(Item71Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item71Input.Text) Then
+        If Not Decimal.TryParse(Item71Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item71Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -309,7 +311,7 @@ Partial Public Class TGFD画
             Item71Input.Text = String.Format("{0:###,###,##0}", CDec(Item71Input.Text))
         End If
         Item72Input.Text = StrConv(Item72Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item72Input.Text) Then
+        If Not Decimal.TryParse(Item72Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item72Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -319,7 +321,7 @@ Partial Public Class TGFD画
             Item72Input.Text = String.Format("{0:###,###,##0}", CDec(Item72Input.Text))
         End If
         Item73Input.Text = StrConv(Item73Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item73Input.Text) Then
+        If Not Decimal.TryParse(Item73Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item73Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -329,7 +331,7 @@ Partial Public Class TGFD画
             Item73Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item73Input.Text))
         End If
         Item74Input.Text = StrConv(Item74Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item74Input.Text) Then
+        If Not Decimal.TryParse(Item74Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item74Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -339,7 +341,7 @@ Partial Public Class TGFD画
             Item74Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item74Input.Text))
         End If
         Item77Input.Text = StrConv(Item77Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item77Input.Text) Then
+        If Not Decimal.TryParse(Item77Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item77Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -349,7 +351,7 @@ Partial Public Class TGFD画
             Item77Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item77Input.Text))
         End If
         Item75Input.Text = StrConv(Item75Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item75Input.Text) Then
+        If Not Decimal.TryParse(Item75Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item75Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -359,7 +361,7 @@ Partial Public Class TGFD画
             Item75Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item75Input.Text))
         End If
         Item76Input.Text = StrConv(Item76Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item76Input.Text) Then
+        If Not Decimal.TryParse(Item76Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item76Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -369,7 +371,7 @@ Partial Public Class TGFD画
             Item76Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item76Input.Text))
         End If
         Item78Input.Text = StrConv(Item78Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item78Input.Text) Then
+        If Not Decimal.TryParse(Item78Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item78Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -381,7 +383,7 @@ Partial Public Class TGFD画
         ' The Infant boxes also run 1 to 8 in plain order, unlike the FatherChild boxes further
         ' down, where 7 is checked before 5.
         InfantInput1.Text = StrConv(InfantInput1.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput1.Text) Then
+        If Not Decimal.TryParse(InfantInput1.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput1.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -391,7 +393,7 @@ Partial Public Class TGFD画
             InfantInput1.Text = String.Format("{0:###,###,##0}", CDec(InfantInput1.Text))
         End If
         InfantInput2.Text = StrConv(InfantInput2.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput2.Text) Then
+        If Not Decimal.TryParse(InfantInput2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput2.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -401,7 +403,7 @@ Partial Public Class TGFD画
             InfantInput2.Text = String.Format("{0:###,###,##0}", CDec(InfantInput2.Text))
         End If
         InfantInput3.Text = StrConv(InfantInput3.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput3.Text) Then
+        If Not Decimal.TryParse(InfantInput3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput3.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -411,7 +413,7 @@ Partial Public Class TGFD画
             InfantInput3.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput3.Text))
         End If
         InfantInput4.Text = StrConv(InfantInput4.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput4.Text) Then
+        If Not Decimal.TryParse(InfantInput4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput4.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -421,7 +423,7 @@ Partial Public Class TGFD画
             InfantInput4.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput4.Text))
         End If
         InfantInput5.Text = StrConv(InfantInput5.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput5.Text) Then
+        If Not Decimal.TryParse(InfantInput5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput5.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -431,7 +433,7 @@ Partial Public Class TGFD画
             InfantInput5.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput5.Text))
         End If
         InfantInput6.Text = StrConv(InfantInput6.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput6.Text) Then
+        If Not Decimal.TryParse(InfantInput6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput6.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -441,7 +443,7 @@ Partial Public Class TGFD画
             InfantInput6.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput6.Text))
         End If
         InfantInput7.Text = StrConv(InfantInput7.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput7.Text) Then
+        If Not Decimal.TryParse(InfantInput7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput7.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -451,7 +453,7 @@ Partial Public Class TGFD画
             InfantInput7.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput7.Text))
         End If
         InfantInput8.Text = StrConv(InfantInput8.Text, VbStrConv.Narrow)
-        If Not IsNumeric(InfantInput8.Text) Then
+        If Not Decimal.TryParse(InfantInput8.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             InfantInput8.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -461,7 +463,7 @@ Partial Public Class TGFD画
             InfantInput8.Text = String.Format("{0:###,###,###,##0}", CDec(InfantInput8.Text))
         End If
         Item91Input.Text = StrConv(Item91Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item91Input.Text) Then
+        If Not Decimal.TryParse(Item91Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item91Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -471,7 +473,7 @@ Partial Public Class TGFD画
             Item91Input.Text = String.Format("{0:###,###,##0}", CDec(Item91Input.Text))
         End If
         Item92Input.Text = StrConv(Item92Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item92Input.Text) Then
+        If Not Decimal.TryParse(Item92Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item92Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -481,7 +483,7 @@ Partial Public Class TGFD画
             Item92Input.Text = String.Format("{0:###,###,##0}", CDec(Item92Input.Text))
         End If
         Item93Input.Text = StrConv(Item93Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item93Input.Text) Then
+        If Not Decimal.TryParse(Item93Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item93Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -491,7 +493,7 @@ Partial Public Class TGFD画
             Item93Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item93Input.Text))
         End If
         Item94Input.Text = StrConv(Item94Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item94Input.Text) Then
+        If Not Decimal.TryParse(Item94Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item94Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -501,7 +503,7 @@ Partial Public Class TGFD画
             Item94Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item94Input.Text))
         End If
         Item97Input.Text = StrConv(Item97Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item97Input.Text) Then
+        If Not Decimal.TryParse(Item97Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item97Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -511,7 +513,7 @@ Partial Public Class TGFD画
             Item97Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item97Input.Text))
         End If
         Item95Input.Text = StrConv(Item95Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item95Input.Text) Then
+        If Not Decimal.TryParse(Item95Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item95Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -521,7 +523,7 @@ Partial Public Class TGFD画
             Item95Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item95Input.Text))
         End If
         Item96Input.Text = StrConv(Item96Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item96Input.Text) Then
+        If Not Decimal.TryParse(Item96Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item96Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -531,7 +533,7 @@ Partial Public Class TGFD画
             Item96Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item96Input.Text))
         End If
         Item98Input.Text = StrConv(Item98Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item98Input.Text) Then
+        If Not Decimal.TryParse(Item98Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item98Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -543,7 +545,7 @@ Partial Public Class TGFD画
         ' FatherChild boxes are checked 1, 2, 3, 4, 7, 5, 6, 8, so box 7 wins the focus over boxes
         ' 5 and 6 when they all fail.
         FatherChildInput1.Text = StrConv(FatherChildInput1.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput1.Text) Then
+        If Not Decimal.TryParse(FatherChildInput1.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput1.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -553,7 +555,7 @@ Partial Public Class TGFD画
             FatherChildInput1.Text = String.Format("{0:###,###,##0}", CDec(FatherChildInput1.Text))
         End If
         FatherChildInput2.Text = StrConv(FatherChildInput2.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput2.Text) Then
+        If Not Decimal.TryParse(FatherChildInput2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput2.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -563,7 +565,7 @@ Partial Public Class TGFD画
             FatherChildInput2.Text = String.Format("{0:###,###,##0}", CDec(FatherChildInput2.Text))
         End If
         FatherChildInput3.Text = StrConv(FatherChildInput3.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput3.Text) Then
+        If Not Decimal.TryParse(FatherChildInput3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput3.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -573,7 +575,7 @@ Partial Public Class TGFD画
             FatherChildInput3.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput3.Text))
         End If
         FatherChildInput4.Text = StrConv(FatherChildInput4.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput4.Text) Then
+        If Not Decimal.TryParse(FatherChildInput4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput4.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -583,7 +585,7 @@ Partial Public Class TGFD画
             FatherChildInput4.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput4.Text))
         End If
         FatherChildInput7.Text = StrConv(FatherChildInput7.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput7.Text) Then
+        If Not Decimal.TryParse(FatherChildInput7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput7.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -593,7 +595,7 @@ Partial Public Class TGFD画
             FatherChildInput7.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput7.Text))
         End If
         FatherChildInput5.Text = StrConv(FatherChildInput5.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput5.Text) Then
+        If Not Decimal.TryParse(FatherChildInput5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput5.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -603,7 +605,7 @@ Partial Public Class TGFD画
             FatherChildInput5.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput5.Text))
         End If
         FatherChildInput6.Text = StrConv(FatherChildInput6.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput6.Text) Then
+        If Not Decimal.TryParse(FatherChildInput6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput6.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -613,7 +615,7 @@ Partial Public Class TGFD画
             FatherChildInput6.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput6.Text))
         End If
         FatherChildInput8.Text = StrConv(FatherChildInput8.Text, VbStrConv.Narrow)
-        If Not IsNumeric(FatherChildInput8.Text) Then
+        If Not Decimal.TryParse(FatherChildInput8.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             FatherChildInput8.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -623,7 +625,7 @@ Partial Public Class TGFD画
             FatherChildInput8.Text = String.Format("{0:###,###,###,##0}", CDec(FatherChildInput8.Text))
         End If
         Item111Input.Text = StrConv(Item111Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item111Input.Text) Then
+        If Not Decimal.TryParse(Item111Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item111Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -633,7 +635,7 @@ Partial Public Class TGFD画
             Item111Input.Text = String.Format("{0:###,###,##0}", CDec(Item111Input.Text))
         End If
         Item112Input.Text = StrConv(Item112Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item112Input.Text) Then
+        If Not Decimal.TryParse(Item112Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item112Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -643,7 +645,7 @@ Partial Public Class TGFD画
             Item112Input.Text = String.Format("{0:###,###,##0}", CDec(Item112Input.Text))
         End If
         Item113Input.Text = StrConv(Item113Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item113Input.Text) Then
+        If Not Decimal.TryParse(Item113Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item113Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -653,7 +655,7 @@ Partial Public Class TGFD画
             Item113Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item113Input.Text))
         End If
         Item114Input.Text = StrConv(Item114Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item114Input.Text) Then
+        If Not Decimal.TryParse(Item114Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item114Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -663,7 +665,7 @@ Partial Public Class TGFD画
             Item114Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item114Input.Text))
         End If
         Item117Input.Text = StrConv(Item117Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item117Input.Text) Then
+        If Not Decimal.TryParse(Item117Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item117Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -673,7 +675,7 @@ Partial Public Class TGFD画
             Item117Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item117Input.Text))
         End If
         Item115Input.Text = StrConv(Item115Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item115Input.Text) Then
+        If Not Decimal.TryParse(Item115Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item115Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -683,7 +685,7 @@ Partial Public Class TGFD画
             Item115Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item115Input.Text))
         End If
         Item116Input.Text = StrConv(Item116Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item116Input.Text) Then
+        If Not Decimal.TryParse(Item116Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item116Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -693,7 +695,7 @@ Partial Public Class TGFD画
             Item116Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item116Input.Text))
         End If
         Item118Input.Text = StrConv(Item118Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item118Input.Text) Then
+        If Not Decimal.TryParse(Item118Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item118Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -703,7 +705,7 @@ Partial Public Class TGFD画
             Item118Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item118Input.Text))
         End If
         Item121Input.Text = StrConv(Item121Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item121Input.Text) Then
+        If Not Decimal.TryParse(Item121Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item121Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -713,7 +715,7 @@ Partial Public Class TGFD画
             Item121Input.Text = String.Format("{0:###,###,##0}", CDec(Item121Input.Text))
         End If
         Item122Input.Text = StrConv(Item122Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item122Input.Text) Then
+        If Not Decimal.TryParse(Item122Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item122Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -723,7 +725,7 @@ Partial Public Class TGFD画
             Item122Input.Text = String.Format("{0:###,###,##0}", CDec(Item122Input.Text))
         End If
         Item123Input.Text = StrConv(Item123Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item123Input.Text) Then
+        If Not Decimal.TryParse(Item123Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item123Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -733,7 +735,7 @@ Partial Public Class TGFD画
             Item123Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item123Input.Text))
         End If
         Item124Input.Text = StrConv(Item124Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item124Input.Text) Then
+        If Not Decimal.TryParse(Item124Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item124Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -743,7 +745,7 @@ Partial Public Class TGFD画
             Item124Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item124Input.Text))
         End If
         Item127Input.Text = StrConv(Item127Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item127Input.Text) Then
+        If Not Decimal.TryParse(Item127Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item127Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -753,7 +755,7 @@ Partial Public Class TGFD画
             Item127Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item127Input.Text))
         End If
         Item125Input.Text = StrConv(Item125Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item125Input.Text) Then
+        If Not Decimal.TryParse(Item125Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item125Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -763,7 +765,7 @@ Partial Public Class TGFD画
             Item125Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item125Input.Text))
         End If
         Item126Input.Text = StrConv(Item126Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item126Input.Text) Then
+        If Not Decimal.TryParse(Item126Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item126Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -773,7 +775,7 @@ Partial Public Class TGFD画
             Item126Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item126Input.Text))
         End If
         Item128Input.Text = StrConv(Item128Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item128Input.Text) Then
+        If Not Decimal.TryParse(Item128Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item128Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -783,7 +785,7 @@ Partial Public Class TGFD画
             Item128Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item128Input.Text))
         End If
         Item131Input.Text = StrConv(Item131Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item131Input.Text) Then
+        If Not Decimal.TryParse(Item131Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item131Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -793,7 +795,7 @@ Partial Public Class TGFD画
             Item131Input.Text = String.Format("{0:###,###,##0}", CDec(Item131Input.Text))
         End If
         Item132Input.Text = StrConv(Item132Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item132Input.Text) Then
+        If Not Decimal.TryParse(Item132Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item132Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -803,7 +805,7 @@ Partial Public Class TGFD画
             Item132Input.Text = String.Format("{0:###,###,##0}", CDec(Item132Input.Text))
         End If
         Item133Input.Text = StrConv(Item133Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item133Input.Text) Then
+        If Not Decimal.TryParse(Item133Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item133Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -813,7 +815,7 @@ Partial Public Class TGFD画
             Item133Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item133Input.Text))
         End If
         Item134Input.Text = StrConv(Item134Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item134Input.Text) Then
+        If Not Decimal.TryParse(Item134Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item134Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -823,7 +825,7 @@ Partial Public Class TGFD画
             Item134Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item134Input.Text))
         End If
         Item137Input.Text = StrConv(Item137Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item137Input.Text) Then
+        If Not Decimal.TryParse(Item137Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item137Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -833,7 +835,7 @@ Partial Public Class TGFD画
             Item137Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item137Input.Text))
         End If
         Item135Input.Text = StrConv(Item135Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item135Input.Text) Then
+        If Not Decimal.TryParse(Item135Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item135Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -843,7 +845,7 @@ Partial Public Class TGFD画
             Item135Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item135Input.Text))
         End If
         Item136Input.Text = StrConv(Item136Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item136Input.Text) Then
+        If Not Decimal.TryParse(Item136Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item136Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -853,7 +855,7 @@ Partial Public Class TGFD画
             Item136Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item136Input.Text))
         End If
         Item138Input.Text = StrConv(Item138Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item138Input.Text) Then
+        If Not Decimal.TryParse(Item138Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item138Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -863,7 +865,7 @@ Partial Public Class TGFD画
             Item138Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item138Input.Text))
         End If
         Item141Input.Text = StrConv(Item141Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item141Input.Text) Then
+        If Not Decimal.TryParse(Item141Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item141Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -873,7 +875,7 @@ Partial Public Class TGFD画
             Item141Input.Text = String.Format("{0:###,###,##0}", CDec(Item141Input.Text))
         End If
         Item142Input.Text = StrConv(Item142Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item142Input.Text) Then
+        If Not Decimal.TryParse(Item142Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item142Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -883,7 +885,7 @@ Partial Public Class TGFD画
             Item142Input.Text = String.Format("{0:###,###,##0}", CDec(Item142Input.Text))
         End If
         Item143Input.Text = StrConv(Item143Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item143Input.Text) Then
+        If Not Decimal.TryParse(Item143Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item143Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -893,7 +895,7 @@ Partial Public Class TGFD画
             Item143Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item143Input.Text))
         End If
         Item144Input.Text = StrConv(Item144Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item144Input.Text) Then
+        If Not Decimal.TryParse(Item144Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item144Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -903,7 +905,7 @@ Partial Public Class TGFD画
             Item144Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item144Input.Text))
         End If
         Item147Input.Text = StrConv(Item147Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item147Input.Text) Then
+        If Not Decimal.TryParse(Item147Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item147Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -913,7 +915,7 @@ Partial Public Class TGFD画
             Item147Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item147Input.Text))
         End If
         Item145Input.Text = StrConv(Item145Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item145Input.Text) Then
+        If Not Decimal.TryParse(Item145Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item145Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -923,7 +925,7 @@ Partial Public Class TGFD画
             Item145Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item145Input.Text))
         End If
         Item146Input.Text = StrConv(Item146Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item146Input.Text) Then
+        If Not Decimal.TryParse(Item146Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item146Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -933,7 +935,7 @@ Partial Public Class TGFD画
             Item146Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item146Input.Text))
         End If
         Item148Input.Text = StrConv(Item148Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item148Input.Text) Then
+        If Not Decimal.TryParse(Item148Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item148Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -945,7 +947,7 @@ Partial Public Class TGFD画
         ' From Item161 on, each group has five boxes ending with the sixth (1, 2, 3, 4, 6),
         ' checked in numeric order. The first two of each group use the shorter pattern.
         Item161Input.Text = StrConv(Item161Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item161Input.Text) Then
+        If Not Decimal.TryParse(Item161Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item161Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -955,7 +957,7 @@ Partial Public Class TGFD画
             Item161Input.Text = String.Format("{0:###,###,##0}", CDec(Item161Input.Text))
         End If
         Item162Input.Text = StrConv(Item162Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item162Input.Text) Then
+        If Not Decimal.TryParse(Item162Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item162Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -965,7 +967,7 @@ Partial Public Class TGFD画
             Item162Input.Text = String.Format("{0:###,###,##0}", CDec(Item162Input.Text))
         End If
         Item163Input.Text = StrConv(Item163Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item163Input.Text) Then
+        If Not Decimal.TryParse(Item163Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item163Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -975,7 +977,7 @@ Partial Public Class TGFD画
             Item163Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item163Input.Text))
         End If
         Item164Input.Text = StrConv(Item164Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item164Input.Text) Then
+        If Not Decimal.TryParse(Item164Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item164Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -985,7 +987,7 @@ Partial Public Class TGFD画
             Item164Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item164Input.Text))
         End If
         Item166Input.Text = StrConv(Item166Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item166Input.Text) Then
+        If Not Decimal.TryParse(Item166Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item166Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -995,7 +997,7 @@ Partial Public Class TGFD画
             Item166Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item166Input.Text))
         End If
         Item171Input.Text = StrConv(Item171Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item171Input.Text) Then
+        If Not Decimal.TryParse(Item171Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item171Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1005,7 +1007,7 @@ Partial Public Class TGFD画
             Item171Input.Text = String.Format("{0:###,###,##0}", CDec(Item171Input.Text))
         End If
         Item172Input.Text = StrConv(Item172Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item172Input.Text) Then
+        If Not Decimal.TryParse(Item172Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item172Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1015,7 +1017,7 @@ Partial Public Class TGFD画
             Item172Input.Text = String.Format("{0:###,###,##0}", CDec(Item172Input.Text))
         End If
         Item173Input.Text = StrConv(Item173Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item173Input.Text) Then
+        If Not Decimal.TryParse(Item173Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item173Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1025,7 +1027,7 @@ Partial Public Class TGFD画
             Item173Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item173Input.Text))
         End If
         Item174Input.Text = StrConv(Item174Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item174Input.Text) Then
+        If Not Decimal.TryParse(Item174Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item174Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1035,7 +1037,7 @@ Partial Public Class TGFD画
             Item174Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item174Input.Text))
         End If
         Item176Input.Text = StrConv(Item176Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item176Input.Text) Then
+        If Not Decimal.TryParse(Item176Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item176Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1045,7 +1047,7 @@ Partial Public Class TGFD画
             Item176Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item176Input.Text))
         End If
         Item181Input.Text = StrConv(Item181Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item181Input.Text) Then
+        If Not Decimal.TryParse(Item181Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item181Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1055,7 +1057,7 @@ Partial Public Class TGFD画
             Item181Input.Text = String.Format("{0:###,###,##0}", CDec(Item181Input.Text))
         End If
         Item182Input.Text = StrConv(Item182Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item182Input.Text) Then
+        If Not Decimal.TryParse(Item182Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item182Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1065,7 +1067,7 @@ Partial Public Class TGFD画
             Item182Input.Text = String.Format("{0:###,###,##0}", CDec(Item182Input.Text))
         End If
         Item183Input.Text = StrConv(Item183Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item183Input.Text) Then
+        If Not Decimal.TryParse(Item183Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item183Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1075,7 +1077,7 @@ Partial Public Class TGFD画
             Item183Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item183Input.Text))
         End If
         Item184Input.Text = StrConv(Item184Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item184Input.Text) Then
+        If Not Decimal.TryParse(Item184Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item184Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1085,7 +1087,7 @@ Partial Public Class TGFD画
             Item184Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item184Input.Text))
         End If
         Item186Input.Text = StrConv(Item186Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item186Input.Text) Then
+        If Not Decimal.TryParse(Item186Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item186Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1095,7 +1097,7 @@ Partial Public Class TGFD画
             Item186Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item186Input.Text))
         End If
         Item191Input.Text = StrConv(Item191Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item191Input.Text) Then
+        If Not Decimal.TryParse(Item191Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item191Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1105,7 +1107,7 @@ Partial Public Class TGFD画
             Item191Input.Text = String.Format("{0:###,###,##0}", CDec(Item191Input.Text))
         End If
         Item192Input.Text = StrConv(Item192Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item192Input.Text) Then
+        If Not Decimal.TryParse(Item192Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item192Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1115,7 +1117,7 @@ Partial Public Class TGFD画
             Item192Input.Text = String.Format("{0:###,###,##0}", CDec(Item192Input.Text))
         End If
         Item193Input.Text = StrConv(Item193Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item193Input.Text) Then
+        If Not Decimal.TryParse(Item193Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item193Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1125,7 +1127,7 @@ Partial Public Class TGFD画
             Item193Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item193Input.Text))
         End If
         Item194Input.Text = StrConv(Item194Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item194Input.Text) Then
+        If Not Decimal.TryParse(Item194Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item194Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1135,7 +1137,7 @@ Partial Public Class TGFD画
             Item194Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item194Input.Text))
         End If
         Item196Input.Text = StrConv(Item196Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item196Input.Text) Then
+        If Not Decimal.TryParse(Item196Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item196Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1145,7 +1147,7 @@ Partial Public Class TGFD画
             Item196Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item196Input.Text))
         End If
         Item201Input.Text = StrConv(Item201Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item201Input.Text) Then
+        If Not Decimal.TryParse(Item201Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item201Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1155,7 +1157,7 @@ Partial Public Class TGFD画
             Item201Input.Text = String.Format("{0:###,###,##0}", CDec(Item201Input.Text))
         End If
         Item202Input.Text = StrConv(Item202Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item202Input.Text) Then
+        If Not Decimal.TryParse(Item202Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item202Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1165,7 +1167,7 @@ Partial Public Class TGFD画
             Item202Input.Text = String.Format("{0:###,###,##0}", CDec(Item202Input.Text))
         End If
         Item203Input.Text = StrConv(Item203Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item203Input.Text) Then
+        If Not Decimal.TryParse(Item203Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item203Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1175,7 +1177,7 @@ Partial Public Class TGFD画
             Item203Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item203Input.Text))
         End If
         Item204Input.Text = StrConv(Item204Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item204Input.Text) Then
+        If Not Decimal.TryParse(Item204Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item204Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1185,7 +1187,7 @@ Partial Public Class TGFD画
             Item204Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item204Input.Text))
         End If
         Item206Input.Text = StrConv(Item206Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item206Input.Text) Then
+        If Not Decimal.TryParse(Item206Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item206Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1195,7 +1197,7 @@ Partial Public Class TGFD画
             Item206Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item206Input.Text))
         End If
         Item211Input.Text = StrConv(Item211Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item211Input.Text) Then
+        If Not Decimal.TryParse(Item211Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item211Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1205,7 +1207,7 @@ Partial Public Class TGFD画
             Item211Input.Text = String.Format("{0:###,###,##0}", CDec(Item211Input.Text))
         End If
         Item212Input.Text = StrConv(Item212Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item212Input.Text) Then
+        If Not Decimal.TryParse(Item212Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item212Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1215,7 +1217,7 @@ Partial Public Class TGFD画
             Item212Input.Text = String.Format("{0:###,###,##0}", CDec(Item212Input.Text))
         End If
         Item213Input.Text = StrConv(Item213Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item213Input.Text) Then
+        If Not Decimal.TryParse(Item213Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item213Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1225,7 +1227,7 @@ Partial Public Class TGFD画
             Item213Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item213Input.Text))
         End If
         Item214Input.Text = StrConv(Item214Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item214Input.Text) Then
+        If Not Decimal.TryParse(Item214Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item214Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1235,7 +1237,7 @@ Partial Public Class TGFD画
             Item214Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item214Input.Text))
         End If
         Item216Input.Text = StrConv(Item216Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item216Input.Text) Then
+        If Not Decimal.TryParse(Item216Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item216Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1245,7 +1247,7 @@ Partial Public Class TGFD画
             Item216Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item216Input.Text))
         End If
         Item221Input.Text = StrConv(Item221Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item221Input.Text) Then
+        If Not Decimal.TryParse(Item221Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item221Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1255,7 +1257,7 @@ Partial Public Class TGFD画
             Item221Input.Text = String.Format("{0:###,###,##0}", CDec(Item221Input.Text))
         End If
         Item222Input.Text = StrConv(Item222Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item222Input.Text) Then
+        If Not Decimal.TryParse(Item222Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item222Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1265,7 +1267,7 @@ Partial Public Class TGFD画
             Item222Input.Text = String.Format("{0:###,###,##0}", CDec(Item222Input.Text))
         End If
         Item223Input.Text = StrConv(Item223Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item223Input.Text) Then
+        If Not Decimal.TryParse(Item223Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item223Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1275,7 +1277,7 @@ Partial Public Class TGFD画
             Item223Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item223Input.Text))
         End If
         Item224Input.Text = StrConv(Item224Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item224Input.Text) Then
+        If Not Decimal.TryParse(Item224Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item224Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1285,7 +1287,7 @@ Partial Public Class TGFD画
             Item224Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item224Input.Text))
         End If
         Item226Input.Text = StrConv(Item226Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item226Input.Text) Then
+        If Not Decimal.TryParse(Item226Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item226Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1295,7 +1297,7 @@ Partial Public Class TGFD画
             Item226Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item226Input.Text))
         End If
         Item231Input.Text = StrConv(Item231Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item231Input.Text) Then
+        If Not Decimal.TryParse(Item231Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item231Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1305,7 +1307,7 @@ Partial Public Class TGFD画
             Item231Input.Text = String.Format("{0:###,###,##0}", CDec(Item231Input.Text))
         End If
         Item232Input.Text = StrConv(Item232Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item232Input.Text) Then
+        If Not Decimal.TryParse(Item232Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item232Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1315,7 +1317,7 @@ Partial Public Class TGFD画
             Item232Input.Text = String.Format("{0:###,###,##0}", CDec(Item232Input.Text))
         End If
         Item233Input.Text = StrConv(Item233Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item233Input.Text) Then
+        If Not Decimal.TryParse(Item233Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item233Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1325,7 +1327,7 @@ Partial Public Class TGFD画
             Item233Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item233Input.Text))
         End If
         Item234Input.Text = StrConv(Item234Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item234Input.Text) Then
+        If Not Decimal.TryParse(Item234Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item234Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1335,7 +1337,7 @@ Partial Public Class TGFD画
             Item234Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item234Input.Text))
         End If
         Item236Input.Text = StrConv(Item236Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item236Input.Text) Then
+        If Not Decimal.TryParse(Item236Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item236Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1345,7 +1347,7 @@ Partial Public Class TGFD画
             Item236Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item236Input.Text))
         End If
         Item241Input.Text = StrConv(Item241Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item241Input.Text) Then
+        If Not Decimal.TryParse(Item241Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item241Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1355,7 +1357,7 @@ Partial Public Class TGFD画
             Item241Input.Text = String.Format("{0:###,###,##0}", CDec(Item241Input.Text))
         End If
         Item242Input.Text = StrConv(Item242Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item242Input.Text) Then
+        If Not Decimal.TryParse(Item242Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item242Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1365,7 +1367,7 @@ Partial Public Class TGFD画
             Item242Input.Text = String.Format("{0:###,###,##0}", CDec(Item242Input.Text))
         End If
         Item243Input.Text = StrConv(Item243Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item243Input.Text) Then
+        If Not Decimal.TryParse(Item243Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item243Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1375,7 +1377,7 @@ Partial Public Class TGFD画
             Item243Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item243Input.Text))
         End If
         Item244Input.Text = StrConv(Item244Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item244Input.Text) Then
+        If Not Decimal.TryParse(Item244Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item244Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1385,7 +1387,7 @@ Partial Public Class TGFD画
             Item244Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item244Input.Text))
         End If
         Item246Input.Text = StrConv(Item246Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item246Input.Text) Then
+        If Not Decimal.TryParse(Item246Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item246Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1395,7 +1397,7 @@ Partial Public Class TGFD画
             Item246Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item246Input.Text))
         End If
         Item251Input.Text = StrConv(Item251Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item251Input.Text) Then
+        If Not Decimal.TryParse(Item251Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item251Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1405,7 +1407,7 @@ Partial Public Class TGFD画
             Item251Input.Text = String.Format("{0:###,###,##0}", CDec(Item251Input.Text))
         End If
         Item252Input.Text = StrConv(Item252Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item252Input.Text) Then
+        If Not Decimal.TryParse(Item252Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item252Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1415,7 +1417,7 @@ Partial Public Class TGFD画
             Item252Input.Text = String.Format("{0:###,###,##0}", CDec(Item252Input.Text))
         End If
         Item253Input.Text = StrConv(Item253Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item253Input.Text) Then
+        If Not Decimal.TryParse(Item253Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item253Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1425,7 +1427,7 @@ Partial Public Class TGFD画
             Item253Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item253Input.Text))
         End If
         Item254Input.Text = StrConv(Item254Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item254Input.Text) Then
+        If Not Decimal.TryParse(Item254Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item254Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1435,7 +1437,7 @@ Partial Public Class TGFD画
             Item254Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item254Input.Text))
         End If
         Item256Input.Text = StrConv(Item256Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item256Input.Text) Then
+        If Not Decimal.TryParse(Item256Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item256Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1445,7 +1447,7 @@ Partial Public Class TGFD画
             Item256Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item256Input.Text))
         End If
         Item271Input.Text = StrConv(Item271Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item271Input.Text) Then
+        If Not Decimal.TryParse(Item271Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item271Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1455,7 +1457,7 @@ Partial Public Class TGFD画
             Item271Input.Text = String.Format("{0:###,###,##0}", CDec(Item271Input.Text))
         End If
         Item272Input.Text = StrConv(Item272Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item272Input.Text) Then
+        If Not Decimal.TryParse(Item272Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item272Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1465,7 +1467,7 @@ Partial Public Class TGFD画
             Item272Input.Text = String.Format("{0:###,###,##0}", CDec(Item272Input.Text))
         End If
         Item273Input.Text = StrConv(Item273Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item273Input.Text) Then
+        If Not Decimal.TryParse(Item273Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item273Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1475,7 +1477,7 @@ Partial Public Class TGFD画
             Item273Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item273Input.Text))
         End If
         Item274Input.Text = StrConv(Item274Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item274Input.Text) Then
+        If Not Decimal.TryParse(Item274Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item274Input.Text = 0
             If errFlg = False Then
                 errFlg = True
@@ -1485,7 +1487,7 @@ Partial Public Class TGFD画
             Item274Input.Text = String.Format("{0:###,###,###,##0}", CDec(Item274Input.Text))
         End If
         Item276Input.Text = StrConv(Item276Input.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Item276Input.Text) Then
+        If Not Decimal.TryParse(Item276Input.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Item276Input.Text = 0
             If errFlg = False Then
                 errFlg = True

@@ -11,8 +11,9 @@ Partial Public Class 徴収金画
         ' Normalises and checks every amount box on the page, then recomputes all derived cells
         ' from the cleaned text. A box that fails the check is overwritten with 0 rather than left
         ' as typed, so every later Decimal.Parse can succeed. The function then returns False and
-        ' focuses the first such box. A blank box also fails IsNumeric, so empty fields are reset
-        ' to 0 and raise the message.
+        ' focuses the first such box. A blank box also fails Decimal.TryParse, so empty fields are
+        ' reset to 0 and raise the message. The check takes what CDec can convert (signs,
+        ' separators, "￥", exponents) and refuses a number too large for a Decimal, such as "1e30".
         Dim Changed_Flg As Boolean = False
         ' objTB is read only when Changed_Flg is True. Both are set in the same branch of each
         ' check, so the focus call at the end never sees Nothing.
@@ -21,9 +22,9 @@ Partial Public Class 徴収金画
         '課税事業：金額
         Cell11.Text = StrConv(Cell11.Text, VbStrConv.Narrow)
         ' Narrowing first lets full-width input pass, e.g. "１，２３４" becomes "1,234", which
-        ' IsNumeric accepts. Row 1x: Cell11 is summed into Cell51 and Cell12 into Cell52. Cell13,
-        ' Cell14 and Cell15 give Cell16 and are summed into Cell53, Cell54 and Cell55.
-        If Not IsNumeric(Cell11.Text) Then
+        ' Decimal.TryParse accepts. Row 1x: Cell11 is summed into Cell51 and Cell12 into Cell52.
+        ' Cell13, Cell14 and Cell15 give Cell16 and are summed into Cell53, Cell54 and Cell55.
+        If Not Decimal.TryParse(Cell11.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             ' Assigning the Integer 0 writes the text "0" through implicit conversion. Every later
             ' Decimal.Parse of this cell depends on the box holding parseable text once its block
             ' has run.
@@ -43,21 +44,21 @@ Partial Public Class 徴収金画
         End If
 
         Cell12.Text = StrConv(Cell12.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell12.Text) Then
+        If Not Decimal.TryParse(Cell12.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell12.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
                 objTB = Cell12
             End If
         Else
-            ' The grouped text checks and parses again on a later post back. IsNumeric("1,234") is
-            ' True and Decimal.Parse accepts group separators, both under the current culture, so
+            ' The grouped text checks and parses again on a later post back. Decimal.TryParse and
+            ' Decimal.Parse both accept group separators under the current culture, so
             ' re-running this check leaves an already formatted value unchanged.
             Cell12.Text = String.Format("{0:###,###,##0}", CDec(Cell12.Text))
         End If
 
         Cell13.Text = StrConv(Cell13.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell13.Text) Then
+        If Not Decimal.TryParse(Cell13.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell13.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -71,7 +72,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell14.Text = StrConv(Cell14.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell14.Text) Then
+        If Not Decimal.TryParse(Cell14.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell14.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -84,7 +85,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell15.Text = StrConv(Cell15.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell15.Text) Then
+        If Not Decimal.TryParse(Cell15.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell15.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -99,7 +100,7 @@ Partial Public Class 徴収金画
         Cell21.Text = StrConv(Cell21.Text, VbStrConv.Narrow)
         ' Row 2x: Cell21 is summed into Cell51 and Cell22 into Cell52. Cell23, Cell24 and Cell25
         ' give Cell26 = Cell23 − Cell24 − Cell25 and are summed into Cell53, Cell54 and Cell55.
-        If Not IsNumeric(Cell21.Text) Then
+        If Not Decimal.TryParse(Cell21.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell21.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -110,7 +111,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell22.Text = StrConv(Cell22.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell22.Text) Then
+        If Not Decimal.TryParse(Cell22.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell22.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -121,7 +122,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell23.Text = StrConv(Cell23.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell23.Text) Then
+        If Not Decimal.TryParse(Cell23.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell23.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -132,7 +133,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell24.Text = StrConv(Cell24.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell24.Text) Then
+        If Not Decimal.TryParse(Cell24.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell24.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -143,7 +144,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell25.Text = StrConv(Cell25.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell25.Text) Then
+        If Not Decimal.TryParse(Cell25.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell25.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -157,7 +158,7 @@ Partial Public Class 徴収金画
         Cell31.Text = StrConv(Cell31.Text, VbStrConv.Narrow)
         ' Row 3x: Cell31 is summed into Cell51 and Cell32 into Cell52. Cell33, Cell34 and Cell35
         ' give Cell36 and are summed into Cell53, Cell54 and Cell55.
-        If Not IsNumeric(Cell31.Text) Then
+        If Not Decimal.TryParse(Cell31.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell31.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -168,7 +169,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell32.Text = StrConv(Cell32.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell32.Text) Then
+        If Not Decimal.TryParse(Cell32.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell32.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -179,7 +180,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell33.Text = StrConv(Cell33.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell33.Text) Then
+        If Not Decimal.TryParse(Cell33.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell33.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -190,7 +191,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell34.Text = StrConv(Cell34.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell34.Text) Then
+        If Not Decimal.TryParse(Cell34.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell34.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -201,7 +202,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell35.Text = StrConv(Cell35.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell35.Text) Then
+        If Not Decimal.TryParse(Cell35.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell35.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -215,7 +216,7 @@ Partial Public Class 徴収金画
         Cell41.Text = StrConv(Cell41.Text, VbStrConv.Narrow)
         ' Row 4x: Cell41 is summed into Cell51 and Cell42 into Cell52. Cell43, Cell44 and Cell45
         ' give Cell46 and are summed into Cell53, Cell54 and Cell55.
-        If Not IsNumeric(Cell41.Text) Then
+        If Not Decimal.TryParse(Cell41.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell41.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -226,7 +227,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell42.Text = StrConv(Cell42.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell42.Text) Then
+        If Not Decimal.TryParse(Cell42.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell42.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -237,7 +238,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell43.Text = StrConv(Cell43.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell43.Text) Then
+        If Not Decimal.TryParse(Cell43.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell43.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -248,7 +249,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell44.Text = StrConv(Cell44.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell44.Text) Then
+        If Not Decimal.TryParse(Cell44.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell44.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -259,7 +260,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell45.Text = StrConv(Cell45.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell45.Text) Then
+        If Not Decimal.TryParse(Cell45.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell45.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -274,7 +275,7 @@ Partial Public Class 徴収金画
         ' Row 6x: Cell61 is subtracted in Cell151 and Cell62 in Cell152. Cell63, Cell64 and Cell65
         ' give Cell66 = Cell63 − Cell64 − Cell65 and are each subtracted in Cell153, Cell154 and
         ' Cell155. Cell66 is subtracted in Cell156.
-        If Not IsNumeric(Cell61.Text) Then
+        If Not Decimal.TryParse(Cell61.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell61.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -285,7 +286,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell62.Text = StrConv(Cell62.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell62.Text) Then
+        If Not Decimal.TryParse(Cell62.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell62.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -296,7 +297,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell63.Text = StrConv(Cell63.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell63.Text) Then
+        If Not Decimal.TryParse(Cell63.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell63.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -307,7 +308,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell64.Text = StrConv(Cell64.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell64.Text) Then
+        If Not Decimal.TryParse(Cell64.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell64.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -318,7 +319,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell65.Text = StrConv(Cell65.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell65.Text) Then
+        If Not Decimal.TryParse(Cell65.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell65.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -332,7 +333,7 @@ Partial Public Class 徴収金画
         Cell71.Text = StrConv(Cell71.Text, VbStrConv.Narrow)
         ' Row 7x: the same flow as row 6x, with Cell76 as the derived column and the values
         ' subtracted in Cell151 to Cell156.
-        If Not IsNumeric(Cell71.Text) Then
+        If Not Decimal.TryParse(Cell71.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell71.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -343,7 +344,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell72.Text = StrConv(Cell72.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell72.Text) Then
+        If Not Decimal.TryParse(Cell72.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell72.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -354,7 +355,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell73.Text = StrConv(Cell73.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell73.Text) Then
+        If Not Decimal.TryParse(Cell73.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell73.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -365,7 +366,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell74.Text = StrConv(Cell74.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell74.Text) Then
+        If Not Decimal.TryParse(Cell74.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell74.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -376,7 +377,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell75.Text = StrConv(Cell75.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell75.Text) Then
+        If Not Decimal.TryParse(Cell75.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell75.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -389,7 +390,7 @@ Partial Public Class 徴収金画
         '零細保険料（自己負担）：金額
         Cell81.Text = StrConv(Cell81.Text, VbStrConv.Narrow)
         ' Row 8x: the same flow as row 6x, with Cell86 as the derived column.
-        If Not IsNumeric(Cell81.Text) Then
+        If Not Decimal.TryParse(Cell81.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell81.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -400,7 +401,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell82.Text = StrConv(Cell82.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell82.Text) Then
+        If Not Decimal.TryParse(Cell82.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell82.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -411,7 +412,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell83.Text = StrConv(Cell83.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell83.Text) Then
+        If Not Decimal.TryParse(Cell83.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell83.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -422,7 +423,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell84.Text = StrConv(Cell84.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell84.Text) Then
+        If Not Decimal.TryParse(Cell84.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell84.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -433,7 +434,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell85.Text = StrConv(Cell85.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell85.Text) Then
+        If Not Decimal.TryParse(Cell85.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell85.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -446,7 +447,7 @@ Partial Public Class 徴収金画
         '介護保険第２号被保険者に係るもの：金額
         Cell91.Text = StrConv(Cell91.Text, VbStrConv.Narrow)
         ' Row 9x: the same flow as row 6x, with Cell96 as the derived column.
-        If Not IsNumeric(Cell91.Text) Then
+        If Not Decimal.TryParse(Cell91.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell91.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -457,7 +458,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell92.Text = StrConv(Cell92.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell92.Text) Then
+        If Not Decimal.TryParse(Cell92.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell92.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -468,7 +469,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell93.Text = StrConv(Cell93.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell93.Text) Then
+        If Not Decimal.TryParse(Cell93.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell93.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -479,7 +480,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell94.Text = StrConv(Cell94.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell94.Text) Then
+        If Not Decimal.TryParse(Cell94.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell94.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -490,7 +491,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell95.Text = StrConv(Cell95.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell95.Text) Then
+        If Not Decimal.TryParse(Cell95.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell95.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -503,7 +504,7 @@ Partial Public Class 徴収金画
         '船員保険：金額
         Cell101.Text = StrConv(Cell101.Text, VbStrConv.Narrow)
         ' Row 10x: the same flow as row 6x, with Cell106 as the derived column.
-        If Not IsNumeric(Cell101.Text) Then
+        If Not Decimal.TryParse(Cell101.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell101.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -514,7 +515,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell102.Text = StrConv(Cell102.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell102.Text) Then
+        If Not Decimal.TryParse(Cell102.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell102.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -525,7 +526,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell103.Text = StrConv(Cell103.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell103.Text) Then
+        If Not Decimal.TryParse(Cell103.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell103.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -536,7 +537,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell104.Text = StrConv(Cell104.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell104.Text) Then
+        If Not Decimal.TryParse(Cell104.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell104.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -547,7 +548,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell105.Text = StrConv(Cell105.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell105.Text) Then
+        If Not Decimal.TryParse(Cell105.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell105.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -560,7 +561,7 @@ Partial Public Class 徴収金画
         '換地給付金：金額
         Cell111.Text = StrConv(Cell111.Text, VbStrConv.Narrow)
         ' Row 11x: the same flow as row 6x, with Cell116 as the derived column.
-        If Not IsNumeric(Cell111.Text) Then
+        If Not Decimal.TryParse(Cell111.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell111.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -571,7 +572,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell112.Text = StrConv(Cell112.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell112.Text) Then
+        If Not Decimal.TryParse(Cell112.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell112.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -582,7 +583,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell113.Text = StrConv(Cell113.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell113.Text) Then
+        If Not Decimal.TryParse(Cell113.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell113.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -593,7 +594,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell114.Text = StrConv(Cell114.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell114.Text) Then
+        If Not Decimal.TryParse(Cell114.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell114.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -604,7 +605,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell115.Text = StrConv(Cell115.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell115.Text) Then
+        If Not Decimal.TryParse(Cell115.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell115.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -617,7 +618,7 @@ Partial Public Class 徴収金画
         '換地清算金(20%)：金額
         Cell121.Text = StrConv(Cell121.Text, VbStrConv.Narrow)
         ' Row 12x: the same flow as row 6x, with Cell126 as the derived column.
-        If Not IsNumeric(Cell121.Text) Then
+        If Not Decimal.TryParse(Cell121.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell121.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -628,7 +629,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell122.Text = StrConv(Cell122.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell122.Text) Then
+        If Not Decimal.TryParse(Cell122.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell122.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -639,7 +640,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell123.Text = StrConv(Cell123.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell123.Text) Then
+        If Not Decimal.TryParse(Cell123.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell123.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -650,7 +651,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell124.Text = StrConv(Cell124.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell124.Text) Then
+        If Not Decimal.TryParse(Cell124.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell124.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -661,7 +662,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell125.Text = StrConv(Cell125.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell125.Text) Then
+        If Not Decimal.TryParse(Cell125.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell125.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -674,7 +675,7 @@ Partial Public Class 徴収金画
         'その他：金額
         Cell131.Text = StrConv(Cell131.Text, VbStrConv.Narrow)
         ' Row 13x: the same flow as row 6x, with Cell136 as the derived column.
-        If Not IsNumeric(Cell131.Text) Then
+        If Not Decimal.TryParse(Cell131.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell131.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -685,7 +686,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell132.Text = StrConv(Cell132.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell132.Text) Then
+        If Not Decimal.TryParse(Cell132.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell132.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -696,7 +697,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell133.Text = StrConv(Cell133.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell133.Text) Then
+        If Not Decimal.TryParse(Cell133.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell133.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -707,7 +708,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell134.Text = StrConv(Cell134.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell134.Text) Then
+        If Not Decimal.TryParse(Cell134.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell134.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -718,7 +719,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell135.Text = StrConv(Cell135.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell135.Text) Then
+        If Not Decimal.TryParse(Cell135.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell135.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -731,7 +732,7 @@ Partial Public Class 徴収金画
         'その他：金額
         Cell141.Text = StrConv(Cell141.Text, VbStrConv.Narrow)
         ' Row 14x: the last row subtracted in Cell151 to Cell156; Cell146 is its derived column.
-        If Not IsNumeric(Cell141.Text) Then
+        If Not Decimal.TryParse(Cell141.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell141.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -742,7 +743,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell142.Text = StrConv(Cell142.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell142.Text) Then
+        If Not Decimal.TryParse(Cell142.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell142.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -753,7 +754,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell143.Text = StrConv(Cell143.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell143.Text) Then
+        If Not Decimal.TryParse(Cell143.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell143.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -764,7 +765,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell144.Text = StrConv(Cell144.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell144.Text) Then
+        If Not Decimal.TryParse(Cell144.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell144.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -775,7 +776,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell145.Text = StrConv(Cell145.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell145.Text) Then
+        If Not Decimal.TryParse(Cell145.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell145.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -790,7 +791,7 @@ Partial Public Class 徴収金画
         ' Row 16x: Cell161 is summed into Cell261 and Cell162 into Cell262. Cell163, Cell164 and
         ' Cell166 are entered and give Cell165 = Cell163 − Cell164 − Cell166. Cell163, Cell164,
         ' Cell165 and Cell166 are summed into Cell263 to Cell266.
-        If Not IsNumeric(Cell161.Text) Then
+        If Not Decimal.TryParse(Cell161.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell161.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -801,7 +802,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell162.Text = StrConv(Cell162.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell162.Text) Then
+        If Not Decimal.TryParse(Cell162.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell162.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -812,7 +813,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell163.Text = StrConv(Cell163.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell163.Text) Then
+        If Not Decimal.TryParse(Cell163.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell163.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -823,7 +824,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell164.Text = StrConv(Cell164.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell164.Text) Then
+        If Not Decimal.TryParse(Cell164.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell164.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -837,7 +838,7 @@ Partial Public Class 徴収金画
         ' derived in rows 16x to 25x, 27x and 29x to 34x. This is the reverse of rows 1x to 14x,
         ' where column 6 is derived.
         Cell166.Text = StrConv(Cell166.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell166.Text) Then
+        If Not Decimal.TryParse(Cell166.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell166.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -851,7 +852,7 @@ Partial Public Class 徴収金画
         Cell171.Text = StrConv(Cell171.Text, VbStrConv.Narrow)
         ' Row 17x: the same flow as row 16x, with Cell175 derived and all six columns feeding
         ' Cell261 to Cell266.
-        If Not IsNumeric(Cell171.Text) Then
+        If Not Decimal.TryParse(Cell171.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell171.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -862,7 +863,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell172.Text = StrConv(Cell172.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell172.Text) Then
+        If Not Decimal.TryParse(Cell172.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell172.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -873,7 +874,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell173.Text = StrConv(Cell173.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell173.Text) Then
+        If Not Decimal.TryParse(Cell173.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell173.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -884,7 +885,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell174.Text = StrConv(Cell174.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell174.Text) Then
+        If Not Decimal.TryParse(Cell174.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell174.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -895,7 +896,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell176.Text = StrConv(Cell176.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell176.Text) Then
+        If Not Decimal.TryParse(Cell176.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell176.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -908,7 +909,7 @@ Partial Public Class 徴収金画
         '駐留軍等再配分資金貸付金元利金等納付金（年金分）：金額
         Cell181.Text = StrConv(Cell181.Text, VbStrConv.Narrow)
         ' Row 18x: the same flow as row 16x, with Cell185 derived.
-        If Not IsNumeric(Cell181.Text) Then
+        If Not Decimal.TryParse(Cell181.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell181.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -919,7 +920,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell182.Text = StrConv(Cell182.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell182.Text) Then
+        If Not Decimal.TryParse(Cell182.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell182.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -930,7 +931,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell183.Text = StrConv(Cell183.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell183.Text) Then
+        If Not Decimal.TryParse(Cell183.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell183.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -941,7 +942,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell184.Text = StrConv(Cell184.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell184.Text) Then
+        If Not Decimal.TryParse(Cell184.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell184.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -952,7 +953,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell186.Text = StrConv(Cell186.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell186.Text) Then
+        If Not Decimal.TryParse(Cell186.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell186.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -965,7 +966,7 @@ Partial Public Class 徴収金画
         '元利償還金：金額
         Cell191.Text = StrConv(Cell191.Text, VbStrConv.Narrow)
         ' Row 19x: the same flow as row 16x, with Cell195 derived.
-        If Not IsNumeric(Cell191.Text) Then
+        If Not Decimal.TryParse(Cell191.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell191.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -976,7 +977,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell192.Text = StrConv(Cell192.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell192.Text) Then
+        If Not Decimal.TryParse(Cell192.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell192.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -987,7 +988,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell193.Text = StrConv(Cell193.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell193.Text) Then
+        If Not Decimal.TryParse(Cell193.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell193.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -998,7 +999,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell194.Text = StrConv(Cell194.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell194.Text) Then
+        If Not Decimal.TryParse(Cell194.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell194.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1009,7 +1010,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell196.Text = StrConv(Cell196.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell196.Text) Then
+        If Not Decimal.TryParse(Cell196.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell196.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1022,7 +1023,7 @@ Partial Public Class 徴収金画
         '児童手当拠出金：金額
         Cell201.Text = StrConv(Cell201.Text, VbStrConv.Narrow)
         ' Row 20x: the same flow as row 16x, with Cell205 derived.
-        If Not IsNumeric(Cell201.Text) Then
+        If Not Decimal.TryParse(Cell201.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell201.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1033,7 +1034,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell202.Text = StrConv(Cell202.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell202.Text) Then
+        If Not Decimal.TryParse(Cell202.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell202.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1044,7 +1045,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell203.Text = StrConv(Cell203.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell203.Text) Then
+        If Not Decimal.TryParse(Cell203.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell203.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1055,7 +1056,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell204.Text = StrConv(Cell204.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell204.Text) Then
+        If Not Decimal.TryParse(Cell204.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell204.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1066,7 +1067,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell206.Text = StrConv(Cell206.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell206.Text) Then
+        If Not Decimal.TryParse(Cell206.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell206.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1079,7 +1080,7 @@ Partial Public Class 徴収金画
         'その他（自己負担）：金額
         Cell211.Text = StrConv(Cell211.Text, VbStrConv.Narrow)
         ' Row 21x: the same flow as row 16x, with Cell215 derived.
-        If Not IsNumeric(Cell211.Text) Then
+        If Not Decimal.TryParse(Cell211.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell211.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1090,7 +1091,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell212.Text = StrConv(Cell212.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell212.Text) Then
+        If Not Decimal.TryParse(Cell212.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell212.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1101,7 +1102,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell213.Text = StrConv(Cell213.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell213.Text) Then
+        If Not Decimal.TryParse(Cell213.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell213.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1112,7 +1113,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell214.Text = StrConv(Cell214.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell214.Text) Then
+        If Not Decimal.TryParse(Cell214.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell214.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1123,7 +1124,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell216.Text = StrConv(Cell216.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell216.Text) Then
+        If Not Decimal.TryParse(Cell216.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell216.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1136,7 +1137,7 @@ Partial Public Class 徴収金画
         '産業廃棄物処理基金（徴収金）(中小機構)：金額
         Cell221.Text = StrConv(Cell221.Text, VbStrConv.Narrow)
         ' Row 22x: the same flow as row 16x, with Cell225 derived.
-        If Not IsNumeric(Cell221.Text) Then
+        If Not Decimal.TryParse(Cell221.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell221.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1147,7 +1148,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell222.Text = StrConv(Cell222.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell222.Text) Then
+        If Not Decimal.TryParse(Cell222.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell222.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1158,7 +1159,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell223.Text = StrConv(Cell223.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell223.Text) Then
+        If Not Decimal.TryParse(Cell223.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell223.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1169,7 +1170,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell224.Text = StrConv(Cell224.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell224.Text) Then
+        If Not Decimal.TryParse(Cell224.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell224.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1180,7 +1181,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell226.Text = StrConv(Cell226.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell226.Text) Then
+        If Not Decimal.TryParse(Cell226.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell226.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1193,7 +1194,7 @@ Partial Public Class 徴収金画
         '産業廃棄物処理基金（事業負担金）(中小機構)：金額
         Cell231.Text = StrConv(Cell231.Text, VbStrConv.Narrow)
         ' Row 23x: the same flow as row 16x, with Cell235 derived.
-        If Not IsNumeric(Cell231.Text) Then
+        If Not Decimal.TryParse(Cell231.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell231.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1204,7 +1205,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell232.Text = StrConv(Cell232.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell232.Text) Then
+        If Not Decimal.TryParse(Cell232.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell232.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1215,7 +1216,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell233.Text = StrConv(Cell233.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell233.Text) Then
+        If Not Decimal.TryParse(Cell233.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell233.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1226,7 +1227,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell234.Text = StrConv(Cell234.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell234.Text) Then
+        If Not Decimal.TryParse(Cell234.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell234.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1237,7 +1238,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell236.Text = StrConv(Cell236.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell236.Text) Then
+        If Not Decimal.TryParse(Cell236.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell236.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1250,7 +1251,7 @@ Partial Public Class 徴収金画
         '産業廃棄物処理基金（利子）(中小機構)：金額
         Cell241.Text = StrConv(Cell241.Text, VbStrConv.Narrow)
         ' Row 24x: the same flow as row 16x, with Cell245 derived.
-        If Not IsNumeric(Cell241.Text) Then
+        If Not Decimal.TryParse(Cell241.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell241.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1261,7 +1262,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell242.Text = StrConv(Cell242.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell242.Text) Then
+        If Not Decimal.TryParse(Cell242.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell242.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1272,7 +1273,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell243.Text = StrConv(Cell243.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell243.Text) Then
+        If Not Decimal.TryParse(Cell243.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell243.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1283,7 +1284,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell244.Text = StrConv(Cell244.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell244.Text) Then
+        If Not Decimal.TryParse(Cell244.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell244.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1294,7 +1295,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell246.Text = StrConv(Cell246.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell246.Text) Then
+        If Not Decimal.TryParse(Cell246.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell246.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1307,7 +1308,7 @@ Partial Public Class 徴収金画
         '産業廃棄物処理基金（借入金(中小機構)）：金額
         Cell251.Text = StrConv(Cell251.Text, VbStrConv.Narrow)
         ' Row 25x: the last row summed into Cell261 to Cell266; Cell255 is its derived column.
-        If Not IsNumeric(Cell251.Text) Then
+        If Not Decimal.TryParse(Cell251.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell251.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1318,7 +1319,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell252.Text = StrConv(Cell252.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell252.Text) Then
+        If Not Decimal.TryParse(Cell252.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell252.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1329,7 +1330,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell253.Text = StrConv(Cell253.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell253.Text) Then
+        If Not Decimal.TryParse(Cell253.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell253.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1340,7 +1341,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell254.Text = StrConv(Cell254.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell254.Text) Then
+        If Not Decimal.TryParse(Cell254.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell254.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1351,7 +1352,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell256.Text = StrConv(Cell256.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell256.Text) Then
+        If Not Decimal.TryParse(Cell256.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell256.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1366,7 +1367,7 @@ Partial Public Class 徴収金画
         ' Row 27x: Cell271 is added into Cell281 and Cell272 into Cell282. Cell273, Cell274 and
         ' Cell276 give Cell275 and are added into Cell283, Cell284 and Cell286. Cell275 is added
         ' into Cell285.
-        If Not IsNumeric(Cell271.Text) Then
+        If Not Decimal.TryParse(Cell271.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell271.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1377,7 +1378,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell272.Text = StrConv(Cell272.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell272.Text) Then
+        If Not Decimal.TryParse(Cell272.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell272.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1388,7 +1389,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell273.Text = StrConv(Cell273.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell273.Text) Then
+        If Not Decimal.TryParse(Cell273.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell273.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1399,7 +1400,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell274.Text = StrConv(Cell274.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell274.Text) Then
+        If Not Decimal.TryParse(Cell274.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell274.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1410,7 +1411,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell276.Text = StrConv(Cell276.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell276.Text) Then
+        If Not Decimal.TryParse(Cell276.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell276.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1426,7 +1427,7 @@ Partial Public Class 徴収金画
         ' ahead of bad entries in those rows. Cell341 to Cell344 are subtracted in Cell331 to
         ' Cell334. Cell346 gives Cell345 with Cell343 and Cell344 and is subtracted in Cell336.
         ' Cell345 is subtracted in Cell335.
-        If Not IsNumeric(Cell341.Text) Then
+        If Not Decimal.TryParse(Cell341.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell341.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1437,7 +1438,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell342.Text = StrConv(Cell342.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell342.Text) Then
+        If Not Decimal.TryParse(Cell342.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell342.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1448,7 +1449,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell343.Text = StrConv(Cell343.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell343.Text) Then
+        If Not Decimal.TryParse(Cell343.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell343.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1459,7 +1460,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell344.Text = StrConv(Cell344.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell344.Text) Then
+        If Not Decimal.TryParse(Cell344.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell344.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1470,7 +1471,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell346.Text = StrConv(Cell346.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell346.Text) Then
+        If Not Decimal.TryParse(Cell346.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell346.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1484,7 +1485,7 @@ Partial Public Class 徴収金画
         Cell291.Text = StrConv(Cell291.Text, VbStrConv.Narrow)
         ' Row 29x: Cell291 to Cell294 are subtracted in Cell331 to Cell334. Cell293, Cell294 and
         ' Cell296 give Cell295, which is subtracted in Cell335. Cell296 is subtracted in Cell336.
-        If Not IsNumeric(Cell291.Text) Then
+        If Not Decimal.TryParse(Cell291.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell291.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1495,7 +1496,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell292.Text = StrConv(Cell292.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell292.Text) Then
+        If Not Decimal.TryParse(Cell292.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell292.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1506,7 +1507,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell293.Text = StrConv(Cell293.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell293.Text) Then
+        If Not Decimal.TryParse(Cell293.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell293.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1517,7 +1518,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell294.Text = StrConv(Cell294.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell294.Text) Then
+        If Not Decimal.TryParse(Cell294.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell294.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1528,7 +1529,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell296.Text = StrConv(Cell296.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell296.Text) Then
+        If Not Decimal.TryParse(Cell296.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell296.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1541,7 +1542,7 @@ Partial Public Class 徴収金画
         '特別徴収金再差押に係る延滞金：金額
         Cell301.Text = StrConv(Cell301.Text, VbStrConv.Narrow)
         ' Row 30x: the same flow as row 29x, with Cell305 derived and subtracted in Cell335.
-        If Not IsNumeric(Cell301.Text) Then
+        If Not Decimal.TryParse(Cell301.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell301.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1552,7 +1553,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell302.Text = StrConv(Cell302.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell302.Text) Then
+        If Not Decimal.TryParse(Cell302.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell302.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1563,7 +1564,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell303.Text = StrConv(Cell303.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell303.Text) Then
+        If Not Decimal.TryParse(Cell303.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell303.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1574,7 +1575,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell304.Text = StrConv(Cell304.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell304.Text) Then
+        If Not Decimal.TryParse(Cell304.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell304.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1585,7 +1586,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell306.Text = StrConv(Cell306.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell306.Text) Then
+        If Not Decimal.TryParse(Cell306.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell306.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1598,7 +1599,7 @@ Partial Public Class 徴収金画
         '加算金：金額
         Cell311.Text = StrConv(Cell311.Text, VbStrConv.Narrow)
         ' Row 31x: the same flow as row 29x, with Cell315 derived and subtracted in Cell335.
-        If Not IsNumeric(Cell311.Text) Then
+        If Not Decimal.TryParse(Cell311.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell311.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1609,7 +1610,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell312.Text = StrConv(Cell312.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell312.Text) Then
+        If Not Decimal.TryParse(Cell312.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell312.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1620,7 +1621,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell313.Text = StrConv(Cell313.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell313.Text) Then
+        If Not Decimal.TryParse(Cell313.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell313.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1631,7 +1632,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell314.Text = StrConv(Cell314.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell314.Text) Then
+        If Not Decimal.TryParse(Cell314.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell314.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1642,7 +1643,7 @@ Partial Public Class 徴収金画
         End If
 
         Cell316.Text = StrConv(Cell316.Text, VbStrConv.Narrow)
-        If Not IsNumeric(Cell316.Text) Then
+        If Not Decimal.TryParse(Cell316.Text, Globalization.NumberStyles.Any, Nothing, Nothing) Then
             Cell316.Text = 0
             If Not Changed_Flg Then
                 Changed_Flg = True
@@ -1847,7 +1848,7 @@ Partial Public Class 徴収金画
             ' correct.
             Gamen_Check = False
         Else
-            ' True only when every checked box passed IsNumeric. By this point every box holds
+            ' True only when every checked box passed Decimal.TryParse. By this point every box holds
             ' grouped whole-number text and every derived cell has been recomputed.
             Gamen_Check = True
         End If

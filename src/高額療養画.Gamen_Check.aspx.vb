@@ -20,10 +20,11 @@ Partial Public Class 高額療養画
         '加入者負担額入力
         Group2Value2.Text = StrConv(Group2Value2.Text, vbNarrow)
         ' StrConv with vbNarrow has already turned full-width digits, commas and signs into
-        ' half-width ones, so "１２３" is tested as "123". IsNumeric returns False for an empty
-        ' string, so a blank box counts as an error, is set to zero and raises the message the
-        ' same way as text does.
-        If IsNumeric(Group2Value2.Text) = False Then
+        ' half-width ones, so "１２３" is tested as "123". Decimal.TryParse returns False for an
+        ' empty string, so a blank box counts as an error, is set to zero and raises the message
+        ' the same way as text does. It takes what CDec can convert (signs, separators, "￥",
+        ' exponents) and refuses a number too large for a Decimal, such as "1e30".
+        If Decimal.TryParse(Group2Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             ' Integer 0 is written to a String property, which compiles only because Option Strict
             ' is Off; the box then holds "0". That text is not run through the format below, but
             ' Decimal.Parse reads it the same as a formatted zero.
@@ -42,35 +43,35 @@ Partial Public Class 高額療養画
         ' reformat. A new input box needs its own block before the calculations, or its raw text
         ' reaches Decimal.Parse unchecked.
         Group2Value4.Text = StrConv(Group2Value4.Text, vbNarrow)
-        If IsNumeric(Group2Value4.Text) = False Then
+        If Decimal.TryParse(Group2Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group2Value4.Text = 0
             If fs = False Then fs = True : ff = Group2Value4
         Else
             Group2Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value4.Text))
         End If
         Group2Value5.Text = StrConv(Group2Value5.Text, vbNarrow)
-        If IsNumeric(Group2Value5.Text) = False Then
+        If Decimal.TryParse(Group2Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group2Value5.Text = 0
             If fs = False Then fs = True : ff = Group2Value5
         Else
             Group2Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value5.Text))
         End If
         Group2Value3.Text = StrConv(Group2Value3.Text, vbNarrow)
-        If IsNumeric(Group2Value3.Text) = False Then
+        If Decimal.TryParse(Group2Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group2Value3.Text = 0
             If fs = False Then fs = True : ff = Group2Value3
         Else
             Group2Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value3.Text))
         End If
         Group2Value6.Text = StrConv(Group2Value6.Text, vbNarrow)
-        If IsNumeric(Group2Value6.Text) = False Then
+        If Decimal.TryParse(Group2Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group2Value6.Text = 0
             If fs = False Then fs = True : ff = Group2Value6
         Else
             Group2Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group2Value6.Text))
         End If
         Group2Value7.Text = StrConv(Group2Value7.Text, vbNarrow)
-        If IsNumeric(Group2Value7.Text) = False Then
+        If Decimal.TryParse(Group2Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group2Value7.Text = 0
             If fs = False Then fs = True : ff = Group2Value7
         Else
@@ -81,42 +82,42 @@ Partial Public Class 高額療養画
         ' summed into AmountBox111 to 117 below. Adding a row means adding it to all seven total
         ' expressions and to its own difference and check lines.
         Group3Value2.Text = StrConv(Group3Value2.Text, vbNarrow)
-        If IsNumeric(Group3Value2.Text) = False Then
+        If Decimal.TryParse(Group3Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group3Value2.Text = 0
             If fs = False Then fs = True : ff = Group3Value2
         Else
             Group3Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value2.Text))
         End If
         Group3Value4.Text = StrConv(Group3Value4.Text, vbNarrow)
-        If IsNumeric(Group3Value4.Text) = False Then
+        If Decimal.TryParse(Group3Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group3Value4.Text = 0
             If fs = False Then fs = True : ff = Group3Value4
         Else
             Group3Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value4.Text))
         End If
         Group3Value5.Text = StrConv(Group3Value5.Text, vbNarrow)
-        If IsNumeric(Group3Value5.Text) = False Then
+        If Decimal.TryParse(Group3Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group3Value5.Text = 0
             If fs = False Then fs = True : ff = Group3Value5
         Else
             Group3Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value5.Text))
         End If
         Group3Value3.Text = StrConv(Group3Value3.Text, vbNarrow)
-        If IsNumeric(Group3Value3.Text) = False Then
+        If Decimal.TryParse(Group3Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group3Value3.Text = 0
             If fs = False Then fs = True : ff = Group3Value3
         Else
             Group3Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value3.Text))
         End If
         Group3Value6.Text = StrConv(Group3Value6.Text, vbNarrow)
-        If IsNumeric(Group3Value6.Text) = False Then
+        If Decimal.TryParse(Group3Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group3Value6.Text = 0
             If fs = False Then fs = True : ff = Group3Value6
         Else
             Group3Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group3Value6.Text))
         End If
         Group3Value7.Text = StrConv(Group3Value7.Text, vbNarrow)
-        If IsNumeric(Group3Value7.Text) = False Then
+        If Decimal.TryParse(Group3Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group3Value7.Text = 0
             If fs = False Then fs = True : ff = Group3Value7
         Else
@@ -124,42 +125,42 @@ Partial Public Class 高額療養画
         End If
 
         Group4Value2.Text = StrConv(Group4Value2.Text, vbNarrow)
-        If IsNumeric(Group4Value2.Text) = False Then
+        If Decimal.TryParse(Group4Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group4Value2.Text = 0
             If fs = False Then fs = True : ff = Group4Value2
         Else
             Group4Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value2.Text))
         End If
         Group4Value4.Text = StrConv(Group4Value4.Text, vbNarrow)
-        If IsNumeric(Group4Value4.Text) = False Then
+        If Decimal.TryParse(Group4Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group4Value4.Text = 0
             If fs = False Then fs = True : ff = Group4Value4
         Else
             Group4Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value4.Text))
         End If
         Group4Value5.Text = StrConv(Group4Value5.Text, vbNarrow)
-        If IsNumeric(Group4Value5.Text) = False Then
+        If Decimal.TryParse(Group4Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group4Value5.Text = 0
             If fs = False Then fs = True : ff = Group4Value5
         Else
             Group4Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value5.Text))
         End If
         Group4Value3.Text = StrConv(Group4Value3.Text, vbNarrow)
-        If IsNumeric(Group4Value3.Text) = False Then
+        If Decimal.TryParse(Group4Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group4Value3.Text = 0
             If fs = False Then fs = True : ff = Group4Value3
         Else
             Group4Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value3.Text))
         End If
         Group4Value6.Text = StrConv(Group4Value6.Text, vbNarrow)
-        If IsNumeric(Group4Value6.Text) = False Then
+        If Decimal.TryParse(Group4Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group4Value6.Text = 0
             If fs = False Then fs = True : ff = Group4Value6
         Else
             Group4Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group4Value6.Text))
         End If
         Group4Value7.Text = StrConv(Group4Value7.Text, vbNarrow)
-        If IsNumeric(Group4Value7.Text) = False Then
+        If Decimal.TryParse(Group4Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group4Value7.Text = 0
             If fs = False Then fs = True : ff = Group4Value7
         Else
@@ -167,42 +168,42 @@ Partial Public Class 高額療養画
         End If
 
         Group5Value2.Text = StrConv(Group5Value2.Text, vbNarrow)
-        If IsNumeric(Group5Value2.Text) = False Then
+        If Decimal.TryParse(Group5Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group5Value2.Text = 0
             If fs = False Then fs = True : ff = Group5Value2
         Else
             Group5Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value2.Text))
         End If
         Group5Value4.Text = StrConv(Group5Value4.Text, vbNarrow)
-        If IsNumeric(Group5Value4.Text) = False Then
+        If Decimal.TryParse(Group5Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group5Value4.Text = 0
             If fs = False Then fs = True : ff = Group5Value4
         Else
             Group5Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value4.Text))
         End If
         Group5Value5.Text = StrConv(Group5Value5.Text, vbNarrow)
-        If IsNumeric(Group5Value5.Text) = False Then
+        If Decimal.TryParse(Group5Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group5Value5.Text = 0
             If fs = False Then fs = True : ff = Group5Value5
         Else
             Group5Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value5.Text))
         End If
         Group5Value3.Text = StrConv(Group5Value3.Text, vbNarrow)
-        If IsNumeric(Group5Value3.Text) = False Then
+        If Decimal.TryParse(Group5Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group5Value3.Text = 0
             If fs = False Then fs = True : ff = Group5Value3
         Else
             Group5Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value3.Text))
         End If
         Group5Value6.Text = StrConv(Group5Value6.Text, vbNarrow)
-        If IsNumeric(Group5Value6.Text) = False Then
+        If Decimal.TryParse(Group5Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group5Value6.Text = 0
             If fs = False Then fs = True : ff = Group5Value6
         Else
             Group5Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group5Value6.Text))
         End If
         Group5Value7.Text = StrConv(Group5Value7.Text, vbNarrow)
-        If IsNumeric(Group5Value7.Text) = False Then
+        If Decimal.TryParse(Group5Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group5Value7.Text = 0
             If fs = False Then fs = True : ff = Group5Value7
         Else
@@ -210,42 +211,42 @@ Partial Public Class 高額療養画
         End If
 
         Group6Value2.Text = StrConv(Group6Value2.Text, vbNarrow)
-        If IsNumeric(Group6Value2.Text) = False Then
+        If Decimal.TryParse(Group6Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group6Value2.Text = 0
             If fs = False Then fs = True : ff = Group6Value2
         Else
             Group6Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value2.Text))
         End If
         Group6Value4.Text = StrConv(Group6Value4.Text, vbNarrow)
-        If IsNumeric(Group6Value4.Text) = False Then
+        If Decimal.TryParse(Group6Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group6Value4.Text = 0
             If fs = False Then fs = True : ff = Group6Value4
         Else
             Group6Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value4.Text))
         End If
         Group6Value5.Text = StrConv(Group6Value5.Text, vbNarrow)
-        If IsNumeric(Group6Value5.Text) = False Then
+        If Decimal.TryParse(Group6Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group6Value5.Text = 0
             If fs = False Then fs = True : ff = Group6Value5
         Else
             Group6Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value5.Text))
         End If
         Group6Value3.Text = StrConv(Group6Value3.Text, vbNarrow)
-        If IsNumeric(Group6Value3.Text) = False Then
+        If Decimal.TryParse(Group6Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group6Value3.Text = 0
             If fs = False Then fs = True : ff = Group6Value3
         Else
             Group6Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value3.Text))
         End If
         Group6Value6.Text = StrConv(Group6Value6.Text, vbNarrow)
-        If IsNumeric(Group6Value6.Text) = False Then
+        If Decimal.TryParse(Group6Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group6Value6.Text = 0
             If fs = False Then fs = True : ff = Group6Value6
         Else
             Group6Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group6Value6.Text))
         End If
         Group6Value7.Text = StrConv(Group6Value7.Text, vbNarrow)
-        If IsNumeric(Group6Value7.Text) = False Then
+        If Decimal.TryParse(Group6Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group6Value7.Text = 0
             If fs = False Then fs = True : ff = Group6Value7
         Else
@@ -253,42 +254,42 @@ Partial Public Class 高額療養画
         End If
 
         Group7Value2.Text = StrConv(Group7Value2.Text, vbNarrow)
-        If IsNumeric(Group7Value2.Text) = False Then
+        If Decimal.TryParse(Group7Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group7Value2.Text = 0
             If fs = False Then fs = True : ff = Group7Value2
         Else
             Group7Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value2.Text))
         End If
         Group7Value4.Text = StrConv(Group7Value4.Text, vbNarrow)
-        If IsNumeric(Group7Value4.Text) = False Then
+        If Decimal.TryParse(Group7Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group7Value4.Text = 0
             If fs = False Then fs = True : ff = Group7Value4
         Else
             Group7Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value4.Text))
         End If
         Group7Value5.Text = StrConv(Group7Value5.Text, vbNarrow)
-        If IsNumeric(Group7Value5.Text) = False Then
+        If Decimal.TryParse(Group7Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group7Value5.Text = 0
             If fs = False Then fs = True : ff = Group7Value5
         Else
             Group7Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value5.Text))
         End If
         Group7Value3.Text = StrConv(Group7Value3.Text, vbNarrow)
-        If IsNumeric(Group7Value3.Text) = False Then
+        If Decimal.TryParse(Group7Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group7Value3.Text = 0
             If fs = False Then fs = True : ff = Group7Value3
         Else
             Group7Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value3.Text))
         End If
         Group7Value6.Text = StrConv(Group7Value6.Text, vbNarrow)
-        If IsNumeric(Group7Value6.Text) = False Then
+        If Decimal.TryParse(Group7Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group7Value6.Text = 0
             If fs = False Then fs = True : ff = Group7Value6
         Else
             Group7Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group7Value6.Text))
         End If
         Group7Value7.Text = StrConv(Group7Value7.Text, vbNarrow)
-        If IsNumeric(Group7Value7.Text) = False Then
+        If Decimal.TryParse(Group7Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group7Value7.Text = 0
             If fs = False Then fs = True : ff = Group7Value7
         Else
@@ -296,42 +297,42 @@ Partial Public Class 高額療養画
         End If
 
         Group8Value2.Text = StrConv(Group8Value2.Text, vbNarrow)
-        If IsNumeric(Group8Value2.Text) = False Then
+        If Decimal.TryParse(Group8Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group8Value2.Text = 0
             If fs = False Then fs = True : ff = Group8Value2
         Else
             Group8Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value2.Text))
         End If
         Group8Value4.Text = StrConv(Group8Value4.Text, vbNarrow)
-        If IsNumeric(Group8Value4.Text) = False Then
+        If Decimal.TryParse(Group8Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group8Value4.Text = 0
             If fs = False Then fs = True : ff = Group8Value4
         Else
             Group8Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value4.Text))
         End If
         Group8Value5.Text = StrConv(Group8Value5.Text, vbNarrow)
-        If IsNumeric(Group8Value5.Text) = False Then
+        If Decimal.TryParse(Group8Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group8Value5.Text = 0
             If fs = False Then fs = True : ff = Group8Value5
         Else
             Group8Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value5.Text))
         End If
         Group8Value3.Text = StrConv(Group8Value3.Text, vbNarrow)
-        If IsNumeric(Group8Value3.Text) = False Then
+        If Decimal.TryParse(Group8Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group8Value3.Text = 0
             If fs = False Then fs = True : ff = Group8Value3
         Else
             Group8Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value3.Text))
         End If
         Group8Value6.Text = StrConv(Group8Value6.Text, vbNarrow)
-        If IsNumeric(Group8Value6.Text) = False Then
+        If Decimal.TryParse(Group8Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group8Value6.Text = 0
             If fs = False Then fs = True : ff = Group8Value6
         Else
             Group8Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group8Value6.Text))
         End If
         Group8Value7.Text = StrConv(Group8Value7.Text, vbNarrow)
-        If IsNumeric(Group8Value7.Text) = False Then
+        If Decimal.TryParse(Group8Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group8Value7.Text = 0
             If fs = False Then fs = True : ff = Group8Value7
         Else
@@ -341,42 +342,42 @@ Partial Public Class 高額療養画
         ' AmountBox9x and AmountBox10x follow the same column numbering as the Group rows. The
         ' last digit 2 to 7 matches Value2 to Value7, and 1 is the derived difference.
         AmountBox92.Text = StrConv(AmountBox92.Text, vbNarrow)
-        If IsNumeric(AmountBox92.Text) = False Then
+        If Decimal.TryParse(AmountBox92.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox92.Text = 0
             If fs = False Then fs = True : ff = AmountBox92
         Else
             AmountBox92.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox92.Text))
         End If
         AmountBox94.Text = StrConv(AmountBox94.Text, vbNarrow)
-        If IsNumeric(AmountBox94.Text) = False Then
+        If Decimal.TryParse(AmountBox94.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox94.Text = 0
             If fs = False Then fs = True : ff = AmountBox94
         Else
             AmountBox94.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox94.Text))
         End If
         AmountBox95.Text = StrConv(AmountBox95.Text, vbNarrow)
-        If IsNumeric(AmountBox95.Text) = False Then
+        If Decimal.TryParse(AmountBox95.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox95.Text = 0
             If fs = False Then fs = True : ff = AmountBox95
         Else
             AmountBox95.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox95.Text))
         End If
         AmountBox93.Text = StrConv(AmountBox93.Text, vbNarrow)
-        If IsNumeric(AmountBox93.Text) = False Then
+        If Decimal.TryParse(AmountBox93.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox93.Text = 0
             If fs = False Then fs = True : ff = AmountBox93
         Else
             AmountBox93.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox93.Text))
         End If
         AmountBox96.Text = StrConv(AmountBox96.Text, vbNarrow)
-        If IsNumeric(AmountBox96.Text) = False Then
+        If Decimal.TryParse(AmountBox96.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox96.Text = 0
             If fs = False Then fs = True : ff = AmountBox96
         Else
             AmountBox96.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox96.Text))
         End If
         AmountBox97.Text = StrConv(AmountBox97.Text, vbNarrow)
-        If IsNumeric(AmountBox97.Text) = False Then
+        If Decimal.TryParse(AmountBox97.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox97.Text = 0
             If fs = False Then fs = True : ff = AmountBox97
         Else
@@ -384,42 +385,42 @@ Partial Public Class 高額療養画
         End If
 
         AmountBox102.Text = StrConv(AmountBox102.Text, vbNarrow)
-        If IsNumeric(AmountBox102.Text) = False Then
+        If Decimal.TryParse(AmountBox102.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox102.Text = 0
             If fs = False Then fs = True : ff = AmountBox102
         Else
             AmountBox102.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox102.Text))
         End If
         AmountBox104.Text = StrConv(AmountBox104.Text, vbNarrow)
-        If IsNumeric(AmountBox104.Text) = False Then
+        If Decimal.TryParse(AmountBox104.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox104.Text = 0
             If fs = False Then fs = True : ff = AmountBox104
         Else
             AmountBox104.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox104.Text))
         End If
         AmountBox105.Text = StrConv(AmountBox105.Text, vbNarrow)
-        If IsNumeric(AmountBox105.Text) = False Then
+        If Decimal.TryParse(AmountBox105.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox105.Text = 0
             If fs = False Then fs = True : ff = AmountBox105
         Else
             AmountBox105.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox105.Text))
         End If
         AmountBox103.Text = StrConv(AmountBox103.Text, vbNarrow)
-        If IsNumeric(AmountBox103.Text) = False Then
+        If Decimal.TryParse(AmountBox103.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox103.Text = 0
             If fs = False Then fs = True : ff = AmountBox103
         Else
             AmountBox103.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox103.Text))
         End If
         AmountBox106.Text = StrConv(AmountBox106.Text, vbNarrow)
-        If IsNumeric(AmountBox106.Text) = False Then
+        If Decimal.TryParse(AmountBox106.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox106.Text = 0
             If fs = False Then fs = True : ff = AmountBox106
         Else
             AmountBox106.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox106.Text))
         End If
         AmountBox107.Text = StrConv(AmountBox107.Text, vbNarrow)
-        If IsNumeric(AmountBox107.Text) = False Then
+        If Decimal.TryParse(AmountBox107.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox107.Text = 0
             If fs = False Then fs = True : ff = AmountBox107
         Else
@@ -430,42 +431,42 @@ Partial Public Class 高額療養画
         AmountBox122.Text = StrConv(AmountBox122.Text, vbNarrow)
         ' AmountBox122 to 127 and the Group13 and Group14 rows are not part of AmountBox111 to
         ' 117. They are added separately into the Group15 row when _division is 1.
-        If IsNumeric(AmountBox122.Text) = False Then
+        If Decimal.TryParse(AmountBox122.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox122.Text = 0
             If fs = False Then fs = True : ff = AmountBox122
         Else
             AmountBox122.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox122.Text))
         End If
         AmountBox124.Text = StrConv(AmountBox124.Text, vbNarrow)
-        If IsNumeric(AmountBox124.Text) = False Then
+        If Decimal.TryParse(AmountBox124.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox124.Text = 0
             If fs = False Then fs = True : ff = AmountBox124
         Else
             AmountBox124.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox124.Text))
         End If
         AmountBox125.Text = StrConv(AmountBox125.Text, vbNarrow)
-        If IsNumeric(AmountBox125.Text) = False Then
+        If Decimal.TryParse(AmountBox125.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox125.Text = 0
             If fs = False Then fs = True : ff = AmountBox125
         Else
             AmountBox125.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox125.Text))
         End If
         AmountBox123.Text = StrConv(AmountBox123.Text, vbNarrow)
-        If IsNumeric(AmountBox123.Text) = False Then
+        If Decimal.TryParse(AmountBox123.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox123.Text = 0
             If fs = False Then fs = True : ff = AmountBox123
         Else
             AmountBox123.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox123.Text))
         End If
         AmountBox126.Text = StrConv(AmountBox126.Text, vbNarrow)
-        If IsNumeric(AmountBox126.Text) = False Then
+        If Decimal.TryParse(AmountBox126.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox126.Text = 0
             If fs = False Then fs = True : ff = AmountBox126
         Else
             AmountBox126.Text = String.Format("{0:###,###,###,##0}", CDec(AmountBox126.Text))
         End If
         AmountBox127.Text = StrConv(AmountBox127.Text, vbNarrow)
-        If IsNumeric(AmountBox127.Text) = False Then
+        If Decimal.TryParse(AmountBox127.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             AmountBox127.Text = 0
             If fs = False Then fs = True : ff = AmountBox127
         Else
@@ -473,42 +474,42 @@ Partial Public Class 高額療養画
         End If
 
         Group13Value2.Text = StrConv(Group13Value2.Text, vbNarrow)
-        If IsNumeric(Group13Value2.Text) = False Then
+        If Decimal.TryParse(Group13Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group13Value2.Text = 0
             If fs = False Then fs = True : ff = Group13Value2
         Else
             Group13Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value2.Text))
         End If
         Group13Value4.Text = StrConv(Group13Value4.Text, vbNarrow)
-        If IsNumeric(Group13Value4.Text) = False Then
+        If Decimal.TryParse(Group13Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group13Value4.Text = 0
             If fs = False Then fs = True : ff = Group13Value4
         Else
             Group13Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value4.Text))
         End If
         Group13Value5.Text = StrConv(Group13Value5.Text, vbNarrow)
-        If IsNumeric(Group13Value5.Text) = False Then
+        If Decimal.TryParse(Group13Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group13Value5.Text = 0
             If fs = False Then fs = True : ff = Group13Value5
         Else
             Group13Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value5.Text))
         End If
         Group13Value3.Text = StrConv(Group13Value3.Text, vbNarrow)
-        If IsNumeric(Group13Value3.Text) = False Then
+        If Decimal.TryParse(Group13Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group13Value3.Text = 0
             If fs = False Then fs = True : ff = Group13Value3
         Else
             Group13Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value3.Text))
         End If
         Group13Value6.Text = StrConv(Group13Value6.Text, vbNarrow)
-        If IsNumeric(Group13Value6.Text) = False Then
+        If Decimal.TryParse(Group13Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group13Value6.Text = 0
             If fs = False Then fs = True : ff = Group13Value6
         Else
             Group13Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group13Value6.Text))
         End If
         Group13Value7.Text = StrConv(Group13Value7.Text, vbNarrow)
-        If IsNumeric(Group13Value7.Text) = False Then
+        If Decimal.TryParse(Group13Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group13Value7.Text = 0
             If fs = False Then fs = True : ff = Group13Value7
         Else
@@ -516,42 +517,42 @@ Partial Public Class 高額療養画
         End If
 
         Group14Value2.Text = StrConv(Group14Value2.Text, vbNarrow)
-        If IsNumeric(Group14Value2.Text) = False Then
+        If Decimal.TryParse(Group14Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group14Value2.Text = 0
             If fs = False Then fs = True : ff = Group14Value2
         Else
             Group14Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value2.Text))
         End If
         Group14Value4.Text = StrConv(Group14Value4.Text, vbNarrow)
-        If IsNumeric(Group14Value4.Text) = False Then
+        If Decimal.TryParse(Group14Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group14Value4.Text = 0
             If fs = False Then fs = True : ff = Group14Value4
         Else
             Group14Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value4.Text))
         End If
         Group14Value5.Text = StrConv(Group14Value5.Text, vbNarrow)
-        If IsNumeric(Group14Value5.Text) = False Then
+        If Decimal.TryParse(Group14Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group14Value5.Text = 0
             If fs = False Then fs = True : ff = Group14Value5
         Else
             Group14Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value5.Text))
         End If
         Group14Value3.Text = StrConv(Group14Value3.Text, vbNarrow)
-        If IsNumeric(Group14Value3.Text) = False Then
+        If Decimal.TryParse(Group14Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group14Value3.Text = 0
             If fs = False Then fs = True : ff = Group14Value3
         Else
             Group14Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value3.Text))
         End If
         Group14Value6.Text = StrConv(Group14Value6.Text, vbNarrow)
-        If IsNumeric(Group14Value6.Text) = False Then
+        If Decimal.TryParse(Group14Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group14Value6.Text = 0
             If fs = False Then fs = True : ff = Group14Value6
         Else
             Group14Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group14Value6.Text))
         End If
         Group14Value7.Text = StrConv(Group14Value7.Text, vbNarrow)
-        If IsNumeric(Group14Value7.Text) = False Then
+        If Decimal.TryParse(Group14Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group14Value7.Text = 0
             If fs = False Then fs = True : ff = Group14Value7
         Else
@@ -563,42 +564,42 @@ Partial Public Class 高額療養画
         ' The Group15 boxes are validated like the others, so a non-numeric entry here still sets
         ' the flag and takes focus. When _division is 1, Value2 to Value7 of this row are then
         ' overwritten by computed sums.
-        If IsNumeric(Group15Value2.Text) = False Then
+        If Decimal.TryParse(Group15Value2.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group15Value2.Text = 0
             If fs = False Then fs = True : ff = Group15Value2
         Else
             Group15Value2.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value2.Text))
         End If
         Group15Value4.Text = StrConv(Group15Value4.Text, vbNarrow)
-        If IsNumeric(Group15Value4.Text) = False Then
+        If Decimal.TryParse(Group15Value4.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group15Value4.Text = 0
             If fs = False Then fs = True : ff = Group15Value4
         Else
             Group15Value4.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value4.Text))
         End If
         Group15Value5.Text = StrConv(Group15Value5.Text, vbNarrow)
-        If IsNumeric(Group15Value5.Text) = False Then
+        If Decimal.TryParse(Group15Value5.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group15Value5.Text = 0
             If fs = False Then fs = True : ff = Group15Value5
         Else
             Group15Value5.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value5.Text))
         End If
         Group15Value3.Text = StrConv(Group15Value3.Text, vbNarrow)
-        If IsNumeric(Group15Value3.Text) = False Then
+        If Decimal.TryParse(Group15Value3.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group15Value3.Text = 0
             If fs = False Then fs = True : ff = Group15Value3
         Else
             Group15Value3.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value3.Text))
         End If
         Group15Value6.Text = StrConv(Group15Value6.Text, vbNarrow)
-        If IsNumeric(Group15Value6.Text) = False Then
+        If Decimal.TryParse(Group15Value6.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group15Value6.Text = 0
             If fs = False Then fs = True : ff = Group15Value6
         Else
             Group15Value6.Text = String.Format("{0:###,###,###,##0}", CDec(Group15Value6.Text))
         End If
         Group15Value7.Text = StrConv(Group15Value7.Text, vbNarrow)
-        If IsNumeric(Group15Value7.Text) = False Then
+        If Decimal.TryParse(Group15Value7.Text, Globalization.NumberStyles.Any, Nothing, Nothing) = False Then
             Group15Value7.Text = 0
             If fs = False Then fs = True : ff = Group15Value7
         Else

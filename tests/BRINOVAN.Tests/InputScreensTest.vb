@@ -307,6 +307,21 @@ Public Class InputScreensTest
     End Sub
 
     <Fact>
+    Public Sub Decimalに収まらない額は入力内容の確認を求め保存しない()
+        ' 画面の分類ボタン、ページ、入力欄
+        Dim cases As String()() = {
+            New String() {"徴収01", "徴収金画.aspx", "Cell11"},
+            New String() {"高額01", "高額療養画.aspx", "Group2Value2"}}
+        Using New Keep("徴収金", "高額療養")
+            For Each c As String() In cases
+                Dim html As String = OpenScreen(c(0), c(1)).PostBack("登録ボタン", New Dictionary(Of String, String) From {{c(2), New String("9"c, 30)}})
+                Assert.Contains("入力内容を確認して下さい。", WebSession.Alerts(html))
+                Assert.Equal("0", Box(html, c(2)))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub 円記号の付いた額は数字として登録する()
         ' 画面の分類ボタン、ページ、入力欄、表、列、区分
         Dim cases As String()() = {

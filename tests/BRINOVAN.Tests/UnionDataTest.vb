@@ -200,13 +200,15 @@ Public Class UnionDataTest
     End Sub
 
     <Fact>
-    Public Sub TGFD画は数字でない値を拒み0に戻して保存しない()
+    Public Sub TGFD画は数字でない値やDecimalに収まらない値を拒み0に戻して保存しない()
         Dim web As WebSession = OpenTG00()
         web.PostBack("現70")
         web.Arrive("TGFD画.aspx")
-        Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {{"Item11Input", "9"}, {"Item12Input", "abc"}})
+        Dim html As String = web.PostBack("登録ボタン", New Dictionary(Of String, String) From {
+            {"Item11Input", "9"}, {"Item12Input", "abc"}, {"Item13Input", New String("9"c, 30)}})
         Assert.Contains("データチェック\n入力内容を確認して下さい。", WebSession.Alerts(html))
         Assert.Equal("0", WebSession.InputValue(html, "Item12Input"))
+        Assert.Equal("0", WebSession.InputValue(html, "Item13Input"))
         Dim row As DataRow = Tfpd(ThisMonth, 3).Rows(0)
         Assert.Equal(0D, CDec(row("T11")))
         Assert.Equal("", CStr(row("UPDCHK")))
