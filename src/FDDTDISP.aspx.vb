@@ -314,7 +314,7 @@ Public Class FDDTDISP
     End Function
 
     Protected Sub 終了_Click(sender As Object, e As EventArgs) Handles 終了.Click
-        Response.Redirect("pm.gMenu4")
+        Response.Redirect(If(gmenu = "", "TG00画.aspx", gmenu))
     End Sub
 
     Protected Sub 前頁_Click(sender As Object, e As EventArgs) Handles 前頁.Click

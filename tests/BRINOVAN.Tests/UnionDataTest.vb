@@ -324,6 +324,14 @@ Public Class UnionDataTest
     End Sub
 
     <Fact>
+    Public Sub FDDTDISPの終了は連合の画面へ戻る()
+        Dim web As WebSession = OpenTFDMENU()
+        web.GetPage("/BRINOVAN/FDDTDISP.aspx")
+        web.PostBack("終了")
+        web.Arrive("TG00画.aspx")
+    End Sub
+
+    <Fact>
     Public Sub セッションが無いと連合の画面はサインイン画面へ戻す()
         For Each page As String In {"TG00画.aspx", "TGFD画.aspx", "TFDMENU.aspx", "FDDTDISP.aspx", "TGFD印.aspx"}
             Dim web As New WebSession
