@@ -109,7 +109,7 @@ Public Class TKOUSHIN
             If pFields.Length >= 2 Then
                 para = New String() {pFields(0), pFields(1), DataSource, resultFile}
             Else
-                para = New String() {pFields(0), DataSource, resultFile}
+                para = New String() {pFields(0), "", DataSource, resultFile}
             End If
             ' voidタスク開始
             Task.Run(Sub() Task_Run(para))
@@ -193,7 +193,7 @@ Public Class TKOUSHIN
     '一括更新処理
     Private Function Check_Main(pPara As String()) As String
         Dim pRtn As String
-        ' For a kind other than TG or TN no work runs, and nothing is written to the result file.
+        ' For a kind other than TG or TN no work runs, and this failure line is written to the result file.
         pRtn = "9,パラメーターエラー"
         'チェック処理,更新処理
 
@@ -202,6 +202,8 @@ Public Class TKOUSHIN
                 Check01(pPara)
             Case "TN"
                 Check02(pPara)
+            Case Else
+                cm2.TaskWrite(pRtn, pPara(3))
         End Select
         Return pRtn
     End Function
@@ -335,7 +337,7 @@ Public Class TKOUSHIN
             Dim retMsg As String = "0,一括更新処理,"
 
             ' The rows are marked complete only after CJ is closed, and only for the full run.
-            ' Failures inside Prs_TGSJ更 are caught there, so the success line is still written.
+            ' Failures inside Prs_TGSJ更 are thrown to the Catch below, which writes the failure line.
             If pPara(1) = "99" Then
                 Prs_TGSJ更(pPara, gﾈﾝｹﾞﾂ, gﾄﾄﾞｳﾌｹﾝﾊﾞﾝｺﾞｳ, gﾎｹﾝｼｬﾊﾞﾝｺﾞｳ)
             End If
@@ -480,8 +482,7 @@ Public Class TKOUSHIN
 
             Tyokubo.Dispose()
         Catch ex As Exception
-            ' The error is not rethrown, so the calling Check01 still writes its success line.
-            JMsgBox2("Prs_TGSJ画", ex.Message)
+            Throw New Exception("Prs_TGSJ画 " & ex.Message, ex)
 
         Finally
         End Try
@@ -530,8 +531,7 @@ Public Class TKOUSHIN
 
             Tyokubo.Dispose()
         Catch ex As Exception
-            ' The error is not rethrown, so the calling Check01 still writes its success line.
-            JMsgBox2("Prs_TGSJ更", ex.Message)
+            Throw New Exception("Prs_TGSJ更 " & ex.Message, ex)
 
         Finally
         End Try
@@ -578,8 +578,7 @@ Public Class TKOUSHIN
 
             Tyokubo.Dispose()
         Catch ex As Exception
-            ' The error is not rethrown, so the calling Check02 still writes its success line.
-            JMsgBox2("Prs_TNSJ更", ex.Message)
+            Throw New Exception("Prs_TNSJ更 " & ex.Message, ex)
 
         Finally
         End Try

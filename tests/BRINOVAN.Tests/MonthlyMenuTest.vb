@@ -145,6 +145,22 @@ Public Class MonthlyMenuTest
     End Sub
 
     <Fact>
+    Public Sub TKOUSHINは区分だけのPでも待ち続けず月次メニューへ戻る()
+        Dim web As WebSession = OpenMenu(M6)
+        web.GetPage("/BRINOVAN/TKOUSHIN.aspx?P=TG")
+        web.RunUpdateTimer()
+        Assert.EndsWith("/BRINOVAN/TGMENU.aspx", web.Url)
+    End Sub
+
+    <Fact>
+    Public Sub TKOUSHINは知らない区分のPなら待ち続けずエラーを告げる()
+        Dim web As WebSession = OpenMenu(M6)
+        web.GetPage("/BRINOVAN/TKOUSHIN.aspx?P=TX")
+        web.RunUpdateTimer()
+        Assert.EndsWith("?msg=一括更新処理,地単一括更新処理エラー", Uri.UnescapeDataString(web.Url))
+    End Sub
+
+    <Fact>
     Public Sub 更新処理が失敗すると月次メニューへ戻りその旨を告げる()
         ' 8 か月前の月：全体分へ足すと T12 が桁あふれする 2 行（徴収金全更が失敗する）
         Dim ym As Date = M7.AddMonths(-1)
