@@ -230,6 +230,7 @@ Partial Public Class ClsKousin月年
                     Dim T32 As Decimal = dbReader("tb1_T32")
                     Dim T33 As Decimal = dbReader("tb1_T33")
                     Dim T41 As Decimal = dbReader("tb1_T41")
+                    Dim T42 As Decimal = dbReader("tb1_T42")
                     Dim T43 As Decimal = dbReader("tb1_T43")
                     Dim T54 As Decimal = dbReader("tb1_T54")
                     Dim T55 As Decimal = dbReader("tb1_T55")
@@ -386,7 +387,7 @@ Partial Public Class ClsKousin月年
                     ' For example, T11=10, T21=20, T31=5 and T41=1 give T51=36. T54 to T57 are not
                     ' derived and are used as entered.
                     T51 = T11 + T21 + T31 + T41
-                    T52 = T12 + T22 + T32
+                    T52 = T12 + T22 + T32 + T42
                     T53 = T13 + T23 + T33 + T43
                     ' T58 must exist before T158 and T288 use it below.
                     T58 = T68 + T78 + T88 + T98 + T108 + T118 + T128 + T138 + T148
